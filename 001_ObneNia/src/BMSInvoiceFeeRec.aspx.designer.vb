@@ -1,0 +1,69 @@
+Option Strict On
+Option Explicit On
+
+
+Partial Public Class BMSInvoiceFeeRec
+
+    '''<summary>
+    '''Form1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到后置代码文件。
+    '''</remarks>
+    Protected WithEvents Form1 As Global.System.Web.UI.HtmlControls.HtmlForm
+
+    '''<summary>
+    '''nmUnitPrice 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到后置代码文件。
+    '''</remarks>
+    Protected WithEvents nmUnitPrice As Global.WelraVio.CustomControls.CtlNumber
+
+    '''<summary>
+    '''nmUnit 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到后置代码文件。
+    '''</remarks>
+    Protected WithEvents nmUnit As Global.WelraVio.CustomControls.CtlNumber
+
+    '''<summary>
+    '''nmFeeAmount 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到后置代码文件。
+    '''</remarks>
+    Protected WithEvents nmFeeAmount As Global.WelraVio.CustomControls.CtlNumber
+
+    '''<summary>
+    '''BtnSave1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到后置代码文件。
+    '''</remarks>
+    Protected WithEvents BtnSave1 As Global.WelraVio.CustomControls.CtlButton
+
+    '''<summary>
+    '''BtnBack 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到后置代码文件。
+    '''</remarks>
+    Protected WithEvents BtnBack As Global.WelraVio.CustomControls.CtlButton
+
+    '''<summary>
+    '''BtnSave 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到后置代码文件。
+    '''</remarks>
+    Protected WithEvents BtnSave As Global.System.Web.UI.HtmlControls.HtmlInputButton
+End Class

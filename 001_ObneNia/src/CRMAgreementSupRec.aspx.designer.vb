@@ -1,0 +1,83 @@
+Partial Public Class CRMAgreementSupRec
+
+    '''<summary>
+    '''Form1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents Form1 As Global.System.Web.UI.HtmlControls.HtmlForm
+
+    '''<summary>
+    '''txtCRMAgreementSupCode 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents txtCRMAgreementSupCode As Global.WelraVio.CustomControls.CtlText
+
+    '''<summary>
+    '''txtCRMAgreementContent 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents txtCRMAgreementContent As Global.WelraVio.CustomControls.CtlText
+
+    '''<summary>
+    '''mtCRMAgreementOpNo 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents mtCRMAgreementOpNo As Global.WelraVio.CustomControls.CtlMT
+
+    '''<summary>
+    '''mtMakingPersonNo 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents mtMakingPersonNo As Global.WelraVio.CustomControls.CtlMT
+
+    '''<summary>
+    '''dtMakingDate 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents dtMakingDate As Global.WelraVio.CustomControls.CtlDate
+
+    '''<summary>
+    '''BtnSave1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents BtnSave1 As Global.WelraVio.CustomControls.CtlButton
+
+    '''<summary>
+    '''BtnBack 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents BtnBack As Global.WelraVio.CustomControls.CtlButton
+
+    '''<summary>
+    '''BtnSave 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents BtnSave As Global.System.Web.UI.HtmlControls.HtmlInputButton
+End Class

@@ -1,0 +1,33 @@
+Option Strict On
+Option Explicit On
+
+
+Partial Public Class FMSFeeRecCopy
+    
+    '''<summary>
+    '''Form1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents Form1 As Global.System.Web.UI.HtmlControls.HtmlForm
+    
+    '''<summary>
+    '''ctllistview1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents ctllistview1 As Global.WelraVio.CustomControls.CtlListView
+    
+    '''<summary>
+    '''Ctllistview2 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents Ctllistview2 As Global.WelraVio.CustomControls.CtlListView
+End Class

@@ -1,0 +1,63 @@
+Public Class FMSNodeState
+    Inherits WelraVio.SysPageBase
+
+    Private strCaption As String '表头内容
+    Protected JsonString As String = ""
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        '画面主处理。
+        Dim SQL As String = G_objService.SB_MyTrim(Request.QueryString("AttSQL")) '外部传入进入的查询SQL，一般为条件
+        Dim QueryIndex As Integer = CInt(G_objService.SB_MyVal(Request.QueryString("QueryIndex")))
+        If QueryIndex > 0 Then Me.CtlQuery1.QryIdx = QueryIndex
+        Me.CtlListViewMy1.DoNewUpdate = 936
+        strCaption = "海空运[1000/0],进出口[1000/0],总票数[1500/1],接单[1200/1],抵港[1200/1],抽单[1200/1],配舱[1200/1],放行[1200/1],结算[1200/1],出运[1200/1],完成[1200/1],作废[1200/1]"
+        If IsPostBack = False Then
+            Me.CtlListViewMy1.Running = False
+        Else
+            Dim Dt As DataTable = Nothing
+            If Me.CtlQuery1.GetQrySQL.Length > 0 Then SQL = SQL & Me.CtlQuery1.GetQrySQL '合并已加的查询条件SQL
+
+            Dt = New DataTable
+            Dim HQL As String = "select (case when SVCHBILL.AIRSEATYPE=0 then '海运' when  SVCHBILL.AIRSEATYPE=3 then '跨流程' else '空运' end )," & _
+                "(case when SVCHBILL.IMEXTYPE=0 then '出口' when  SVCHBILL.IMEXTYPE=3 then '单项报关' when  SVCHBILL.IMEXTYPE=4 then '单项仓储' when  SVCHBILL.IMEXTYPE=5 then '单项内贸' else'进口' end),COUNT(imextype)," & _
+                    "sum(case when StatusHBillType =0 and DeleteFlag=0 then  1 else 0 end),sum(case when StatusHBillType =10 and DeleteFlag=0 then  1 else 0 end)," & _
+                    "sum(case when StatusHBillType =20 and DeleteFlag=0 then  1 else 0 end), "
+            HQL = HQL & "sum(case when StatusHBillType =30 and DeleteFlag=0 then  1 else 0 end),sum(case when StatusHBillType =40 and DeleteFlag=0 then  1 else 0 end)," & _
+                "sum(case when StatusHBillType =50 and DeleteFlag=0 then  1 else 0 end),"
+            HQL = HQL & "sum(case when StatusHBillType =60 and DeleteFlag=0 then  1 else 0 end),sum(case when StatusHBillType =70 and DeleteFlag=0 then  1 else 0 end),sum(case when DeleteFlag=1 then  1 else 0 end)"
+            HQL = HQL & " from SvcHBill where SvcHBill.HBillID>0  and AirSeaType<>-1 " & SQL & ""
+            HQL = HQL & "  group by SvcHBill.AirSeaType,SvcHBill.ImExType order by AirSeaType,ImExType"
+            Dt = G_objService.DB_ExecSelectSQLTable(HQL, False)
+            Dim xx As String = "海运-出口/海运-进口/空运-进口/空运-出口/跨流程-单项报关/跨流程-单项仓储/跨流程-单项内贸"
+            xx.Split("/"c).ToList.ForEach(Sub(y) '加入全部字符
+                                              If y <> "" Then
+                                                  strCaption = strCaption & ",[" & y & "][0/0/0/0/0/0/0/0/0]"
+                                              End If
+                                          End Sub)
+            If Dt.Rows.Count > 0 Then
+                Dim newrow As DataRow = Dt.NewRow()
+                newrow(0) = "Total:"
+                newrow(1) = ""
+                newrow(2) = Dt.AsEnumerable().Sum(Function(r) G_objService.SB_MyVal(r(2)))
+                newrow(3) = Dt.AsEnumerable().Sum(Function(r) G_objService.SB_MyVal(r(3)))
+                newrow(4) = Dt.AsEnumerable().Sum(Function(r) G_objService.SB_MyVal(r(4)))
+                newrow(5) = Dt.AsEnumerable().Sum(Function(r) G_objService.SB_MyVal(r(5)))
+                newrow(6) = Dt.AsEnumerable().Sum(Function(r) G_objService.SB_MyVal(r(6)))
+                newrow(7) = Dt.AsEnumerable().Sum(Function(r) G_objService.SB_MyVal(r(7)))
+                newrow(8) = Dt.AsEnumerable().Sum(Function(r) G_objService.SB_MyVal(r(8)))
+                newrow(9) = Dt.AsEnumerable().Sum(Function(r) G_objService.SB_MyVal(r(9)))
+                newrow(10) = Dt.AsEnumerable().Sum(Function(r) G_objService.SB_MyVal(r(10)))
+                newrow(11) = Dt.AsEnumerable().Sum(Function(r) G_objService.SB_MyVal(r(11)))
+                Dt.Rows.Add(newrow)
+
+                Me.CtlListViewMy1.SetData(Dt, True)
+
+            Else
+                Me.CtlListViewMy1.Running = False
+
+            End If
+        End If
+        Me.CtlListViewMy1.CaptionString = strCaption
+    End Sub
+
+End Class

@@ -1,0 +1,74 @@
+Partial Public Class SVCUpdTaxAmountRec
+    
+    '''<summary>
+    '''Form1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents Form1 As Global.System.Web.UI.HtmlControls.HtmlForm
+    
+    '''<summary>
+    '''ctTaxRateType 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents ctTaxRateType As Global.WelraVio.CustomControls.CtlConst
+    
+    '''<summary>
+    '''nmTotalFeeAmount 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents nmTotalFeeAmount As Global.WelraVio.CustomControls.CtlNumber
+    
+    '''<summary>
+    '''nmTaxAmount 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents nmTaxAmount As Global.WelraVio.CustomControls.CtlNumber
+    
+    '''<summary>
+    '''nmTotalTaxAmount 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents nmTotalTaxAmount As Global.WelraVio.CustomControls.CtlNumber
+    
+    '''<summary>
+    '''BtnSave1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents BtnSave1 As Global.WelraVio.CustomControls.CtlButton
+    
+    '''<summary>
+    '''BtnBack 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents BtnBack As Global.WelraVio.CustomControls.CtlButton
+    
+    '''<summary>
+    '''BtnSave 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents BtnSave As Global.System.Web.UI.HtmlControls.HtmlInputButton
+End Class

@@ -1,0 +1,23 @@
+Option Strict Off
+Option Explicit On
+
+Partial Public Class SetPrvOP
+
+    '''<summary>
+    '''CtlListViewMy1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents CtlListViewMy1 As Global.WelraVio.CustomControls.CtlListViewMy
+
+    '''<summary>
+    '''Form1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents Form1 As Global.System.Web.UI.HtmlControls.HtmlForm
+End Class

@@ -1,0 +1,51 @@
+Option Strict Off
+Option Explicit On
+Imports CalvoBex.SysConst
+
+Partial Public Class SetPrvOP
+    Inherits WelraVio.SysPageBase
+
+    Private designerPlaceholderDeclaration As System.Object
+
+    Private lPrvFromIdx As Integer = -1 '功能权限FromIndex
+    Private lPrvValue As PrvFormOperatorConstants = PrvFormOperatorConstants.PREV_CTL_CANADDNEW '功能权限FormValuex
+    Public strAttSQL As String = ""
+    Public oData As New DataTable
+    Public oRow As DataRow
+    Public lPrvID As Integer
+
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Init
+        '
+        'CODEGEN: 该方法调用是 ASP.NET Web 窗体设计器所必须的
+        '不要使用代码编辑器修改它。
+        '
+        InitializeComponent()
+
+    End Sub
+    ''' <summary>
+    ''' Reads the permission value at the given index from the holder passed in. This page has no
+    ''' holder field of its own.
+    ''' </summary>
+    Public Function GetPrevilige(ByRef oPrv As Fennoza.AWSysPrevlige.SysPrevilige, _
+                                    ByVal lPrvIdx As Long) As Long
+
+        GetPrevilige = oPrv.PrvValue(lPrvIdx)
+
+
+    End Function
+
+    ''' <summary>
+    ''' Returns 2 to the power lBit as a Long; for example, 5 gives 32. A negative lBit leaves the
+    ''' result at its default of 0.
+    ''' </summary>
+    Public Function GetPreviligeValue(ByVal lBit As Long) As Long
+        If lBit > -1 Then
+            GetPreviligeValue = Math.Pow(2, lBit)
+        End If
+    End Function
+
+End Class

@@ -1,0 +1,15 @@
+Option Strict On
+Option Explicit On
+
+
+Partial Public Class ShpSubDetail
+
+    '''<summary>
+    '''Ctllistview1 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Ctllistview1 As Global.WelraVio.CustomControls.CtlListView
+End Class

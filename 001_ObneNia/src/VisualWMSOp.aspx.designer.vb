@@ -1,0 +1,12 @@
+Option Strict On
+Option Explicit On
+
+Imports System.Web
+Imports System.Web.Services
+Imports System.Web.Services.Protocols
+Imports CalvoBex.Information
+
+
+Partial Public Class VisualWMSOp
+
+End Class

@@ -1,0 +1,41 @@
+Imports System.Web.UI.WebControls
+
+Partial Public Class WMSOrderSubConEditGridEdit
+    Inherits WelraVio.SysPageBase
+
+    Public lOK As Integer = 0
+
+    Public lOBLID As Integer
+    Public lHBLID As Integer
+
+
+    Public lFromType As Integer
+
+    Public Sub New()
+        AddHandler BtnSave.ServerClick, AddressOf BtnSave_ServerClick
+    End Sub
+
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+
+        ' SB_MyVal turns the OBLID query value into an Integer, so only a number is appended to
+        ' the grid's filter clause below.
+        lOBLID = G_objService.SB_MyVal(Request("OBLID"))
+
+        CtlGridEdit1.AttSQL = " And SvcConBill.OrderBillID=" + lOBLID.ToString
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+
+        ' Attaches a client onblur handler to the ContainerCode column in the form event|script;
+        ' if that column is index 3, the script reads ChkContainerCode(%ROW%,3).
+        CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("ContainerCode")) = "onblur|" + "ChkContainerCode(%ROW%," + CtlGridEdit1.CvtColNameToIdx("ContainerCode").ToString + ")"
+
+        PrvCheck()
+    End Sub
+
+    Private Sub PrvCheck()
+      
+    End Sub
+
+   
+End Class

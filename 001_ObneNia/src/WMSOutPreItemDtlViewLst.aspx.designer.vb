@@ -1,0 +1,50 @@
+Option Strict On
+Option Explicit On
+
+Partial Public Class WMSOutPreItemDtlViewLst
+    
+    '''<summary>
+    '''Form1 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Form1 As Global.System.Web.UI.HtmlControls.HtmlForm
+    
+    '''<summary>
+    '''CtlTabExt1 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents CtlTabExt1 As Global.WelraVio.CustomControls.CtlTabExt
+    
+    '''<summary>
+    '''BtnBack control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents BtnBack As Global.WelraVio.CustomControls.CtlButton
+    
+    '''<summary>
+    '''Ctllistview1 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Ctllistview1 As Global.WelraVio.CustomControls.CtlListView
+    
+    '''<summary>
+    '''Ctllistview2 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Ctllistview2 As Global.WelraVio.CustomControls.CtlListView
+End Class

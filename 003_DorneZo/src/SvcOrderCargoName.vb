@@ -1,0 +1,15 @@
+Imports System.Data.SqlClient
+Imports System.Data.Sql
+Public Class SvcOrderCargoName
+    Inherits LanleTec.SvcOrderCargoName
+    Dim strErrorMsg As String
+    ''' <summary>
+    ''' Hides the base ErrorMessage and returns this class's own field.
+    ''' </summary>
+    Public ReadOnly Property ErrorMessage() As String
+        Get
+            Return strErrorMsg
+        End Get
+    End Property
+
+End Class

@@ -1,0 +1,30 @@
+Imports AWFMSBASE
+''' <summary>
+''' 订单库房号信息
+''' </summary>
+Public Class SvcOrderStock
+    Inherits LanleTec.SvcOrderStock
+    Private strErrorMsg As String
+
+    ''' <summary>
+    ''' Warehouse record of a master bill. Fields and persistence come from the base class; this
+    ''' layer adds only ErrorMessage.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New()
+
+    End Sub
+    ' --------------------------------------------------------------- -
+    ' 属性定义
+    ' --------------------------------------------------------------- -
+
+    ''' <summary>
+    ''' 获取最后一次错误代码
+    ''' </summary>
+    Public ReadOnly Property ErrorMessage() As String
+        Get
+            ErrorMessage = strErrorMsg
+        End Get
+    End Property
+
+End Class

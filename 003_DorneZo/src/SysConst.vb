@@ -1,0 +1,13 @@
+Public Class SysConst
+    ''' <summary>
+    ''' House bill status codes, explicitly numbered 0 to 5.
+    ''' </summary>
+    Public Enum HBillStatus_BRIVEVIO
+        Init = 0 '初始化
+        MatchFail = 1 '码单失败
+        Reservation = 2 '预报舱
+        AlreadyReserved = 3 '订舱成功
+        Complete = 4 '完结
+        Obsolete = 5 '作废
+    End Enum
+End Class

@@ -1,0 +1,6 @@
+Imports LanleTec.ConstValues
+
+Partial Public Class FunJournaling
+	Inherits LanleTec.SvcHBill
+
+End Class

@@ -1,0 +1,6 @@
+Imports CalvoBex
+Imports LanleTec
+
+Partial Public Class FunReport
+
+End Class

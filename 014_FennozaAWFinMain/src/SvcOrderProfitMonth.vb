@@ -1,0 +1,6 @@
+Imports CalvoBex
+
+Public Class SvcOrderProfitMonth
+    Inherits LanleTec.SvcOrderProfitMonth
+
+End Class

@@ -1,0 +1,4 @@
+Namespace Xml
+Friend Class XmlNode
+End Class
+End Namespace
