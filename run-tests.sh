@@ -1,0 +1,29 @@
+#!/usr/bin/env bash
+# Builds every part that is in the build, starts the stand-ins the tests need, runs the tests under Mono, stops what it started.
+set -uo pipefail
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+dotnet build Suite.slnx -v q -nologo || exit 1
+work=$(mktemp -d)
+pids=()
+stop() { for p in "${pids[@]}"; do kill "$p" 2>/dev/null; done; wait 2>/dev/null; rm -rf "$work"; }
+trap stop EXIT
+if ! (exec 3<>/dev/tcp/127.0.0.1/6379) 2>/dev/null; then
+  redis-server --bind 127.0.0.1 --port 6379 --save "" --appendonly no >"$work/redis.log" 2>&1 &
+  pids+=($!)
+fi
+dotnet stubs/SqlServer/bin/Debug/SqlServer.dll --port 14330 --db "$work/aw.db" --schema db >"$work/sqlserver.log" 2>&1 &
+pids+=($!)
+for i in $(seq 1 120); do grep -q "listening on" "$work/sqlserver.log" && break; sleep 0.5; done
+grep -q "listening on" "$work/sqlserver.log" || { cat "$work/sqlserver.log"; exit 1; }
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
+(cd tests/bin/Debug && mono "$runner" Tests.dll -noshadow -parallel none) | tee "$work/tests.log"
+rc=${PIPESTATUS[0]}
+total=$(grep -oE "Total: [0-9]+" "$work/tests.log" | tail -1 | grep -oE "[0-9]+")
+failed=$(grep -oE "Failed: [0-9]+" "$work/tests.log" | tail -1 | grep -oE "[0-9]+")
+errors=$(grep -oE "Errors: [0-9]+" "$work/tests.log" | tail -1 | grep -oE "[0-9]+")
+skipped=$(grep -oE "Skipped: [0-9]+" "$work/tests.log" | tail -1 | grep -oE "[0-9]+")
+failed=$(( ${failed:-0} + ${errors:-0} ))
+echo "$(( ${total:-0} - failed - ${skipped:-0} )) passed, $failed failed, ${skipped:-0} skipped"
+[ "${total:-0}" -gt 0 ] || rc=1
+exit $rc
