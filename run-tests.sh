@@ -12,7 +12,7 @@ if ! (exec 3<>/dev/tcp/127.0.0.1/6379) 2>/dev/null; then
   redis-server --bind 127.0.0.1 --port 6379 --save "" --appendonly no >"$work/redis.log" 2>&1 &
   pids+=($!)
 fi
-dotnet stubs/SqlServer/bin/Debug/SqlServer.dll --port 14330 --db "$work/aw.db" --schema db >"$work/sqlserver.log" 2>&1 &
+dotnet stubs/SqlServer/bin/Debug/SqlServer.dll --port 14330 --schema db >"$work/sqlserver.log" 2>&1 &
 pids+=($!)
 for i in $(seq 1 120); do grep -q "listening on" "$work/sqlserver.log" && break; sleep 0.5; done
 grep -q "listening on" "$work/sqlserver.log" || { cat "$work/sqlserver.log"; exit 1; }
