@@ -16,8 +16,9 @@ dotnet stubs/SqlServer/bin/Debug/SqlServer.dll --port 14330 --schema db >"$work/
 pids+=($!)
 for i in $(seq 1 120); do grep -q "listening on" "$work/sqlserver.log" && break; sleep 0.5; done
 grep -q "listening on" "$work/sqlserver.log" || { cat "$work/sqlserver.log"; exit 1; }
-runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
-(cd tests/bin/Debug && mono "$runner" Tests.dll -noshadow -parallel none) | tee "$work/tests.log"
+# The runner is run from the tests' folder without app domains, so that ApplicationBase (where DB.Config is read) is that folder.
+cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/* tests/bin/Debug/
+(cd tests/bin/Debug && mono xunit.console.exe Tests.dll -appdomains denied -parallel none) | tee "$work/tests.log"
 rc=${PIPESTATUS[0]}
 total=$(grep -oE "Total: [0-9]+" "$work/tests.log" | tail -1 | grep -oE "[0-9]+")
 failed=$(grep -oE "Failed: [0-9]+" "$work/tests.log" | tail -1 | grep -oE "[0-9]+")

@@ -803,7 +803,7 @@ L0:
     Public Function Sys_GetSysPara(ByVal lType As Integer, _
                                    ByVal lSubType As Integer, _
                                    ByVal strPara As String, _
-                                   ByVal strSubPara As String) As String
+                                   Optional ByVal strSubPara As String = "") As String
         Sys_GetSysPara = ""
         Using oDB As SqlClient.SqlConnection = SubGetConnNet(G_strConnNet)
             Try
@@ -906,11 +906,11 @@ L0:
                     Case 8888   'Encrypt
                         Sys_GetSysPara = Sys_Encrypt(strPara, "KEY_ONE_")
                     Case 8889   'Decrypt
-                        Sys_GetSysPara = Sys_Decrypt(strPara, "")
+                        Sys_GetSysPara = Sys_Decrypt(strPara, "KEY_ONE_")
                     Case 8890   'Encrypt
                         Sys_GetSysPara = Sys_Encrypt(strPara, "KEY_TWO_")
                     Case 8891   'Decrypt
-                        Sys_GetSysPara = Sys_Decrypt(strPara, "")
+                        Sys_GetSysPara = Sys_Decrypt(strPara, "KEY_TWO_")
                     Case 8892   'Encrypt
                         Sys_GetSysPara = Sys_OAEncrypt(strPara)
                     Case 8893   'Decrypt
