@@ -2,11 +2,15 @@ Imports Xunit
 
 ' The core's database paths (SysServer over SqlClient and over stubs/ADODB) against the SQL Server stand-in.
 Public Module TestDB
+    ' Connects the service as TestScript's main form does: an ADODB connection and the cache read from the database.
     Public Function Service() As CalvoBex.SysServer
         Dim oService As New CalvoBex.SysServer
         Dim cn As New ADODB.Connection
+        Dim oArray As New CalvoBex.SysArray
         cn.Open(oService.Sys_ConnString(0))
+        oArray.InitArrayFrmDB(True, 0)
         oService.DBConnection = cn
+        oService.GlobalArray = oArray
         Return oService
     End Function
 End Module
