@@ -544,7 +544,17 @@ CREATE TABLE dbo.StkFeeItem (
     ItemCheckDate datetime,
     ItemOverFlag int,
     ItemOverDate datetime,
-    TotalFee decimal(18,4)
+    TotalFee decimal(18,4),
+    FeeCount1 decimal(18,4),
+    FeeCount2 decimal(18,4),
+    FeeCount3 decimal(18,4),
+    FeeCount4 decimal(18,4),
+    FeeCount5 decimal(18,4),
+    FeeCount6 decimal(18,4),
+    FeeCount7 decimal(18,4),
+    FeeCount8 decimal(18,4),
+    FeeCount9 decimal(18,4),
+    FeeCount10 decimal(18,4)
 )
 GO
 

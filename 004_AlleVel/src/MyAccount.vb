@@ -1138,7 +1138,7 @@ ErrorHandler:
 
         strOtherSQL = ""
         '检验数据有效性
-        If lOprate = OverProcess.OpNone Then
+        If lOprate = SvcAccountOverConstants.AccOverInitial Then
             OverAccount = False
             strErrorMsg = "必须选择进行的操作!"
             Exit Function
@@ -1200,7 +1200,7 @@ ErrorHandler:
                 strFeildText = strFeildText & "AccountPayType=" & lAccountPayType & ","
                 strFeildText = strFeildText & "TransFlag=" & lTransFlag & ","
                 '销帐
-                If lOprate = OverProcess.OpAddAccount Then
+                If lOprate = SvcAccountOverConstants.AccOver Then
                     '付清所有款项
                     strFeildText = strFeildText & "OverFeeAmount=TotalFeeAmount,"
                     rs = G_objService.DB_ExecSelectSQL("Select TotalFeeAmount From SvcAccount Where lMyAccID=" & lAccID, False)
@@ -1230,8 +1230,8 @@ ErrorHandler:
             Case 5
                 '对于帐单废除将数目加到摘要上,但金额、已付金额清零
                 strFeildText = "AccountNote=RTrim(AccountNote) + ' FeeAmount:'+ Convert(varchar(10),TotalFeeAmount) + '  Over:' + Convert(varchar(10),OverFeeAmount) + ' Invo:' + Rtrim(InvoiceCode) + '(" & Format(dtFeeDate, "yyyy-MM-dd hh:mm") & " User:" & G_objService.LG_GetParaStr(Parameter.lngUserNo) & ")',TotalFeeAmount=0,OverFeeAmount=0,"
-                strOType1 = "StatusAccountType=" & StatusAccountTypes.Canceled
-                strOType2 = " And StatusAccountType != " & StatusAccountTypes.Canceled
+                strOType1 = "StatusAccountType=" & StatusAccountConstants.StatusAccountCancel
+                strOType2 = " And StatusAccountType != " & StatusAccountConstants.StatusAccountCancel
                 '删除单据上的关系
                 strOtherSQL = "Update SvcOrderFee Set lMyAccID=-1 Where lMyAccID=" & lAccID
         End Select
@@ -1248,13 +1248,13 @@ ErrorHandler:
             '记录销帐的完成的详细记录.
             Select Case lOperateType
                 Case 1
-                    strResult = G_objService.CO_ConvertToString(SysConst.AllConstants.lgObjectType, lOprate)
+                    strResult = G_objService.CO_ConvertToString(SysConst.AllConstants.RGSvcObjectTypeConstants, lOprate)
                     lFeature = 100
                 Case 2
-                    strResult = G_objService.CO_ConvertToString(SysConst.AllConstants.lgObjectType, lOprate)
+                    strResult = G_objService.CO_ConvertToString(SysConst.AllConstants.RGSvcObjectTypeConstants, lOprate)
                     lFeature = 101
                 Case 3
-                    strResult = G_objService.CO_ConvertToString(SysConst.AllConstants.lgOverProcess, lOprate)
+                    strResult = G_objService.CO_ConvertToString(SysConst.AllConstants.RGSvcAccountOverConstants, lOprate)
                     lFeature = 102
                 Case 4
                     strResult = "Print"
@@ -1306,7 +1306,7 @@ ErrorHandler:
         Do While Not rs.EOF
             '自己利用相应的条件排布相集合
             '因为是这两种类型,所以就只有这两种的判断
-            If rs.Fields("CreditDebitType").Value = SvcCreditDebitConstants.lgDebit Then
+            If rs.Fields("CreditDebitType").Value = SvcCreditDebitConstants.Deibt Then
                 cSumFee = cSumFee + rs.Fields("FeeAmount").Value
             Else
                 cSumCredit = cSumCredit + rs.Fields("FeeAmount").Value
@@ -1317,9 +1317,9 @@ ErrorHandler:
         rs.Close()
         '判断帐单金额到底是贷方还是借方
         If cSumCredit - cSumFee >= 0 Then
-            lCD = SvcCreditDebitConstants.lgCredit
+            lCD = SvcCreditDebitConstants.Credit
         Else
-            lCD = SvcCreditDebitConstants.lgDebit
+            lCD = SvcCreditDebitConstants.Deibt
         End If
         cTotal = Math.Abs(cSumCredit - cSumFee)
         ' These are written straight to the fields, bypassing the setters, so the recalculation
@@ -1332,10 +1332,10 @@ ErrorHandler:
         ' and credits 120 give a net of -180, so the side is Debit and the total 180. As
         ' receivable it becomes Credit with a total of -180.
         If lt = SvcAccountTypeConstants.lgReceivable Then
-            If lCD = SvcCreditDebitConstants.lgCredit Then
-                lCreditDebitType = SvcCreditDebitConstants.lgDebit
+            If lCD = SvcCreditDebitConstants.Credit Then
+                lCreditDebitType = SvcCreditDebitConstants.Deibt
             Else
-                lCreditDebitType = SvcCreditDebitConstants.lgCredit
+                lCreditDebitType = SvcCreditDebitConstants.Credit
             End If
             cTotalFeeAmount = -cTotalFeeAmount
         End If
@@ -1423,7 +1423,7 @@ ErrorHandler:
         If strObjectName = "" Then
             ' The name is looked up only when it is blank and an account unit number is present.
             If strAccObjNo <> "" Then
-                strObjectName = G_objService.MT_GetFieldContent(MaintainTypeConstants.AccObjNo, strAccObjNo)
+                strObjectName = G_objService.MT_GetFieldContent(MaintainTypeConstants.rgObject, strAccObjNo)
             End If
         End If
         ' While OverFlag is 0, any settled amount held in the object is dropped.

@@ -671,7 +671,7 @@ LoadDataerr:
                 ' Runs only after FileData was assigned. If no row has this lJobFileID, nothing is
                 ' written and no error is raised.
                 rsTemp.Fields("FileData").AppendChunk(vFileData)
-                rsTemp.Save()
+                rsTemp.Update()
             End If
         End If
     End Sub

@@ -572,7 +572,7 @@ L0:
 	Private Sub CheckRegistName()
 		If strRegistName = "" Then
 			If strMakingPersonNo <> "" Then
-				strRegistName = G_objService.MT_GetFieldContent(SysConst.MaintainTypeConstants.MT_Employers, strMakingPersonNo)
+				strRegistName = G_objService.MT_GetFieldContent(SysConst.MaintainTypeConstants.rgEmployee, strMakingPersonNo)
 			End If
 		End If
 	End Sub

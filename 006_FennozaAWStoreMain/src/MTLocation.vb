@@ -282,7 +282,7 @@ L1:
                 Case SysConst.SysObjStatusConstants.cvSysObjStatusIsEmpty
                     ' An empty key gets the next number from the service before the existence
                     ' check. A Nothing key raises an error here, which is handled at L1.
-                    If strLocationNo.Length = 0 Then strLocationNo = G_objService.SB_GetNextIndex(G_objService.MT_GetMaintainFieldName(SysConst.MaintainTypeConstants.cvSysMTTypeLocation, 0), G_objService.MT_GetMaintainFieldName(SysConst.MaintainTypeConstants.cvSysMTTypeLocation, 1), "", "001")
+                    If strLocationNo.Length = 0 Then strLocationNo = G_objService.SB_GetNextIndex(G_objService.MT_GetMaintainFieldName(SysConst.MaintainTypeConstants.rgLocation, 0), G_objService.MT_GetMaintainFieldName(SysConst.MaintainTypeConstants.rgLocation, 1), "", "001")
 
                     ' Also guards user-entered keys. On rejection, a generated number stays in
                     ' LocationNo.

@@ -124,7 +124,7 @@ Err_Proc:
             Case 15002
                 oTable = modAnalysisWMS.WMSDayInStockTotalVOL(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
             Case 15003
-                oTable = modAnalysisWMS.WMSDayInStockTotalPallet(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
+                oTable = modAnalysisWMS.WMSDayInStockTotalPalletByQty(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
             Case 15010
                 oTable = modAnalysisWMS.WMSDateInStockItemQty(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
             Case 15011

@@ -52,9 +52,18 @@ Public Class SysServer
         End Get
     End Property
 
+    '模块参数(LG_GetParaStr 序号)
+    Public Enum ModulePara
+        MasterCargoType = 106
+    End Enum
+
 #Region "Common"
     Public Function SB_MyTrim(ByVal oValue As Object) As String
         SB_MyTrim = DBCvt_MyTrim(oValue)
+    End Function
+
+    Public Function SB_MyObj2Str(ByVal oValue As Object) As String
+        SB_MyObj2Str = DBCvt_MyTrim(oValue)
     End Function
 
     Public Function SB_ConvertNumToEnglish(ByVal Num As Double) As String

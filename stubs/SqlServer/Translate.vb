@@ -246,7 +246,7 @@ Public Class Translator
                         inner(o).Add(c)
                     Next
                     For Each c In conj
-                        If oj.Contains(c) Then Continue For
+                        If TypeOf c Is BooleanComparisonExpression AndAlso oj.Contains(CType(c, BooleanComparisonExpression)) Then Continue For
                         Dim f As New ColFinder : c.Accept(f)
                         Dim owners = f.Cols.Select(Function(x) OwnerOf(x)).Distinct(StringComparer.OrdinalIgnoreCase).ToList()
                         If owners.Count = 1 AndAlso owners(0) IsNot Nothing AndAlso inner.ContainsKey(owners(0)) Then inner(owners(0)).Add(c) Else where.Add(c)
