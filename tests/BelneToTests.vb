@@ -20,4 +20,24 @@ Public Class BelneToTests
         Assert.Equal(30.5D, oLoad.StkElseWht)
         Assert.True(oLoad.StkFeeItemID > 0)
     End Sub
+
+    <Fact>
+    Public Sub SavedItemsAreTotalledOnTheirReceiptByTheStoredProcedure()
+        Dim o = TestDB.Service()
+        Dim oIn As New BelneTo.StkInMain
+        Assert.True(oIn.SetService(o))
+        oIn.StkCustomerNo = "CUST-T011B"
+        Assert.True(oIn.SaveToDB(), oIn.ErrorMessage)
+        For Each lQty In {7, 5}
+            Dim oItem As New BelneTo.StkInItem
+            oItem.SetService(o)
+            oItem.StkInMainID = oIn.StkInMainID
+            oItem.ItQuantity = lQty
+            oItem.ItWeight = lQty * 1.5D
+            Assert.True(oItem.SaveToDB(), oItem.ErrorMessage)
+        Next
+        Dim dt As DataTable = o.DB_ExecSelectSQLTable("Select StkSubQuantity,StkSubWeight From StkInMain Where StkInMainID=" & oIn.StkInMainID)
+        Assert.Equal(12, CInt(dt.Rows(0)("StkSubQuantity")))
+        Assert.Equal(18D, CDec(dt.Rows(0)("StkSubWeight")))
+    End Sub
 End Class
