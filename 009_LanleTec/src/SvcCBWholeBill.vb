@@ -611,7 +611,7 @@ L0:
     Private Function GetPortNameE(ByVal strPortNo As String) As String
         Dim strPortName As String = ""
         Dim strOut As String = ""
-        G_objService.MT_ExactSearch(SysConst.MaintainTypeConstants.MO_MT_Port, strPortNo, , strPortName, strOut)
+        G_objService.MT_ExactSearch(SysConst.MaintainTypeConstants.MO_MT_Port, strPortNo, "", strPortName, strOut)
         Return strPortName
     End Function
     ''' <summary>

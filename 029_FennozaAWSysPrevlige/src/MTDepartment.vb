@@ -10,7 +10,7 @@ Public Class MTDepartment
 
 #Region " Class Member Declarations "
 
-    Private lObjStatus As SysConst.SysObjStatusConstants
+    Private lObjStatus As CalvoBex.SysConst.SysObjStatusConstants
     ''' <summary>
     ''' Failure paths append to this text rather than replace it, and no method here clears it, so
     ''' messages from earlier failures stay in front.
@@ -72,11 +72,11 @@ Public Class MTDepartment
 
 #Region "Public Properties"
 
-    Public Property ObjStatus() As SysConst.SysObjStatusConstants
+    Public Property ObjStatus() As CalvoBex.SysConst.SysObjStatusConstants
         Get
             Return Me.lObjStatus
         End Get
-        Set(ByVal Value As SysConst.SysObjStatusConstants)
+        Set(ByVal Value As CalvoBex.SysConst.SysObjStatusConstants)
             ' Assigning the status directly bypasses ChangeObjStatus, so any transition is allowed
             ' here, including back to Clean without saving.
             If lObjStatus = Value Then Exit Property
@@ -376,7 +376,7 @@ Public Class MTDepartment
         End If
 
         ' Only the success path reaches this line, because every failure jumps to L1 first.
-        Me.lObjStatus = SysConst.SysObjStatusConstants.sysObjClean
+        Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjClean
         Exit Function
 L1:
         Call ClearData()
@@ -402,11 +402,11 @@ L1:
 
         ' A Clean object with the same key is reused without a reload. A Dirty one with the same
         ' key is reloaded, which discards its unsaved edits.
-        If strKey = Me.strDepartmentNo And Me.lObjStatus = SysConst.SysObjStatusConstants.sysObjClean Then
-            Me.lObjStatus = SysConst.SysObjStatusConstants.sysObjNew
+        If strKey = Me.strDepartmentNo And Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjClean Then
+            Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjNew
             CopyFromDB = True
         ElseIf LoadFromDB(strKey) Then
-            Me.lObjStatus = SysConst.SysObjStatusConstants.sysObjNew
+            Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjNew
             CopyFromDB = True
         Else
             CopyFromDB = False
@@ -422,13 +422,13 @@ L1:
         If G_objService.DB_IsConnect = True Then
 
             Select Case Me.lObjStatus
-                Case SysConst.SysObjStatusConstants.sysObjNew
+                Case CalvoBex.SysConst.SysObjStatusConstants.sysObjNew
                     ' An empty key gets the next generated number before the duplicate check, so
                     ' the check always sees the key that will be inserted.
                     If Me.strDepartmentNo.Length = 0 Then
                         Me.strDepartmentNo = G_objService.SB_GetNextIndex( _
-                                            G_objService.MT_GetMaintainFieldName(SysConst.MaintainTypeConstants.maDepartment, 0), _
-                                            G_objService.MT_GetMaintainFieldName(SysConst.MaintainTypeConstants.maDepartment, 1), _
+                                            G_objService.MT_GetMaintainFieldName(CalvoBex.SysConst.MaintainTypeConstants.maDepartment, 0), _
+                                            G_objService.MT_GetMaintainFieldName(CalvoBex.SysConst.MaintainTypeConstants.maDepartment, 1), _
                                             "", "001")
                     End If
 
@@ -455,17 +455,17 @@ L1:
                     ' The status becomes Clean only after the statement succeeds. A failed insert
                     ' leaves the object New, so it can be saved again.
                     If G_objService.DB_ExecUpdateSQL(strSql, False) Then
-                        Me.lObjStatus = SysConst.SysObjStatusConstants.sysObjClean
+                        Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjClean
                         SaveToDB = True
                     Else
                         Me.strErrorMsg = "新增数据错误!"
                         GoTo L2
                     End If
 
-                Case SysConst.SysObjStatusConstants.sysObjDirty
+                Case CalvoBex.SysConst.SysObjStatusConstants.sysObjDirty
                     strSql = GetUpdateSQL()
                     If G_objService.DB_ExecUpdateSQL(strSql, False) Then
-                        Me.lObjStatus = SysConst.SysObjStatusConstants.sysObjClean
+                        Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjClean
                         SaveToDB = True
                     Else
                         Me.strErrorMsg = "更新数据错误!"
@@ -474,7 +474,7 @@ L1:
 
                 ' Nothing has changed since the last load or save, so success is returned without
                 ' touching the database.
-                Case SysConst.SysObjStatusConstants.sysObjClean
+                Case CalvoBex.SysConst.SysObjStatusConstants.sysObjClean
 
                     SaveToDB = True
                 ' Any other status, such as Searching, is refused.
@@ -517,7 +517,7 @@ L2:
         If G_objService.DB_IsConnect = True Then
             strSql = strSql & "Delete MTDepartment Where DepartmentNo= '" & G_objService.SB_FormatSQLString(strKey) & "'"
             If G_objService.DB_ExecUpdateSQL(strSql, False) Then
-                Me.lObjStatus = SysConst.SysObjStatusConstants.sysObjNew
+                Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjNew
                 bolRes = True
             Else
                 Me.strErrorMsg = "删除数据错误!"
@@ -691,7 +691,7 @@ L0:
     ''' is public, so callers can also use it to discard edits.
     ''' </summary>
     Public Sub ClearData()
-        Me.lObjStatus = SysConst.SysObjStatusConstants.sysObjNew
+        Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjNew
 
         Me.strDepartmentNo = ""
         Me.strDepartmentNameC = ""
@@ -731,13 +731,13 @@ L0:
     ''' </summary>
     Private Sub ChangeObjStatus()
         Select Case Me.lObjStatus
-            Case SysConst.SysObjStatusConstants.sysObjSearching
+            Case CalvoBex.SysConst.SysObjStatusConstants.sysObjSearching
                 'object can not be changed when status is searching
-            Case SysConst.SysObjStatusConstants.sysObjClean
-                Me.lObjStatus = SysConst.SysObjStatusConstants.sysObjDirty
-            Case SysConst.SysObjStatusConstants.sysObjDirty
+            Case CalvoBex.SysConst.SysObjStatusConstants.sysObjClean
+                Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjDirty
+            Case CalvoBex.SysConst.SysObjStatusConstants.sysObjDirty
                 'don't make change when current object is dirty
-            Case SysConst.SysObjStatusConstants.sysObjNew
+            Case CalvoBex.SysConst.SysObjStatusConstants.sysObjNew
                 'don't make change when current object is new
         End Select
     End Sub

@@ -13,7 +13,7 @@ Imports CalvoBex
 Public Class MsgTo
     Inherits SysBaseCargo
 
-    Private lObjStatus As SysConst.SysObjStatusConstants
+    Private lObjStatus As CalvoBex.SysConst.SysObjStatusConstants
     Private strErrorMsg As String   '错误信息。
 
     Private lToPersonID As Integer
@@ -62,11 +62,11 @@ Public Class MsgTo
     '日期:      2002-09-30
     '说明:      对象状态: SysNew -新增，SysBrowse -浏览，SysUpdate -修改
     '======================================================================
-    Public Property ObjStatus() As SysConst.SysObjStatusConstants
+    Public Property ObjStatus() As CalvoBex.SysConst.SysObjStatusConstants
         Get
             ObjStatus = lObjStatus
         End Get
-        Set(ByVal lNewValue As SysConst.SysObjStatusConstants)
+        Set(ByVal lNewValue As CalvoBex.SysConst.SysObjStatusConstants)
             ' Writing the status directly bypasses ChangeObjStatus. Setting SysBrowse after edits
             ' makes SaveToDB skip them.
             If lObjStatus <> lNewValue Then
@@ -251,7 +251,7 @@ Public Class MsgTo
         End If
         ' Only the success path reaches this line. The GoTo paths skip it, and ClearData there has
         ' already set SysNew.
-        lObjStatus = SysConst.SysObjStatusConstants.SysBrowse
+        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysBrowse
         Exit Function
 L1:
         ' Every failure clears the in-memory data, including a missing row or no connection, so a
@@ -275,14 +275,14 @@ L1:
         If lKey < 0 Then lKey = lToPersonID
         If lKey < 0 Then
             CopyFromDB = False
-        ElseIf lKey = lToPersonID And lObjStatus = SysConst.SysObjStatusConstants.SysBrowse Then
-            lObjStatus = SysConst.SysObjStatusConstants.SysNew
+        ElseIf lKey = lToPersonID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysBrowse Then
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysNew
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
             ' After a fresh load the key is set to -1, so the copy no longer points at the source
             ' row. SaveToDB will insert it and store the new key.
             lToPersonID = -1
-            lObjStatus = SysConst.SysObjStatusConstants.SysNew
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysNew
             CopyFromDB = True
         Else
             CopyFromDB = False
@@ -305,32 +305,32 @@ L1:
             Dim strSQL As String
             Select Case lObjStatus
                 ' SysDelete and any other status fall to Case Else and fail.
-                Case SysConst.SysObjStatusConstants.SysNew
+                Case CalvoBex.SysConst.SysObjStatusConstants.SysNew
                     '数据库中新加入一条记录。
                     strSQL = GetInsertSQL()
                     ' The key is overwritten before it is checked, so a zero or negative result is
                     ' left in lToPersonID in place of the earlier key.
                     lToPersonID = G_objService.DB_GetInsertID(strSQL, False)
                     If lToPersonID > 0 Then
-                        lObjStatus = SysConst.SysObjStatusConstants.SysBrowse
+                        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysBrowse
                         SaveToDB = True
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo L2
                     End If
-                Case SysConst.SysObjStatusConstants.SysUpdate
+                Case CalvoBex.SysConst.SysObjStatusConstants.SysUpdate
                     ' The Where clause uses the current lToPersonID, so with a key of -1 it
                     ' matches no row.
                     strSQL = GetUpdateSQL()
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                        lObjStatus = SysConst.SysObjStatusConstants.SysBrowse
+                        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysBrowse
                         SaveToDB = True
                     Else
                         strErrorMsg = "更新数据错误!"
                         GoTo L2
                     End If
                 ' An unchanged object returns True without touching the database.
-                Case SysConst.SysObjStatusConstants.SysBrowse
+                Case CalvoBex.SysConst.SysObjStatusConstants.SysBrowse
                     '数据库中已经存在该记录则无须存储。
                     SaveToDB = True
 
@@ -371,7 +371,7 @@ L2:
             Dim strSQL As String
             strSQL = "Delete From MsgTo Where ToPersonID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = SysConst.SysObjStatusConstants.SysNew
+                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysNew
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -502,7 +502,7 @@ L0:
     '======================================================================
     Public Sub ClearData(Optional ByVal bCopy As Boolean = False)
 
-        lObjStatus = SysConst.SysObjStatusConstants.SysNew
+        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysNew
         ' A negative key means no database row. LoadFromDB, CopyFromDB and Delete refuse it, while
         ' SaveToDB inserts for SysNew.
         lToPersonID = -1
@@ -536,15 +536,15 @@ L0:
     Private Sub ChangeObjStatus()
         Select Case lObjStatus
             ' A new object stays SysNew, so its first save inserts rather than updates.
-            Case SysConst.SysObjStatusConstants.SysNew
+            Case CalvoBex.SysConst.SysObjStatusConstants.SysNew
                 '如果当前为新增状态则不需修改。
-            Case SysConst.SysObjStatusConstants.SysUpdate
+            Case CalvoBex.SysConst.SysObjStatusConstants.SysUpdate
                 '如果当前为更新状态则不需修改。
-            Case SysConst.SysObjStatusConstants.SysBrowse
+            Case CalvoBex.SysConst.SysObjStatusConstants.SysBrowse
                 '如果当前为浏览状态则修改为更新状态。
-                lObjStatus = SysConst.SysObjStatusConstants.SysUpdate
+                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysUpdate
             ' A SysDelete object stays SysDelete, and SaveToDB rejects that status.
-            Case SysConst.SysObjStatusConstants.SysDelete
+            Case CalvoBex.SysConst.SysObjStatusConstants.SysDelete
                 '如果当前为删除状态则不需修改。
         End Select
     End Sub

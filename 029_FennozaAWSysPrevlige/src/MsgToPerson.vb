@@ -13,7 +13,7 @@ Imports CalvoBex
 Public Class MsgToPerson
     Inherits SysBaseCargo
 
-    Private lObjStatus As SysConst.SysObjStatusConstants
+    Private lObjStatus As CalvoBex.SysConst.SysObjStatusConstants
     Private strErrorMsg As String   '错误信息。
 
     Private lToPersonID As Integer
@@ -62,11 +62,11 @@ Public Class MsgToPerson
     '日期:      2002-09-30
     '说明:      对象状态: SysNew -新增，SysBrowse -浏览，SysUpdate -修改
     '======================================================================
-    Public Property ObjStatus() As SysConst.SysObjStatusConstants
+    Public Property ObjStatus() As CalvoBex.SysConst.SysObjStatusConstants
         Get
             ObjStatus = lObjStatus
         End Get
-        Set(ByVal lNewValue As SysConst.SysObjStatusConstants)
+        Set(ByVal lNewValue As CalvoBex.SysConst.SysObjStatusConstants)
             ' A direct write skips ChangeObjStatus, so forcing SysBrowse after edits makes
             ' SaveToDB ignore them.
             If lObjStatus <> lNewValue Then
@@ -247,7 +247,7 @@ Public Class MsgToPerson
             GoTo L1
         End If
         ' The GoTo paths skip this line, and ClearData there has already set SysNew.
-        lObjStatus = SysConst.SysObjStatusConstants.SysBrowse
+        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysBrowse
         Exit Function
 L1:
         ' Any failure clears the object, including a missing row or no connection, so unsaved
@@ -272,14 +272,14 @@ L1:
         If lKey < 0 Then lKey = lToPersonID
         If lKey < 0 Then
             CopyFromDB = False
-        ElseIf lKey = lToPersonID And lObjStatus = SysConst.SysObjStatusConstants.SysBrowse Then
-            lObjStatus = SysConst.SysObjStatusConstants.SysNew
+        ElseIf lKey = lToPersonID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysBrowse Then
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysNew
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
             ' A freshly loaded copy drops its key to -1 so it no longer refers to the source row.
             ' Its first save inserts.
             lToPersonID = -1
-            lObjStatus = SysConst.SysObjStatusConstants.SysNew
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysNew
             CopyFromDB = True
         Else
             CopyFromDB = False
@@ -302,31 +302,31 @@ L1:
             Dim strSQL As String
             Select Case lObjStatus
                 ' SysDelete and unknown statuses reach Case Else and fail.
-                Case SysConst.SysObjStatusConstants.SysNew
+                Case CalvoBex.SysConst.SysObjStatusConstants.SysNew
                     '数据库中新加入一条记录。
                     strSQL = GetInsertSQL()
                     ' The returned value replaces the key before the check, so a failed insert
                     ' leaves that value in lToPersonID.
                     lToPersonID = G_objService.DB_GetInsertID(strSQL, False)
                     If lToPersonID > 0 Then
-                        lObjStatus = SysConst.SysObjStatusConstants.SysBrowse
+                        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysBrowse
                         SaveToDB = True
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo L2
                     End If
-                Case SysConst.SysObjStatusConstants.SysUpdate
+                Case CalvoBex.SysConst.SysObjStatusConstants.SysUpdate
                     ' Rows are matched on the current lToPersonID, so a key of -1 matches none.
                     strSQL = GetUpdateSQL()
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                        lObjStatus = SysConst.SysObjStatusConstants.SysBrowse
+                        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysBrowse
                         SaveToDB = True
                     Else
                         strErrorMsg = "更新数据错误!"
                         GoTo L2
                     End If
                 ' Returns True with no database call when nothing has changed.
-                Case SysConst.SysObjStatusConstants.SysBrowse
+                Case CalvoBex.SysConst.SysObjStatusConstants.SysBrowse
                     '数据库中已经存在该记录则无须存储。
                     SaveToDB = True
 
@@ -367,7 +367,7 @@ L2:
             Dim strSQL As String
             strSQL = "Delete From MsgToPerson Where ToPersonID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = SysConst.SysObjStatusConstants.SysNew
+                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysNew
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -496,7 +496,7 @@ L0:
     '======================================================================
     Public Sub ClearData(Optional ByVal bCopy As Boolean = False)
 
-        lObjStatus = SysConst.SysObjStatusConstants.SysNew
+        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysNew
         ' A negative key stands for an object with no database row. LoadFromDB, CopyFromDB and
         ' Delete reject it, and a SysNew save inserts.
         lToPersonID = -1
@@ -531,15 +531,15 @@ L0:
     Private Sub ChangeObjStatus()
         Select Case lObjStatus
             ' SysNew is kept so the first save still inserts.
-            Case SysConst.SysObjStatusConstants.SysNew
+            Case CalvoBex.SysConst.SysObjStatusConstants.SysNew
                 '如果当前为新增状态则不需修改。
-            Case SysConst.SysObjStatusConstants.SysUpdate
+            Case CalvoBex.SysConst.SysObjStatusConstants.SysUpdate
                 '如果当前为更新状态则不需修改。
-            Case SysConst.SysObjStatusConstants.SysBrowse
+            Case CalvoBex.SysConst.SysObjStatusConstants.SysBrowse
                 '如果当前为浏览状态则修改为更新状态。
-                lObjStatus = SysConst.SysObjStatusConstants.SysUpdate
+                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysUpdate
             ' SysDelete is kept, and SaveToDB refuses to save in that status.
-            Case SysConst.SysObjStatusConstants.SysDelete
+            Case CalvoBex.SysConst.SysObjStatusConstants.SysDelete
                 '如果当前为删除状态则不需修改。
         End Select
     End Sub

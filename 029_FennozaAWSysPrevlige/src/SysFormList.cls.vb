@@ -5,7 +5,7 @@ Imports Fennoza.CalvoBex.SysConst
 ''' FormListIndex, and OBJ_SHOW does nothing.
 ''' </summary>
 Public Class SysFormList
-    Inherits Fennoza.CalvoBex.SysBaseCargo
+    Inherits CalvoBex.SysBaseCargo
 
     Private lObjStatus As SysObjStatusConstants
     Private strErrorMsg As String
@@ -44,7 +44,7 @@ Public Class SysFormList
     ''' The service is replaced only if it reports a live connection. Otherwise the previous one is
     ''' kept and False is returned.
     ''' </summary>
-    Public Function SetService(ByVal objSvc As Fennoza.CalvoBex.SysServer) As Boolean
+    Public Function SetService(ByVal objSvc As CalvoBex.SysServer) As Boolean
         If objSvc.DB_IsConnect Then
 
             G_objService = objSvc

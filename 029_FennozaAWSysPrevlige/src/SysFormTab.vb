@@ -8,7 +8,7 @@ Imports Fennoza.CalvoBex
 Public Class SysFormTab
     Inherits SysBaseCargo
 
-    Private lObjStatus As SysConst.SysObjStatusConstants
+    Private lObjStatus As CalvoBex.SysConst.SysObjStatusConstants
 
     Private strErrorMsg As String
 
@@ -67,11 +67,11 @@ Public Class SysFormTab
     End Function
 
 
-    Public Property ObjStatus() As SysConst.SysObjStatusConstants
+    Public Property ObjStatus() As CalvoBex.SysConst.SysObjStatusConstants
         Get
             Return lObjStatus
         End Get
-        Set(ByVal Value As SysConst.SysObjStatusConstants)
+        Set(ByVal Value As CalvoBex.SysConst.SysObjStatusConstants)
             ' This setter does not go through ChangeObjStatus, so a caller can force any state,
             ' including the one that makes SaveToDB insert.
             If lObjStatus <> Value Then
@@ -319,7 +319,7 @@ Public Class SysFormTab
 
         ' Reached only after a successful read, so the object counts as unchanged right after
         ' loading.
-        lObjStatus = SysConst.SysObjStatusConstants.SysOBJ_LOAD
+        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_LOAD
         Return blnRC
 
 LoadFromDBErr:
@@ -339,13 +339,13 @@ LoadFromDBErr:
         If lKey < 0 Then lKey = lFormTabID
         If lKey < 0 Then
             Return False
-        ElseIf lKey = lFormTabID And lObjStatus = SysConst.SysObjStatusConstants.SysOBJ_LOAD Then
-            lObjStatus = SysConst.SysObjStatusConstants.SysOBJ_NOTLOAD
+        ElseIf lKey = lFormTabID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_LOAD Then
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_NOTLOAD
             Return True
         ElseIf LoadFromDB(lKey) Then
             ' -1 means no row yet. SaveToDB replaces it with the id the insert returns.
             lFormTabID = -1
-            lObjStatus = SysConst.SysObjStatusConstants.SysOBJ_NOTLOAD
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_NOTLOAD
             Return True
         Else
             Return False
@@ -361,14 +361,14 @@ LoadFromDBErr:
 
         If G_objService.DB_IsConnect Then
             Select Case lObjStatus
-                Case SysConst.SysObjStatusConstants.SysOBJ_NOTLOAD
+                Case CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_NOTLOAD
                     strSQL = GetInsertSQL()
                     ' The insert leaves out FormTabID, and the new id comes back from
                     ' DB_GetInsertID. A value of 0 or less counts as failure, and status stays
                     ' NOTLOAD.
                     lFormTabID = G_objService.DB_GetInsertID(strSQL, False)
                     If lFormTabID > 0 Then
-                        lObjStatus = SysConst.SysObjStatusConstants.SysOBJ_LOAD
+                        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_LOAD
                         blnRC = True
                         Return blnRC
                     Else
@@ -377,16 +377,16 @@ LoadFromDBErr:
                     End If
                 ' Updates the row found by lFormTabID, so that id must still be the loaded row's
                 ' id.
-                Case SysConst.SysObjStatusConstants.SysOBJ_LOADCHG
+                Case CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_LOADCHG
                     strSQL = GetUpdateSQL()
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                        lObjStatus = SysConst.SysObjStatusConstants.SysOBJ_LOAD
+                        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_LOAD
                         Return True
                     Else
                         strErrorMsg = "更新数据错误!"
                         GoTo SaveDataErr
                     End If
-                Case SysConst.SysObjStatusConstants.SysOBJ_LOAD
+                Case CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_LOAD
                     Return True
                 ' Any other status, DELETE among them, is refused with an error message.
                 Case Else
@@ -424,7 +424,7 @@ SaveDataErr:
             strSQL = "Delete From SysFormTab Where " & _
                     "FormTabID= " & CStr(lKey)
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = SysConst.SysObjStatusConstants.SysOBJ_NOTLOAD
+                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_NOTLOAD
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -582,7 +582,7 @@ LoadDataRecErr:
     ''' </summary>
     Public Sub ClearData(Optional ByVal bCopy As Boolean = False)
         ' NOTLOAD is set here, so a cleared object that is then saved becomes a new insert.
-        lObjStatus = SysConst.SysObjStatusConstants.SysOBJ_NOTLOAD
+        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_NOTLOAD
         lFormTabID = -1
         lFormPageIndex = -1
         lFormListIndex = -1
@@ -612,11 +612,11 @@ LoadDataRecErr:
     ''' </summary>
     Private Sub ChangeObjStatus()
         Select Case lObjStatus
-            Case SysConst.SysObjStatusConstants.SysOBJ_NOTLOAD
-            Case SysConst.SysObjStatusConstants.SysOBJ_LOADCHG
-            Case SysConst.SysObjStatusConstants.SysOBJ_LOAD
-                lObjStatus = SysConst.SysObjStatusConstants.SysOBJ_LOADCHG
-            Case SysConst.SysObjStatusConstants.SysOBJ_DELETE
+            Case CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_NOTLOAD
+            Case CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_LOADCHG
+            Case CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_LOAD
+                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_LOADCHG
+            Case CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_DELETE
         End Select
     End Sub
 End Class

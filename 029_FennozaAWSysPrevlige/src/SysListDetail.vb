@@ -12,7 +12,7 @@ Public Class SysListDetail
     Inherits SysBaseCargo
 
 #Region "Private Data"
-    Private lObjStatus As SysConst.SysObjStatusConstants
+    Private lObjStatus As CalvoBex.SysConst.SysObjStatusConstants
     ''' <summary>
     ''' Messages are only ever appended here and this class never clears them, so text from earlier
     ''' failed calls is still present.
@@ -62,11 +62,11 @@ Public Class SysListDetail
     ''' Assigning this bypasses ChangeObjStatus. Setting fe_obj_saved makes SaveToDB return True
     ''' without writing.
     ''' </summary>
-    Public Property ObjStatus() As SysConst.SysObjStatusConstants
+    Public Property ObjStatus() As CalvoBex.SysConst.SysObjStatusConstants
         Get
             ObjStatus = lObjStatus
         End Get
-        Set(ByVal Value As SysConst.SysObjStatusConstants)
+        Set(ByVal Value As CalvoBex.SysConst.SysObjStatusConstants)
             If lObjStatus <> Value Then lObjStatus = Value
         End Set
     End Property
@@ -285,7 +285,7 @@ Public Class SysListDetail
             GoTo SysError
         End If
         ' Freshly loaded fields match the row, so no write is pending.
-        lObjStatus = SysConst.SysObjStatusConstants.fe_obj_saved
+        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.fe_obj_saved
         Exit Function
 
 SysError:
@@ -303,8 +303,8 @@ SysError:
         ' The fields already match that row, so they are reused without a reload. The ID is kept
         ' on this path; SaveToDB on a new object inserts without it and then replaces it with the
         ' returned key.
-        If lKey = lListDetailID And lObjStatus = SysConst.SysObjStatusConstants.fe_obj_saved Then
-            lObjStatus = SysConst.SysObjStatusConstants.fe_obj_new
+        If lKey = lListDetailID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.fe_obj_saved Then
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.fe_obj_new
             CopyFromDB = True
             Exit Function
         End If
@@ -312,7 +312,7 @@ SysError:
         If LoadFromDB(lKey) Then
             ' On this path the object is detached from the source row before it is marked new.
             lListDetailID = -1
-            lObjStatus = SysConst.SysObjStatusConstants.fe_obj_new
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.fe_obj_new
             CopyFromDB = True
         Else
             CopyFromDB = False
@@ -325,24 +325,24 @@ SysError:
         If G_objService.DB_IsConnect = True Then
             Dim strSQL As String
             Select Case lObjStatus
-                Case SysConst.SysObjStatusConstants.fe_obj_new
+                Case CalvoBex.SysConst.SysObjStatusConstants.fe_obj_new
                     strSQL = GetInsertSQL()
                     ' The insert omits ListDetailID, and the key comes back from DB_GetInsertID.
                     ' The key is stored before the check, so after a failure it holds whatever was
                     ' returned and the status stays new.
                     lListDetailID = G_objService.DB_GetInsertID(strSQL, False)
                     If lListDetailID > 0 Then
-                        lObjStatus = SysConst.SysObjStatusConstants.fe_obj_saved
+                        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.fe_obj_saved
                         SaveToDB = True
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo SysError
                     End If
 
-                Case SysConst.SysObjStatusConstants.fe_obj_update
+                Case CalvoBex.SysConst.SysObjStatusConstants.fe_obj_update
                     strSQL = GetUpdateSQL()
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
-                        lObjStatus = SysConst.SysObjStatusConstants.fe_obj_saved
+                        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.fe_obj_saved
                         SaveToDB = True
                     Else
                         strErrorMsg = "更新数据错误!"
@@ -351,7 +351,7 @@ SysError:
 
                 ' There are no pending changes, so this reports success without touching the
                 ' database.
-                Case SysConst.SysObjStatusConstants.fe_obj_saved
+                Case CalvoBex.SysConst.SysObjStatusConstants.fe_obj_saved
                     SaveToDB = True
 
                 ' Any other status, including fe_obj_deleted, is refused.
@@ -384,7 +384,7 @@ SysError:
             Dim strSQL As String
             strSQL = "Delete From SysListDetail Where ListDetailID= " & CStr(lKey)
             If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
-                lObjStatus = SysConst.SysObjStatusConstants.fe_obj_new
+                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.fe_obj_new
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -513,7 +513,7 @@ SysError:
     End Function
 
     Public Sub ClearData(Optional ByVal bCopy As Boolean = False)
-        lObjStatus = SysConst.SysObjStatusConstants.fe_obj_new
+        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.fe_obj_new
         lListDetailID = -1
         lFormListIndex = 0
         lDBFieldIndex = 0
@@ -541,11 +541,11 @@ SysError:
     ''' </summary>
     Private Sub ChangeObjStatus()
         Select Case lObjStatus
-            Case SysConst.SysObjStatusConstants.fe_obj_update
-            Case SysConst.SysObjStatusConstants.fe_obj_new
-            Case SysConst.SysObjStatusConstants.fe_obj_saved
-                lObjStatus = SysConst.SysObjStatusConstants.fe_obj_update
-            Case SysConst.SysObjStatusConstants.fe_obj_deleted
+            Case CalvoBex.SysConst.SysObjStatusConstants.fe_obj_update
+            Case CalvoBex.SysConst.SysObjStatusConstants.fe_obj_new
+            Case CalvoBex.SysConst.SysObjStatusConstants.fe_obj_saved
+                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.fe_obj_update
+            Case CalvoBex.SysConst.SysObjStatusConstants.fe_obj_deleted
         End Select
     End Sub
 #End Region

@@ -7,7 +7,7 @@ Public Class SysMT
 
 
     '数据成员
-    Private lObjStatus As Fennoza.CalvoBex.SysConst.SysObjStatusConstants
+    Private lObjStatus As CalvoBex.SysConst.SysObjStatusConstants
     ''' <summary>
     ''' Error text is appended here and never replaced. Nothing in this class resets it, so it
     ''' can hold messages from earlier calls.
@@ -59,11 +59,11 @@ Public Class SysMT
 
     End Function
 
-    Public Property ObjStatus() As Fennoza.CalvoBex.SysConst.SysObjStatusConstants
+    Public Property ObjStatus() As CalvoBex.SysConst.SysObjStatusConstants
         Get
             Return lObjStatus
         End Get
-        Set(ByVal Value As Fennoza.CalvoBex.SysConst.SysObjStatusConstants)
+        Set(ByVal Value As CalvoBex.SysConst.SysObjStatusConstants)
             ' Assigning the status directly does not go through ChangeObjStatus, so callers
             ' can force INIT, LOADDATA or CHANGED.
             If lObjStatus <> Value Then
@@ -376,7 +376,7 @@ Public Class SysMT
             GoTo L1
         End If
 
-        lObjStatus = Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADDATA
+        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADDATA
         Exit Function
 
 L1:
@@ -397,14 +397,14 @@ L1:
 
         If lKey < 0 Then
             Return False
-        ElseIf lKey = lMTIndex And lObjStatus = Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADDATA Then
-            lObjStatus = Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT
+        ElseIf lKey = lMTIndex And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADDATA Then
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT
             Return True
         ElseIf Me.LoadFromDB(lKey) = True Then
             ' -1 marks the copy as having no row yet. Until SaveToDB inserts it, a keyless
             ' LoadFromDB, CopyFromDB or Delete returns False.
             lMTIndex = -1
-            lObjStatus = Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT
             Return True
         Else
             Return False
@@ -422,24 +422,24 @@ L1:
             ' Each status maps to one action. A status other than INIT, CHANGED or LOADDATA,
             ' such as OBJ_DELETE, is rejected with an error.
             Select Case lObjStatus
-                Case Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT '刚刚初始化
+                Case CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT '刚刚初始化
                     strTSQL = GetInsertSQL()
                     ' MTIndex takes whatever id the insert returns, even on failure. Only a
                     ' value above 0 counts as success.
                     lMTIndex = G_objService.DB_GetInsertID(strTSQL, False)
                     If lMTIndex > 0 Then
-                        lObjStatus = Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADDATA
+                        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADDATA
                         SaveToDB = True
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo L2
                     End If
-                Case Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_CHANGED '修改
+                Case CalvoBex.SysConst.SysObjStatusConstants.OBJ_CHANGED '修改
                     ' The update is keyed on the current MTIndex. If that no longer matches a
                     ' row, the result depends on what DB_ExecUpdateSQL returns.
                     strTSQL = GetUpdateSQL()
                     If G_objService.DB_ExecUpdateSQL(strTSQL, False) Then
-                        lObjStatus = Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADDATA
+                        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADDATA
                         SaveToDB = True
                     Else
                         strErrorMsg = "更新数据错误!"
@@ -447,7 +447,7 @@ L1:
                     End If
                 ' Nothing has changed since the load, so there is nothing to write and the
                 ' call succeeds.
-                Case Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADDATA
+                Case CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADDATA
                     SaveToDB = True
                 Case Else
                     strErrorMsg = "当前对象状态错误!"
@@ -491,7 +491,7 @@ L2:
             strTSQL = "Delete From SysMT Where MTIndex= " & lKey
 
             If G_objService.DB_ExecUpdateSQL(strTSQL, False) Then
-                lObjStatus = Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT
+                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -668,7 +668,7 @@ L0:
 
         ' Resetting to INIT means a save after clearing inserts a new row rather than updating
         ' one.
-        lObjStatus = Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT
+        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT
         ' MTIndex resets to 0, not -1, so a keyless load or delete after clearing targets key
         ' 0.
         lMTIndex = 0
@@ -708,11 +708,11 @@ L0:
     ''' </summary>
     Private Sub ChangeObjStatus()
         Select Case lObjStatus
-            Case Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT '刚刚初始化
-            Case Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_CHANGED '修改
-            Case Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADDATA
-                lObjStatus = Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_CHANGED
-            Case Fennoza.CalvoBex.SysConst.SysObjStatusConstants.OBJ_DELETE
+            Case CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT '刚刚初始化
+            Case CalvoBex.SysConst.SysObjStatusConstants.OBJ_CHANGED '修改
+            Case CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADDATA
+                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_CHANGED
+            Case CalvoBex.SysConst.SysObjStatusConstants.OBJ_DELETE
         End Select
     End Sub
 

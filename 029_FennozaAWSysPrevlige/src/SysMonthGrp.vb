@@ -7,7 +7,7 @@ Imports Fennoza.CalvoBex.SysConst   '系统常数定义
 ''' rather than by raising.
 ''' </summary>
 Public Class SysMonthGrp
-    Inherits Fennoza.CalvoBex.SysBaseCargo
+    Inherits CalvoBex.SysBaseCargo
 
     Private lObjStatus As SysObjStatusConstants
     Private strErrorMsg As String
@@ -41,7 +41,7 @@ Public Class SysMonthGrp
     ''' The service is replaced only when it reports a live connection. Otherwise the previous
     ''' G_objService stays in use and False is returned.
     ''' </summary>
-    Public Function SetService(ByVal objSvc As Fennoza.CalvoBex.SysServer) As Boolean
+    Public Function SetService(ByVal objSvc As CalvoBex.SysServer) As Boolean
         If objSvc.DB_IsConnect Then
             G_objService = objSvc
             Return True

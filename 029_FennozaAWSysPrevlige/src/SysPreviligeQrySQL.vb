@@ -8,7 +8,7 @@ Imports Fennoza.CalvoBex.SysConst
 ''' Default inserts, Updated updates, Load writes nothing.
 ''' </summary>
 Public Class SysPreviligeQrySQL
-    Inherits Fennoza.CalvoBex.SysBaseCargo
+    Inherits CalvoBex.SysBaseCargo
     
     Private lObjStatus AS SysObjStatusConstants
     Private strErrorMsg AS String
@@ -27,7 +27,7 @@ Public Class SysPreviligeQrySQL
     ''' The service is kept only while it is connected. On False the previous G_objService stays in
     ''' place.
     ''' </summary>
-    Public Function SetService(ByVal objSvc As Fennoza.CalvoBex.SysServer) As Boolean
+    Public Function SetService(ByVal objSvc As CalvoBex.SysServer) As Boolean
         If objSvc.DB_IsConnect() Then
             G_objService = objSvc
             SetService = True

@@ -8,7 +8,7 @@ Imports Fennoza.CalvoBex.SysConst
 ''' SaveAttachData writes it separately through ADO chunk calls.
 ''' </summary>
 Public Class SysPrtFile
-    Inherits Fennoza.CalvoBex.SysBaseCargo
+    Inherits CalvoBex.SysBaseCargo
     
     Private lObjStatus As SysObjStatusConstants
     Private strErrorMsg As String
@@ -36,7 +36,7 @@ Public Class SysPrtFile
         MyBase.New()
         Call SetDefaultNew()
     End Sub
-    Public Function SetService(ByVal objSvc As Fennoza.CalvoBex.SysServer) As Boolean
+    Public Function SetService(ByVal objSvc As CalvoBex.SysServer) As Boolean
         If objSvc.DB_IsConnect() Then
             G_objService = objSvc
             SetService = True

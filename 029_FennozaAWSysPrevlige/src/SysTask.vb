@@ -25,12 +25,12 @@ Public Class SysTask
     End Function
 
 #Region "Object Status control"
-    Private lObjStatus As SysConst.SysObjStatusConstants
-    Public Property ObjStatus() As SysConst.SysObjStatusConstants
+    Private lObjStatus As CalvoBex.SysConst.SysObjStatusConstants
+    Public Property ObjStatus() As CalvoBex.SysConst.SysObjStatusConstants
         Get
             ObjStatus = lObjStatus
         End Get
-        Set(ByVal Value As SysConst.SysObjStatusConstants)
+        Set(ByVal Value As CalvoBex.SysConst.SysObjStatusConstants)
             If lObjStatus <> Value Then
                 lObjStatus = Value
             End If
@@ -232,7 +232,7 @@ Public Class SysTask
             strErrorMsg = "没有数据库联结!"
             GoTo L1
         End If
-        lObjStatus = SysConst.SysObjStatusConstants.GC_IDS_showOnly
+        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_showOnly
         Return bResult
 
 L1:
@@ -250,15 +250,15 @@ L1:
 
         If lKey < 0 Then
             Return False
-        ElseIf lKey = lTaskID And lObjStatus = SysConst.SysObjStatusConstants.GC_IDS_showOnly Then
-            lObjStatus = SysConst.SysObjStatusConstants.GC_IDS_newLoad
+        ElseIf lKey = lTaskID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_showOnly Then
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_newLoad
             Return True
         Else
             If LoadFromDB(lKey) = True Then
                 ' The copy is detached from its source row. SaveToDB then stores the ID that the
                 ' insert returns in its place.
                 lTaskID = -1
-                lObjStatus = SysConst.SysObjStatusConstants.GC_IDS_newLoad
+                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_newLoad
                 Return True
             Else
                 Return False
@@ -274,23 +274,23 @@ L1:
             ' newLoad inserts, editing updates, and showOnly has nothing to write. Any other
             ' status, such as WaitingDel, is reported as an error.
             Select Case lObjStatus
-                Case SysConst.SysObjStatusConstants.GC_IDS_newLoad
+                Case CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_newLoad
                     strSQL = GetInsertSQL()
                     lTaskID = G_objService.DB_GetInsertID(strSQL, False)
                     ' Only a positive ID counts as a successful insert. Zero or a negative value
                     ' is treated as failure.
                     If lTaskID > 0 Then
-                        lObjStatus = SysConst.SysObjStatusConstants.GC_IDS_showOnly
+                        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_showOnly
                         Return True
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo L2
                     End If
 
-                Case SysConst.SysObjStatusConstants.GC_IDS_editing
+                Case CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_editing
                     strSQL = GetUpdateSQL()
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                        lObjStatus = SysConst.SysObjStatusConstants.GC_IDS_showOnly
+                        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_showOnly
                         Return True
                     Else
                         strErrorMsg = "更新数据错误!"
@@ -298,7 +298,7 @@ L1:
                     End If
 
                 ' Nothing changed since the last load or save, so no statement is run.
-                Case SysConst.SysObjStatusConstants.GC_IDS_showOnly
+                Case CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_showOnly
                     Return True
 
                 Case Else
@@ -332,7 +332,7 @@ L2:
         If G_objService.DB_IsConnect Then
             strSQL = "Delete From SysTask Where TaskID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
-                lObjStatus = SysConst.SysObjStatusConstants.GC_IDS_newLoad
+                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_newLoad
                 bResult = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -455,7 +455,7 @@ L0:
     End Function
 
     Public Sub ClearData(Optional ByVal bCopy As Boolean = False)
-        lObjStatus = SysConst.SysObjStatusConstants.GC_IDS_newLoad
+        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_newLoad
         lTaskID = -1
         strTaskName = ""
         ' The string converts to a Date at midnight and serves as the empty date. The save
@@ -483,11 +483,11 @@ L0:
     ''' </summary>
     Private Sub ChangeObjStatus()
         Select Case lObjStatus
-            Case SysConst.SysObjStatusConstants.GC_IDS_newLoad
-            Case SysConst.SysObjStatusConstants.GC_IDS_editing
-            Case SysConst.SysObjStatusConstants.GC_IDS_showOnly
-                lObjStatus = SysConst.SysObjStatusConstants.GC_IDS_editing
-            Case SysConst.SysObjStatusConstants.GC_IDS_WaitingDel
+            Case CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_newLoad
+            Case CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_editing
+            Case CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_showOnly
+                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_editing
+            Case CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_WaitingDel
         End Select
     End Sub
 

@@ -1,8 +1,8 @@
 Imports ADODB
 Imports Fennoza.CalvoBex.SysConst
-Imports Fennoza.CalvoBex.SysConst.SysObjStatusConstants
+Imports CalvoBex.SysConst.SysObjStatusConstants
 Public Class SystemSet
-  Inherits Fennoza.CalvoBex.SysBaseCargo
+  Inherits CalvoBex.SysBaseCargo
   Private lObjStatus As SysObjStatusConstants
   Private strErrorMsg As String
 
@@ -15,7 +15,7 @@ Public Class SystemSet
   Public Sub New()
     SetDefaultNew()
   End Sub
-  Public Function SetService(ByVal objSvc As Fennoza.CalvoBex.SysServer) As Boolean
+  Public Function SetService(ByVal objSvc As CalvoBex.SysServer) As Boolean
     ' When not connected the previous service is kept and False is returned.
     If objSvc.DB_IsConnect Then
       G_objService = objSvc
