@@ -79,11 +79,11 @@ Public Class ExportPDF
         oWriter = PdfWriter.GetInstance(oPDF, oMemory)
         If oPage IsNot Nothing Then
             '设置字体
-            iTextSharp.text.io.StreamUtil.AddToResourceSearch(System.AppDomain.CurrentDomain.SetupInformation.ApplicationBase.ToString() + "\bin\iTextAsian.dll")
+            BaseFont.AddToResourceSearch(System.AppDomain.CurrentDomain.SetupInformation.ApplicationBase.ToString() + "\bin\iTextAsian.dll")
         Else
             ' Without a page, the DLL name is resolved relative to the process's current
             ' lookup paths.
-            iTextSharp.text.io.StreamUtil.AddToResourceSearch("iTextAsian.dll")               '装载中文包
+            BaseFont.AddToResourceSearch("iTextAsian.dll")               '装载中文包
         End If
         oDefFont = BaseFont.CreateFont(strDefFontName, strDefFontEncode, BaseFont.NOT_EMBEDDED)
         ' The document is opened here, so drawing methods can be called right after
@@ -105,9 +105,9 @@ Public Class ExportPDF
         Catch ex As Exception
             G_WriteDebug("设置字体", strFontName)
             G_WriteDebug("设置字体", ex.Message)
-            ' If the mapped file cannot be loaded, the text falls back to SimSun instead of
+            ' If the mapped file cannot be loaded, the text falls back to the PDFFontFile setting (else DejaVu Sans) instead of
             ' failing. The requested name and the error are written to the debug log first.
-            oFont = BaseFont.CreateFont("C:\Windows\Fonts\simsun.ttc,0", "Identity-H", BaseFont.EMBEDDED)
+            oFont = BaseFont.CreateFont(If(System.Configuration.ConfigurationManager.AppSettings("PDFFontFile"), "/usr/share/fonts/truetype/dejavu/DejaVuSans.ttf"), "Identity-H", BaseFont.EMBEDDED)
             Return oFont
         End Try
         Return oFont
@@ -756,7 +756,7 @@ Public Class ExportPDF
         ' SplitRows = False keeps each row whole rather than breaking it across a boundary.
         table.HeaderRows = 1
         table.SplitRows = False
-        table.Complete = False
+        table.ElementComplete = False
         ' A border value of 15 sets all four cell sides.
         If bGridLine Then table.DefaultCell.Border = 15 Else table.DefaultCell.Border = 0
         For i = 0 To oDataTable.Columns.Count - 1
@@ -791,7 +791,7 @@ Public Class ExportPDF
                 table.AddCell(New Phrase(oDataTable.Rows(i).Item(j).ToString, New Font(oDefFont, lDataFontSize)))
             Next
         Next
-        table.Complete = True
+        table.ElementComplete = True
         ' The table is drawn with its top-left corner at (dLeft, dTop) in millimetres. Rows
         ' past the page bottom are not moved to a new page.
         table.WriteSelectedRows(0, -1, 0, -1, dLeft * conMatrixToMM, oPDF.PageSize.Height - dTop * conMatrixToMM, oWriter.DirectContent)
@@ -821,7 +821,7 @@ Public Class ExportPDF
         Dim table As New PdfPTable(oDataTable.Columns.Count)
         table.HeaderRows = 1
         table.SplitRows = False
-        table.Complete = False
+        table.ElementComplete = False
         If bGridLine Then table.DefaultCell.Border = 15 Else table.DefaultCell.Border = 0
         For i As Int32 = 0 To oDataTable.Columns.Count - 1
             ' The caller's array is converted to points in place. SubGridMakeGrid later
@@ -846,7 +846,7 @@ Public Class ExportPDF
                 table.AddCell(New Phrase(oDataTable.Rows(i).Item(j).ToString, New Font(oDefFont, lDataFontSize)))
             Next
         Next
-        table.Complete = True
+        table.ElementComplete = True
 
         '获取分页数据
         For i As Int32 = 0 To oDataTable.Rows.Count - 1
@@ -1014,7 +1014,7 @@ Public Class ExportPDF
         Dim table As New PdfPTable(oDataTable.Columns.Count)
         table.HeaderRows = 1
         table.SplitRows = False
-        table.Complete = False
+        table.ElementComplete = False
         If bGridLine Then table.DefaultCell.Border = 15 Else table.DefaultCell.Border = 0
         table.SetTotalWidth(ArrWidth)
         Dim dcColor As BaseColor = table.DefaultCell.BackgroundColor
@@ -1032,7 +1032,7 @@ Public Class ExportPDF
                 table.AddCell(New Phrase(oDataTable.Rows(i).Item(j).ToString, New Font(oDefFont, lDataFontSize)))
             Next
         Next
-        table.Complete = True
+        table.ElementComplete = True
         table.WriteSelectedRows(0, -1, 0, -1, dLeft * conMatrixToMM, oPDF.PageSize.Height - dTop * conMatrixToMM, oWriter.DirectContent)
 
     End Sub

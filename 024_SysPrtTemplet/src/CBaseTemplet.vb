@@ -522,7 +522,7 @@ Public Class CBaseTemplet
         Dim oField As CBasePicture
         Dim lCount As Integer
         Dim strFileName As String
-        Dim imgFile As Drawing.Image
+        Dim imgFile As System.Drawing.Image
         Dim oFstrm As FileStream
 
         oNode = oRoot.SelectSingleNode(strName)
@@ -556,7 +556,7 @@ Public Class CBaseTemplet
 
                     If IO.File.Exists(strFileName) = True Then
                         oFstrm = New FileStream(strFileName, FileMode.Open, FileAccess.Read, FileShare.Read)
-                        imgFile = Drawing.Image.FromStream(oFstrm)
+                        imgFile = System.Drawing.Image.FromStream(oFstrm)
                         oField.m_lPicHei = CInt(SubCvtPix2MM(imgFile.Height))
                         oField.m_lPicWid = CInt(SubCvtPix2MM(imgFile.Width))
 
@@ -1687,13 +1687,9 @@ Public Class CBaseTemplet
     ''' <param name="lPix">像素</param>
     Private Function SubCvtPix2MM(ByVal lPix As Integer) As Single
         ' Converts pixels to tenths of a millimetre as pixels * 25.4 * 10 / pixels-per-inch,
-        ' reading the density from a temporary panel's screen context. For example, 96 pixels at
+        ' reading the density from System.Drawing (a new bitmap has the screen's). For example, 96 pixels at
         ' 96 per inch give 254, which is 25.4 mm.
-        Dim myPanel As New Windows.Forms.Panel
-        Dim oGraphics As Drawing.Graphics = Drawing.Graphics.FromHwnd(myPanel.Handle)
-        Dim hDc As IntPtr = oGraphics.GetHdc()
-        Dim iRatex As Integer = GetDeviceCaps(hDc, 90)
-        oGraphics.ReleaseHdc(hDc)
+        Dim iRatex As Integer = CInt(System.Drawing.Graphics.FromImage(New System.Drawing.Bitmap(1, 1)).DpiX)
         SubCvtPix2MM = lPix * 25.4 * 10 / iRatex
     End Function
 

@@ -159,8 +159,8 @@ Public Class Recordset
         Next
         While rd.Read()
             Dim v(rd.FieldCount - 1) As Object
-            rd.GetValues(v)
             For i As Integer = 0 To v.Length - 1
+                v(i) = rd.GetValue(i)
                 If TypeOf v(i) Is Guid Then v(i) = "{" & v(i).ToString().ToUpperInvariant() & "}"
             Next
             AddRow(v)
