@@ -18,7 +18,9 @@ for i in $(seq 1 120); do grep -q "listening on" "$work/sqlserver.log" && break;
 grep -q "listening on" "$work/sqlserver.log" || { cat "$work/sqlserver.log"; exit 1; }
 # The runner is run from the tests' folder without app domains, so that ApplicationBase (where DB.Config is read) is that folder.
 cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/* tests/bin/Debug/
-(cd tests/bin/Debug && mono xunit.console.exe Tests.dll -appdomains denied -parallel none) | tee "$work/tests.log"
+# The Windows Forms tests need a display: Xvfb where none is set.
+x=(); [ -n "${DISPLAY:-}" ] || x=(xvfb-run -a)
+(cd tests/bin/Debug && "${x[@]}" mono xunit.console.exe Tests.dll -appdomains denied -parallel none) | tee "$work/tests.log"
 rc=${PIPESTATUS[0]}
 total=$(grep -oE "Total: [0-9]+" "$work/tests.log" | tail -1 | grep -oE "[0-9]+")
 failed=$(grep -oE "Failed: [0-9]+" "$work/tests.log" | tail -1 | grep -oE "[0-9]+")

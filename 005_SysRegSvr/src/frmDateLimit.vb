@@ -9,7 +9,7 @@ Public Class frmDateLimit
         strInfo = G_objService.Sys_GetSysPara(500000003, 0, "", "")
 
         ' The previous end date is the stored start date plus the stored day count.
-        Me.txtInitDate.Text = DateAdd(DateInterval.Day, Val(G_objService.SB_SeperateGetItem(strInfo, 1, ",")), CDate(G_objService.SB_SeperateGetItem(strInfo, 2, ",")))
+        Me.txtInitDate.Text = DateAdd(DateInterval.Day, Val(G_objService.SB_SeperateGetItem(strInfo, 1, ",")), G_objService.DB_MyDate(G_objService.SB_SeperateGetItem(strInfo, 2, ",")))
         Me.txtInitMakeDate.Text = "设置:" & G_objService.SB_SeperateGetItem(strInfo, 2, ",") & "  " & G_objService.SB_SeperateGetItem(strInfo, 1, ",") & "天"
     End Sub
 
