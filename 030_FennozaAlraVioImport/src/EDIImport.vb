@@ -708,7 +708,7 @@ Partial Public Class EDIImport
             If strObjectName.Length > 0 And strObjectClass.Length > 0 Then
                 ' ObjectName is a file name under the application's bin folder; the class name
                 ' is matched ignoring case.
-                strTmp = System.AppDomain.CurrentDomain.SetupInformation.ApplicationBase.ToString & "bin\" & strObjectName
+                strTmp = IO.Path.Combine(System.AppDomain.CurrentDomain.SetupInformation.ApplicationBase.ToString, "bin", strObjectName)
                 objSysObjFactory = System.Reflection.Assembly.LoadFrom(strTmp)
                 oBiz = objSysObjFactory.CreateInstance(strObjectClass, True)
                 If oBiz Is Nothing Then
