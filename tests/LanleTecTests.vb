@@ -1,6 +1,6 @@
 Imports Xunit
 
-' Entities of 009 (LanleTec) against the SQL Server stand-in.
+' Entities of 009 (LanleTec) and the voucher of 014 (Fennoza.AWFinMain) against the SQL Server stand-in.
 Public Class LanleTecTests
     <Fact>
     Public Sub EntitiesSaveAndLoadThroughTheirOwnMethods()
@@ -23,5 +23,27 @@ Public Class LanleTecTests
         Assert.True(oNameRead.LoadFromDB(oName.OrderCargoNameID))
         Assert.Equal("SPARE PARTS", oNameRead.CargoName)
         Assert.Equal("N/M", oNameRead.Mark)
+    End Sub
+
+    <Fact>
+    Public Sub VoucherTotalsComeFromItsFeeLines()
+        Dim o = TestDB.Service()
+        Dim oVou As New Fennoza.AWFinMain.FinVoucher
+        oVou.SetService(o)
+        oVou.VoucherDate = Now : oVou.VoucherCode = "VOU-T7"
+        Assert.True(oVou.SaveToDB())
+        For Each dAmount As Decimal In {120.5D, 80D}
+            Dim oDebit As New LanleTec.FinVoucherFee, oCredit As New LanleTec.FinVoucherFee
+            oDebit.SetService(o) : oCredit.SetService(o)
+            oDebit.VoucherID = oVou.VoucherID : oDebit.FinFeeTypeNo = "1122" : oDebit.VouDebitFee = dAmount
+            oCredit.VoucherID = oVou.VoucherID : oCredit.FinFeeTypeNo = "6001" : oCredit.VouCreditFee = dAmount
+            Assert.True(oDebit.SaveToDB() And oCredit.SaveToDB())
+        Next
+        Assert.True(oVou.SetVoucherCreditDebitAmount(oVou.VoucherID), oVou.ErrorMessage)
+        Dim oRead As New Fennoza.AWFinMain.FinVoucher
+        oRead.SetService(o)
+        Assert.True(oRead.LoadFromDB(oVou.VoucherID))
+        Assert.Equal(200.5D, oRead.VPayMakeAmount)
+        Assert.Equal(200.5D, oRead.VPayMakeCreditAmount)
     End Sub
 End Class

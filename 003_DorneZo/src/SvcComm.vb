@@ -177,7 +177,7 @@ Public Class SvcComm
     ''' <summary>
     ''' Nothing or unparsable text gives 1900-01-01. Callers must treat that value as "no date".
     ''' </summary>
-    Public Shared Function GetDate(obj As Object) As DateTime
+    Public Shared Function GetDateTime(obj As Object) As DateTime
         Dim dtResult As DateTime
         If obj IsNot Nothing Then
             Try

@@ -167,7 +167,7 @@ Partial Public Class SvcHBill
                         Next
 
                         Dim indexStr As String = ""
-                        For Each ss In TaxIndexList
+                        For Each ss As Integer In TaxIndexList
                             ' Builds a colon-joined range such as "C12:C13:C14:"; the trailing
                             ' colon is cut at 159. Chained ranges span from the first cell to the
                             ' last, so SUM also covers any blank rows left by skipped "174" rows.

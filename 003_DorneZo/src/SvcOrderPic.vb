@@ -3,7 +3,7 @@ Imports AWFMSBASE
 ''' 订单图片信息
 ''' </summary>
 Public Class SvcOrderPic
-    Inherits LanleTec.SvcOrderPic
+    Inherits AWSvcMain.SvcOrderPic
     Private strErrorMsg As String
 
     ''' <summary>

@@ -1,4 +1,5 @@
 Public Class SysConst
+    Inherits CalvoBex.SysConst
     ''' <summary>
     ''' House bill status codes, explicitly numbered 0 to 5.
     ''' </summary>
@@ -9,5 +10,11 @@ Public Class SysConst
         AlreadyReserved = 3 '订舱成功
         Complete = 4 '完结
         Obsolete = 5 '作废
+        ' The names RefreshStatus and RollbackStatus use for the same stages.
+        Recovery = Init
+        Created = MatchFail
+        Match = Reservation
+        [Set] = AlreadyReserved
+        Carriage = Complete
     End Enum
 End Class

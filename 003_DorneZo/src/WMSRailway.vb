@@ -26,8 +26,8 @@ Public Class WMSRailway
         Dim lQty As Decimal
         Dim strSQL As String
         Dim objRS As Recordset
-        Dim objPreItem As WMSInPreItem
-        Dim objItem As WMSInPreItem
+        Dim objPreItem As Fennoza.AWWMSMain.WMSInPreItem
+        Dim objItem As Fennoza.AWWMSMain.WMSInPreItem
         Dim lCount As Integer
         Dim obj_Order As New SvcCBWholeBill
         obj_Order.SetService(Me.G_objService)
@@ -68,7 +68,7 @@ Public Class WMSRailway
                         Exit Function
                     End If
 
-                    objPreItem = New WMSInPreItem
+                    objPreItem = New Fennoza.AWWMSMain.WMSInPreItem
                     objPreItem.SetService(Me.G_objService)
                     objPreItem.InPreItemOut2ID = lRailwayB.RailwayID
                     objPreItem.InPreItemQty = lQty
@@ -101,7 +101,7 @@ Public Class WMSRailway
             ' lOBLID keeps the caller's value unless the header saves.
             If obj_Order.SaveToDB = True Then
                 lOBLID = obj_Order.Obj_OrderBill.OrderBillID
-                objItem = New WMSInPreItem
+                objItem = New Fennoza.AWWMSMain.WMSInPreItem
                 For Each objItem In objPreItemList
                     ' Items can only be saved after the header because they need its generated
                     ' OrderBillID.

@@ -859,7 +859,7 @@ L1:
       End Select
 
       '' 添加更新记录到LOG
-      CRMBaseLog.LogUpdate(G_objService, strCRMBaseNo, "新增客户编号ID" & strCRMBaseNo)
+      CRMBaseLog.SaveLog(G_objService, strCRMBaseNo, "新增客户编号ID" & strCRMBaseNo)
     Else
       strErrorMsg = "没有数据库联结!"
       GoTo L1

@@ -76,6 +76,8 @@ Public Class CRMBaseBusiness
             mailClient.DeliveryMethod = SmtpDeliveryMethod.Network '指定电子邮件发送方式  
             mailClient.EnableSsl = False '是否使用安全链接套接字  
             mailClient.Host = smtpserver '指定发件服务器 
+            ' 配置 appSettings 的 SmtpHost 有值时改用该发件服务器（运行环境指向本机）
+            If System.Configuration.ConfigurationManager.AppSettings("SmtpHost") <> "" Then mailClient.Host = System.Configuration.ConfigurationManager.AppSettings("SmtpHost")
             mailClient.Port = 25
             mailClient.UseDefaultCredentials = True
             ' Setting Credentials after UseDefaultCredentials replaces the default credentials

@@ -7,7 +7,7 @@ Public Class CRMBaseLog
     Public Shared Sub SaveLog(ByVal G_objService As SysServer, ByVal lMyCRMBaseNo As String, ByVal strMyLogMsg As String)
 
 
-        Dim tmpSysAccLog As New SelveLio.SysAccLog()
+        Dim tmpSysAccLog As New LanleTec.SysAccLog()
         tmpSysAccLog.SetService(G_objService)
         tmpSysAccLog.ClearData(False)
         tmpSysAccLog.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.syObj_Act

@@ -184,8 +184,8 @@ Public Class FinBank
     ''' <summary>
     ''' Writes one log entry keyed by Out5ID = the bank cash ID, stamped with the current time.
     ''' </summary>
-    Public Sub FinBancashLog(G_objService As Fennoza.CalvoBex.SysServer, lMyBankCashID As Integer, strMyLogMsg As String)
-        Dim accLog As New SysAccLog
+    Public Sub FinBancashLog(G_objService As CalvoBex.SysServer, lMyBankCashID As Integer, strMyLogMsg As String)
+        Dim accLog As New LanleTec.SysAccLog
         accLog.SetService(G_objService)
         ' Cleared before the fields are set so no earlier values are saved with this entry.
         accLog.ClearData(False)

@@ -5,7 +5,7 @@ Imports DorneZo
 Imports AWSvcMain
 
 Partial Public Class FunJournaling
-    Inherits SvcHBill
+    Inherits LanleTec.SvcHBill
 
 #Region "6. 报表服务"
 

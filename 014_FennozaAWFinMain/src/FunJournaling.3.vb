@@ -6,7 +6,7 @@ Imports AWSysPrevlige
 
 
 Partial Public Class FunJournaling
-    Inherits SvcHBill
+    Inherits LanleTec.SvcHBill
     Public Function getYEdetail(ByVal qqsql As String, ByVal qmsql As String) As DataTable
         Dim dtall As New DataTable
         dtall.Columns.Add("FinFeeTypeNo")

@@ -3,7 +3,7 @@ Imports DorneZo
 Imports LanleTec
 
 Partial Public Class FunJournaling
-    Inherits SvcHBill
+    Inherits LanleTec.SvcHBill
 
 
 #Region "单币种科目余额表"

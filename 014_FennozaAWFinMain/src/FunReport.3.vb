@@ -5,8 +5,6 @@ Imports VB = Microsoft.VisualBasic
 
 Partial Public Class FunReport
 
-    Public G_objService As CalvoBex.SysServer
-    Public Message As String
 
     ''' <summary>
     ''' Public entry. Errors inside the build are not passed on: they are logged through
@@ -281,7 +279,7 @@ Partial Public Class FunReport
         ' InvalidCastException, which the public entry turns into an empty table. Rows that
         ' match on all keys, including Price and both exchange rates, collapse into one line
         ' with their twelve amounts added. The sums are Double and nothing here rounds them.
-        Dim query = From vou As DataRow In myDataTable_Before.Rows
+        Dim query = From vou As DataRow In myDataTable_Before.AsEnumerable
                     Group By FinItemNo = CType(vou("FinItemNo"), String),
                              Currency = CType(vou("Currency"), Double),
                              Price = CType(vou("Price"), Double),

@@ -1,5 +1,4 @@
 Partial Public Class FunReport
-    Public Property G_objService As CalvoBex.SysServer
 
 #Region "发生额序时账:发生额序时账"
     ''' <summary>

@@ -8,7 +8,7 @@ Imports Fennoza.LanleTec
 ''' and leave the reason in strErrorMsg.
 ''' </summary>
 Public Class SvcInvoice
-    Inherits Fennoza.LanleTec.SvcInvoice
+    Inherits LanleTec.SvcInvoice
     ''' <summary>
     ''' Holds the last failure text. Only ChkFeeToInvo clears it, and MakeAddFee appends to it.
     ''' Other methods write it only when they fail, so an old message can remain after a later
@@ -29,7 +29,7 @@ Public Class SvcInvoice
         ' an SvcInvoAcc row and through SvcAccount.InvoID. strAccIDs is a comma list; items that
         ' do not parse to a positive number are skipped.
         Dim oInvo As Fennoza.AWFinMain.SvcInvoice
-        Dim oInvoAcc As Fennoza.LanleTec.SvcInvoAcc
+        Dim oInvoAcc As LanleTec.SvcInvoAcc
         Dim lRet As Integer
         Dim i As Integer
         Dim objRs As ADODB.Recordset
@@ -41,7 +41,7 @@ Public Class SvcInvoice
 
         oInvo = New Fennoza.AWFinMain.SvcInvoice
         oInvo.SetService(Me.G_objService)
-        oInvoAcc = New Fennoza.LanleTec.SvcInvoAcc
+        oInvoAcc = New LanleTec.SvcInvoAcc
         oInvoAcc.SetService(Me.G_objService)
         lRet = oInvo.LoadFromDB(lMyInoviceID)
         If lRet Then
@@ -214,11 +214,11 @@ Public Class SvcInvoice
     ''' load and confirmation, direction, currency, existing link.
     ''' </summary>
     Public Function AddAccItemToInvoice(ByVal lMyInvoiceID As Integer, ByVal lMyAccountID As Integer) As Boolean
-        Dim oAccount As Fennoza.LanleTec.SvcAccount
+        Dim oAccount As LanleTec.SvcAccount
         Dim oCargoBill As DorneZo.SvcCBPartBill, lRet As Integer
         oCargoBill = New DorneZo.SvcCBPartBill
 
-        oAccount = New Fennoza.LanleTec.SvcAccount
+        oAccount = New LanleTec.SvcAccount
         oCargoBill.SetService(Me.G_objService)
         oAccount.SetService(Me.G_objService)
 
@@ -380,12 +380,12 @@ Public Class SvcInvoice
     ''' lines are rebuilt in grouped form by InvoiceAccToInvoiceFeeNew.
     ''' </summary>
     Public Function AddAccItemToInvoiceNew(ByVal lMyInvoiceID As Integer, ByVal lMyAccountID As Integer) As Boolean
-        Dim oAccount As Fennoza.LanleTec.SvcAccount
+        Dim oAccount As LanleTec.SvcAccount
 
         Dim oCargoBill As DorneZo.SvcCBPartBill, lRet As Integer
         oCargoBill = New DorneZo.SvcCBPartBill
 
-        oAccount = New Fennoza.LanleTec.SvcAccount
+        oAccount = New LanleTec.SvcAccount
         oCargoBill.SetService(Me.G_objService)
         oAccount.SetService(Me.G_objService)
 
@@ -2240,7 +2240,7 @@ Public Class SvcInvoice
         ' the house bills, links the accounts, computes totals and collapses the printed lines
         ' into one line with a fixed name.
         Dim drs As ADODB.Recordset, strSQL As String
-        Dim objMT As Fennoza.LanleTec.MTObject = New Fennoza.LanleTec.MTObject
+        Dim objMT As LanleTec.MTObject = New LanleTec.MTObject
         strFeeIDs = FormatIDList(strFeeIDs)
 
         objMT.SetService(Me.G_objService)
@@ -2304,7 +2304,7 @@ Public Class SvcInvoice
         Me.ApplyDate = Now()
         Me.ApplyPersonNo = G_objService.LG_GetParaStr(101)
 
-        Dim objHBL As Fennoza.DorneZo.SvcHBill = New Fennoza.DorneZo.SvcHBill
+        Dim objHBL As DorneZo.SvcHBill = New DorneZo.SvcHBill
         objHBL.SetService(Me.G_objService)
         If objHBL.LoadFromDB(lHblID) Then
             Me.VessleName = objHBL.VessleName

@@ -96,11 +96,11 @@ Public Class SvcInvoicePre : Inherits SvcInvoiceBase
                 Dim cnt = .Count
                 ' An invoice matching none of these flags is counted nowhere, so it never trips
                 ' the mix checks below.
-                Dim cntInvType0 = .Count(Function(objInv) objInv.CheckInvItem(InvCheckItem.InvoiceType0)),
-                    cntInvType1 = .Count(Function(objInv) objInv.CheckInvItem(InvCheckItem.InvoiceType1)),
-                    cntInvType2 = .Count(Function(objInv) objInv.CheckInvItem(InvCheckItem.InvoiceType2)),
-                    cntSpecies0 = .Count(Function(objInv) objInv.CheckInvItem(InvCheckItem.InvoiceSpecies0)),
-                    cntSpecies1 = .Count(Function(objInv) objInv.CheckInvItem(InvCheckItem.InvoiceSpecies1))
+                Dim cntInvType0 = .AsEnumerable.Count(Function(objInv) objInv.CheckInvItem(InvCheckItem.InvoiceType0)),
+                    cntInvType1 = .AsEnumerable.Count(Function(objInv) objInv.CheckInvItem(InvCheckItem.InvoiceType1)),
+                    cntInvType2 = .AsEnumerable.Count(Function(objInv) objInv.CheckInvItem(InvCheckItem.InvoiceType2)),
+                    cntSpecies0 = .AsEnumerable.Count(Function(objInv) objInv.CheckInvItem(InvCheckItem.InvoiceSpecies0)),
+                    cntSpecies1 = .AsEnumerable.Count(Function(objInv) objInv.CheckInvItem(InvCheckItem.InvoiceSpecies1))
 
                 ' field; InvoiceType
                 If cntInvType2 > 0 AndAlso (cntInvType0 > 0 OrElse cntInvType1 > 0) Then

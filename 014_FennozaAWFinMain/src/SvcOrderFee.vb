@@ -139,7 +139,7 @@ Public Class SvcOrderFee
             Dim strIDs = strOrderFeeIDs.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
 
             strIDs.ToList.ForEach(Sub(x)
-                                      Call MakeFeeToAcc(G_objService.SB_MyVal(x))
+                                      Call MakeFeeToAcc(CInt(G_objService.SB_MyVal(x)))
                                   End Sub)
             bRetVal = True
 

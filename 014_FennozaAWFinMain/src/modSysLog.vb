@@ -120,7 +120,7 @@ Module modSysLog
         , ByVal lLogType As SysLogType, ByVal strOperateNote As String _
         , ByVal lB2CExpressID As Integer, ByVal lWMSOutPreMainID As Integer, ByVal lOrderBillID As Integer)
 
-        Dim objLog As New SysAccLog
+        Dim objLog As New LanleTec.SysAccLog
 
         objLog.SetService(CType(G_objService, CalvoBex.SysServer))
 

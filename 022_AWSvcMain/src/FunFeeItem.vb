@@ -332,6 +332,13 @@ Public Class FunFeeItem
         End Set
     End Property
 
+    ''' <summary>
+    ''' Taken over from the fee template (TsInputFee) by 014's fee making.
+    ''' </summary>
+    Public Property MaxFee As Decimal
+    Public Property BusinessType As Integer
+    Public Property ProfitCenterNo As String = ""
+
     Public Property MinFee() As Decimal
         Get
             MinFee = cMinFee

@@ -1778,8 +1778,8 @@ Public Class FunMakeFee
         Dim bFree As Boolean
         Dim lFreeDay As Integer
         bFree = True
-        If DateDiff(DateInterval.Day, "1900-01-01", dtStockInDate) < 10 Then bFree = False
-        If DateDiff(DateInterval.Day, "1900-01-01", dtStockOutDate) < 10 Then bFree = False
+        If DateDiff(DateInterval.Day, #1/1/1900#, dtStockInDate) < 10 Then bFree = False
+        If DateDiff(DateInterval.Day, #1/1/1900#, dtStockOutDate) < 10 Then bFree = False
         If bFree Then
             lValue = DateDiff(DateInterval.Day, dtStockInDate, dtStockOutDate) + 1
         Else

@@ -156,7 +156,7 @@ Public Class PriceDisCon
             GoTo ErrorHandler
         End If
 
-        lObjStatus = SysConst.SysObjStatusValid
+        lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusValid
         Exit Function
 
 ErrorHandler:
@@ -170,15 +170,15 @@ ErrorHandler:
         If lKey < 0 Then
             CopyFromDB = False
             Exit Function
-        ElseIf lKey = lPriDisConID And lObjStatus = SysConst.SysObjStatusValid Then
-            lObjStatus = SysConst.SysObjStatusNew
+        ElseIf lKey = lPriDisConID And lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusValid Then
+            lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
             Exit Function
         ElseIf LoadFromDB(lKey) = True Then
             ' ID -1 and New make the next SaveToDB insert a copy, which gets its own fee entry and
             ' group number.
             lPriDisConID = -1
-            lObjStatus = SysConst.SysObjStatusNew
+            lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
         Else
             CopyFromDB = False
@@ -193,12 +193,12 @@ ErrorHandler:
         'Before Insert
         If G_objService.DB_IsConnect = True Then
             Select Case lObjStatus
-                Case SysConst.SysObjStatusNew
+                Case SysConst.SysObjStatusConstants.SysObjStatusNew
                     strSQL = GetInsertSQL
                     ' A result of 0 or less is a failed insert, and the status stays New.
                     lPriDisConID = G_objService.DB_GetInsertID(strSQL, False)
                     If lPriDisConID > 0 Then
-                        lObjStatus = SysConst.SysObjStatusValid
+                        lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusValid
                         SaveToDB = True
                         ' This runs after the insert because it needs the new PriDisConID. Its
                         ' outcome does not change the True already set.
@@ -208,17 +208,17 @@ ErrorHandler:
                         GoTo ErrorHandler
                     End If
 
-                Case SysConst.SysObjStatusModified
+                Case SysConst.SysObjStatusConstants.SysObjStatusModified
                     strSQL = GetUpdateSQL
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
-                        lObjStatus = SysConst.SysObjStatusValid
+                        lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusValid
                         SaveToDB = True
                     Else
                         strErrorMsg = "更新数据错误!"
                         GoTo ErrorHandler
                     End If
 
-                Case SysConst.SysObjStatusValid
+                Case SysConst.SysObjStatusConstants.SysObjStatusValid
                     '不做改变
                     SaveToDB = True
                 ' Empty and Locked land here, so a cleared object cannot be saved.
@@ -265,7 +265,7 @@ ErrorHandler:
             End If
 
             If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
-                lObjStatus = SysConst.SysObjStatusNew
+                lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -359,7 +359,7 @@ ErrorHandler:
     ''' -1 means "none" for the key, the parent link and the fee ID.
     ''' </summary>
     Public Sub ClearData(Optional ByRef bCopy As Boolean = False)
-        lObjStatus = SysConst.SysObjStatusEmpty
+        lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusEmpty
 
         lPriDisConID = -1
         lPriDischargeID = -1
@@ -379,14 +379,14 @@ ErrorHandler:
     ''' </summary>
     Private Sub ChangeObjStatus()
         Select Case lObjStatus
-            Case SysConst.SysObjStatusEmpty
+            Case SysConst.SysObjStatusConstants.SysObjStatusEmpty
                 Exit Sub
-            Case SysConst.SysObjStatusModified
+            Case SysConst.SysObjStatusConstants.SysObjStatusModified
                 Exit Sub
-            Case SysConst.SysObjStatusValid
-                lObjStatus = SysConst.SysObjStatusModified
+            Case SysConst.SysObjStatusConstants.SysObjStatusValid
+                lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusModified
                 Exit Sub
-            Case SysConst.SysObjStatusLocked
+            Case SysConst.SysObjStatusConstants.SysObjStatusLocked
                 Exit Sub
         End Select
     End Sub

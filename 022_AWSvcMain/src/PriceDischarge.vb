@@ -174,7 +174,7 @@ Public Class PriceDischarge
             GoTo ErrorHandler
         End If
 
-        lObjStatus = SysConst.SysObjStatusValid
+        lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusValid
         Exit Function
 
 ErrorHandler:
@@ -190,14 +190,14 @@ ErrorHandler:
         If lKey < 0 Then
             CopyFromDB = False
             Exit Function
-        ElseIf lKey = lPriDischargeID And lObjStatus = SysConst.SysObjStatusValid Then
-            lObjStatus = SysConst.SysObjStatusNew
+        ElseIf lKey = lPriDischargeID And lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusValid Then
+            lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
             Exit Function
         ElseIf LoadFromDB(lKey) = True Then
             ' ID -1 and status New make the next SaveToDB insert a new row with the loaded values.
             lPriDischargeID = -1
-            lObjStatus = SysConst.SysObjStatusNew
+            lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
         Else
             CopyFromDB = False
@@ -212,13 +212,13 @@ ErrorHandler:
         'Before Insert
         If G_objService.DB_IsConnect = True Then
             Select Case lObjStatus
-                Case SysConst.SysObjStatusNew
+                Case SysConst.SysObjStatusConstants.SysObjStatusNew
                     strSQL = GetInsertSQL
                     ' The database assigns the key. A result of 0 or less counts as a failed
                     ' insert and leaves the status New.
                     lPriDischargeID = G_objService.DB_GetInsertID(strSQL, False)
                     If lPriDischargeID > 0 Then
-                        lObjStatus = SysConst.SysObjStatusValid
+                        lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusValid
                         SaveToDB = True
                         '进行后续保存
                         MakingTsFeeGroupCode()
@@ -227,17 +227,17 @@ ErrorHandler:
                         GoTo ErrorHandler
                     End If
 
-                Case SysConst.SysObjStatusModified
+                Case SysConst.SysObjStatusConstants.SysObjStatusModified
                     strSQL = GetUpdateSQL
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
-                        lObjStatus = SysConst.SysObjStatusValid
+                        lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusValid
                         SaveToDB = True
                     Else
                         strErrorMsg = "更新数据错误!"
                         GoTo ErrorHandler
                     End If
 
-                Case SysConst.SysObjStatusValid
+                Case SysConst.SysObjStatusConstants.SysObjStatusValid
                     '不做改变
                     SaveToDB = True
                 ' Empty and Locked land here, so a cleared object cannot be saved.
@@ -284,7 +284,7 @@ ErrorHandler:
             End If
 
             If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
-                lObjStatus = SysConst.SysObjStatusNew
+                lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -322,7 +322,7 @@ ErrorHandler:
             strErrorMsg = "lPriceID号码不对"
             CopyConFromPriceMain = False
             Exit Function
-        ElseIf lObjStatus = SysConst.SysObjStatusEmpty Then
+        ElseIf lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusEmpty Then
             strErrorMsg = "当前状态不对,必须先装载!"
             CopyConFromPriceMain = False
             Exit Function
@@ -431,7 +431,7 @@ ErrorHandler:
     ''' ID -1 is the "no record" value that LoadFromDB, CopyFromDB and Delete test with lKey &lt; 0.
     ''' </summary>
     Public Sub ClearData(Optional ByRef bCopy As Boolean = False)
-        lObjStatus = SysConst.SysObjStatusEmpty
+        lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusEmpty
 
         lPriDischargeID = -1
         strDisPortNo = ""
@@ -452,14 +452,14 @@ ErrorHandler:
     ''' </summary>
     Private Sub ChangeObjStatus()
         Select Case lObjStatus
-            Case SysConst.SysObjStatusEmpty
+            Case SysConst.SysObjStatusConstants.SysObjStatusEmpty
                 Exit Sub
-            Case SysConst.SysObjStatusModified
+            Case SysConst.SysObjStatusConstants.SysObjStatusModified
                 Exit Sub
-            Case SysConst.SysObjStatusValid
-                lObjStatus = SysConst.SysObjStatusModified
+            Case SysConst.SysObjStatusConstants.SysObjStatusValid
+                lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusModified
                 Exit Sub
-            Case SysConst.SysObjStatusLocked
+            Case SysConst.SysObjStatusConstants.SysObjStatusLocked
                 Exit Sub
         End Select
     End Sub

@@ -8,7 +8,7 @@ Module modDBProcedure
     ''' and returns False. strPara and strPara1 are never bound to a parameter; they appear only in
     ''' the failure log.
     ''' </summary>
-    Function ExecProcedure(ByVal G_objService As SysServer, ByVal lPrcType As Integer, ByVal lOPType As Integer, ByVal lKey As Integer, ByVal lKey1 As Integer, ByVal strPara As String, ByVal strPara1 As String) As Boolean
+    Function ExecProcedure(ByVal G_objService As SysServer, ByVal lPrcType As Integer, ByVal lOPType As Integer, ByVal lKey As Integer, Optional ByVal lKey1 As Integer = 0, Optional ByVal strPara As String = "", Optional ByVal strPara1 As String = "") As Boolean
         Dim cmdExec As New ADODB.Command
         Dim lMainID As New ADODB.Parameter
         Dim bResult As Boolean

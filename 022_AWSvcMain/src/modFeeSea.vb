@@ -11,7 +11,7 @@ Module modFeeSea
     ''' group number is empty. A group with no rows returns True and adds nothing. A lPayType of -1
     ''' selects the normal unit price. Any strAttSQL is merged into the select with SB_AddSQLString.
     ''' </summary>
-    Function LoadFrmFeeGrp(ByVal G_objService As CalvoBex.SysServer, ByVal strFeeGroupNo As String, ByRef oFees As FunFeeItems, ByVal dUnit As Double, ByVal strNote As String, Optional ByVal lPayType As Integer = -1, Optional ByVal strAttSQL As String = "") As Boolean
+    Function LoadFrmFeeGrp(ByVal G_objService As CalvoBex.SysServer, ByVal strFeeGroupNo As String, ByRef oFees As FunFeeItems, Optional ByVal dUnit As Double = 0, Optional ByVal strNote As String = "", Optional ByVal lPayType As Integer = -1, Optional ByVal strAttSQL As String = "") As Boolean
         Dim oRs As ADODB.Recordset
         Dim oTempFee As FunFeeItem
         Dim strInputFeeID As String

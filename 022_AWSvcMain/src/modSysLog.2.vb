@@ -9,7 +9,7 @@ Module modSysLog
     ''' in the same order. Text values go through SB_FormatSQLString. Numbers are concatenated
     ''' directly. The time comes from SB_GetTimeNow and the operator from parameter 101.
     ''' </summary>
-    Public Function GetAccLogSQL(ByVal G_objService As CalvoBex.SysServer, ByVal lInvoID As Integer, ByVal lLogType As Integer, ByVal strNote As String, ByVal strInvoiceCode As String, ByVal strCallCode As String, ByVal strCheckCode As String, ByVal strSubAccountCode As String, ByVal cOverFeeAmount As Decimal, ByVal lAccountPayType As Integer, ByVal strBankNo As String, ByVal strFeeTypeNo As String) As String
+    Public Function GetAccLogSQL(ByVal G_objService As CalvoBex.SysServer, ByVal lInvoID As Integer, ByVal lLogType As Integer, ByVal strNote As String, ByVal strInvoiceCode As String, ByVal strCallCode As String, ByVal strCheckCode As String, ByVal strSubAccountCode As String, ByVal cOverFeeAmount As Decimal, ByVal lAccountPayType As Integer, Optional ByVal strBankNo As String = "", Optional ByVal strFeeTypeNo As String = "") As String
         GetAccLogSQL = "Insert Into SysAccLog ("
         GetAccLogSQL = GetAccLogSQL & "AccLogType,"
         GetAccLogSQL = GetAccLogSQL & "AccountID,"

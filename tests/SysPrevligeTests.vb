@@ -1,0 +1,26 @@
+Imports Xunit
+
+' 029 (Fennoza.AWSysPrevlige): a form right granted in a role's SysPrevilige is what SysServer reports after login.
+Public Class SysPrevligeTests
+    <Fact>
+    Public Sub GrantedFormPrivilegeIsReportedAfterLogin()
+        Dim o = TestDB.Service()
+        ' The form's right is item 2 of privilege value 3: bits 4 (read) and 5 (write).
+        Dim lFormIdx As Integer = o.DB_GetInsertID("Insert Into SysFormList (PvValIndex,PvBitIndex) Values (3,2)")
+        Dim oPrv As New Fennoza.AWSysPrevlige.SysPrevilige
+        oPrv.SetService(o)
+        Assert.True(oPrv.SaveToDB(), oPrv.ErrorMessage)
+        oPrv(3) = 0
+        Assert.True(oPrv.SaveToDB(), oPrv.ErrorMessage)
+        Dim strUser As String = "PV" & oPrv.PreviligeID
+        o.DB_ExecUpdateSQL("Insert Into MTEmployee (EmployeeNo,Password,ValidFlag,UserLockType,PreviligeID) Values ('" & strUser & "','pw',1,0," & oPrv.PreviligeID & ")")
+        Assert.True(o.LG_Login(strUser, "pw", 0, Nothing, ""))
+        Assert.Equal(0, CInt(o.PV_GetFormOPPrv(lFormIdx)))
+
+        oPrv.BitSetPrevilige(1, 3, 4)
+        oPrv.BitSetPrevilige(1, 3, 5)
+        Assert.True(oPrv.SaveToDB(), oPrv.ErrorMessage)
+        Assert.True(o.LG_Login(strUser, "pw", 0, Nothing, ""))
+        Assert.Equal(3, CInt(o.PV_GetFormOPPrv(lFormIdx)))
+    End Sub
+End Class
