@@ -104,7 +104,7 @@ Public Class SysConst
         OBJ_EXIST = 1 : OBJ_FILLED = 1 : OBJ_INITIALIZE = 1 : Obj_Invalid = 1 : OBJ_LOAD = 1 : OBJ_LOADDATA = 1
         Obj_LoadFromDB = 1 : Obj_Local = 1 : Obj_Normal = 1 : OBJ_NOT_EXIST = 1 : OBJ_PERSIST = 1 : OBJ_READ = 1
         OBJ_ReadData = 1 : OBJ_READED = 1 : OBJ_READONLY = 1 : OBJ_READY = 1 : OBJ_SAME_DB_DATA = 1 : OBJ_SAVE = 1
-        OBJ_SAVED = 1 : Obj_SaveToDB = 1 : OBJ_SHOW = 1 : OBJ_STATE_NORMAL = 1 : OBJ_STATUS_BROWSE = 1 : OBJ_STATUS_INIT = 1
+        OBJ_SAVED = 1 : Obj_SaveToDB = 1 : OBJ_SHOW = 1 : OBJ_STATE_NORMAL = 1 : OBJ_STATUS_BROWSE = 1 : OBJ_STATUS_INIT = 1 : STATUS_BROWSE = 1 : SysObj_WellLoaded = 1 : SysObj_Changing = 2
         OBJ_STATUS_LOADED = 1 : OBJ_STATUS_READY = 1 : OBJ_STATUS_SAVED = 1 : OBJ_STATUS_UNCHANGED = 1 : ObjAvailable = 1 : objComplete = 1
         OBJECT_EXIST = 1 : Object_In_DB = 1 : ObjectOrigin = 1 : ObjectStatusLoaded = 1 : ObjectStatusOK = 1 : ObjIsGet = 1
         ObjIsLoad = 1 : ObjLoaded = 1 : ObjLoadFromDB = 1 : ObjNoInit = 1 : objNormal = 1 : objOldSaved = 1

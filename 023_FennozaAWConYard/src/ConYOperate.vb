@@ -355,7 +355,7 @@ Public Class ConYOperate
 		End If
 		' The object is set to browse only on success, so later property changes turn it into
 		' edit.
-		lObjStatus = STATUS_BROWSE
+		lObjStatus = SysObjStatusConstants.STATUS_BROWSE
 		Exit Function
 L1: 
 		' Any failure, including a missing row, wipes every field and leaves the object as new
@@ -372,15 +372,15 @@ L1:
 		End If
 		If lKey < 0 Then
 			CopyFromDB = False
-		ElseIf lKey = lConYOperateID And lObjStatus = STATUS_BROWSE Then
-			lObjStatus = STATUS_NEW
+		ElseIf lKey = lConYOperateID And lObjStatus = SysObjStatusConstants.STATUS_BROWSE Then
+			lObjStatus = SysObjStatusConstants.STATUS_NEW
 			CopyFromDB = True
 		Else
 			If LoadFromDB(lKey) = True Then
 				' The copy is marked unsaved so the next SaveToDB inserts a new row instead of
 				' updating the source row.
 				lConYOperateID = -1
-				lObjStatus = STATUS_NEW
+				lObjStatus = SysObjStatusConstants.STATUS_NEW
 				CopyFromDB = True
 			Else
 				CopyFromDB = False
@@ -394,7 +394,7 @@ L1:
 		Dim strSQL As String
 		If G_objService.DB_IsConnect = True Then
 			Select Case lObjStatus
-				Case STATUS_NEW
+				Case SysObjStatusConstants.STATUS_NEW
 					' This must run before GetInsertSQL so that a generated bar code is part of
 					' the inserted row.
 					Call SetFlowNo()
@@ -404,7 +404,7 @@ L1:
 						' This runs only after the database returns the new ID, because
 						' CheckConTainer reloads the job by that ID.
 						Call CheckConTainer(lConYInOutID)
-						lObjStatus = STATUS_BROWSE
+						lObjStatus = SysObjStatusConstants.STATUS_BROWSE
 						SaveToDB = True
 					Else
 						'-新增数据错误!
@@ -413,17 +413,17 @@ L1:
 						' from the first try is kept, because SetFlowNo only fills an empty one.
 						GoTo L2
 					End If
-				Case STATUS_EDIT
+				Case SysObjStatusConstants.STATUS_EDIT
 					strSQL = GetUpdateSQL
 					If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
-						lObjStatus = STATUS_BROWSE
+						lObjStatus = SysObjStatusConstants.STATUS_BROWSE
 						SaveToDB = True
 					Else
 						'-更新数据错误!
 						strErrorMsg = "更新数据错误!"
 						GoTo L2
 					End If
-				Case STATUS_BROWSE
+				Case SysObjStatusConstants.STATUS_BROWSE
 					' Nothing has changed since the last load or save, so no SQL is sent.
 					SaveToDB = True
 				Case Else
@@ -460,7 +460,7 @@ L2:
 		If G_objService.DB_IsConnect = True Then
 			strSQL = "Delete From ConYOperate Where ConYOperateID= " & lKey
 			If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
-				lObjStatus = STATUS_NEW
+				lObjStatus = SysObjStatusConstants.STATUS_NEW
 				Delete = True
 			Else
 				strErrorMsg = "删除数据错误!"
@@ -610,7 +610,7 @@ L0:
 	End Function
 	
 	Public Sub ClearData(Optional ByVal bCopy As Boolean = False)
-		lObjStatus = STATUS_NEW
+		lObjStatus = SysObjStatusConstants.STATUS_NEW
 		lConYOperateID = -1
 		lConYOperateType = 0
 		' The string is converted to a Date implicitly, which Option Strict Off allows. The same
@@ -651,11 +651,11 @@ L0:
 	''' </summary>
 	Private Sub ChangeObjStatus()
 		Select Case lObjStatus
-			Case STATUS_NEW
-			Case STATUS_EDIT
-			Case STATUS_BROWSE
-				lObjStatus = STATUS_EDIT
-			Case STATUS_DELETE
+			Case SysObjStatusConstants.STATUS_NEW
+			Case SysObjStatusConstants.STATUS_EDIT
+			Case SysObjStatusConstants.STATUS_BROWSE
+				lObjStatus = SysObjStatusConstants.STATUS_EDIT
+			Case SysObjStatusConstants.STATUS_DELETE
 		End Select
 	End Sub
 	

@@ -318,7 +318,7 @@ Public Class ConYRepair
             '开始读取数据:
             If Not Me.LoadDataFromDB(lKey) Then
                 ' The service's last error replaces any message set while reading the fields.
-                strErrorMsg = G_objService.LastErrMsg
+                strErrorMsg = G_objService.ErrorMessage
                 GoTo LoadDB_Error
             End If
 

@@ -101,7 +101,7 @@ Public Class ConMOperate
       strErrorMsg = "没有数据库联结!"
       GoTo L1
     End If
-    lObjStatus = SysObj_WellLoaded
+    lObjStatus = SysObjStatusConstants.SysObj_WellLoaded
     Exit Function
 L1:
     ' A failed load leaves a blank record with ID -1 and status New.
@@ -113,13 +113,13 @@ L1:
     If lKey < 0 Then lKey = lConMOperateID
     If lKey < 0 Then
       CopyFromDB = False
-    ElseIf lKey = lConMOperateID And lObjStatus = SysObj_WellLoaded Then
-      lObjStatus = SysObj_New
+    ElseIf lKey = lConMOperateID And lObjStatus = SysObjStatusConstants.SysObj_WellLoaded Then
+      lObjStatus = SysObjStatusConstants.SysObj_New
       CopyFromDB = True
     ElseIf LoadFromDB(lKey) Then
       ' After a fresh load the ID is dropped, so the next save inserts a new row.
       lConMOperateID = -1
-      lObjStatus = SysObj_New
+      lObjStatus = SysObjStatusConstants.SysObj_New
       CopyFromDB = True
     Else
       CopyFromDB = False
@@ -130,11 +130,11 @@ L1:
     On Error GoTo L1
     If G_objService.DB_IsConnect Then
       Select Case lObjStatus
-        Case SysObj_New
+        Case SysObjStatusConstants.SysObj_New
           sSQL = GetInsertSQL()
           lConMOperateID = G_objService.DB_GetInsertID(sSQL, False)
           If lConMOperateID > 0 Then
-            lObjStatus = SysObj_WellLoaded
+            lObjStatus = SysObjStatusConstants.SysObj_WellLoaded
             SaveToDB = True
             ' Links the new record to its ConMCon row; the result of this update is not checked.
             sSQL = "Update ConMCon Set ConOperateID=" & lConMOperateID & " Where ConMConID=" & lBillKey
@@ -143,17 +143,17 @@ L1:
             strErrorMsg = "新增数据错误!"
             GoTo L1
           End If
-        Case SysObj_Changing
+        Case SysObjStatusConstants.SysObj_Changing
           sSQL = GetUpdateSQL()
           If G_objService.DB_ExecUpdateSQL(sSQL, False) Then
-            lObjStatus = SysObj_WellLoaded
+            lObjStatus = SysObjStatusConstants.SysObj_WellLoaded
             SaveToDB = True
           Else
             strErrorMsg = "更新数据错误!"
             GoTo L1
           End If
         ' Nothing changed since the last load or save, so there is nothing to write.
-        Case SysObj_WellLoaded
+        Case SysObjStatusConstants.SysObj_WellLoaded
           SaveToDB = True
         Case Else
           strErrorMsg = "当前对象状态错误!"
@@ -185,7 +185,7 @@ L1:
     If G_objService.DB_IsConnect Then
       sSQL = "Delete From ConMOperate Where ConMOperateID= " & lKey
       If G_objService.DB_ExecUpdateSQL(sSQL, False) Then
-        lObjStatus = SysObj_New
+        lObjStatus = SysObjStatusConstants.SysObj_New
         Delete = True
       Else
         strErrorMsg = "删除数据错误!"
@@ -270,7 +270,7 @@ L0:
   End Function
 
   Public Sub ClearData(Optional ByRef bCopy As Boolean = False)
-    lObjStatus = SysObj_New
+    lObjStatus = SysObjStatusConstants.SysObj_New
     lConMOperateID = -1
     dtBeginDate = CDate("1900-01-01")
     dtEndDate = CDate("1900-01-01")
@@ -284,11 +284,11 @@ L0:
     ' Only a loaded record moves to Changing. New stays New so SaveToDB still inserts, and
     ' ToDelete is kept.
     Select Case lObjStatus
-      Case SysObj_Changing
-      Case SysObj_ToDelete
-      Case SysObj_WellLoaded
-        lObjStatus = SysObj_Changing
-      Case SysObj_New
+      Case SysObjStatusConstants.SysObj_Changing
+      Case SysObjStatusConstants.SysObj_ToDelete
+      Case SysObjStatusConstants.SysObj_WellLoaded
+        lObjStatus = SysObjStatusConstants.SysObj_Changing
+      Case SysObjStatusConstants.SysObj_New
     End Select
   End Sub
 
