@@ -3,7 +3,7 @@ Imports ADODB
 
 
 Public Class BCOrder
-  Inherits Fennoza.CalvoBex.SysBaseCargo
+  Inherits CalvoBex.SysBaseCargo
 
   '#Region "1 设置和初始化(3)：构造，设置数据服务，设置新建对象"
 
@@ -18,7 +18,7 @@ Public Class BCOrder
   ''' <summary>
   ''' When the service is not connected, the previous service stays in place and False is returned.
   ''' </summary>
-  Public Function SetService(ByVal objSvc As Fennoza.CalvoBex.SysServer) As Boolean
+  Public Function SetService(ByVal objSvc As CalvoBex.SysServer) As Boolean
     If objSvc.DB_IsConnect() Then
       G_objService = objSvc
       Return True

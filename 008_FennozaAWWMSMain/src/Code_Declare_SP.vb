@@ -176,7 +176,7 @@ Module modScript
                                   ByVal lInnerIdx As Integer, _
                                   ByVal oPara1 As Object, _
                                   ByVal oPara2 As Object, _
-                                  ByVal oPara3 As Object) As Boolean
+                                  Optional ByVal oPara3 As Object = Nothing) As Boolean
 
         Dim strSQL As String
         Dim lSvcLinkID As Integer

@@ -9,14 +9,14 @@ Imports Fennoza.CalvoBex
 
 ''' <summary>财务对账报表</summary>
 Public Class FunCheckReport
-	Inherits Fennoza.CalvoBex.SysBaseCargo
+	Inherits CalvoBex.SysBaseCargo
 
 	Public oMyData As DataTable
 	Private strErrorMsg As String = ""
 
 	''' <summary>设置本对象的服务对象</summary>
 	''' <remarks></remarks>
-	Public Function SetService(ByRef objSvc As Fennoza.CalvoBex.SysServer) As Boolean
+	Public Function SetService(ByRef objSvc As CalvoBex.SysServer) As Boolean
 		' The service is stored only when connected; otherwise the previously set service stays in
 		' place.
 		If objSvc.DB_IsConnect Then

@@ -515,7 +515,7 @@ L1:
                     If lInMainID > 0 Then
                         '生成业务订单
                         If lOrderBillID < 1 Then
-                            lOrderBillID = SubMakeOrderBill(G_objService, 0, CalvoBex.SysConst.SysOBLInnerType.OrderBillMMSIn, strWareHouseNo, strInCustomerNo, strInMainFlowNo, strCustomerCode)
+                            lOrderBillID = SubMakeOrderBill(G_objService, 0, SysConst.SysOBLInnerType.OrderBillMMSIn, strWareHouseNo, strInCustomerNo, strInMainFlowNo, strCustomerCode)
                             If lOrderBillID > 0 Then
                                 '成功创建业务订单ID
                                 G_objService.DB_ExecUpdateSQL("Update MMSInMain Set OrderBillID=" & lOrderBillID & " Where InMainID=" & lInMainID, False)

@@ -13,7 +13,7 @@ Imports Fennoza.CalvoBex.SysConst
 ''' returns False and appends text to the message read through ErrorMessage.
 ''' </summary>
 Public Class MMSInPreItem
-    Inherits Fennoza.CalvoBex.SysBaseCargo
+    Inherits CalvoBex.SysBaseCargo
 
     ''' <summary>
     ''' Persistence state read by SaveToDB; only ChangeObjStatus, the load, save, copy, delete and

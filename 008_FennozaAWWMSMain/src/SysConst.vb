@@ -1,7 +1,8 @@
 Option Strict Off
 Option Explicit On
 
-Public Class SysConst
+Partial Public Class SysConst
+    Inherits CalvoBex.SysConst
 
     ''' <summary>
     ''' Every code is set explicitly and the list is not in numeric order (300 comes before 271, and

@@ -322,12 +322,4 @@ Partial Public Class WMSFunHandle
         Return True
     End Function
 
-    ''' <summary>
-    ''' Convert.ToString returns an empty string for Nothing or DBNull, and single quotes are
-    ''' doubled for use inside a SQL string literal.
-    ''' </summary>
-    Private Function SqlQuoteText(value As Object) As String
-        Return Replace(Convert.ToString(value), "'", "''")
-    End Function
-
 End Class

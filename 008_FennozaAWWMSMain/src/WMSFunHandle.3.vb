@@ -537,7 +537,7 @@ Partial Public Class WMSFunHandle
     ''' arguments reset RetCode, RetNote and URLShow to empty and ReturnID to -1. An HTML
     ''' summary passed fifth lands in RetNote.
     ''' </summary>
-    Private Sub SubMakeRetData(ByVal oDataRet As SysHandleSend, ByVal bOK As Boolean, ByVal strErrMsg As String, Optional ByVal strRetCode As String = "", Optional ByVal strRetNote As String = "", Optional ByVal strURLShow As String = "", Optional ByVal lRetID As Integer = -1)
+    Private Sub SubMakeRetData(ByVal oDataRet As SysHandleSend, ByVal bOK As Boolean, Optional ByVal strErrMsg As String = "", Optional ByVal strRetCode As String = "", Optional ByVal strRetNote As String = "", Optional ByVal strURLShow As String = "", Optional ByVal lRetID As Integer = -1)
         oDataRet.IsOK = bOK
         oDataRet.ErrorMessage = strErrMsg
         oDataRet.RetCode = strRetCode

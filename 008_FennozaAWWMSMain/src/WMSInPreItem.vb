@@ -6,7 +6,7 @@ Imports CalvoBex
 ''' setter moves a loaded object to Changed only when the new value differs from the old one. Code
 ''' inside the class often writes fields directly, and those writes leave the status as it was.
 ''' </summary>
-Public Class WMSInPreItem
+Partial Public Class WMSInPreItem
     Inherits SysBaseCargo
 
     Private lObjStatus As SysConst.SysObjStatusConstants = SysConst.SysObjStatusConstants.Sys_Obj_Status_NULL

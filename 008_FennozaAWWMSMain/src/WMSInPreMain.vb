@@ -9,7 +9,7 @@ Imports CalvoBex
 ''' and are persisted through GetInsertSQL, GetUpdateSQL and LoadDataFromDB. ObjStatus tracks
 ''' whether the object is New, Original or Modified.
 ''' </summary>
-Public Class WMSInPreMain
+Partial Public Class WMSInPreMain
     Inherits SysBaseCargo
 
 

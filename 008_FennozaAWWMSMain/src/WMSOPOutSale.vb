@@ -1157,7 +1157,7 @@ L0:
 		objPreMain.CustomerCode = strCustomerFromCode
 		objPreMain.MakingDate = Now
 		objPreMain.MakingPersonNo = G_objService.LG_GetParaStr(SysParaCache.conPara_LoginPersonNo)
-		objPreMain.WMSInnerType = SysWMSInnerType.WMSInner_OutSaleTpe
+		objPreMain.WMSInnerType = SysWMSInnerType.WMSTypeWMS
 		objPreMain.OutPrePersonNo = G_objService.LG_GetParaStr(SysParaCache.conPara_LoginPersonNo)
 		objPreMain.OrderOutDate = dtOutSaleDate
 		objPreMain.OutPreMainDate = Now
@@ -1183,7 +1183,7 @@ L0:
 			objInPreMain.CustomerCode = strCustomerToCode
 			objInPreMain.MakingDate = Now
 			objInPreMain.MakingPersonNo = G_objService.LG_GetParaStr(SysParaCache.conPara_LoginPersonNo)
-			objInPreMain.WMSInnerType = SysWMSInnerType.WMSInner_OutSaleTpe
+			objInPreMain.WMSInnerType = SysWMSInnerType.WMSTypeWMS
 			objInPreMain.InPreMainDate = dtOutSaleDate
 			objInPreMain.InPreMainDate = Now
 

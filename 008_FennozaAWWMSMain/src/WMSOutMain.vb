@@ -5,7 +5,7 @@ Imports CalvoBex.SysConst
 ''' Business object for one WMSOutMain row. lObjStatus tracks New, Load and Modify, and every
 ''' database call goes through G_objService, which SetService sets.
 ''' </summary>
-Public Class WMSOutMain
+Partial Public Class WMSOutMain
     Inherits SysBaseCargo
     Private lObjStatus As SysObjStatusConstants = SysObjStatusConstants.Status_New
     Private strErrorMsg As String = ""

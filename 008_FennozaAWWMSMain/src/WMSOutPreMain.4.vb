@@ -419,7 +419,7 @@ Partial Public Class WMSOutPreMain
                     ' The duplicate is deleted only after the kept line has been saved with the
                     ' added quantities.
                     G_objService.DB_ExecUpdateSQL(strsql, False)
-                    G_MakeLogWMS(G_objService, SysLogType.WMS_Datachange, "出库计划货物信息(OutPreItem)合并！" & "品名：" & objItem.OutPreItemCargoNo & " 型号：" & objItem.OutPreItemStyleNo & " 批号：" & objItem.OutPreItemCodeNo & " 数量：" & G_objService.SB_MyTrim(objRs.Fields("OutPreItemQty").Value), -1, -1, -1, lMyOutPreMainID, -1, -1, -1, -1, -1, -1, -1, "", "", "")
+                    G_MakeLogWMS(G_objService, SysLogType.Log_WMS_OutPreMain, "出库计划货物信息(OutPreItem)合并！" & "品名：" & objItem.OutPreItemCargoNo & " 型号：" & objItem.OutPreItemStyleNo & " 批号：" & objItem.OutPreItemCodeNo & " 数量：" & G_objService.SB_MyTrim(objRs.Fields("OutPreItemQty").Value), -1, -1, -1, lMyOutPreMainID, -1, -1, -1, -1, -1, -1, -1, "", "", "")
                 Else
                     ' A row that differs starts a new group and becomes the line later duplicates
                     ' are added to.

@@ -3,7 +3,7 @@ Imports CalvoBex
 ''' Selection dialog for the data to purge. Each button stores its function number in Log_FuncNum,
 ''' sets OK and hides the form, and the caller reads Log_FuncNum after the dialog returns.
 ''' </summary>
-Public Class frmCfmWMSDel
+Partial Public Class frmCfmWMSDel
     Inherits System.Windows.Forms.Form
 
     Public m_FuncNum As eumFuncNum

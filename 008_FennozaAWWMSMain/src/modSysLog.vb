@@ -185,7 +185,7 @@ Module modSysLog
     ''' <summary>
     ''' Express log: links the entry to the express bill, the outbound order and the order bill.
     ''' </summary>
-    Public Sub G_MakeLogB2C(ByVal G_objService As CalvoBex.SysServer, ByVal lLogType As SysLogType, ByVal strOperateNote As String, ByVal lB2CExpressID As Integer, ByVal lWMSOutPreMainID As Integer, ByVal lOrderBillID As Integer)
+    Public Sub G_MakeLogB2C(ByVal G_objService As CalvoBex.SysServer, ByVal lLogType As SysLogType, ByVal strOperateNote As String, ByVal lB2CExpressID As Integer, Optional ByVal lWMSOutPreMainID As Integer = -1, Optional ByVal lOrderBillID As Integer = -1)
         Dim objSysAccLog As Fennoza.AWSysPrevlige.SysAccLog
         objSysAccLog = New Fennoza.AWSysPrevlige.SysAccLog
         objSysAccLog.SetService(G_objService)

@@ -2362,4 +2362,19 @@ Partial Public Class TrkCarBill
         ' found are written as empty strings.
         Me.G_objService.DB_ExecUpdateSQL("Update TrkCarBill Set CarBillLinerNo='" & Replace(strMyLinerNo, "'", "''") & "',OPNote='" & Replace(strOPNote, "'", "''") & "' Where TrkCarBillID=" & lMyTrkCarBillID, False)
     End Sub
+    ''' <summary>
+    ''' 运单状态对应的运单节点：装车(30)记第3节点，发车(50)记第4、5节点；其它状态不记节点。
+    ''' </summary>
+    Private Sub UpdateNode(ByVal lMyTrkCarBillID As Integer, ByVal lMyStatus As Integer)
+        Dim objNode As New SvcOrderNode
+        objNode.SetService(Me.G_objService)
+        Select Case lMyStatus
+            Case 30
+                objNode.MakeEachSave(-1, lMyTrkCarBillID, 3, Now)
+            Case 50
+                objNode.MakeEachSave(-1, lMyTrkCarBillID, 4, Now)
+                objNode.MakeEachSave(-1, lMyTrkCarBillID, 5, Now)
+        End Select
+    End Sub
+
 End Class

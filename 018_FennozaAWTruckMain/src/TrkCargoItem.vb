@@ -310,4 +310,15 @@ Public Class TrkCargoItem
         Return False
     End Function
 
+    ''' <summary>
+    ''' 货物修改日志：比较修改前后两个物件的各列，改变的列写入订单日志。
+    ''' </summary>
+    Public Sub AddLog1(ByVal oOld As TrkCargoItem, ByVal oNew As TrkCargoItem)
+        Dim strMsg As String = ""
+        For Each p As System.Reflection.PropertyInfo In GetType(Fennoza.AWTruckBase.TrkCargoItem).GetProperties(System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.DeclaredOnly)
+            If Not Object.Equals(p.GetValue(oOld), p.GetValue(oNew)) Then strMsg &= " " & p.Name & ":" & CStr(p.GetValue(oOld)) & "->" & CStr(p.GetValue(oNew))
+        Next
+        If strMsg.Length > 0 Then G_MakeLogTMS(G_objService, SysLogType.Log_TMS_OrderBill, "修改货物" & strMsg, oNew.OrderBillID, -1, -1, -1)
+    End Sub
+
 End Class

@@ -109,7 +109,7 @@ Public Class TrkOrderBill
     ''' Only the order id and the car-bill id are forwarded; lTrkProcessID and lTrkTruckBillID are
     ''' accepted, but -1 goes in their places.
     ''' </summary>
-    Public Sub MakeG_MakeLogTMSOrderBill(ByVal G_objService As Fennoza.CalvoBex.SysServer,
+    Public Sub MakeG_MakeLogTMSOrderBill(ByVal G_objService As CalvoBex.SysServer,
                                           ByVal strMsg As String, ByVal lMyOrderBillID As Integer,
                                           ByVal lMyTrkCarBillID As Integer, ByVal lTrkProcessID As Integer,
                                           ByVal lTrkTruckBillID As Integer)
@@ -1089,4 +1089,16 @@ GOTOUPDATE:
         Return bMyResult
     End Function
 
+    ''' <summary>
+    ''' 统计订单：货物明细（TrkCargoItem）的件数、重量、体积合计写入订单数量（SvcOrderQuantity）。
+    ''' </summary>
+    Public Sub MakeTotal(ByVal lMyOrderBillID As Integer)
+        If lMyOrderBillID < 1 Then Exit Sub
+        Dim strSQL As String = "Update SvcOrderQuantity Set "
+        strSQL &= "QuantityCount=(Select ISNULL(SUM(CargoItemQty),0) From TrkCargoItem Where OrderBillID=" & lMyOrderBillID & "),"
+        strSQL &= "WeightCount=(Select ISNULL(SUM(CargoItemWT),0) From TrkCargoItem Where OrderBillID=" & lMyOrderBillID & "),"
+        strSQL &= "VolumnCount=(Select ISNULL(SUM(CargoItemVol),0) From TrkCargoItem Where OrderBillID=" & lMyOrderBillID & ")"
+        strSQL &= " Where OrderQuantityID=(Select OrderQuantityID From SvcOrderBill Where OrderBillID=" & lMyOrderBillID & ")"
+        Me.G_objService.DB_ExecUpdateSQL(strSQL, False)
+    End Sub
 End Class

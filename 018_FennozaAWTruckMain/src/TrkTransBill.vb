@@ -113,6 +113,31 @@ Public Class TrkTransBill
         Return False
     End Function
 
+    '统计本单：运输货物的件重体合计写入本单，再统计所在运单
+    Public Sub MakeTotal(ByVal lMyTrkTransBillID As Integer)
+        If lMyTrkTransBillID < 1 Then
+            Exit Sub
+        End If
+        Dim objTransBill As New TrkTransBill
+        objTransBill.SetService(G_objService)
+        If objTransBill.LoadFromDB(lMyTrkTransBillID) Then
+            Dim sSql As String = "Update TrkTransBill Set "
+            sSql &= "TransBillQty=(Select ISNULL(SUM(TransItemQty),0) From TrkTransItem Where TrkTransItem.TrkTransBillID=" & lMyTrkTransBillID & "),"
+            sSql &= "TransBillWT=(Select ISNULL(SUM(TransItemWT),0) From TrkTransItem Where TrkTransItem.TrkTransBillID=" & lMyTrkTransBillID & "),"
+            sSql &= "TransBillVol=(Select ISNULL(SUM(TransItemVol),0) From TrkTransItem Where TrkTransItem.TrkTransBillID=" & lMyTrkTransBillID & "),"
+            sSql &= "TransBillArriQty=(Select ISNULL(SUM(TransArriQty),0) From TrkTransItem Where TrkTransItem.TrkTransBillID=" & lMyTrkTransBillID & "),"
+            sSql &= "TransBillArriWT=(Select ISNULL(SUM(TransArriWT),0) From TrkTransItem Where TrkTransItem.TrkTransBillID=" & lMyTrkTransBillID & "),"
+            sSql &= "TransBillArriVol=(Select ISNULL(SUM(TransArriVol),0) From TrkTransItem Where TrkTransItem.TrkTransBillID=" & lMyTrkTransBillID & ")"
+            sSql &= " Where TrkTransBillID=" & lMyTrkTransBillID
+            G_objService.DB_ExecUpdateSQL(sSql, False)
+            If objTransBill.TrkCarBillID > 0 Then
+                Dim objCarBill As New TrkCarBill
+                objCarBill.SetService(G_objService)
+                objCarBill.MakeTotal(objTransBill.TrkCarBillID)
+            End If
+        End If
+    End Sub
+
     Public Function MakeDepart(ByVal lMyTrkTransBillID As Integer) As Boolean
 
         If LoadFromDB(lMyTrkTransBillID) Then

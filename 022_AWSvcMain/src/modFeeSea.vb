@@ -4,7 +4,7 @@ Option Explicit On
 Imports CalvoBex
 Imports CalvoBex.SysConst
 
-Module modFeeSea
+Public Module modFeeSea
 
     ''' <summary>
     ''' Appends one FunFeeItem per TsInputFee row in the fee group. It returns False only when the
