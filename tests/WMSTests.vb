@@ -23,4 +23,72 @@ Public Class WMSTests
         Assert.Equal(12, oLoad.MakeCount)
         Assert.Equal("条码订单测试", oLoad.BCOrderNote)
     End Sub
+
+    ' An inbound order (WMSInMain) with items of 100 and 50 PCS (WMSInItem), each on a pallet at a
+    ' location, committed (MakeInCommit) and completed (MakeInConfirm) as 001's InMainConfirm does.
+    Private Function SaveConfirmedInbound(o As CalvoBex.SysServer, strCust As String, dtIn As Date, strFeeGrp As String) As Integer
+        Dim oIn As New Fennoza.AWWMSMain.WMSInMain
+        Assert.True(oIn.SetService(o))
+        oIn.WareHouseNo = "WH-IN"
+        oIn.InCustomerNo = strCust
+        oIn.InMainDate = dtIn
+        oIn.WMSInnerType = 10
+        oIn.InFeeGrpNo = strFeeGrp
+        Assert.True(oIn.SaveToDB(), oIn.ErrorMessage)
+        Dim lMain = oIn.InMainID
+        o.DB_ExecUpdateSQL("INSERT INTO MTLocation (LocationNo,WareHouseNo) VALUES ('LC-IN" & lMain & "','WH-IN')", False)
+        For Each dQty As Decimal In New Decimal() {100D, 50D}
+            Dim oItem As New Fennoza.AWWMSMain.WMSInItem
+            oItem.SetService(o)
+            oItem.InMainID = lMain
+            oItem.InItemCargoNo = "MAT-IN"
+            oItem.InItemQty = dQty
+            Assert.True(oItem.SaveToDB(), oItem.ErrorMessage)
+            Dim lPlt = o.DB_GetInsertID("INSERT INTO WMSPallet (LocationNo,InMainID,ClearFlag) VALUES ('LC-IN" & lMain & "'," & lMain & ",0)", False)
+            o.DB_ExecUpdateSQL("INSERT INTO WMSPalletDtl (PalletID,InItemID,PalletInCount) VALUES (" & lPlt & "," & oItem.InItemID & "," & CStr(dQty) & ")", False)
+        Next
+        Assert.True(oIn.MakeInCommit(lMain), oIn.ErrorMessage)
+        Assert.True(oIn.MakeInConfirm(lMain), oIn.ErrorMessage)
+        Return lMain
+    End Function
+
+    <Fact>
+    Public Sub InboundOrderCommitsAndConfirmsStock()
+        Dim o = TestDB.Service()
+        Dim lMain = SaveConfirmedInbound(o, "CUST-IN", Now, "")
+        Dim oLoad As New Fennoza.AWWMSMain.WMSInMain
+        oLoad.SetService(o)
+        Assert.True(oLoad.LoadFromDB(lMain), oLoad.ErrorMessage)
+        Assert.Equal(1, oLoad.CommitFlag)
+        Assert.Equal(1, oLoad.ConfirmFlag)
+        Assert.Equal(150D, oLoad.InMainQty)
+        Dim rs = o.DB_ExecSelectSQL("SELECT SUM(InItemQty-ISNULL(InItemOutQty,0)) FROM WMSInItem WHERE ConfirmFlag=1 AND InMainID=" & lMain, False)
+        Assert.Equal(150D, CDec(rs.Fields(0).Value))
+    End Sub
+
+    ' 008 AWWMSMain: a stock-fee make (WMSOPStkFeeMake.MakeInItem) over that stock for 10 days at
+    ' 0.5 a PCS a day (TsInputFee type 202) gives 100*0.5*10 and 50*0.5*10.
+    <Fact>
+    Public Sub StockFeeMakeChargesStockQuantities()
+        Dim o = TestDB.Service()
+        Dim strCust = "CUST-F" & (DateTime.Now.Ticks Mod 1000000000L)
+        o.DB_ExecUpdateSQL("INSERT INTO TsInputFee (FeeTypeNo,FeeGroupNo,InputFeeType,UnitPrice,StkFromDayCount,StkToDayCount,UnitType) VALUES ('STK','" & strCust & "',202,0.5,0,9999,3)", False)
+        o.DB_ExecUpdateSQL("IF NOT EXISTS (SELECT MaterialNo FROM MTMaterial WHERE MaterialNo='MAT-IN') INSERT INTO MTMaterial (MaterialNo,MaterialNameC) VALUES ('MAT-IN','入库货物')", False)
+        SaveConfirmedInbound(o, strCust, #1/5/2026#, strCust)
+
+        Dim oMake As New Fennoza.AWWMSMain.WMSOPStkFeeMake
+        oMake.SetService(o)
+        oMake.WarehouseNo = "WH-IN"
+        oMake.FeeCustomerNo = strCust
+        oMake.FeeFromDate = #2/1/2026#
+        oMake.FeeToDate = #2/10/2026#
+        oMake.MultiCount = 1
+        Assert.True(oMake.SaveToDB(), oMake.ErrorMessage)
+        Assert.True(oMake.MakeInItem(oMake.StkFeeMakeID), oMake.ErrorMessage)
+
+        Dim rs = o.DB_ExecSelectSQL("SELECT TotalFee FROM WMSOPStkFeeMakeItem WHERE StkFeeMakeID=" & oMake.StkFeeMakeID & " ORDER BY InItemID", False)
+        Assert.Equal(500D, CDec(rs.Fields(0).Value))
+        rs.MoveNext()
+        Assert.Equal(250D, CDec(rs.Fields(0).Value))
+    End Sub
 End Class

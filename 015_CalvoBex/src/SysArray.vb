@@ -50,7 +50,7 @@ Public Class SysArray
 
     Public Function GetSystemSet(ByVal lSysIdx As Integer) As String
         Dim strValue As String = ""
-        m_oSysSet.TryGetValue(lSysIdx, strValue)
+        If Not m_oSysSet.TryGetValue(lSysIdx, strValue) Then strValue = ""
         Return strValue
     End Function
 
