@@ -61,7 +61,7 @@ Public Class B2CFunMain
                 strErrorMsg = "订单当前状态不可操作！"
                 Return False
             End If
-            curMyRate = G_objService.SV_GetDefTsExchRate(enumTsCurrency.conTsCur_RMB, 0, Now)
+            curMyRate = G_objService.SV_GetDefTsExchRate(SvcCurrencyTypeConstants.RMB, 0, Now)
 
             ' This ends with a comma so it can sit in front of OPDateConfirm in the final
             ' UPDATE. When this branch is skipped, strMySQL stays empty and the statement is

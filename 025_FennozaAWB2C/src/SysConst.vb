@@ -1,4 +1,5 @@
 Public Class SysConst
+    Inherits CalvoBex.SysConst
     ''' <summary>
     ''' Forward steps rise by 5 from 0 to 30; Cancel (99) and Return (100) sit outside that
     ''' sequence.
@@ -13,6 +14,8 @@ Public Class SysConst
         conB2CStatusCustom = 30
         conB2CStatusCancel = 99
         conB2CStatusReturn = 100
+        ' B2CFunMain's names: New is Init, Sign is Custom (customer signed), Destroy is Return (退货)
+        conB2CStatusNew = 0 : conB2CStatusSign = 30 : conB2CStatusDestroy = 100
     End Enum
 
     Public Enum SysB2CRetOpStatus

@@ -740,7 +740,7 @@ Partial Public Class B2CEDI
 
     End Function
     Private Function SubPostExpress(lMyExpressID As Integer, ByVal strEDI As String) As Boolean
-        Dim url As String = "http://api.courier-service.example/shipment"
+        Dim url As String = SubHostURL("B2CExpressURL", "http://api.courier-service.example/shipment")
         Try
             Dim u As Uri = New Uri(url)
             ' The signed string joins the secret, the key names and their values in a fixed order,
@@ -821,7 +821,7 @@ Partial Public Class B2CEDI
         End Try
     End Function
     Private Function SubPostB2CStatus(lMyExpressID As Integer, ByVal strEDI As String, ByVal strLogNote As String) As Boolean
-        Dim url As String = "http://supply.partner-shop.example/WareHouse/orderExecStateBatch.aspx?uid=SAMPLECORP"
+        Dim url As String = SubHostURL("B2CStatusURL", "http://supply.partner-shop.example/WareHouse/orderExecStateBatch.aspx?uid=SAMPLECORP")
         Try
             Dim u As Uri = New Uri(url)
             Dim strTmp As String = "SAMPLECORP" & strEDI & "YOUR_SIGN_KEY"
