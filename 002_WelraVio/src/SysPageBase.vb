@@ -44,7 +44,7 @@ Public Class SysPageBase
     Private Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
     End Sub
     '2015/12/12 支持多租户系统
-    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '是否多租户系统？
         Dim bMutil As Boolean
         bMutil = (G_objService.SB_MyVal(G_objService.DB_GetSystemValue(10300)) > 0)

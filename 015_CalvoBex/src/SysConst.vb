@@ -1207,7 +1207,7 @@ Public Class SysConst
         SYS_NOT_CONFIRMED = 0 : SYS_CONFIRMED = 1
     End Enum
     Public Enum SysFieldSubType
-        SysFieldSubTypeCode = 1 : SysFieldSubTypeGL = 2 : SysFieldSubTypeMult = 3 : SysFieldSubTypeTime = 4 : SysFieldSubTypeZip = 5
+        SysFieldSubTypeCode = 1 : SysFieldSubTypeGL = 2 : SysFieldSubTypeMult = 3 : SysFieldSubTypeTime = 4 : SysFieldSubTypeZip = 5 : SysFieldSubTypeAPP = 6
     End Enum
     Public Enum SysFieldSubTypes
         SYSConst_FieldSubConst_Checkbox = 1 : SYSConst_FieldSubMT_Others = 2 : SYSConst_FieldSubText_Account = 3 : SYSConst_FieldSubText_ID = 4
@@ -1257,8 +1257,11 @@ Public Class SysConst
     Public Enum SysPrvConstants
         prvForm = 0
     End Enum
+    Public Enum SysSqlOpCountConstants
+        SysSqlOpCount = 1
+    End Enum
     Public Enum SysQryOperator
-        SysQryOperatorLike = 1 : SysQryOperatorLikeTab = 8
+        SysQryOperatorLike = 1 : SysQryOperatorLikeTab = 8 : SysQryOperatorMore = 2 : SysQryOperatorLess = 4 : SysQryOperatorExceptMultCon = 6
     End Enum
     Public Enum SysServParaConstants
         SysServPersonNoPara = 101

@@ -62,7 +62,7 @@ Public Class SysPageBase
 
     End Sub
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '------------------------------------------------------------------------------------------
         '用途:   页面加载时 获取 传入的相关参数，并判断是否是只读等
         '------------------------------------------------------------------------------------------

@@ -26,6 +26,10 @@ Public Module modCtlCommon
         BTN_SearchEx = 15
 
     End Enum
+    'CtlMT.ControlType 的取值(1 = 树形下拉)
+    Public Enum ListViewUserMTType
+        TreeView = 1
+    End Enum
     Public Const ConNewLine As String = vbNewLine
     Public Const conNewLineDebug As String = vbNewLine
     Public Const G_conQryCtlWid = 250

@@ -147,7 +147,7 @@ Module modOBLWY
 
         Dim strResult As String
 
-        strResult = strResult & FormatShipper("16::", modCommon.G_objService.SB_MyTrim(rs.Fields("SHIPPER").Value), 0)
+        strResult = strResult & modOBLSvc.FormatShipper("16::", modCommon.G_objService.SB_MyTrim(rs.Fields("SHIPPER").Value), 0)
 
         Return strResult & vbCrLf
 
@@ -157,7 +157,7 @@ Module modOBLWY
 
         Dim strResult As String
 
-        strResult = strResult & FormatShipper("17::", modCommon.G_objService.SB_MyTrim(rs.Fields("Consignee").Value), 0)
+        strResult = strResult & modOBLSvc.FormatShipper("17::", modCommon.G_objService.SB_MyTrim(rs.Fields("Consignee").Value), 0)
 
         Return strResult & vbCrLf
 
@@ -167,7 +167,7 @@ Module modOBLWY
 
         Dim strResult As String
 
-        strResult = strResult & FormatShipper("18::", modCommon.G_objService.SB_MyTrim(rs.Fields("Notifier").Value), 0)
+        strResult = strResult & modOBLSvc.FormatShipper("18::", modCommon.G_objService.SB_MyTrim(rs.Fields("Notifier").Value), 0)
 
         Return strResult & vbCrLf
 
@@ -194,7 +194,7 @@ Module modOBLWY
 
         Dim strResult As String
 
-        strResult = strResult & FormatShipper("44:", modCommon.G_objService.SB_MyTrim(rs.Fields("Mark").Value), 0)
+        strResult = strResult & modOBLSvc.FormatShipper("44:", modCommon.G_objService.SB_MyTrim(rs.Fields("Mark").Value), 0)
 
         Return strResult & vbCrLf
 
@@ -204,7 +204,7 @@ Module modOBLWY
 
         Dim strResult As String
 
-        strResult = strResult & FormatShipper("47:", modCommon.G_objService.SB_MyTrim(rs.Fields("CargoName").Value), 0)
+        strResult = strResult & modOBLSvc.FormatShipper("47:", modCommon.G_objService.SB_MyTrim(rs.Fields("CargoName").Value), 0)
 
         Return strResult & vbCrLf
 

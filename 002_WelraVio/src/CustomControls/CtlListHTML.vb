@@ -323,7 +323,7 @@ ErrHand:
         ' A numeric key goes out bare, so 42 gives DblClickRow(42). Any other key becomes a quoted
         ' JavaScript string, then is attribute-encoded because it sits inside a single-quoted
         ' attribute.
-        If Double.TryParse(strKey, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, dValue) Then
+        If Double.TryParse(strKey, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, dValue) Then
             Return HttpUtility.HtmlAttributeEncode(strKey.Trim())
         End If
         Return HttpUtility.HtmlAttributeEncode(HttpUtility.JavaScriptStringEncode(strKey, True))

@@ -996,7 +996,7 @@ LocalError:
         Return oSB.ToString
     End Function
 
-    Private Function GetOneAddBtn(lBtnType As Integer, strBtnName As String, strBtnCap As String, strIconCss As String, strDataOption As String, strClickFun As String, bNoDataEnable As Boolean, bPrvLocked As Boolean, lWidth As Integer, Optional bNeverLock As Boolean = False) As String
+    Private Function GetOneAddBtn(lBtnType As Integer, strBtnName As String, strBtnCap As String, strIconCss As String, strDataOption As String, strClickFun As String, bNoDataEnable As Boolean, bPrvLocked As Boolean, Optional lWidth As Integer = 0, Optional bNeverLock As Boolean = False) As String
         Dim strAdd As String = ""
         Dim strTitle As String = ""
         Dim strMenu As String = ""

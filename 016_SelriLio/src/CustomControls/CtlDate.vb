@@ -84,7 +84,7 @@ Public Class CtlDate
             SetReadOnly()
         End If
         ' Any date up to 1901-01-02 renders blank; e.g. the default 1900-01-01 gives -365 days.
-        If DateDiff(DateInterval.Day, "1901-01-01", m_dtValue) > 1 Then
+        If DateDiff(DateInterval.Day, CDate("1901-01-01"), m_dtValue) > 1 Then
             SetTextValue(Format(m_dtValue, "yyyy-MM-dd HH:mm:ss"))
         Else
             SetTextValue("")

@@ -324,7 +324,7 @@ SkipNext:
                         Else
                             strOperator = ConvertQryOperator(oForm.Fields(lCnt).SQLOperator)
                         End If
-                        If DateDiff(DateInterval.Day, "1900-01-01", DateTemp.Value) <= 1 Then GoTo SkipDefDate
+                        If DateDiff(DateInterval.Day, CDate("1900-01-01"), DateTemp.Value) <= 1 Then GoTo SkipDefDate
                         Select Case DateTemp.QryOperator
                             Case SysQryOperator.SysQryOperatorLess
                                 If oForm.Fields(lCnt).SubTypeIndex <> SysConst.SysFieldSubType.SysFieldSubTypeTime Then

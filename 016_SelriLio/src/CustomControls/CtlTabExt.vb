@@ -204,7 +204,7 @@ Namespace CustomControls
         Private Function ConvertPara(ByVal strPara As String) As String
             Dim strTmp As String
             For j As Integer = 0 To conParaCount - 1
-                strTmp = SB_MyTrim(m_ArrPara(j))
+                strTmp = Svc.SB_MyTrim(m_ArrPara(j))
                 If strTmp.Length > 0 Then strPara = strPara.Replace("@Para" & (j + 1) & "@", strTmp)
             Next
             Return strPara
@@ -217,10 +217,10 @@ Namespace CustomControls
         Private Function ConvertToArrPara() As String
             Dim strArr As String = ""
             For j As Integer = 0 To conParaCount - 1
-                strArr &= SB_MyTrim(m_ArrPara(j)) & ","
+                strArr &= Svc.SB_MyTrim(m_ArrPara(j)) & ","
             Next
             If strArr.Length > 0 Then strArr = Strings.Left(strArr, strArr.Length - 1)
-            Return SB_Base64Encode(strArr)
+            Return Svc.SB_Base64Encode(strArr)
         End Function
 
         Private Sub InitTabList()
@@ -229,25 +229,25 @@ Namespace CustomControls
 
             ' Only valid rows for this page are read, in OrderIdx order, and each becomes a URL
             ' tab.
-            Dim Rs As ADODB.Recordset = DB_ExecSelectSQL("Select * From SysFormTab Where ValidFlag=1 And FormPageIndex=" & m_lFormPageIndex & " Order By OrderIdx", False)
+            Dim Rs As ADODB.Recordset = Svc.DB_ExecSelectSQL("Select * From SysFormTab Where ValidFlag=1 And FormPageIndex=" & m_lFormPageIndex & " Order By OrderIdx", False)
             If Rs Is Nothing Then Exit Sub
             While Not Rs.EOF
-                Dim strTitle As String = SB_MyTrim(Rs.Fields("TabCaption").Value)
+                Dim strTitle As String = Svc.SB_MyTrim(Rs.Fields("TabCaption").Value)
                 ' A caption index above zero replaces the literal caption.
-                If SB_MyVal(Rs.Fields("TabCapIdx").Value) > 0 Then strTitle = DB_GetFieldCaption(CInt(SB_MyVal(Rs.Fields("TabCapIdx").Value)))
+                If Svc.SB_MyVal(Rs.Fields("TabCapIdx").Value) > 0 Then strTitle = Svc.DB_GetFieldCaption(CInt(Svc.SB_MyVal(Rs.Fields("TabCapIdx").Value)))
 
-                Dim strPara As String = "FormIndex=" & SB_MyVal(Rs.Fields("FormListIndex").Value)
-                If SB_MyVal(Rs.Fields("TabHeight").Value) > 0 Then strPara &= "&Height=" & SB_MyVal(Rs.Fields("TabHeight").Value)
-                If SB_MyVal(Rs.Fields("MatchIndex").Value) > 0 Then strPara &= "&MatchIndex=" & SB_MyVal(Rs.Fields("MatchIndex").Value)
+                Dim strPara As String = "FormIndex=" & Svc.SB_MyVal(Rs.Fields("FormListIndex").Value)
+                If Svc.SB_MyVal(Rs.Fields("TabHeight").Value) > 0 Then strPara &= "&Height=" & Svc.SB_MyVal(Rs.Fields("TabHeight").Value)
+                If Svc.SB_MyVal(Rs.Fields("MatchIndex").Value) > 0 Then strPara &= "&MatchIndex=" & Svc.SB_MyVal(Rs.Fields("MatchIndex").Value)
 
                 ' Placeholders are filled before encoding, so the target page receives the final
                 ' condition in Base64.
-                If SB_MyTrim(Rs.Fields("AttSQL").Value).Length > 0 Then strPara &= "&AttSQL=" & SB_Base64Encode(ConvertPara(SB_MyTrim(Rs.Fields("AttSQL").Value)))
+                If Svc.SB_MyTrim(Rs.Fields("AttSQL").Value).Length > 0 Then strPara &= "&AttSQL=" & Svc.SB_Base64Encode(ConvertPara(Svc.SB_MyTrim(Rs.Fields("AttSQL").Value)))
 
                 ' Appended with no separator, so a stored value has to begin with its own "&".
-                If SB_MyTrim(Rs.Fields("TabPara").Value).Length > 0 Then strPara &= SB_MyTrim(Rs.Fields("TabPara").Value)
+                If Svc.SB_MyTrim(Rs.Fields("TabPara").Value).Length > 0 Then strPara &= Svc.SB_MyTrim(Rs.Fields("TabPara").Value)
                 strPara &= "&ParaArr=" & ConvertToArrPara()
-                Dim strURL As String = SB_MyTrim(Rs.Fields("TabURL").Value)
+                Dim strURL As String = Svc.SB_MyTrim(Rs.Fields("TabURL").Value)
                 ' Example: "a.aspx?x=1" becomes "a.aspx?x=1&FormIndex=3...", and "a.aspx" becomes
                 ' "a.aspx?FormIndex=3...".
                 If InStr(strURL, "?") > 0 Then
