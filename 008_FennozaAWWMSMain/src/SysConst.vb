@@ -14,6 +14,7 @@ Partial Public Class SysConst
         OrderBillTruck = 100      '拖车业务
         OrderBillWMSIn = 200    '仓储入库
         OrderBillWMSOut = 250    '仓储出库
+        OBL_Manual_Combine = 251    '手工合并拣货
         OrderBillWMSOutSale = 256    '仓库销售
         OrderBillWMSStkFee = 257    '库存费用
         OrderBillWMSInventory = 258    '仓库盘点

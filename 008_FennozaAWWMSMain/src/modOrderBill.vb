@@ -8,7 +8,7 @@ Imports CalvoBex
 ''' 生成仓储订单: the order bill (SvcOrderBill) that MMSInMain, MMSOutPreMain and WMSOPOutSale make for
 ''' a document that has none yet, with its customer, quantity and stock records.
 ''' </summary>
-Module modOrderBill
+Public Module modOrderBill
 
     ''' <summary>
     ''' Writes SvcOrderCustomer (customer and its order code), SvcOrderQuantity (totals start at 0,

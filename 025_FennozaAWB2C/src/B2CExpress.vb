@@ -3437,6 +3437,38 @@ L0:
         End If
     End Function
 
+    '使用库存快递单号: 取订单快递公司(ExpressCorpNo)最早一个未用的库存单号(B2CExprStkCode)作为快递单号B2CBarCode
+    Public Function MakeUseStkCode(ByVal lMyExpressID As Integer) As Boolean
+        Dim rsMy As Recordset
+        Dim strMyCorpNo As String
+        Dim lStkCodeID As Integer
+        Dim strStkBarCode As String
+
+        Try
+            rsMy = SubParaSQL(G_objService, "Select ExpressCorpNo From B2CExpress Where ExpressID=?", lMyExpressID)
+            If rsMy.EOF = True Then
+                strErrorMsg = "未找到B2C订单!"
+                Return False
+            End If
+            strMyCorpNo = G_objService.SB_MyTrim(rsMy.Fields("ExpressCorpNo").Value)
+
+            rsMy = SubParaSQL(G_objService, "Select Top 1 StkCodeID,StkBarCode From B2CExprStkCode Where UseFlag=0 And ExpressCorpNo=? Order By StkCodeID", strMyCorpNo)
+            If rsMy.EOF = True Then
+                strErrorMsg = "订单" & lMyExpressID & ":快递公司[" & strMyCorpNo & "]没有可用的库存单号!"
+                Return False
+            End If
+            lStkCodeID = G_objService.SB_MyVal(rsMy.Fields("StkCodeID").Value)
+            strStkBarCode = G_objService.SB_MyTrim(rsMy.Fields("StkBarCode").Value)
+
+            SubParaSQL(G_objService, "Update B2CExprStkCode Set UseFlag=1,ExpressID=?,UseDate=GetDate() Where StkCodeID=?", lMyExpressID, lStkCodeID)
+            SubParaSQL(G_objService, "Update B2CExpress Set B2CBarCode=? Where ExpressID=?", strStkBarCode, lMyExpressID)
+            Return True
+        Catch ex As Exception
+            strErrorMsg = ex.Message
+            Return False
+        End Try
+    End Function
+
     '生成拣货单:不生成收件，不生成配货，但处理“快件”状态
     ' Oct 09, 2006
     Public Function MaketAddExpress(ByVal lMyOutPreMainID As Integer, ByVal bAdd As Boolean, ByVal strB2CIDs As String) As Boolean

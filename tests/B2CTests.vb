@@ -1,0 +1,54 @@
+Imports Xunit
+
+' 025 AWB2C: a shop order (B2CShop) and its item (B2CShopItem) saved and loaded back; stock courier numbers given to a pick list's orders.
+Public Class B2CTests
+    <Fact>
+    Public Sub SavesShopWithItemAndLoadsItBack()
+        Dim o = TestDB.Service()
+        Dim strSID As String = "S" & Guid.NewGuid.ToString("N").Substring(0, 10)
+        Dim oShop As New Fennoza.AWB2C.B2CShop
+        Assert.True(oShop.SetService(o))
+        oShop.SID = strSID
+        oShop.ShopName = "Shop " & strSID
+        oShop.CustomerNo = "C001"
+        Assert.True(oShop.SaveToDB(), oShop.ErrorMessage)
+        Dim oItem As New Fennoza.AWB2C.B2CShopItem
+        Assert.True(oItem.SetService(o))
+        oItem.ShopID = oShop.ShopID
+        oItem.ShopItemCode = "I" & strSID
+        oItem.ShopItemName = "Tea"
+        oItem.Quantity = 3
+        oItem.UnitPrice = 12.5D
+        Assert.True(oItem.SaveToDB(), oItem.ErrorMessage)
+
+        Dim oShop2 As New Fennoza.AWB2C.B2CShop
+        oShop2.SetService(o)
+        Assert.True(oShop2.LoadFromDB(strSID), oShop2.ErrorMessage)
+        Assert.Equal("Shop " & strSID, oShop2.ShopName)
+        Dim oItem2 As New Fennoza.AWB2C.B2CShopItem
+        oItem2.SetService(o)
+        Assert.True(oItem2.LoadFromDB("I" & strSID), oItem2.ErrorMessage)
+        Assert.Equal(oShop2.ShopID, oItem2.ShopID)
+        Assert.Equal(3D, oItem2.Quantity)
+        Assert.Equal(12.5D, oItem2.UnitPrice)
+    End Sub
+    <Fact>
+    Public Sub StockCourierNumbersGoToThePickListsOrders()
+        Dim o = TestDB.Service()
+        Dim strCorp As String = "K" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim lPre As Integer = 800000 + New Random().Next(99999)
+        For Each strCode In {"SC1", "SC2", "SC3"}
+            o.DB_ExecUpdateSQL("Insert Into B2CExprStkCode (ExpressCorpNo,StkBarCode,UseFlag) Values ('" & strCorp & "','" & strCorp & strCode & "',0)")
+        Next
+        Dim lID1 = o.DB_GetInsertID("Insert Into B2CExpress (B2CBarCode,OutPreMainID,ExpressCorpNo) Values (''," & lPre & ",'" & strCorp & "')")
+        Dim lID2 = o.DB_GetInsertID("Insert Into B2CExpress (B2CBarCode,OutPreMainID,ExpressCorpNo) Values (''," & lPre & ",'" & strCorp & "')")
+        Dim oFun As New Fennoza.AWB2C.B2CFunMain
+        oFun.SetService(o)
+        Assert.True(oFun.MakeB2CStkBarCode(lPre), oFun.ErrorMessage)
+        Dim dt As DataTable = o.DB_ExecSelectSQLTable("Select ExpressID,B2CBarCode From B2CExpress Where OutPreMainID=" & lPre & " Order By ExpressID")
+        Assert.Equal(strCorp & "SC1", dt.Rows(0)("B2CBarCode"))
+        Assert.Equal(strCorp & "SC2", dt.Rows(1)("B2CBarCode"))
+        Assert.Equal(lID2, CInt(o.DB_ExecSelectSQLTable("Select ExpressID From B2CExprStkCode Where StkBarCode='" & strCorp & "SC2'").Rows(0)(0)))
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select * From B2CExprStkCode Where UseFlag=0 And ExpressCorpNo='" & strCorp & "'").Rows.Count)
+    End Sub
+End Class
