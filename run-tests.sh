@@ -3,6 +3,8 @@
 set -uo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
+# Mono's VBCodeProvider runs `vbnc` from PATH: stubs/vbnc hands the compile to the SDK's Roslyn VB compiler.
+export PATH="$PWD/stubs/vbnc:$PATH"
 dotnet build Suite.slnx -v q -nologo || exit 1
 work=$(mktemp -d)
 pids=()
