@@ -810,7 +810,10 @@ CREATE TABLE dbo.SysPreviligeDetail (
     OperatorType int,
     ValueType int,
     DBFieldIndex int,
-    FormListIndex int
+    FormListIndex int,
+    OrderIdx int,
+    BracketLeft int,
+    BracketRight int
 )
 GO
 
@@ -819,7 +822,13 @@ CREATE TABLE dbo.SysPreviligeItem (
     Description nvarchar(max),
     DBFieldIndex int,
     FormListIndex int,
-    ValidFlag int
+    ValidFlag int,
+    PrvTableName nvarchar(200),
+    PrvFieldName nvarchar(200),
+    PrvFieldType int,
+    DefOperator int,
+    DefValue nvarchar(200),
+    DefSQL nvarchar(max)
 )
 GO
 

@@ -2439,7 +2439,8 @@ CREATE TABLE dbo.MTPallet (
     RF2Code nvarchar(200),
     RF3Code nvarchar(200),
     ClassNo nvarchar(200),
-    RF4Code nvarchar(200)
+    RF4Code nvarchar(200),
+    ContainerTypeNo nvarchar(200)
 )
 GO
 
@@ -2592,7 +2593,20 @@ GO
 
 CREATE TABLE dbo.MTSite (
     SiteNo nvarchar(200),
-    SiteNameC nvarchar(500)
+    SiteNameC nvarchar(500),
+    RemberCode nvarchar(200),
+    StandarCode nvarchar(200),
+    SiteType int,
+    WareHouseNo nvarchar(200),
+    DepartmentNo nvarchar(200),
+    SiteProvinceNo nvarchar(200),
+    SiteCityNo nvarchar(200),
+    SiteAreaNo nvarchar(200),
+    SiteAddr nvarchar(1000),
+    ValidFlag int,
+    Note nvarchar(max),
+    MakingDate datetime,
+    MakingPersonNo nvarchar(200)
 )
 GO
 

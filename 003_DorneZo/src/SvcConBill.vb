@@ -6,7 +6,7 @@ Imports CalvoBex
 ''' Container bill service. Every failure path sets strErrorMsg before returning, so callers read
 ''' ErrorMessage after a failed call.
 ''' </summary>
-Public Class SvcConBill
+Partial Public Class SvcConBill
     Inherits LanleTec.SvcConBill
 
     Private strErrorMsg As String

@@ -4,7 +4,7 @@ Imports LanleTec
 ''' <summary>
 ''' Business layer over TrkCarBill: create, number and delete vehicle runs.
 ''' </summary>
-Public Class TrkCarBill
+Partial Public Class TrkCarBill
     Inherits LanleTec.TrkCarBill '表TrkCarBill模型
 
     Private oCarBill As New LanleTec.TrkCarBill

@@ -4,7 +4,7 @@
 ''' move EXISTINGDATA to EDITDATA. Loading and clearing write the fields directly and set the status
 ''' themselves. Failures return False and leave text in ErrorMessage.
 ''' </summary>
-Public Class FinVoucher
+Partial Public Class FinVoucher
     Inherits CalvoBex.SysBaseCargo
 
 

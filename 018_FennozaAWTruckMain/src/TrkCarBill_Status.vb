@@ -1,7 +1,7 @@
 ''' <summary>
 ''' 运单状态：改运单状态（记节点与日志），改运单下各订单的状态。
 ''' </summary>
-Public Class TrkCarBill_Status
+Partial Public Class TrkCarBill_Status
     Inherits TrkCarBill
 
     '运单状态改为 lMyStatus

@@ -5,7 +5,7 @@ Imports ADODB
 Imports CalvoBex.SysConst
 
 
-Public Class TrkStock
+Partial Public Class TrkStock
 	Inherits Fennoza.AWTruckBase.TrkStock
 
 	''' <summary>

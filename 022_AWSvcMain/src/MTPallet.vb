@@ -4,7 +4,7 @@
 ''' LoadFromDB leaves it Saved, setting PalletNameC from "A" to "B" makes it Modified, setting "B"
 ''' again changes nothing, and SaveToDB runs one Update and returns it to Saved.
 ''' </summary>
-Public Class MTPallet
+Partial Public Class MTPallet
     Inherits CalvoBex.SysBaseCargo
 
     '////////////////////////成员变量////////////////////////////
@@ -720,6 +720,7 @@ L1:
         strRF3Code = G_objService.SB_MyTrim(rsData.Fields("RF3Code").Value)
         strRF4Code = G_objService.SB_MyTrim(rsData.Fields("RF4Code").Value)
         strClassNo = G_objService.SB_MyTrim(rsData.Fields("ClassNo").Value)
+        strContainerTypeNo = G_objService.SB_MyTrim(rsData.Fields("ContainerTypeNo").Value)
 
         Exit Function
 L0:
@@ -758,6 +759,7 @@ L0:
         strUpdateSQL = strUpdateSQL & "RF2Code='" & G_objService.SB_FormatSQLString(strRF2Code) & "',"
         strUpdateSQL = strUpdateSQL & "RF3Code='" & G_objService.SB_FormatSQLString(strRF3Code) & "',"
         strUpdateSQL = strUpdateSQL & "ClassNo='" & G_objService.SB_FormatSQLString(strClassNo) & "',"
+        strUpdateSQL = strUpdateSQL & "ContainerTypeNo='" & G_objService.SB_FormatSQLString(strContainerTypeNo) & "',"
         strUpdateSQL = strUpdateSQL & "RF4Code='" & G_objService.SB_FormatSQLString(strRF4Code) & "'"
         strUpdateSQL = strUpdateSQL & " Where PalletNo='" & G_objService.SB_FormatSQLString(strPalletNo) & "'"
 
@@ -797,6 +799,7 @@ L0:
         strInsertSQL = strInsertSQL & "RF2Code,"
         strInsertSQL = strInsertSQL & "RF3Code,"
         strInsertSQL = strInsertSQL & "ClassNo,"
+        strInsertSQL = strInsertSQL & "ContainerTypeNo,"
         strInsertSQL = strInsertSQL & "RF4Code"
         strInsertSQL = strInsertSQL & ") Values("
         strInsertSQL = strInsertSQL & "'" & G_objService.SB_FormatSQLString(strPalletNo) & "',"
@@ -818,6 +821,7 @@ L0:
         strInsertSQL = strInsertSQL & "'" & G_objService.SB_FormatSQLString(strRF2Code) & "',"
         strInsertSQL = strInsertSQL & "'" & G_objService.SB_FormatSQLString(strRF3Code) & "',"
         strInsertSQL = strInsertSQL & "'" & G_objService.SB_FormatSQLString(strClassNo) & "',"
+        strInsertSQL = strInsertSQL & "'" & G_objService.SB_FormatSQLString(strContainerTypeNo) & "',"
         strInsertSQL = strInsertSQL & "'" & G_objService.SB_FormatSQLString(strRF4Code) & "'"
         strInsertSQL = strInsertSQL & ")"
 
@@ -857,6 +861,7 @@ L0:
         strRF3Code = ""
         strRF4Code = ""
         strClassNo = ""
+        strContainerTypeNo = ""
     End Sub
 
     '/////////////////////////////////////////////////////////////////////////

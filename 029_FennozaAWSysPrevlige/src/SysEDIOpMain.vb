@@ -5,7 +5,7 @@ Imports CalvoBex.SysConst
 ''' One SysEDIOpMain row, with status, keys, result, date, operator and error text, plus logging of
 ''' each exchange attempt into SysEDIOpHis.
 ''' </summary>
-Public Class SysEDIOpMain
+Partial Public Class SysEDIOpMain
     Inherits CalvoBex.SysBaseCargo
 
     Private lObjStatus As CalvoBex.SysConst.SysObjStatusConstants

@@ -5,7 +5,7 @@ Imports Fennoza.CalvoBex
 ''' One row of the SysFormTab table. ObjStatus says what SaveToDB will do: NOTLOAD inserts a new
 ''' row, LOADCHG updates the existing row, LOAD writes nothing.
 ''' </summary>
-Public Class SysFormTab
+Partial Public Class SysFormTab
     Inherits SysBaseCargo
 
     Private lObjStatus As CalvoBex.SysConst.SysObjStatusConstants
@@ -485,6 +485,7 @@ DeleteDataErr:
             lPvValIndex = G_objService.SB_MyVal(.Fields("PvValIndex").Value)
             lPvBitIndex = G_objService.SB_MyVal(.Fields("PvBitIndex").Value)
             lPrvShowFlag = G_objService.SB_MyVal(.Fields("PrvShowFlag").Value)
+            lPrvLockType = G_objService.SB_MyVal(.Fields("PrvLockType").Value)
         End With
 
         Return LoadDataFromDB
@@ -518,6 +519,7 @@ LoadDataRecErr:
         strSQL = strSQL & "PvValIndex=" & lPvValIndex & ","
         strSQL = strSQL & "PvBitIndex=" & lPvBitIndex & ","
         ' The last column has no trailing comma. Any new column must go before this line.
+        strSQL = strSQL & "PrvLockType=" & lPrvLockType & ","
         strSQL = strSQL & "PrvShowFlag=" & lPrvShowFlag & ""
 
         ' FormTabID is only used to pick the row and is never changed by an update.
@@ -550,6 +552,7 @@ LoadDataRecErr:
         strSQL = strSQL & "ValidFlag,"
         strSQL = strSQL & "PvValIndex,"
         strSQL = strSQL & "PvBitIndex,"
+        strSQL = strSQL & "PrvLockType,"
         strSQL = strSQL & "PrvShowFlag"
 
         strSQL = strSQL & ") Values("
@@ -568,6 +571,7 @@ LoadDataRecErr:
         strSQL = strSQL & lValidFlag & ","
         strSQL = strSQL & lPvValIndex & ","
         strSQL = strSQL & lPvBitIndex & ","
+        strSQL = strSQL & lPrvLockType & ","
         strSQL = strSQL & lPrvShowFlag & ""
 
         strSQL = strSQL & ")"
@@ -600,6 +604,7 @@ LoadDataRecErr:
         lPvValIndex = -1
         lPvBitIndex = -1
         lPrvShowFlag = Nothing
+        lPrvLockType = Nothing
     End Sub
 
     Private Sub SetDefaultNew()

@@ -6,7 +6,7 @@ Imports System.Math
 ''' One row of SysPreviligeDetail, keyed by PrvDetailID. ObjStatus decides what SaveToDB does: New
 ''' inserts, Changed updates and Loaded writes nothing.
 ''' </summary>
-Public Class SysPreviligeDetail
+Partial Public Class SysPreviligeDetail
     Inherits CalvoBex.SysBaseCargo
 
     Private lObjStatus As SysObjStatusConstants
@@ -310,6 +310,7 @@ ErrorHandler:
         lRelationType = G_objService.SB_MyVal(adoTemp("RelationType").Value)
         lDBFieldIndex = G_objService.SB_MyVal(adoTemp("DBFieldIndex").Value)
         lFormListIndex = G_objService.SB_MyVal(adoTemp("FormListIndex").Value)
+        Call LoadQryFromDB(adoTemp)
         Exit Function
 ErrorHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
@@ -331,6 +332,7 @@ ErrorHandler:
         strSQL = strSQL & "MyValue='" & G_objService.SB_FormatSQLString(strMyValue) & "',"
         strSQL = strSQL & "RelationType=" & lRelationType & ","
         strSQL = strSQL & "DBFieldIndex=" & lDBFieldIndex & ","
+        strSQL = strSQL & GetQryUpdateSQL()
         strSQL = strSQL & "FormListIndex=" & lFormListIndex & ""
         strSQL = strSQL & " Where PrvDetailID=" & lPrvDetailID
         GetUpdateSQL = strSQL
@@ -348,6 +350,7 @@ ErrorHandler:
         strSQL = strSQL & "MyValue,"
         strSQL = strSQL & "RelationType,"
         strSQL = strSQL & "DBFieldIndex,"
+        strSQL = strSQL & "OrderIdx,BracketLeft,BracketRight,"
         strSQL = strSQL & "FormListIndex"
         strSQL = strSQL & ") Values("
         strSQL = strSQL & lPreviligeID & ","
@@ -357,6 +360,7 @@ ErrorHandler:
         strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strMyValue) & "',"
         strSQL = strSQL & lRelationType & ","
         strSQL = strSQL & lDBFieldIndex & ","
+        strSQL = strSQL & GetQryInsertValues()
         strSQL = strSQL & lFormListIndex & ""
         strSQL = strSQL & ")"
         GetInsertSQL = strSQL
@@ -378,6 +382,7 @@ ErrorHandler:
         lRelationType = 0 '值域：(0,2147483647)
         lDBFieldIndex = 0 '值域：(0,2147483647)
         lFormListIndex = 0 '值域：(0,2147483647)
+        Call ClearQryData()
     End Sub
     '设置缺省值
     Private Sub SetDefaultNew()

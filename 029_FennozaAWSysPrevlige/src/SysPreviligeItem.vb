@@ -7,7 +7,7 @@ Imports System.Math
 ''' One row of SysPreviligeItem, keyed by PrvItemIndex, with the same New/Changed/Loaded save rules
 ''' as SysPreviligeDetail.
 ''' </summary>
-Public Class SysPreviligeItem
+Partial Public Class SysPreviligeItem
     Inherits CalvoBex.SysBaseCargo
 
 
@@ -251,6 +251,7 @@ ErrorHandler:
         lDBFieldIndex = G_objService.SB_MyVal(adoTemp("DBFieldIndex").Value)
         lFormListIndex = G_objService.SB_MyVal(adoTemp("FormListIndex").Value)
         lValidFlag = G_objService.SB_MyVal(adoTemp("ValidFlag").Value)
+        Call LoadQryFromDB(adoTemp)
         Exit Function
 ErrorHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
@@ -266,6 +267,7 @@ ErrorHandler:
         strSQL = strSQL & "Description='" & G_objService.SB_FormatSQLString(strDescription) & "',"
         strSQL = strSQL & "DBFieldIndex=" & lDBFieldIndex & ","
         strSQL = strSQL & "FormListIndex=" & lFormListIndex & ","
+        strSQL = strSQL & GetQryUpdateSQL()
         strSQL = strSQL & "ValidFlag=" & lValidFlag & ""
         strSQL = strSQL & " Where PrvItemIndex=" & lPrvItemIndex
         GetUpdateSQL = strSQL
@@ -279,11 +281,13 @@ ErrorHandler:
         strSQL = strSQL & "Description,"
         strSQL = strSQL & "DBFieldIndex,"
         strSQL = strSQL & "FormListIndex,"
+        strSQL = strSQL & "PrvTableName,PrvFieldName,PrvFieldType,DefOperator,DefValue,DefSQL,"
         strSQL = strSQL & "ValidFlag"
         strSQL = strSQL & ") Values("
         strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strDescription) & "',"
         strSQL = strSQL & lDBFieldIndex & ","
         strSQL = strSQL & lFormListIndex & ","
+        strSQL = strSQL & GetQryInsertValues()
         strSQL = strSQL & lValidFlag & ""
         strSQL = strSQL & ")"
         GetInsertSQL = strSQL
@@ -300,6 +304,7 @@ ErrorHandler:
         lDBFieldIndex = 0 '值域：(0,2147483647)
         lFormListIndex = 0 '值域：(0,2147483647)
         lValidFlag = 0 '值域：(0,2147483647)
+        Call ClearQryData()
     End Sub
     '设置缺省值
     Private Sub SetDefaultNew()
