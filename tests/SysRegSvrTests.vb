@@ -23,4 +23,16 @@ Public Class SysRegSvrTests
             End Try
         End Using
     End Sub
+
+    <Fact>
+    Public Sub RegistrationIsRefused()
+        ' TTCS (the internal company number) skips the vendor's certificate server; the registration itself goes
+        ' through the licence component (Sys_GetSysPara 500000001), which refuses: no key, nothing passes.
+        Using frm As New SysRegSvr.frmRegSvr
+            frm.Show()
+            Find(Of System.Windows.Forms.TextBox)(frm, "txtCompanyID").Text = "TTCS"
+            Assert.Contains("数据库服务器数据连接测试成功！", String.Join("|", Click(frm, "BtnTest")))
+            Assert.Equal({"程序注册失败!请检查数据连接等参数信息!"}, Click(frm, "BtnReg").ToArray())
+        End Using
+    End Sub
 End Class

@@ -1,4 +1,4 @@
-' Stand-in for System.Data.OleDb (Mono's throws NotImplementedException): the members 001's pages call, handing on to System.Data.SqlClient; compiled into the calling project, where source types take the place of System.Data's.
+' Stand-in for System.Data.OleDb (Mono's throws NotImplementedException): the members 001's pages and 033's grids call, handing on to System.Data.SqlClient; compiled into the calling project, where source types take the place of System.Data's.
 Imports System.Data.SqlClient
 
 Namespace Global.System.Data.OleDb
@@ -113,6 +113,17 @@ Namespace Global.System.Data.OleDb
 
     Public Class OleDbDataAdapter
         Public Property SelectCommand As OleDbCommand
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal selectCommandText As String, ByVal selectConnection As OleDbConnection)
+            SelectCommand = New OleDbCommand(selectCommandText, selectConnection)
+        End Sub
+
+        Public Function Fill(ByVal dataTable As DataTable) As Integer
+            Return New SqlDataAdapter(SelectCommand.SqlCmd()).Fill(dataTable)
+        End Function
 
         Public Function Fill(ByVal dataSet As DataSet) As Integer
             Return New SqlDataAdapter(SelectCommand.SqlCmd()).Fill(dataSet)
