@@ -90,4 +90,18 @@ Public Class BMSChkPaymentRec : Inherits WelraVio.SysPageBase
     Private Sub PrvCheck()
 
     End Sub
+    Private Function DoSave() As Boolean
+        oChk.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oChk.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oChk.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oChk.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oChk.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oChk.CheckNoteID)
+        Return True
+    End Function
 End Class

@@ -15,6 +15,46 @@ Partial Public Class BMSFinvoucherRec
     Public lMainKey As Integer
     Private strTabInvisible As String = ""
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oVoucher.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If lMainKey > 0 Then
+                If oVoucher.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oVoucher.ErrorMessage
+            Else
+                oVoucher.MakingDate = Now
+                oVoucher.VoucherDate = Now
+                oVoucher.MakingPersonNo = G_objService.LG_GetParaStr(101)
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
+    Private Function DoSave() As Boolean
+        If lMainKey > 0 AndAlso Not oVoucher.LoadFromDB(lMainKey) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oVoucher.ErrorMessage & "Key=" & lMainKey
+            Return False
+        End If
+        SaveToObj()
+        If Not oVoucher.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oVoucher.ErrorMessage
+            Return False
+        End If
+        If lMainKey <= 0 Then PageAfterSaveInit(oVoucher.VoucherID)
+        Return True
+    End Function
+
+    '记账(确认)
+    Private Function DoOK() As Boolean
+        If oVoucher.SetVoucherConfirm(lMainKey) Then
+            ShowFrObj()
+            Return True
+        End If
+        m_strErrorMsg = oVoucher.ErrorMessage
+        Return False
+    End Function
+
     ''' <summary>
     ''' Runs when the Save button posts back and hands all the work to DoSave; this handler reads no
     ''' control values itself.

@@ -22,4 +22,31 @@ Partial Public Class BMSInvoiceFeeRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        objInvoiceFee.SetService(G_objService)
+        linvoiceFeeid = m_lKeyID
+        If Not IsPostBack AndAlso linvoiceFeeid > 0 Then
+            If objInvoiceFee.LoadFromDB(linvoiceFeeid) Then
+                nmUnit.Value = objInvoiceFee.Unit
+                nmUnitPrice.Value = objInvoiceFee.UnitPrice
+                nmFeeAmount.Value = objInvoiceFee.FeeAmount
+            Else
+                m_strErrorMsg = "Load Data Error!" & objInvoiceFee.ErrorMessage
+            End If
+        End If
+    End Sub
+
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        lOK = 0
+        If objInvoiceFee.LoadFromDB(linvoiceFeeid) Then
+            objInvoiceFee.Unit = CDec(nmUnit.Value)
+            objInvoiceFee.UnitPrice = CDec(nmUnitPrice.Value)
+            objInvoiceFee.FeeAmount = CDec(nmFeeAmount.Value)
+            objInvoiceFee.LatestDate = Now
+            objInvoiceFee.LatestPersonNo = G_objService.LG_GetParaStr(101)
+            If objInvoiceFee.SaveToDB() Then lOK = 1
+        End If
+        If lOK = 0 Then m_strErrorMsg = "Save Data Error!" & objInvoiceFee.ErrorMessage
+    End Sub
+
 End Class

@@ -30,6 +30,30 @@ Partial Public Class BMSInvoiceRecl
     Private Sub BtnSave_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         Call DoSave()
     End Sub
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oInvo.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If lMainKey > 0 Then
+                If oInvo.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oInvo.ErrorMessage
+            End If
+            PrvCheck()
+        End If
+    End Sub
+    '刷新:按主键重新装载发票并显示
+    Private Sub Btnfrish_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btnfrish.ServerClick
+        If oInvo.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oInvo.ErrorMessage
+    End Sub
+    Private Function DoSave() As Boolean
+        If Not oInvo.LoadFromDB(lMainKey) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oInvo.ErrorMessage & "Key=" & lMainKey
+            Return False
+        End If
+        SaveToObj()
+        If oInvo.SaveToDB() Then Return True
+        m_strErrorMsg = "Save Data Error!" & oInvo.ErrorMessage
+        Return False
+    End Function
     Private Sub ShowFrObj()
         ' Flags are held as integers, and only 1 turns a box on, so 0, 2 or any other value shows
         ' as unchecked.

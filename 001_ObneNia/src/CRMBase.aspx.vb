@@ -18,6 +18,45 @@ Public Class CRMBaseRec : Inherits WelraVio.SysPageBase
         AddHandler MyBase.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oCRMBase.SetService(G_objService)
+        strCRMBaseNo = G_objService.SB_MyTrim(Request("MainKey"))
+        lObjectType = G_objService.SB_MyVal(Request("ObjectType"))
+        If Not IsPostBack Then
+            If strCRMBaseNo.Length > 0 Then
+                If oCRMBase.LoadFromDB(strCRMBaseNo) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oCRMBase.ErrorMessage
+            Else
+                oCRMBase.ValidFlag = 1
+                oCRMBase.ObjectType = lObjectType
+                oCRMBase.MakingPersonNo = G_objService.LG_GetParaStr(101)
+                oCRMBase.MakingPersonDate = Now
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
+    '保存:新增时检查客户名称并生成编号
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        If strCRMBaseNo.Length > 0 Then
+            If Not oCRMBase.LoadFromDB(strCRMBaseNo) Then
+                m_strErrorMsg = "Save Data But Load Error!" & oCRMBase.ErrorMessage
+                Exit Sub
+            End If
+        ElseIf Not CheckCRMBaseNameC() Then
+            Exit Sub
+        End If
+        SaveToObj()
+        oCRMBase.LastPersonNo = G_objService.LG_GetParaStr(101)
+        oCRMBase.LastDate = Now
+        If oCRMBase.CRMBaseNo.Length = 0 Then oCRMBase.CRMBaseNo = oCRMBase.makeCRMBaseNo(oCRMBase.ObjectType)
+        If oCRMBase.SaveToDB() Then
+            If strCRMBaseNo.Length = 0 Then PageAfterSaveInit(oCRMBase.CRMBaseNo)
+        Else
+            m_strErrorMsg = "Save Data Error!" & oCRMBase.ErrorMessage
+        End If
+    End Sub
+
     '显示某一个业务对象信息
     Private Sub ShowFrObj()
         txtCRMBaseNo.Value = oCRMBase.CRMBaseNo

@@ -111,7 +111,7 @@ Public Class CRMProObjectRec : Inherits WelraVio.SysPageBase
             If dtBaseName.Rows.Count > 0 Then
                 ' The mail body joins the customer name, the project name and the confirming
                 ' employee's name, taken from the login parameter.
-                mailBase.sendMail("smtp.263.net", "service@mailer.example", "<SMTP_PASSWORD>", "", "service@mailer.example", G_objService.SB_MyTrim(dtMail.Rows(0)("EMail")), "【melmevel】客户项目确认事项", G_objService.SB_MyTrim(dtBaseName.Rows(0)("CRMBaseNameC")) & "客户下，" & oCRMProObject.CRMProObjectName & "项目由 " & G_objService.MT_GetFieldContent(MaintainTypeConstants.MT_Employee, G_objService.LG_GetParaStr(para.loginP)) & " 确认，请及时上系统查看")
+                mailBase.sendMail("smtp.263.net", "service@mailer.example", "<SMTP_PASSWORD>", "", "service@mailer.example", G_objService.SB_MyTrim(dtMail.Rows(0)("EMail")), "【melmevel】客户项目确认事项", G_objService.SB_MyTrim(dtBaseName.Rows(0)("CRMBaseNameC")) & "客户下，" & oCRMProObject.CRMProObjectName & "项目由 " & G_objService.MT_GetFieldContent(MaintainTypeConstants.MT_Employee, G_objService.LG_GetParaStr(para.loginP)) & " 确认，请及时上系统查看", "")
                 ' Every outcome, success included, is reported through m_strErrorMsg.
                 m_strErrorMsg = "推送邮件成功！！"
             Else

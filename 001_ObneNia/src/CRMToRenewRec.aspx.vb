@@ -109,4 +109,16 @@ Partial Public Class CRMToRenewRec
             CRMAgreement(G_objService, strPrimaryKey, "协议期限终从：" & G_objService.SB_MyTrim(ViewState("DeadlineEndDate")) & "修改为：" & CStr(oCRMAgreement.DeadlineEndDate))
         End If
     End Sub
+    'CRM协议日志: 按协议编号记一条操作日志
+    Private Sub CRMAgreement(ByVal G_objService As CalvoBex.SysServer, ByVal strKey As String, ByVal strMsg As String)
+        Dim objLog As New LanleTec.SysAccLog
+        objLog.SetService(G_objService)
+        objLog.ClearData()
+        objLog.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
+        objLog.MTKeyNo = strKey
+        objLog.OperateDate = Now
+        objLog.OperatePersonNo = G_objService.LG_GetParaStr(101)
+        objLog.OperateNote = strMsg
+        objLog.SaveToDB()
+    End Sub
 End Class

@@ -40,6 +40,35 @@ Partial Public Class FMSCustomDocRec
     Private Sub BtnSave_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         DoSave()
     End Sub
+
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oOCD.SetService(G_objService)
+        lMainKey = m_lKeyID
+        lHBillID = m_lFatherID
+        If lMainKey > 0 Then
+            If oOCD.LoadFromDB(lMainKey) Then lHBillID = oOCD.HBillID Else m_strErrorMsg = "Load Data Error!" & oOCD.ErrorMessage
+        Else
+            oOCD.HBillID = lHBillID
+            oOCD.MakingPersonNo = G_objService.LG_GetParaStr(101)
+            oOCD.MakingDate = Now
+        End If
+        If Not IsPostBack Then
+            ShowFrObj()
+            PrvCheck()
+        End If
+    End Sub
+
+    Private Function DoSave() As Boolean
+        SaveToObj()
+        oOCD.LatestPersonNo = G_objService.LG_GetParaStr(101)
+        oOCD.LatestDate = Now
+        If Not oOCD.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oOCD.ErrorMessage
+            Return False
+        End If
+        If lMainKey <= 0 Then PageAfterSaveInit(oOCD.OrderCustomDocID)
+        Return True
+    End Function
     ''' <summary>
     ''' Looks up the master job code for lHBillID first, then copies each field of oOCD into its
     ''' matching control. Flags, dates and numbers are passed through as they are, with no

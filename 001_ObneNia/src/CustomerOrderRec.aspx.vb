@@ -92,4 +92,18 @@ Partial Public Class CustomerOrderRec
         PageChkPrvObject(70001, oOMSCus)
     End Sub
 
+    Private Function DoSave() As Boolean
+        oOMSCus.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oOMSCus.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oOMSCus.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oOMSCus.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oOMSCus.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oOMSCus.OMSOrderID)
+        Return True
+    End Function
 End Class

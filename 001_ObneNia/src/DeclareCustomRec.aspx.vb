@@ -124,4 +124,18 @@ Partial Public Class DeclareCustomRec
             .NetWt = nmNetWt.Value
         End With
     End Sub
+    Private Function DoSave() As Boolean
+        ocu.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not ocu.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & ocu.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not ocu.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & ocu.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(ocu.CusBillID)
+        Return True
+    End Function
 End Class

@@ -18,8 +18,8 @@ Partial Public Class FMSATDlDateRec
     ''' Whole-bill service that loads each bill, takes the new departure date, saves it and then
     ''' runs shipping; both service objects need SetService before any database call.
     ''' </summary>
-    Protected oOBL As New SvcCBWholeBill
-    Protected oHBL As New SvcCBPartBill
+    Protected oOBL As New DorneZo.SvcCBWholeBill
+    Protected oHBL As New DorneZo.SvcCBPartBill
     ''' <summary>
     ''' Comma-separated bill IDs from the MainKey query value, read again on every request including
     ''' postbacks, so the save handler sees the same list.

@@ -16,6 +16,32 @@ Partial Public Class FMSApplication
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    '保存申请:表格中每一行(修改栏位、原值、新值)存为一条申请，同一批申请的申请时间相同
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        Dim dtApply As Date = Now
+        Dim lCol As Integer = CtlGridEdit1.CvtColNameToIdx("Fieldtype")
+        lOK = 1
+        For lRow As Integer = 0 To CtlGridEdit1.Rows - 1
+            If G_objService.SB_MyTrim(CtlGridEdit1.CellData(lRow, lCol)).Length > 0 Then
+                oac = New DorneZo.svcApplication
+                oac.SetService(G_objService)
+                oac.OHtype = G_objService.SB_MyVal(ctOHtype.Value)
+                oac.masterCode = txtMasterCode.Value
+                oac.ApplyPerSonNo = IIf(mtApplyPerSonNo.Value = "", G_objService.LG_GetParaStr(101), mtApplyPerSonNo.Value)
+                oac.ApplyDate = dtApply
+                oac.Fieldtype = G_objService.SB_MyTrim(CtlGridEdit1.CellData(lRow, lCol))
+                oac.Oldvalue = G_objService.SB_MyTrim(CtlGridEdit1.CellData(lRow, CtlGridEdit1.CvtColNameToIdx("Oldvalue")))
+                oac.Newvalue = G_objService.SB_MyTrim(CtlGridEdit1.CellData(lRow, CtlGridEdit1.CvtColNameToIdx("Newvalue")))
+                If Not oac.SaveToDB() Then
+                    lOK = 0
+                    m_strErrorMsg = "Save Data Error!" & oac.ErrorMessage
+                End If
+            End If
+        Next
+        apctionDate = dtApply.ToString("yyyy-MM-dd HH:mm:ss")
+        dtApplyDate.Value = dtApply
+    End Sub
+
     ''' <summary>
     ''' Checks the current user's rank, finds the bill key from the entered code, stamps the
     ''' confirmation on the application rows, then opens the matching bill page in a new window.

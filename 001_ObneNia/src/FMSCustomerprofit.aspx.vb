@@ -69,7 +69,7 @@ Public Class FMSCustomerprofit
                 drNew(16) = dtb.AsEnumerable().Sum(Function(r) G_objService.SB_MyVal(r(16)))
                 drNew(17) = dtb.AsEnumerable().Sum(Function(r) G_objService.SB_MyVal(r(17)))
                 dtb.Rows.Add(drNew)
-                CtlListViewMy1.SetData(dtb)
+                CtlListViewMy1.SetData(dtb, False)
             Else
                 CtlListViewMy1.Running = False
             End If

@@ -93,4 +93,18 @@ Partial Public Class FMSFeeInnerRec
             oFinFee.Obj_Acc.InnerFeeType = 1
         End If
     End Sub
+    Private Function DoSave() As Boolean
+        oFinFee.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oFinFee.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oFinFee.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oFinFee.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oFinFee.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oFinFee.Obj_Fee.OrderFeeID)
+        Return True
+    End Function
 End Class

@@ -120,4 +120,18 @@ Public Class FMSFeePreRec
 
     End Sub
 
+    Private Function DoSave() As Boolean
+        oFinFee.SetService(G_objService)
+        If lMainKey > 0 AndAlso Not oFinFee.LoadFromDB(lMainKey) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oFinFee.ErrorMessage & "Key=" & lMainKey
+            Return False
+        End If
+        SaveToObj()
+        If Not oFinFee.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oFinFee.ErrorMessage
+            Return False
+        End If
+        If lMainKey <= 0 Then PageAfterSaveInit(oFinFee.Obj_Fee.OrderFeeID)
+        Return True
+    End Function
 End Class

@@ -44,6 +44,51 @@ Partial Public Class FMSFeeRec
         DoSave()
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oFinFee.SetService(G_objService)
+        lMainKey = m_lKeyID
+        lHBillID = m_lFatherID
+        lCreditDebitType = G_objService.SB_MyVal(Request("CreditDebitType"))
+        lAccountType = G_objService.SB_MyVal(Request("AccountType"))
+        If Not IsPostBack Then
+            If lMainKey > 0 Then
+                If oFinFee.LoadFromDB(lMainKey) Then
+                    lHBillID = oFinFee.Obj_Acc.HBillID
+                    ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oFinFee.ErrorMessage
+                End If
+            Else
+                oFinFee.Obj_Acc.CreditDebitType = lCreditDebitType
+                oFinFee.Obj_Acc.AccountType = lAccountType
+                oFinFee.Obj_Acc.ExchangeRate = 1
+                oFinFee.Obj_Acc.MakingDate = Now
+                oFinFee.Obj_Acc.MakingPersonNo = G_objService.LG_GetParaStr(101)
+                oFinFee.Obj_Acc.DepartmentNo = G_objService.LG_GetParaStr(100)
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
+    Private Function DoSave() As Boolean
+        If lMainKey > 0 AndAlso Not oFinFee.LoadFromDB(lMainKey) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oFinFee.ErrorMessage
+            Return False
+        End If
+        SaveToObj()
+        If lMainKey <= 0 Then
+            oFinFee.Obj_Acc.HBillID = lHBillID
+            oFinFee.Obj_Fee.HBillID = lHBillID
+        End If
+        If Not oFinFee.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oFinFee.ErrorMessage
+            Return False
+        End If
+        If lMainKey <= 0 Then PageAfterSaveInit(oFinFee.Obj_Fee.OrderFeeID)
+        Return True
+    End Function
+
     ''' 显示费用
     Private Sub ShowFrObj()
         ' Copies every Obj_Acc field into its control; this mapping must stay the exact mirror of

@@ -17,4 +17,20 @@ Partial Public Class FMSFeeRecCopy
     Public lMainKey As Integer
     Public lOBLID As Integer
 
+    '上方列出本分单的费用，下方列出同一主单下可复制到的其他分单
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        lMainKey = m_lKeyID
+        lFatherKey = m_lFatherID
+        oHBL.SetService(G_objService)
+        If oHBL.LoadFromDB(lMainKey) Then lOBLID = oHBL.Obj_HBill.OrderBillID
+        If lMainKey > 0 Then
+            ctllistview1.AttSQL = " And SvcOrderFee.HBillID=" & lMainKey
+            Ctllistview2.AttSQL = " And SvcHBill.OrderBillID=" & lOBLID & " And SvcHBill.HBillID<>" & lMainKey
+        Else
+            ctllistview1.Running = False
+            Ctllistview2.Running = False
+        End If
+        Ctllistview2.IsMultiGrid = True
+    End Sub
+
 End Class

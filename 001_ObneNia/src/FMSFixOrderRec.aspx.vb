@@ -10,7 +10,7 @@ Public Class FMSFixOrderRec
     'Web 窗体设计器所必需的占位符声明。
     Private designerPlaceholderDeclaration As System.Object
 
-    Public oHBL As New SvcCBPartBill
+    Public oHBL As New DorneZo.SvcCBPartBill
     ''' <summary>
     ''' Key of the bill being edited, read from the MainKey request value on every request,
     ''' postbacks included; a value of zero or less is treated as a new bill.
@@ -77,7 +77,7 @@ Public Class FMSFixOrderRec
         Else
             oHBL.SetService(G_objService)
             oHBL.ClearData()
-            oHBL.ObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_New
+            oHBL.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_New
             SaveToObj()
 
             If oHBL.SaveToDB() Then

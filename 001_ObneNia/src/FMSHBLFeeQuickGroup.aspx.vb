@@ -138,7 +138,7 @@ Partial Public Class FMSHBLFeeQuickGroup
             '----------------------------------------------------------------------------------------
             '----------------------------------------------------------------------------------------
 
-            If oFin.Obj_Acc.ObjStatus <> SysConst.SysObjStatusConstants.SysObjNew Then '更新记录
+            If oFin.Obj_Acc.ObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.SysObjNew Then '更新记录
                 If oFin.SaveToDB Then
 
                 End If

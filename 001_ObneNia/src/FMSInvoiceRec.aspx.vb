@@ -118,4 +118,18 @@ Public Class FMSInvoiceRec
 
     End Sub
 
+    Private Function DoSave() As Boolean
+        oInvo.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oInvo.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oInvo.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oInvo.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oInvo.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oInvo.InvoiceID)
+        Return True
+    End Function
 End Class

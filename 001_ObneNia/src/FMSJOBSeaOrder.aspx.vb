@@ -81,4 +81,16 @@ Public Class FMSJOBSeaOrder
         Me.BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
     End Sub
 
+    '抽单:所选分单写入抽单标志与抽单时间
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        For i As Int32 = 1 To G_objService.SB_SeperateGetCount(Me.strMainKey, ",")
+            If oHBL.LoadFromDB(G_objService.SB_MyVal(G_objService.SB_SeperateGetItem(Me.strMainKey, i, ","))) Then
+                oHBL.Obj_HBill.ChFlag = 1
+                oHBL.Obj_HBill.ChDate = dtCDDate.Value
+                If Not oHBL.SaveToDB() Then m_strErrorMsg &= oHBL.ErrorMessage
+            End If
+        Next
+        If m_strErrorMsg.Length = 0 Then Response.Write("<script>parent.G_DialogClose();</script>")
+    End Sub
+
 End Class

@@ -27,6 +27,23 @@ Partial Public Class FMSJOBStatusType
         InitializeComponent()
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oHBL.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If oHBL.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oHBL.ErrorMessage
+        End If
+    End Sub
+
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        lOK = 0
+        If oHBL.LoadFromDB(lMainKey) Then
+            SaveToObj()
+            If oHBL.SaveToDB() Then lOK = 1
+        End If
+        If lOK = 0 Then m_strErrorMsg = "Save Data Error!" & oHBL.ErrorMessage
+    End Sub
+
     ''' <summary>
     ''' Copies six values from oHBL into the controls, so oHBL must already hold the job's data
     ''' before this runs or the controls show its defaults.
@@ -93,6 +110,23 @@ Partial Public Class FMSJOBStatusTypeIm
         InitializeComponent()
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oHBL.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If oHBL.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oHBL.ErrorMessage
+        End If
+    End Sub
+
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        lOK = 0
+        If oHBL.LoadFromDB(lMainKey) Then
+            SaveToObj()
+            If oHBL.SaveToDB() Then lOK = 1
+        End If
+        If lOK = 0 Then m_strErrorMsg = "Save Data Error!" & oHBL.ErrorMessage
+    End Sub
+
     ''' <summary>
     ''' Same mapping as FMSJOBStatusType.ShowFrObj, except that ChFlag replaces PlanFlag.
     ''' </summary>
@@ -153,6 +187,23 @@ Partial Public Class FMSJOBStatusTypeImHJ
 
     Private Sub Page_Init(sender As Object, e As System.EventArgs) Handles MyBase.Init
         InitializeComponent()
+    End Sub
+
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oHBL.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If oHBL.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oHBL.ErrorMessage
+        End If
+    End Sub
+
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        lOK = 0
+        If oHBL.LoadFromDB(lMainKey) Then
+            SaveToObj()
+            If oHBL.SaveToDB() Then lOK = 1
+        End If
+        If lOK = 0 Then m_strErrorMsg = "Save Data Error!" & oHBL.ErrorMessage
     End Sub
 
     ''' <summary>

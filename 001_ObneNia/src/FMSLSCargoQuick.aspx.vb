@@ -62,4 +62,21 @@ Public Class FMSLSCargoQuick
         SaveEditGrid()
     End Sub
 
+    '每行(有料号的)存为物流订单的一条明细
+    Private Sub SaveEditGrid()
+        For iRow As Integer = 0 To CtlGridEdit1.Rows - 1
+            If G_objService.SB_MyTrim(CtlGridEdit1.CellData(iRow, CtlGridEdit1.CvtColNameToIdx("MatnrNo"))).Length = 0 Then Continue For
+            Dim oItem As New DorneZo.OMSLSOrderItem
+            oItem.SetService(G_objService)
+            Dim lID As Integer = CInt(G_objService.SB_MyVal(CtlGridEdit1.CellData(iRow, CtlGridEdit1.CvtColNameToIdx("OMSLSOrderItemID"))))
+            If lID > 0 AndAlso Not oItem.LoadFromDB(lID) Then Continue For
+            GridRowToObj(CtlGridEdit1, iRow, oItem)
+            oItem.OMSLSOrderID = lOMSLSID
+            If Not oItem.SaveToDB() Then
+                m_strErrorMsg = "Save Data Error!" & oItem.ErrorMessage
+                Exit Sub
+            End If
+        Next
+        lOK = 1
+    End Sub
 End Class

@@ -23,6 +23,33 @@ Partial Public Class FMSLSOrderItemRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oItem.SetService(G_objService)
+        lMainKey = m_lKeyID
+        lOMSLSOrderID = m_lFatherID
+        lType = G_objService.SB_MyVal(Request("Type"))
+        If lMainKey > 0 Then
+            If oItem.LoadFromDB(lMainKey) Then lOMSLSOrderID = oItem.OMSLSOrderID Else m_strErrorMsg = "Load Data Error!" & oItem.ErrorMessage
+        End If
+        If Not IsPostBack Then ShowFrObj()
+    End Sub
+
+    '保存货物后按删除时的做法重算预订单合计
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        SaveToObj()
+        If lMainKey <= 0 Then
+            oItem.OMSLSOrderID = lOMSLSOrderID
+            oItem.MakingDate = Now
+        End If
+        If Not oItem.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oItem.ErrorMessage
+        ElseIf oItem.ChkLSQTY(lOMSLSOrderID) = False Then
+            m_strErrorMsg = oItem.ErrorMessage
+        ElseIf lMainKey <= 0 Then
+            PageAfterSaveInit(oItem.OMSLSOrderItemID)
+        End If
+    End Sub
+
     '刷新字段
     Private Sub ShowFrObj()
 

@@ -119,4 +119,18 @@ Partial Public Class FMSMBLPakingRec
 
     End Sub
 
+    Private Function DoSave() As Boolean
+        oCon.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oCon.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oCon.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oCon.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oCon.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oCon.ConBillID)
+        Return True
+    End Function
 End Class

@@ -210,7 +210,7 @@ Partial Public Class FMSMBLSERec
         ' their database values.
         If lMainKey > 0 Then
             oOBL.SetService(G_objService)
-            oOBL.ObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_EditUpdated
+            oOBL.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_EditUpdated
             ' When LoadFromDB returns False, nothing is saved and the function returns False
             ' without setting m_strErrorMsg.
             If oOBL.LoadFromDB(lMainKey) = True Then '载入基本信息
@@ -263,7 +263,7 @@ Partial Public Class FMSMBLSERec
             ' instead of carrying leftovers.
             oOBL.SetService(G_objService)
             oOBL.ClearData()
-            oOBL.ObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_New
+            oOBL.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_New
 
         
             Call SaveToObj()

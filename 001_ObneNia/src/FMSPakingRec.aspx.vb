@@ -40,4 +40,28 @@ Partial Public Class FMSPakingRec
 
     End Sub
 
+    '保存:箱号不为空的每一行加入(或更新)本单的箱
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        Dim nContainerCol As Integer = CtlGridEdit1.CvtColNameToIdx("ContainerCode")
+        Dim lCol As Integer
+        lOK = 1
+        For lRow As Integer = 0 To CtlGridEdit1.Rows - 1
+            If G_objService.SB_MyTrim(CtlGridEdit1.CellData(lRow, nContainerCol)).Length > 0 Then
+                oCon = New DorneZo.SvcConBill
+                oCon.SetService(G_objService)
+                If G_objService.SB_MyVal(CtlGridEdit1.CellData(lRow, 0)) > 0 Then oCon.LoadFromDB(G_objService.SB_MyVal(CtlGridEdit1.CellData(lRow, 0)))
+                oCon.HBillID = lHBLID
+                oCon.OrderBillID = lOBLID
+                For Each strField As String In New String() {"ContainerCode", "ContainerTypeNo", "SealCode", "ConBillNote", "TotalQty", "TotalWt", "TotalVol", "ConWt"}
+                    lCol = CtlGridEdit1.CvtColNameToIdx(strField)
+                    If lCol >= 0 Then CallByName(oCon, strField, CallType.Let, IIf(strField Like "Total*" Or strField = "ConWt", G_objService.SB_MyVal(CtlGridEdit1.CellData(lRow, lCol)), G_objService.SB_MyTrim(CtlGridEdit1.CellData(lRow, lCol))))
+                Next
+                If Not oCon.SaveToDB() Then
+                    lOK = 0
+                    m_strErrorMsg = "Save Data Error!" & oCon.ErrorMessage
+                End If
+            End If
+        Next
+    End Sub
+
 End Class

@@ -150,4 +150,23 @@ Partial Public Class FMSSupplylinkRec
 
     End Sub
 
+    Private Function DoSave() As Boolean
+        oOMSCus.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oOMSCus.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oOMSCus.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oOMSCus.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oOMSCus.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oOMSCus.OMSOrderID)
+        Return True
+    End Function
+    '按当前编号重新载入订单
+    Private Sub OnLoadOMS()
+        oOMSCus.SetService(G_objService)
+        If oOMSCus.LoadFromDB(m_lKeyID) Then ShowFrObj()
+    End Sub
 End Class

@@ -29,6 +29,40 @@ Partial Public Class FMSTransportAIRec
     Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         DoSave()
     End Sub
+
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oTruck.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If lMainKey > 0 Then
+                If oTruck.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oTruck.ErrorMessage
+            Else
+                oTruck.HBillID = m_lFatherID
+                oTruck.MakingPersonNo = G_objService.LG_GetParaStr(101)
+                oTruck.MakingDate = Now
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
+    Private Function DoSave() As Boolean
+        If lMainKey > 0 AndAlso Not oTruck.LoadFromDB(lMainKey) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oTruck.ErrorMessage
+            Return False
+        End If
+        SaveToObj()
+        If lMainKey <= 0 Then oTruck.HBillID = m_lFatherID
+        oTruck.LatestPersonNo = G_objService.LG_GetParaStr(101)
+        oTruck.LatestDate = Now
+        If oTruck.TruckBillCode = "" Then oTruck.TruckBillCode = oTruck.MakeTruckCode()
+        If Not oTruck.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oTruck.ErrorMessage
+            Return False
+        End If
+        If lMainKey <= 0 Then PageAfterSaveInit(oTruck.TruckBillID)
+        Return True
+    End Function
     ''' <summary>
     ''' Fills the controls from oTruck and is the mirror of SaveToObj: both copy the same fields in
     ''' the same order, so a field added to one belongs in the other to keep display and save in

@@ -48,6 +48,47 @@ Partial Public Class FMSTransportRec
         DoSave()
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oTruck.SetService(G_objService)
+        lMainKey = m_lKeyID
+        lHBillID = m_lFatherID
+        If oHBill.SetService(G_objService) AndAlso oHBill.LoadFromDB(lHBillID) Then lOrderBillID = oHBill.OrderBillID
+        If Not IsPostBack Then
+            If lMainKey > 0 Then
+                If oTruck.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oTruck.ErrorMessage
+            Else
+                oTruck.HBillID = lHBillID
+                oTruck.OrderBillID = lOrderBillID
+                oTruck.MakingPersonNo = G_objService.LG_GetParaStr(101)
+                oTruck.MakingDate = Now
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
+    Private Function DoSave() As Boolean
+        If lMainKey > 0 AndAlso Not oTruck.LoadFromDB(lMainKey) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oTruck.ErrorMessage
+            Return False
+        End If
+        SaveToObj()
+        If lMainKey <= 0 Then
+            oTruck.HBillID = lHBillID
+            oTruck.OrderBillID = lOrderBillID
+        End If
+        oTruck.LatestPersonNo = G_objService.LG_GetParaStr(101)
+        oTruck.LatestDate = Now
+        If oTruck.TruckBillCode = "" Then oTruck.TruckBillCode = oTruck.MakeTruckCode()
+        If Not oTruck.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oTruck.ErrorMessage
+            Return False
+        End If
+        lOK = 1
+        If lMainKey <= 0 Then PageAfterSaveInit(oTruck.TruckBillID)
+        Return True
+    End Function
+
     ''' <summary>
     ''' ShowFrObj copies each order property from oTruck into its matching control, so oTruck must
     ''' already hold the order when it runs. Each line sets one control from one property, so the

@@ -224,4 +224,18 @@ Public Class FMSTransportSeaRec
         End If
 
     End Sub
+    Private Function DoSave() As Boolean
+        oTruck.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oTruck.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oTruck.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oTruck.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oTruck.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oTruck.TruckBillID)
+        Return True
+    End Function
 End Class

@@ -81,4 +81,18 @@ Public Class FMSTruckRec
 
     End Sub
 
+    Private Function DoSave() As Boolean
+        oTrkCB.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oTrkCB.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oTrkCB.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oTrkCB.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oTrkCB.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oTrkCB.CarBillID)
+        Return True
+    End Function
 End Class

@@ -82,4 +82,18 @@ Partial Public Class FMSVoyageNewsRec
     Private Sub PrvCheck()
 
     End Sub
+    Private Function DoSave() As Boolean
+        SOI.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not SOI.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & SOI.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not SOI.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & SOI.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(SOI.FlightInfoID)
+        Return True
+    End Function
 End Class

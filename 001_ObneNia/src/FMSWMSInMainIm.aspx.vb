@@ -134,4 +134,18 @@ Public Class FMSWMSInMainIm
 
 #End Region
 
+    Private Function DoSave() As Boolean
+        oInMain.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oInMain.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oInMain.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oInMain.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oInMain.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oInMain.InMainID)
+        Return True
+    End Function
 End Class

@@ -16,6 +16,11 @@ Partial Public Class GPSMapLocationByCarBill
 		m_bCheckLogin = False
 	End Sub
 
+	Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+		lFromType = G_objService.SB_MyVal(Request("FromType"))
+		GetCarLocation()
+	End Sub
+
 	Private Sub GetCarLocation()
 		oData.Columns.Add("CarCode", Type.GetType("System.String"))
 		oData.Columns.Add("GPSTime", Type.GetType("System.String"))

@@ -276,4 +276,18 @@ Public Class LogisticsBookingRec
         PageChkPrvObject(70101, oOMSLS)
     End Sub
 
+    Private Function DoSave() As Boolean
+        oOMSLS.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oOMSLS.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oOMSLS.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oOMSLS.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oOMSLS.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oOMSLS.OMSLSOrderID)
+        Return True
+    End Function
 End Class

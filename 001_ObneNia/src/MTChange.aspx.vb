@@ -175,4 +175,15 @@ Partial Public Class MTChange
         ' one statement per table, each on its own line.
         Return strSql
     End Function
+    '旧编号的业务数据改到新编号下, 旧资料作废
+    Private Sub DoSave()
+        Dim strSql As String
+        If mtOldOjbectNo.Value.Length > 0 And mtNewOjbectNo.Value.Length > 0 Then
+            strSql = GetUpdateObject(True, mtNewOjbectNo.Value, mtOldOjbectNo.Value)
+        Else
+            strSql = GetUpdateFeeType(True, mtNewFeeTypeNo.Value, mtOldFeeTypeNo.Value)
+        End If
+        bOK = G_objService.DB_ExecUpdateSQL(strSql)
+        If Not bOK Then m_strErrorMsg = "Save Data Error!"
+    End Sub
 End Class

@@ -11,6 +11,22 @@ Public Class MTEmployee
 #End Region
 
 #Region "共有函数"
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oMT.SetService(G_objService)
+        Dim strKey As String = G_objService.SB_MyTrim(Request("MainKey"))
+        lMaintainType = CType(CInt(G_objService.SB_MyVal(Request("MTType"))), MaintainTypeConstants)
+        If Not IsPostBack Then
+            If strKey.Length > 0 Then
+                If oMT.LoadFromDB(strKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oMT.ErrorMessage
+            Else
+                oMT.ValidFlag = 1
+                oMT.MakingDate = Now
+                oMT.MakingPersonNo = G_objService.LG_GetParaStr(101)
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
     Private Sub BtnSave_ServerClick(sender As Object, e As EventArgs) Handles BtnSave.ServerClick
         DoSave()
     End Sub

@@ -11,7 +11,7 @@ Public Class MTEmployeeDriverRec
     ''' <summary>
     ''' Sent as the MTType query value when the page is re-initialised after a new record is saved.
     ''' </summary>
-    Public lMaintainType As SysConst.MaintainTypeConstants
+    Public lMaintainType As CalvoBex.SysConst.MaintainTypeConstants
     Private strLicenseCode As String = ""
 
     Public Sub New()
@@ -67,14 +67,14 @@ Public Class MTEmployeeDriverRec
             SaveToObj()
             ' The fixed employee and user types are set after SaveToObj, so form values cannot
             ' change them for a new record.
-            oMT.EmployeeType = SysConst.EmployeeType_Constants.Cst_StorageEmployee
-            oMT.UserType = SysConst.MTCusUserType_Constants.Cst_Driver
+            oMT.EmployeeType = CalvoBex.SysConst.EmployeeType_Constants.Cst_StorageEmployee
+            oMT.UserType = CalvoBex.SysConst.MTCusUserType_Constants.Cst_Driver
             bResult = oMT.SaveToDB()
             If bResult = True Then
                 Response.Write("<script >alert('保存成功！');</script>")
                 ' The new employee number is passed as the record key so the page reloads that
                 ' record in its frame.
-                PageAfterSaveInit(oMT.EmployeeNo, "&MTType=" & lMaintainType.ToString, SysConst.PageLinkCallBackType.LoadDataToFrame)
+                PageAfterSaveInit(oMT.EmployeeNo, "&MTType=" & lMaintainType.ToString, CalvoBex.SysConst.PageLinkCallBackType.LoadDataToFrame)
             Else
                 m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage
                 Response.Write("<script >alert('" & System.Web.HttpUtility.JavaScriptStringEncode(m_strErrorMsg) & "');</script>")

@@ -12,7 +12,7 @@ Imports AWReports
 Public Class MTFeeGroupTMS
     Inherits SysPageBase
 
-    Public oMT As New MTFeeGroup
+    Public oMT As New AWSvcMain.MTFeeGroup
     Public oObj As New MTObject
     Public strKey As String
     Public strRouteNo As String

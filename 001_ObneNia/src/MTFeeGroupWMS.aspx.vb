@@ -48,7 +48,7 @@ Public Class MTFeeGroupWMS
             ' the fee-group maintenance type, with "000001" passed as the last argument.
             oMT.FeeGroupNo = G_objService.SB_GetNextIndex(G_objService.MT_GetMaintainFieldName(SysConst.MaintainTypeConstants.MTFeeGroup, 0), G_objService.MT_GetMaintainFieldName(SysConst.MaintainTypeConstants.MTFeeGroup, 1), "", "000001")
             oMT.CustomerNo = G_objService.SB_MyTrim(Request("CustomerNo"))
-            oMT.MakingPersonNo = G_objService.LG_GetParaStr(AWFinMain.FnConst.SysPubParaConst.UserId)
+            oMT.MakingPersonNo = G_objService.LG_GetParaStr(101)
             oMT.MakingDate = Now()
             oMT.ValidFlag = SysConst.SysValidStatusConstants.Valid
             ' SaveToObj copies every form control over oMT, including FeeGroupNo, MakingPersonNo,

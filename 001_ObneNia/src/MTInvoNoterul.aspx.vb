@@ -32,6 +32,34 @@ Partial Public Class MTInvoNoterul : Inherits WelraVio.SysPageBase
 
     Private strbillingNo As String
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        fk.SetService(G_objService)
+        strbillingNo = G_objService.SB_MyTrim(Request("MainKey"))
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If fk.LoadFromDB(m_lKeyID) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & fk.ErrorMessage
+            Else
+                fk.MakingPersonNo = G_objService.LG_GetParaStr(101)
+                fk.Makingdate = Now
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        If m_lKeyID > 0 AndAlso Not fk.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & fk.ErrorMessage & "Key=" & strbillingNo
+            Exit Sub
+        End If
+        SaveToObj()
+        If Not fk.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & fk.ErrorMessage
+        ElseIf m_lKeyID <= 0 Then
+            PageAfterSaveInit(fk.InvoNoterulID)
+        End If
+    End Sub
+
     '针对以下帐单，显示页面值
     Private Sub ShowFrObj()
         txtRulName.Value = fk.RulName

@@ -18,6 +18,25 @@ Partial Public Class MTLinerRec
     Public oMT As New AWSvcMain.MTLiner
     Public lMaintainType As CalvoBex.SysConst.MaintainTypeConstants 'Maintain type
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oMT.SetService(G_objService)
+        Dim MainKey As String = G_objService.SB_MyTrim(Request("MainKey"))
+        lMaintainType = CType(CInt(G_objService.SB_MyVal(Request("MTType"))), CalvoBex.SysConst.MaintainTypeConstants)
+        If Not IsPostBack Then
+            If MainKey.Length > 0 Then
+                If oMT.LoadFromDB(MainKey) Then
+                    ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oMT.ErrorMessage
+                End If
+            Else
+                oMT.ValidFlag = 1
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
     ''' <summary>
     ''' The Boolean returned by DoSave is discarded, so failures show up only through m_strErrorMsg.
     ''' </summary>

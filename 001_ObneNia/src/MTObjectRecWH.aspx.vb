@@ -28,7 +28,7 @@ Partial Public Class MTObjectRecWH
     ''' Passed on as the MTType query value after a new record is saved; Enum.ToString yields the
     ''' member name rather than its number when the value is a defined member.
     ''' </summary>
-    Public lMaintainType As SysConst.MaintainTypeConstants
+    Public lMaintainType As CalvoBex.SysConst.MaintainTypeConstants
 
     ''' <summary>
     ''' Wires the Load event to Page_Load in code, not through a Handles clause.
@@ -357,4 +357,26 @@ Partial Public Class MTObjectRecWH
 
         Return rs.EOF = False
     End Function
+    '2015.6 联系人及其电话保存到MTContact表: 每个联系人一条, 该客户已有同名联系人时不再新增
+    Private Sub SaveToContact()
+        Dim strNames() As String = {oMT.LinkMan1, oMT.LinkMan2, oMT.LinkMan3}
+        Dim strTels() As String = {oMT.Tel1, oMT.Tel2, oMT.Tel3}
+        For i As Integer = 0 To 2
+            If G_objService.SB_MyTrim(strNames(i)).Length = 0 Then Continue For
+            Dim oCmd As New ADODB.Command
+            oCmd.ActiveConnection = G_objService.DBConnection
+            oCmd.CommandText = "Select ContactNo From MTContact Where ObjectNo=? And ContactNameC=?"
+            oCmd.Parameters.Append(oCmd.CreateParameter("ObjectNo", ADODB.DataTypeEnum.adVarWChar, , 200, oMT.ObjectNo))
+            oCmd.Parameters.Append(oCmd.CreateParameter("ContactNameC", ADODB.DataTypeEnum.adVarWChar, , 500, strNames(i)))
+            If oCmd.Execute().EOF Then
+                Dim oContact As New AWSvcMain.MTContact
+                oContact.SetService(G_objService)
+                oContact.ObjectNo = oMT.ObjectNo
+                oContact.ContactNameC = strNames(i)
+                oContact.Mobile = strTels(i)
+                oContact.ValidFlag = 1
+                If Not oContact.SaveToDB() Then m_strErrorMsg = oContact.ErrorMessage
+            End If
+        Next
+    End Sub
 End Class

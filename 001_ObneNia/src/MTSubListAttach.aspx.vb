@@ -66,4 +66,7 @@ Public Class MTSubListAttach
         Ctllistview1.DoNewUpdate = 276
         PrvCheck()
     End Sub
+    Private Sub PrvCheck()
+        PageChkPrvForm(Ctllistview1.FormIndex, Nothing, Ctllistview1)
+    End Sub
 End Class

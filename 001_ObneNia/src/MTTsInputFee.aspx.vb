@@ -95,4 +95,18 @@ Public Class MTTsInputFee
 
     End Sub
 
+    Private Function DoSave() As Boolean
+        oDan.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oDan.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oDan.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oDan.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oDan.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oDan.InputFeeID)
+        Return True
+    End Function
 End Class

@@ -43,7 +43,7 @@ Public Class MTUserGroup
         Else
             SaveToObj()
             If oMT.SaveToDB = True Then
-                SetGroupUserSamePrevilige()
+                oMT.SetPrvToAllUser(oMT.UserGroupNo)
                 Call PageAfterSaveInit(oMT.UserGroupNo, "&MTType=" & lMaintainType.ToString, 1)
             Else
                 m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage

@@ -20,7 +20,7 @@ Public Class OMSBokingRec
     ''' object holds only what is loaded or copied into it during the current request.
     ''' </summary>
     Protected oOMSLS As New DorneZo.OMSLSOrder
-    Public oHBL As New SvcCBPartBill
+    Public oHBL As New DorneZo.SvcCBPartBill
     ''' <summary>
     ''' Key of the current booking. Like every field here it starts at 0 on each request, and
     ''' BtnCopy_ServerClick treats any value that is not above 0 as "no booking".
@@ -230,4 +230,18 @@ Public Class OMSBokingRec
         ' current oOMSLS. The object is passed in its state at the moment of the call.
         PageChkPrvObject(70101, oOMSLS)
     End Sub
+    Private Function DoSave() As Boolean
+        oOMSLS.SetService(G_objService)
+        If lMainKey > 0 AndAlso Not oOMSLS.LoadFromDB(lMainKey) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oOMSLS.ErrorMessage & "Key=" & lMainKey
+            Return False
+        End If
+        SaveToObj()
+        If Not oOMSLS.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oOMSLS.ErrorMessage
+            Return False
+        End If
+        If lMainKey <= 0 Then PageAfterSaveInit(oOMSLS.OMSLSOrderID)
+        Return True
+    End Function
 End Class

@@ -53,4 +53,18 @@ Public Class SysCodeMake
 
     End Sub
 
+    '按起止编号批量生成编号
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        oMBLCode.SetService(G_objService)
+        oMBLCode.CodeType = ctCodeType.Value
+        oMBLCode.DepartmentNo = mtDepartmentNo.Value
+        oMBLCode.WareHouseNo = mtWareHouseNo.Value
+        oMBLCode.CarrierNo = mtCarrierNo.Value
+        If oMBLCode.AddCode(txtMstCodeFrom.Value, txtMstCodeTo.Value) Then
+            m_strShowMsg = "Successfully!"
+        Else
+            m_strErrorMsg = oMBLCode.ErrorMessage
+        End If
+    End Sub
+
 End Class

@@ -49,6 +49,18 @@ Public Class SysCodeRec
         InitializeComponent()
     End Sub
 
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        oMBLCode.SetService(G_objService)
+        If IsPostBack = False Then
+            If m_lKeyID > 0 Then
+                If oMBLCode.LoadFromDB(m_lKeyID) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oMBLCode.ErrorMessage
+            Else
+                Call DoNew()
+            End If
+            PrvChkForm()
+        End If
+    End Sub
+
     Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         Call DoSave()
     End Sub
@@ -118,4 +130,18 @@ Public Class SysCodeRec
     Private Sub PrvChkForm()
 
     End Sub
+    Private Function DoSave() As Boolean
+        oMBLCode.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oMBLCode.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oMBLCode.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oMBLCode.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oMBLCode.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oMBLCode.CodeID)
+        Return True
+    End Function
 End Class

@@ -13,12 +13,24 @@ Imports Fennoza.AWFinMain
 Partial Public Class SVCAddinvoiceChoice
     Inherits SysPageBase
     Public oInvodtl As New SvcInvoiceDtl
-    Public oInvo As New SvcInvoice
+    Public oInvo As New AWSvcMain.SvcInvoice
     Public omt As New MTObject
     Dim strCaption As String
     Dim strAttSQL As String = ""
     Public linvoID As Int32
     Public lOK As Integer = 0
+
+    '按发票的结算对象,经接口查询可选的发票列表
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim oDT As DataTable = Nothing
+        linvoID = m_lKeyID
+        oInvo.SetService(G_objService)
+        If oInvo.LoadFromDB(linvoID) AndAlso GetInvoceList(oInvo.AccountObjectNo, CtlQuery1.GetQrySQL, oDT) AndAlso oDT IsNot Nothing Then
+            CtlListViewMy1.SetData(oDT, False)
+        Else
+            CtlListViewMy1.Running = False
+        End If
+    End Sub
     Protected Function GetInvoceList(ByVal MDMcode As String, ByVal Invoselect As String, ByRef data As DataTable) As Boolean
         Dim objEDI As New EDIInterface()
         objEDI.SetService(G_objService)
@@ -35,7 +47,7 @@ Partial Public Class SVCAddinvoiceChoice
         If Not objEDI.EDIExecMethod(tEDIRec, tEDIRst) Then
             Return False
         End If
-
+        Return GetAnalysisJson(tEDIRst.Data, data, m_strErrorMsg)
     End Function
 
     ''解析驳回发票接口返回JSON

@@ -33,4 +33,16 @@ Public Class ScanAttitudeRec
     End Sub
 
 
+    '评价(服务态度,服务质量,评分,说明)写入作业记录
+    Private Sub ImageButton1_ServerClick(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs)
+        Dim oCmd As New ADODB.Command
+        oCmd.ActiveConnection = G_objService.DBConnection
+        oCmd.CommandText = "Update SvcOrderProcess Set SvcAttitudeFlag=?,SvcQualityFlag=?,SvcScoreFlag=?,PrcNote=? Where OrderProcessID=?"
+        oCmd.Parameters.Append(oCmd.CreateParameter("SvcAttitudeFlag", ADODB.DataTypeEnum.adInteger, , , CInt(G_objService.SB_MyVal(RdbSvcAttitudeFlag.SelectedValue))))
+        oCmd.Parameters.Append(oCmd.CreateParameter("SvcQualityFlag", ADODB.DataTypeEnum.adInteger, , , CInt(G_objService.SB_MyVal(RdbSvcQualityFlag.SelectedValue))))
+        oCmd.Parameters.Append(oCmd.CreateParameter("SvcScoreFlag", ADODB.DataTypeEnum.adInteger, , , CInt(G_objService.SB_MyVal(RdbSvcScoreFlag.SelectedValue))))
+        oCmd.Parameters.Append(oCmd.CreateParameter("PrcNote", ADODB.DataTypeEnum.adVarWChar, , 4000, txtPrcNote.Value))
+        oCmd.Parameters.Append(oCmd.CreateParameter("OrderProcessID", ADODB.DataTypeEnum.adInteger, , , lOrderProcessID))
+        oCmd.Execute()
+    End Sub
 End Class

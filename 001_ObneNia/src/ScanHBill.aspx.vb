@@ -19,6 +19,11 @@ Partial Public Class ScanHBill
         m_bCheckLogin = False
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oOBL.SetService(G_objService)
+        If oOBL.LoadFromDB(G_objService.SB_MyVal(Request("OrderBillID"))) And Not IsPostBack Then ShowFrObj()
+    End Sub
+
     Public Sub SetDataByCustomer(ByVal lInMainID As Integer)
 
     End Sub

@@ -24,6 +24,27 @@ Partial Public Class SetPrvFin
     ''' </summary>
     Dim oPrv As New Fennoza.AWSysPrevlige.SysPrevilige
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim oRs As ADODB.Recordset
+        lPrvID = m_lKeyID
+        oPrv.SetService(G_objService)
+        oPrv.LoadFromDB(lPrvID)
+        For i As Integer = 1 To 7
+            oData.Columns.Add(CStr(i))
+        Next
+        oRs = G_objService.DB_ExecSelectSQL("Select MonthTabID,TabCaption From SysMonthTab Where ValidFlag=1 Order By MonthTabType,OrderIndex", False)
+        While Not oRs.EOF
+            oRow = oData.NewRow
+            oData.Rows.Add(oRow)
+            oRow("1") = G_objService.SB_MyTrim(oRs.Fields("MonthTabID").Value)
+            oRow("2") = 0
+            oRow("3") = G_objService.SB_MyTrim(oRs.Fields("TabCaption").Value)
+            InitSysShpForm(G_objService.SB_MyVal(oRs.Fields("MonthTabID").Value), oData)
+            oRs.MoveNext()
+        End While
+        CtlListViewMy1.SetData(oData, False)
+    End Sub
+
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub

@@ -19,6 +19,30 @@ Partial Public Class SetPrvMT
     Dim oPrv As New Fennoza.AWSysPrevlige.SysPrevilige
     Public lPrvID As Integer
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim oRs As ADODB.Recordset
+        lPrvID = m_lKeyID
+        oPrv.SetService(G_objService)
+        oPrv.LoadFromDB(lPrvID)
+        For i As Integer = 1 To 7
+            oData.Columns.Add(CStr(i))
+        Next
+        oRs = G_objService.DB_ExecSelectSQL("Select FormListIndex,Description,PvValIndex,PvBitIndex From SysFormList Where PvValIndex>=0 And PvBitIndex>=0 Order By FormListIndex", False)
+        While Not oRs.EOF
+            oRow = oData.NewRow
+            oData.Rows.Add(oRow)
+            oRow("1") = G_objService.SB_MyTrim(oRs.Fields("FormListIndex").Value)
+            oRow("2") = 2
+            oRow("3") = G_objService.SB_MyTrim(oRs.Fields("Description").Value)
+            oRow("4") = FormPrvShow(G_objService.SB_MyVal(oRs.Fields("FormListIndex").Value))
+            oRow("5") = oPrv.FormGetPrevilige(G_objService.SB_MyVal(oRs.Fields("PvValIndex").Value), G_objService.SB_MyVal(oRs.Fields("PvBitIndex").Value))
+            oRow("6") = G_objService.SB_MyTrim(oRs.Fields("PvValIndex").Value)
+            oRow("7") = G_objService.SB_MyTrim(oRs.Fields("PvBitIndex").Value)
+            oRs.MoveNext()
+        End While
+        CtlListViewMy1.SetData(oData, False)
+    End Sub
+
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub

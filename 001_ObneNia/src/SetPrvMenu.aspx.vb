@@ -19,6 +19,22 @@ Partial Public Class SetPrvMenu
 
     Dim oPrv As New Fennoza.AWSysPrevlige.SysPrevilige
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim oRs As ADODB.Recordset
+        lPrvID = m_lKeyID
+        oPrv.SetService(G_objService)
+        oPrv.LoadFromDB(lPrvID)
+        For i As Integer = 1 To 7
+            oData.Columns.Add(CStr(i))
+        Next
+        oRs = G_objService.DB_ExecSelectSQL("Select Distinct ItemMstType From SysMenuTree Where ValidFlag=1 Order By ItemMstType", False)
+        While Not oRs.EOF
+            InitMenuTree(G_objService.SB_MyVal(oRs.Fields("ItemMstType").Value), oData)
+            oRs.MoveNext()
+        End While
+        CtlListViewMy1.SetData(oData, False)
+    End Sub
+
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub

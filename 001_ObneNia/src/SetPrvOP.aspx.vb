@@ -14,6 +14,31 @@ Partial Public Class SetPrvOP
     Public oRow As DataRow
     Public lPrvID As Integer
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim oRs As ADODB.Recordset
+        lPrvID = m_lKeyID
+        Dim oPrv As New Fennoza.AWSysPrevlige.SysPrevilige
+        oPrv.SetService(G_objService)
+        oPrv.LoadFromDB(lPrvID)
+        For i As Integer = 1 To 7
+            oData.Columns.Add(CStr(i))
+        Next
+        oRs = G_objService.DB_ExecSelectSQL("Select FormListBtnID,BtnCaption,PrvBtnValIdx,PrvBtnBitIdx From SysFormListBtn Where ValidFlag=1 And PrvBtnValIdx>=0 And PrvBtnBitIdx>=0 Order By FormListIndex,OrderIdx", False)
+        While Not oRs.EOF
+            oRow = oData.NewRow
+            oData.Rows.Add(oRow)
+            oRow("1") = G_objService.SB_MyTrim(oRs.Fields("FormListBtnID").Value)
+            oRow("2") = 3
+            oRow("3") = G_objService.SB_MyTrim(oRs.Fields("BtnCaption").Value)
+            oRow("5") = IIf((GetPrevilige(oPrv, G_objService.SB_MyVal(oRs.Fields("PrvBtnValIdx").Value)) And GetPreviligeValue(G_objService.SB_MyVal(oRs.Fields("PrvBtnBitIdx").Value))) = 0, 0, 1)
+            oRow("4") = G_objService.DB_GetFieldCaption(IIf(oRow("5") = 0, 50261408, 50261409))
+            oRow("6") = G_objService.SB_MyTrim(oRs.Fields("PrvBtnValIdx").Value)
+            oRow("7") = G_objService.SB_MyTrim(oRs.Fields("PrvBtnBitIdx").Value)
+            oRs.MoveNext()
+        End While
+        CtlListViewMy1.SetData(oData, False)
+    End Sub
+
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub

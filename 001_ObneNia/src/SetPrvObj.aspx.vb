@@ -16,6 +16,12 @@ Partial Public Class SetPrvObj
     Public lPrvID As Integer
     Dim oPrv As New Fennoza.AWSysPrevlige.SysPrevilige
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        lPrvID = m_lKeyID
+        oPrv.SetService(G_objService)
+        If Not IsPostBack AndAlso oPrv.LoadFromDB(lPrvID) Then chkObjTypeIdx.Value = oPrv.ObjTypePrv
+    End Sub
+
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub

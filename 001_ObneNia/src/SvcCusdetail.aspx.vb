@@ -24,6 +24,28 @@ Public Class FMSSvcCusdetail
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oItem.SetService(G_objService)
+        lMainKey = m_lKeyID
+        lType = G_objService.SB_MyVal(Request("Type"))
+        If lMainKey > 0 AndAlso Not oItem.LoadFromDB(lMainKey) Then m_strErrorMsg = "Load Data Error!" & oItem.ErrorMessage
+        If Not IsPostBack Then ShowFrObj()
+    End Sub
+
+    '报关单明细:新增时挂在FatherKey报关单下
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        SaveToObj()
+        If lMainKey <= 0 Then
+            oItem.CusBillID = m_lFatherID
+            oItem.MakingDate = Now
+        End If
+        If Not oItem.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oItem.ErrorMessage
+        ElseIf lMainKey <= 0 Then
+            PageAfterSaveInit(oItem.CusDetailID)
+        End If
+    End Sub
+
     ''' <summary>
     ''' Copies each property of oItem into the control of the same meaning, one to one. A field
     ''' added to the goods line needs a control declaration, a line here and the matching line in

@@ -254,4 +254,33 @@ Public Class SvcFeeQuickMBL
 
         Next
     End Sub
+    '主单费用的汇率: 本位币为1; 主单利润表记有该币种汇率时用之, 否则用系统缺省汇率
+    Private Function getExchRate(ByVal lOBLID As Integer, ByVal lCurrType As Integer) As Decimal
+        If lCurrType = 0 Then Return 1
+        Dim strFields() As String = {"", "USDExchangeRate", "HKDExchangeRate", "EURExchangeRate", "JPYExchangeRate"}
+        If lCurrType < strFields.Length Then
+            Dim oCmd As New ADODB.Command
+            oCmd.ActiveConnection = G_objService.DBConnection
+            oCmd.CommandText = "Select " & strFields(lCurrType) & " From SvcOrderBill,SvcOrderProfit Where SvcOrderBill.OrderProfitID=SvcOrderProfit.OrderProfitID And SvcOrderBill.OrderBillID=?"
+            oCmd.Parameters.Append(oCmd.CreateParameter("OrderBillID", ADODB.DataTypeEnum.adInteger, , , lOBLID))
+            Dim rs As ADODB.Recordset = oCmd.Execute()
+            If Not rs.EOF AndAlso G_objService.SB_MyVal(rs.Fields(0).Value) > 0 Then Return G_objService.SB_MyVal(rs.Fields(0).Value)
+        End If
+        Return G_objService.SV_GetDefTsExchRate(lCurrType)
+    End Function
+
+    '主单的计费数量: 各分单合计的重量,体积,计费重,件数; 按票为1
+    Private Function GetUnit(ByVal lUnitType As Integer) As Decimal
+        If lUnitType = CalvoBex.SysConst.SvcUnitTypeConstants.UnitConst Then Return 1
+        Dim dValue As Decimal = 0
+        For Each Item As SvcShared In oList
+            Select Case lUnitType
+                Case CalvoBex.SysConst.SvcUnitTypeConstants.UnitWeight : dValue += Item.Weight
+                Case CalvoBex.SysConst.SvcUnitTypeConstants.UnitVolumn : dValue += Item.Volumn
+                Case CalvoBex.SysConst.SvcUnitTypeConstants.UnitFeeWeight : dValue += Item.FeeWeight
+                Case CalvoBex.SysConst.SvcUnitTypeConstants.UnitQuantity : dValue += Item.Quantity
+            End Select
+        Next
+        Return dValue
+    End Function
 End Class

@@ -16,6 +16,22 @@ Partial Public Class SvcInvSignfor
         InitializeComponent()
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oFin.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If oFin.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oFin.ErrorMessage
+        End If
+    End Sub
+
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        If oFin.LoadFromDB(lMainKey) Then
+            SaveToObj()
+            If oFin.SaveToDB() Then Exit Sub
+        End If
+        m_strErrorMsg = "Save Data Error!" & oFin.ErrorMessage
+    End Sub
+
     '将数据传入前台
     Private Sub ShowFrObj()
         txtAccountCode.Value = oFin.AccountCode

@@ -110,5 +110,38 @@ Public Class SvcMergeInvChkAcc
         mtoverobject.SelPara = "overobject"
     End Sub
 
+    '合并所选对账单的费用生成一张发票
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        lOK = 0
+        strFeeIDs = Fennoza.AWFinMain.SvcInvoice.GetChkBreakFeeIDs(G_objService, strChkAccID, -1)
+        oInvo.SetService(G_objService)
+        If Not oInvo.ChkFeeToInvo(strFeeIDs, 0, ctCurrencyType.Value, nmUSDExchangeRate.Value) Then
+            m_strErrorMsg = oInvo.ErrorMessage
+            Exit Sub
+        End If
+        oInvo.ClearData(False)
+        oInvo.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatNoChanged
+        oInvo.InvoiceCode = oInvo.FlowNo()
+        oInvo.CreditDebitType = lCDType
+        oInvo.InvoiceType = ctInvoiceType.Value
+        oInvo.CurrencyType = ctCurrencyType.Value
+        oInvo.USDExchangeRate = nmUSDExchangeRate.Value
+        oInvo.TaxRate = ctTaxRate.Value
+        oInvo.InvoModeFlag = ctInvoModeFlag.Value
+        oInvo.KPDepartmentNo = mtKPDepartmentNo.Value
+        oInvo.DepartmentNo = G_objService.LG_GetParaStr(100)
+        oInvo.AccountObjectNo = mtAccountObjectNo.Value
+        oInvo.OverObject = mtoverobject.Value
+        oInvo.ObjectName = txtobjectname.Value
+        oInvo.InvoiceNote = txtInvoiceNote.Value
+        oInvo.ChkNoteFlowCode = strName
+        oInvo.ISTMSFlag = lTMSFlag
+        oInvo.ISWMSFlag = lWMSFlag
+        oInvo.ISFMSFlag = lFMSFlag
+        oInvo.MakingPersonNo = G_objService.LG_GetParaStr(101)
+        oInvo.MakingDate = Now
+        If oInvo.SaveToDB() AndAlso oInvo.MakInvoice(strFeeIDs, oInvo.InvoiceID, lCDType) Then lOK = 1 Else m_strErrorMsg = oInvo.ErrorMessage
+    End Sub
+
 
 End Class

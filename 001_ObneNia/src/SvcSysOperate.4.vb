@@ -77,7 +77,7 @@ Partial Public Class SvcSysOperate
         For nI = 1 To G_objService.SB_SeperateGetCount(strIDs, ",")
             nID = G_objService.SB_SeperateGetItem(strIDs, nI, ",")
 
-            If oInMain.MakeInConfirmCancel(nID, 0) = False Then
+            If oInMain.MakeInConfirmCancel(nID) = False Then
                 m_strErrorMsg = oInMain.ErrorMessage
                 Exit Function
             End If

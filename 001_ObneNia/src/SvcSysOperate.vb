@@ -12,6 +12,156 @@ Imports System.Web.Security.AntiXss.AntiXssEncoder
 Partial Public Class SvcSysOperate
     Inherits WelraVio.SysPageBase
 
+#Region "页面事件定义"
+    '按OPType(MethodPara/OPType)调用相应的操作方法(1..88, 按本类各文件中方法的先后顺序编号)
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim oXMLPara As New System.Xml.XmlDocument
+        Dim oRootPara As System.Xml.XmlElement = Nothing
+        Dim oXMLRet As New System.Xml.XmlDocument
+        Dim oRootRet As System.Xml.XmlElement = oXMLRet.CreateElement("XMLMethodRet")
+        Dim bRet As Boolean = False
+        Dim lOPType As Integer = LoadBasePara(oXMLPara, oRootPara)
+        Try
+            Select Case lOPType
+                Case 1 : bRet = LocationAutoAdd(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 2 : bRet = BarCodeAutoAdd(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 3 : bRet = OrderAutoAdd(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 4 : bRet = Picking(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 5 : bRet = CancelPicking(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 6 : bRet = PreConfirm(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 7 : bRet = CancelPreConfirm(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 8 : bRet = DeletePallet(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 9 : bRet = CancelAut(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 10 : bRet = CalInventory(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 11 : bRet = RemoveInMain(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 12 : bRet = MakeInMainOBL(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 13 : bRet = WMSOutPreMainToOutMain(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 14 : bRet = WMSOutPreItemToOutItem(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 15 : bRet = WMSOutPreItemCaculate(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 16 : bRet = CWInMainOutALL(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 17 : bRet = CWInItemOutALL(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 18 : bRet = CWOutItemDel(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 19 : bRet = WMSInventoryMakeByWareHouse(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 20 : bRet = WMSInventoryMakeByPallet(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 21 : bRet = WMSStkFeeMake(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 22 : bRet = WMSInventoryOver(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 23 : bRet = FinVoucherAddFee(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 24 : bRet = FinVoucherMkFromAcc(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 25 : bRet = FinVoucherOver(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 26 : bRet = FinVoucherFeeOver(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 27 : bRet = EncryptID(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 28 : bRet = TempletEditFlag(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 29 : bRet = SaleBaseType(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 30 : bRet = VisitOver(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 31 : bRet = MBLCombineHBLCargoName(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 32 : bRet = PrvHardWareCheck(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 33 : bRet = PrveUserGrpDelOther(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 34 : bRet = PrveUserGrpAddOther(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 35 : bRet = PrveUserGrpAddControl(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 36 : bRet = PrveUserGrpDelControl(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 37 : bRet = PrveUserClearPwd(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 38 : bRet = MsgSetStatus(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 39 : bRet = MsgSendDelUser(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 40 : bRet = MsgSendAddUser(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 41 : bRet = WMSB2CTotal(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 42 : bRet = B2CBetweenReturnGoods(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 43 : bRet = B2CReturnGoods(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 44 : bRet = B2CKPIShow(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 45 : bRet = ConvertCRMToObject(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 46 : bRet = SetConOver(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 47 : bRet = DeskTopUpdate(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 48 : bRet = CWTrkAddressAdd(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 49 : bRet = DoFeeEdit(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 50 : bRet = InMainConfirm(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 51 : bRet = InMainCancelConfirm(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 52 : bRet = InMainCommit(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 53 : bRet = InMainCancelCommit(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 54 : bRet = InItemAdd(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 55 : bRet = PalletDtlAdd(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 56 : bRet = CheckTotal(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 57 : bRet = InItemAutoAdd(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 58 : bRet = InItemAutoAddAll(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 59 : bRet = InMainOut(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 60 : bRet = InItemToPallet(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 61 : bRet = ChangeLCStatus(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 62 : bRet = SelectChangeLCStatus(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 63 : bRet = CancelLCStatus(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 64 : bRet = OverFee(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 65 : bRet = PalletBarCodeAdd(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 66 : bRet = PalletBarCodeRemove(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 67 : bRet = FreezePallet(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 68 : bRet = CancelFreezePallet(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 69 : bRet = CancelFreezePalletDtl(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 70 : bRet = MKInMain(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 71 : bRet = GetLocationNos(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 72 : bRet = PingAdd(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 73 : bRet = MMSApplyIn(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 74 : bRet = MMSSureIn(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 75 : bRet = MMSApplyOut(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 76 : bRet = MMSSureOut(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 77 : bRet = ConYMoveLocation(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 78 : bRet = ResetSession(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 79 : bRet = ShowMoveLC(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 80 : bRet = OpMoveLC(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 81 : bRet = Dochange(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 82 : bRet = NetBooingStatus(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 83 : bRet = C2CDirectSelect(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 84 : bRet = EditB2CStockType(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 85 : bRet = EditB2CType(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 86 : bRet = AddInventoryPalletDtl(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 87 : bRet = SysMakeFlowNo(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case 88 : bRet = AllPutBox(oXMLPara, oRootPara, oXMLRet, oRootRet)
+                Case Else : m_strErrorMsg = "OPType值无效(OPType=" & lOPType & ")"
+            End Select
+        Catch ex As Exception
+            bRet = False
+            m_strErrorMsg &= ex.Message
+            G_objService.Sys_WriteDebug("SvcSysOperate", "OPType=" & lOPType & "--" & ex.Message)
+        End Try
+        If oRootRet.SelectSingleNode("Result") Is Nothing Then GetXmlRetBase(oXMLRet, oRootRet, bRet, m_strErrorMsg)
+        oXMLRet.AppendChild(oRootRet)
+        Response.ContentType = "text/xml"
+        Response.Expires = 0
+        Response.Write(oXMLRet.OuterXml)
+        Response.End()
+    End Sub
+#End Region
+
+#Region "参数处理函数"
+    Private Function LoadBasePara(ByRef oXML As System.Xml.XmlDocument, ByRef oRoot As System.Xml.XmlElement) As Integer
+        On Error GoTo L0
+        Dim lOPType As Integer = -1
+        oXML.XmlResolver = Nothing
+        oXML.Load(Request.InputStream)
+        oRoot = oXML.SelectSingleNode("MethodPara")
+        If Not oRoot Is Nothing Then
+            Dim oNode As System.Xml.XmlNode = oRoot.SelectSingleNode("OPType")
+            If oNode IsNot Nothing Then lOPType = G_objService.SB_MyVal(oNode.InnerText)
+        End If
+        Return lOPType
+L0:
+        m_strErrorMsg &= ErrorToString()
+        Return -1
+    End Function
+
+    Private Function GetOtherPara(ByRef oXML As System.Xml.XmlDocument, ByRef oRoot As System.Xml.XmlElement, ByVal lParaIdx As Integer) As Object
+        Dim oNode As System.Xml.XmlNode = oRoot.SelectSingleNode("Para" & lParaIdx)
+        If Not oNode Is Nothing Then Return oNode.Attributes("Value").InnerText
+        Return ""
+    End Function
+
+    Private Sub GetXmlRetBase(ByRef oXML As System.Xml.XmlDocument, ByRef oRoot As System.Xml.XmlElement, ByVal bResult As Boolean, ByVal strShowError As String)
+        AddOneElem(oXML, oRoot, "Result", IIf(bResult, "1", "0"))
+        AddOneElem(oXML, oRoot, "ErrMsg", strShowError)
+    End Sub
+
+    Private Sub AddOneElem(ByRef oXML As System.Xml.XmlDocument, ByRef oRoot As System.Xml.XmlElement, ByVal strElemName As String, ByVal strValue As String)
+        Dim oNewElem As System.Xml.XmlElement = oXML.CreateElement(strElemName)
+        oNewElem.InnerText = strValue
+        oRoot.AppendChild(oNewElem)
+    End Sub
+#End Region
+
 #Region "Preloan"
     '货物自动配货
     Private Function LocationAutoAdd(ByRef oXMLPara As System.Xml.XmlDocument, ByRef oRootPara As System.Xml.XmlElement, ByRef oXMLRet As System.Xml.XmlDocument, ByRef oRootRet As System.Xml.XmlElement) As Boolean

@@ -11,6 +11,28 @@ Partial Public Class FMSSvccusbill
     Private lMainKey As Integer
     Public lType As Integer
     Private hbid As Integer
+
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oItem.SetService(G_objService)
+        lMainKey = m_lKeyID
+        lType = G_objService.SB_MyVal(Request("Type"))
+        If lMainKey > 0 AndAlso Not oItem.LoadFromDB(lMainKey) Then m_strErrorMsg = "Load Data Error!" & oItem.ErrorMessage
+        If Not IsPostBack Then ShowFrObj()
+    End Sub
+
+    '报关单明细:新增时挂在FatherKey报关单下
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        SaveToObj()
+        If lMainKey <= 0 Then
+            oItem.CusBillID = m_lFatherID
+            oItem.MakingDate = Now
+        End If
+        If Not oItem.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oItem.ErrorMessage
+        ElseIf lMainKey <= 0 Then
+            PageAfterSaveInit(oItem.CusDetailID)
+        End If
+    End Sub
     ''' <summary>
     ''' Pushes each field of oItem into its matching form control, one control per property; it
     ''' reads nothing back, so call it after oItem is loaded and before the page renders.

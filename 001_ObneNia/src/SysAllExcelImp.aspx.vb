@@ -27,6 +27,24 @@ Public Class SysAllExcelImp
     End Sub
 
 
+    '预览:按导入模板(MainKey)装载上传的Excel并检查,有效时才可保存
+    Private Sub BtnPreview_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnPreview.ServerClick
+        Session("G_DataTable") = Nothing
+        BtnSave.Visible = False
+        If Not oExcelImp.MakeLoadFile(0, m_lKeyID, SelectFile.PostedFile.InputStream) Then
+            m_strErrorMsg = oExcelImp.ErrorMessage
+            Exit Sub
+        End If
+        If oExcelImp.MakeCheckValid() Then
+            Session("G_DataTable") = oExcelImp.m_oDataEnd
+            BtnSave.Visible = True
+        Else
+            m_strErrorMsg = oExcelImp.ErrorMessage
+        End If
+        Ctllistview1.CaptionString = SubMakeHeader()
+        Ctllistview1.SetData(oExcelImp.m_oDataInit, False)
+    End Sub
+
     Private Sub BtnSave_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         Dim oDT As DataTable
         oDT = CType(Session("G_DataTable"), DataTable)

@@ -69,7 +69,7 @@ Partial Class SysDeskTopItemRec
             If oSysDeskTopItem.LoadFromDB(m_lKeyID) Then
                 SaveToObj()
                 If oSysDeskTopItem.SaveToDB Then
-                    ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.SysObjStatus_Saved
+                    ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_Saved
                 Else
                     m_strErrorMsg = "objStatus=" & Convert.ToString(oSysDeskTopItem.ObjStatus) & "Save Data Error!" & oSysDeskTopItem.ErrorMessage
                 End If

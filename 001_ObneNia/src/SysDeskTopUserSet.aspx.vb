@@ -8,7 +8,7 @@ Imports WelraVio.CustomControls
 Partial Class SysDeskTopUserSet
     Inherits SysPageBase
 
-    Public oEmployee As New MTEmployee
+    Public oEmployee As New Fennoza.AWSysPrevlige.MTEmployee
     Public lPreviligeID As Integer
 
     ''' <summary>

@@ -77,4 +77,18 @@ Partial Public Class SysExchRateRec
     Private Sub PrvChkForm()
 
     End Sub
+    Private Function DoSave() As Boolean
+        oExchRate.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oExchRate.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oExchRate.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oExchRate.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oExchRate.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oExchRate.ExchRateID)
+        Return True
+    End Function
 End Class

@@ -61,4 +61,18 @@ Partial Class SysFinanceRateRec
     Private Sub PrvChkForm()
 
     End Sub
+    Private Function DoSave() As Boolean
+        oAccountingRate.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oAccountingRate.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oAccountingRate.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oAccountingRate.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oAccountingRate.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oAccountingRate.AccountingRateID)
+        Return True
+    End Function
 End Class

@@ -123,7 +123,7 @@ Public Class SysFlowNoRec
                 bResult = oSysFlowNo.SaveToDB()
                 ' On success the view state is marked saved. On failure the message also carries
                 ' ObjStatus to help trace the object's state.
-                If bResult Then ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.ObjStatusSaved Else m_strErrorMsg = "objStatus=" & Convert.ToString(oSysFlowNo.ObjStatus) & "Save Data Error!" & oSysFlowNo.ErrorMessage
+                If bResult Then ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusSaved Else m_strErrorMsg = "objStatus=" & Convert.ToString(oSysFlowNo.ObjStatus) & "Save Data Error!" & oSysFlowNo.ErrorMessage
             Else
                 m_strErrorMsg = "Save Data But Load Error!" & oSysFlowNo.ErrorMessage & "Key=" & m_lKeyID
             End If

@@ -119,7 +119,7 @@ Public Class SysFrameRec
     ''' is searched as 'O''B'.
     ''' </summary>
     Public Function SubIsKeyExist(ByVal strMyFrameIndex As String) As Boolean
-        Dim objRs As _Recordset
+        Dim objRs As Recordset
         Dim strSQL As String
         strSQL = " select FrameIndex " & " from SysFrame" & " where " & " FrameIndex='" & Replace(strMyFrameIndex, "'", "''") & "'"
         objRs = G_objService.DB_ExecSelectSQL(strSQL, False)

@@ -18,7 +18,7 @@ Public Class SysPrvHardWareRec
     Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim lKey As Int32
-        Dim objStatus As SysConst.SysObjStatusConstants = SysConst.SysObjStatusConstants.SysObjStatusInit
+        Dim objStatus As CalvoBex.SysConst.SysObjStatusConstants = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusInit
 
 
         If Page.IsPostBack = False Then
@@ -37,7 +37,7 @@ Public Class SysPrvHardWareRec
                 ' Status becomes Load only after a successful load. That ViewState entry is what
                 ' DoSave later checks to decide whether anything is written.
                 If oHW.LoadFromDB(lKey) = True Then
-                    objStatus = SysConst.SysObjStatusConstants.SysObjStatusLoad
+                    objStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusLoad
 
                     ViewState("VS_ObjStatus") = objStatus
                     Call ShowFrObj()
@@ -97,7 +97,7 @@ Public Class SysPrvHardWareRec
 
                     If oHW.SaveToDB() = True Then
 
-                        ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.SysObjStatusLoad
+                        ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusLoad
                     Else
                         m_strErrorMsg = "objStatus=" & Convert.ToString(oHW.ObjStatus) & "Save Data Error!" & oHW.ErrorMessage
                     End If

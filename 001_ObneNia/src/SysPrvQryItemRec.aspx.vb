@@ -35,7 +35,7 @@ Partial Public Class SysPrvQryItemRec
                 SaveToObj()
                 bRet = oSysPreviligeItem.SaveToDB()
                 If (bRet = True) Then
-                    ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.SysObjStatus_Old
+                    ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_Old
                 Else
                     m_strErrorMsg = "objStatus=" + Convert.ToString(oSysPreviligeItem.ObjStatus) + "Save Data Error!" + oSysPreviligeItem.ErrorMessage
                 End If

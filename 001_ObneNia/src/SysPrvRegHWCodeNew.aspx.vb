@@ -60,7 +60,7 @@ Partial Public Class SysPrvRegHWCodeNew
                 Return
             End If
             oPrvHW.SetService(G_objService)
-            oPrvHW.ObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_New
+            oPrvHW.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_New
             oPrvHW.HWPersonNo = mtEmployeeNo.Value
             oPrvHW.HardWareCode = HWCode
             oPrvHW.MakingPersonNo = mtEmployeeNo.Value

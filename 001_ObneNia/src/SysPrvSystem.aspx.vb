@@ -5,7 +5,7 @@ Imports WelraVio
 Partial Public Class SysPrvSystem
     Inherits WelraVio.SysPageBase
     Dim lPrvFromIdx As Int32 = -1
-    Dim lPrvValue As SysConst.PrvFormOperatorConstants = SysConst.PrvFormOperatorConstants.AW_Form_PrvFull_Info
+    Dim lPrvValue As CalvoBex.SysConst.PrvFormOperatorConstants = CalvoBex.SysConst.PrvFormOperatorConstants.AW_Form_PrvFull_Info
     Public strAttSQL As String = ""
     Public lPrvID As Int32
     Private oPrv As New SysPrevilige

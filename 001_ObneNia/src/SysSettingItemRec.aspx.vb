@@ -85,4 +85,18 @@ Partial Public Class SysSettingItemRec
         oVoucher.ItemBankNo = mtItemBankNo.Value
         oVoucher.ItemACCFeeTypeNo = mtItemACCFeeTypeNo.Value
     End Sub
+    Private Function DoSave() As Boolean
+        oVoucher.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oVoucher.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oVoucher.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oVoucher.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oVoucher.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oVoucher.VoucherItemID)
+        Return True
+    End Function
 End Class

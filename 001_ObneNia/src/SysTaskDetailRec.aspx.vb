@@ -93,7 +93,7 @@ Public Class SysTaskDetailRec
                     oSysTaskDetail.Interval = CInt(nmInterval.Value)
                 End If
                 If oSysTaskDetail.SaveToDB() Then
-                    ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.objStatus_Loaded
+                    ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.objStatus_Loaded
                     PageAfterSaveInit(CStr(oSysTaskDetail.TaskDetailID), "")
                 Else
                     m_strErrorMsg = "objStatus=" & System.Convert.ToString(oSysTaskDetail.ObjStatus) & "Save Data Error!" & oSysTaskDetail.ErrorMessage
@@ -117,7 +117,7 @@ Public Class SysTaskDetailRec
                 oSysTaskDetail.Interval = CInt(nmInterval.Value)
             End If
             If oSysTaskDetail.SaveToDB() Then
-                ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.objStatus_Loaded
+                ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.objStatus_Loaded
                 ViewState("VS_IDKey") = oSysTaskDetail.TaskDetailID
                 ' A new record also keeps its generated ID in view state and passes the parent
                 ' task to PageAfterSaveInit as MyID.

@@ -73,7 +73,7 @@ Public Class SysTaskRec
             If oSysTask.LoadFromDB(m_lKeyID) Then
                 SaveToObj()
                 If oSysTask.SaveToDB() Then
-                    ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.objStatus_Loaded
+                    ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.objStatus_Loaded
                     PageAfterSaveInit(CStr(oSysTask.TaskID), "")
                 Else
                     m_strErrorMsg = "objStatus=" & System.Convert.ToString(oSysTask.ObjStatus) & "Save Data Error!" & oSysTask.ErrorMessage
@@ -86,7 +86,7 @@ Public Class SysTaskRec
             ' value is passed to PageAfterSaveInit.
             SaveToObj()
             If oSysTask.SaveToDB() Then
-                ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.objStatus_Loaded
+                ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.objStatus_Loaded
                 PageAfterSaveInit(CStr(oSysTask.TaskID), "")
             Else
                 m_strErrorMsg = "Save Data Error!" & oSysTask.ErrorMessage

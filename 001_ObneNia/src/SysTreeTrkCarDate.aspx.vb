@@ -57,4 +57,18 @@ Public Class SysTreeTrkCarDate
         Response.Write("<script>alert('Save Successfully!');G_DialogRefresh();G_DialogClose();</script>")
 
     End Sub
+    '所选车次(逗号分隔的ID)写入实际发车时间
+    Private Sub DoSave()
+        For Each strID As String In Split(strTrkCarBillID, ",")
+            If G_objService.SB_MyVal(strID) <= 0 Then Continue For
+            Dim oCmd As New ADODB.Command
+            oCmd.ActiveConnection = G_objService.DBConnection
+            oCmd.CommandText = "Update TrkCarBill Set CarActDepartDate=? Where TrkCarBillID=?"
+            oCmd.Parameters.Append(oCmd.CreateParameter("CarActDepartDate", ADODB.DataTypeEnum.adDate, , , dtCarActDepartDate.Value))
+            oCmd.Parameters.Append(oCmd.CreateParameter("TrkCarBillID", ADODB.DataTypeEnum.adInteger, , , CInt(G_objService.SB_MyVal(strID))))
+            oCmd.Execute()
+        Next
+        bOK = True
+        lOK = 1
+    End Sub
 End Class

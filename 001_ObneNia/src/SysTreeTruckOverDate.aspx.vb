@@ -50,4 +50,18 @@ Public Class SysTreeTruckOverDate
         DoSave()
         Response.Write("<script>alert('Save Successfully!');G_DialogRefresh();G_DialogClose();</script>")
     End Sub
+    '所选拖车单(逗号分隔的ID)写入完成时间
+    Private Sub DoSave()
+        For Each strID As String In Split(strTrukBillID, ",")
+            If G_objService.SB_MyVal(strID) <= 0 Then Continue For
+            Dim oCmd As New ADODB.Command
+            oCmd.ActiveConnection = G_objService.DBConnection
+            oCmd.CommandText = "Update SvcTruckBill Set OverDate=? Where TruckBillID=?"
+            oCmd.Parameters.Append(oCmd.CreateParameter("OverDate", ADODB.DataTypeEnum.adDate, , , dtCarActDepartDate.Value))
+            oCmd.Parameters.Append(oCmd.CreateParameter("TruckBillID", ADODB.DataTypeEnum.adInteger, , , CInt(G_objService.SB_MyVal(strID))))
+            oCmd.Execute()
+        Next
+        bOK = True
+        lOK = 1
+    End Sub
 End Class

@@ -60,7 +60,7 @@ Public Class SystemSetRec
             If oSystemSet.LoadFromDB(CInt(m_lKeyID)) = True Then
                 Call SaveToObj()
                 If oSystemSet.SaveToDB() = True Then '保存数据成功
-                    ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.SysObjStatusNormal '对象状态常态
+                    ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNormal '对象状态常态
                 Else
                     m_strErrorMsg = "objStatus=" & System.Convert.ToString(oSystemSet.ObjStatus) & "Save Data Error!" & oSystemSet.ErrorMessage
                 End If

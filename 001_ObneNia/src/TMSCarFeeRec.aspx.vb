@@ -48,6 +48,26 @@ Partial Public Class TMSCarFeeRec
 #End Region
 
 
+    '运单(TrkCarBillID)分摊费用:首次进入按传入的借贷方向与费用性质给出缺省值
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oFinFee.SetService(G_objService)
+        oTrkCarBill.SetService(G_objService)
+        lMainKey = m_lKeyID
+        lMyTrkCarBillID = G_objService.SB_MyVal(Request("TrkCarBillID"))
+        lCreditDebitType = G_objService.SB_MyVal(Request("CreditDebitType"))
+        lAccountType = G_objService.SB_MyVal(Request("AccountType"))
+        If Not IsPostBack Then
+            oFinFee.Obj_Acc.CreditDebitType = lCreditDebitType
+            oFinFee.Obj_Acc.AccountType = lAccountType
+            oFinFee.Obj_Acc.ExchangeRate = 1
+            oFinFee.Obj_Acc.MakingDate = Now
+            oFinFee.Obj_Acc.MakingPersonNo = G_objService.LG_GetParaStr(101)
+            oFinFee.Obj_Acc.DepartmentNo = G_objService.LG_GetParaStr(100)
+            ShowFrObj()
+            PrvCheck()
+        End If
+    End Sub
+
     Private Sub BtnSave_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         Dim lCurrencyType As Integer
         Dim dtExchangeDate As DateTime
@@ -142,7 +162,7 @@ Partial Public Class TMSCarFeeRec
                         '写入关单和调整运费记录
                         Me.oFinFee.SetService(Me.G_objService)
                         Me.oFinFee.ClearData()
-                        Me.oFinFee.ObjStatus = SysConst.SysObjStatusConstants.NewObj
+                        Me.oFinFee.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.NewObj
                         ' SaveToObj must run after ClearData and before the per-order assignments
                         ' below. Those assignments overwrite the credit/debit type SaveToObj
                         ' copied from the form, forcing it to 0.

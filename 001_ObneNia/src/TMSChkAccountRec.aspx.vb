@@ -67,6 +67,43 @@ Partial Public Class TMSChkAccountRec
         DoSave()
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oChk.SetService(G_objService)
+        lMainKey = m_lKeyID
+        MatchIndex = G_objService.SB_MyVal(Request("MatchIndex"))
+        If Not IsPostBack Then
+            If lMainKey > 0 Then
+                If oChk.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oChk.ErrorMessage
+            Else
+                oChk.MakingPersonNo = G_objService.LG_GetParaStr(101)
+                oChk.MakingDate = Now
+                oChk.DepartmentNo = G_objService.LG_GetParaStr(100)
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
+    '完成标志:对账单置为完成
+    Private Sub BtnFishFlag_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnFishFlag.ServerClick
+        If oChk.ChangeFinishFlag(lMainKey, 1) Then ShowFrObj() Else m_strErrorMsg = oChk.ErrorMessage
+    End Sub
+
+    Private Function DoSave() As Boolean
+        If lMainKey > 0 AndAlso Not oChk.LoadFromDB(lMainKey) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oChk.ErrorMessage
+            Return False
+        End If
+        SaveToObj()
+        If oChk.CheckNoteFlowCode = "" Then oChk.CheckNoteFlowCode = oChk.FlowNo(oChk.CheckNoteType)
+        If Not oChk.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oChk.ErrorMessage
+            Return False
+        End If
+        If lMainKey <= 0 Then PageAfterSaveInit(oChk.CheckNoteID)
+        Return True
+    End Function
+
     ''' <summary>
     ''' Copies oChk into the controls field by field, so each control shows exactly what the object
     ''' holds. The two check-period dates are set last.

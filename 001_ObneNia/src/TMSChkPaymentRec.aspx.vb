@@ -83,4 +83,18 @@ Partial Public Class TMSChkPaymentRec
         '同时将“逻辑单元”定义在基础层。这样客户端就可以调用同一实体的“逻辑单元”。
         '客户端下单前可以先做“逻辑单元”的检查！
     End Sub
+    Private Function DoSave() As Boolean
+        oChk.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oChk.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oChk.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oChk.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oChk.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oChk.CheckNoteID)
+        Return True
+    End Function
 End Class

@@ -23,7 +23,7 @@ Public Class TMSCopyFeeRec
 
 #End Region
     Public oFinFee As New FinFee
-    Dim oOBill As New SvcCBWholeBill
+    Dim oOBill As New DorneZo.SvcCBWholeBill
     Dim lOrderBillID As Integer
     Dim lCreditDebitType As Integer
     Dim lAccountType As Integer
@@ -90,7 +90,7 @@ Public Class TMSCopyFeeRec
 
         Me.oFinFee.SetService(Me.G_objService)
         Me.oFinFee.ClearData()
-        Me.oFinFee.ObjStatus = SysConst.SysObjStatusConstants.S_INSERT
+        Me.oFinFee.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.S_INSERT
         Call Me.SaveToObj()                                                     '类赋值
         Me.oFinFee.Obj_Fee.OrderBillID = lOrderBillID                                                   '运单ID
         Me.oFinFee.Obj_Acc.OrderBillID = lOrderBillID                                                   '运单ID

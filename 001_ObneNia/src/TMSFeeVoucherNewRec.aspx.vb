@@ -133,4 +133,27 @@ Partial Public Class TMSFeeVoucherNewRec
     End Sub
 
 
+    Private Function DoSave() As Boolean
+        oVoucher.SetService(G_objService)
+        If m_lKeyID > 0 AndAlso Not oVoucher.LoadFromDB(m_lKeyID) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oVoucher.ErrorMessage & "Key=" & m_lKeyID
+            Return False
+        End If
+        SaveToObj()
+        If Not oVoucher.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oVoucher.ErrorMessage
+            Return False
+        End If
+        If m_lKeyID <= 0 Then PageAfterSaveInit(oVoucher.VoucherID)
+        Return True
+    End Function
+
+    Private Function DoOK() As Boolean
+        If oVoucher.SetVoucherConfirm(m_lKeyID) Then
+            ShowFrObj()
+            Return True
+        End If
+        m_strErrorMsg = oVoucher.ErrorMessage
+        Return False
+    End Function
 End Class

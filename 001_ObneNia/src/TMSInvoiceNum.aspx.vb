@@ -33,6 +33,12 @@ Partial Public Class TMSInvoiceNum
     ''' </summary>
     Dim oInvo As SvcInvoice = New SvcInvoice()
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oInvo.SetService(G_objService)
+        lInvoiceID = m_lKeyID
+        If Not IsPostBack AndAlso oInvo.LoadFromDB(lInvoiceID) Then txtAccountCode.Value = oInvo.AccountCode
+    End Sub
+
     Private Sub BtnSave_ServerClick(sender As Object, e As EventArgs) Handles BtnSave.ServerClick
         Dim ni As Integer = 0
         Dim n2 As Integer = 0

@@ -273,4 +273,40 @@ Public Class TMSLoadingOver
     End Sub
 
 
+    '' 签收
+    Private Sub MakeSign()
+        SubMakeNodeStatus(50, 85, 6, "CarActArrDate", "签收成功！")
+    End Sub
+
+    '' 完成
+    Private Sub MakeCarry()
+        SubMakeNodeStatus(85, 215, 7, "CarOverDate", "完成成功！")
+    End Sub
+
+    '所选车单由状态lFrom改为lTo: 订单状态, 第lNode节点和日期字段strDateField取所选日期
+    Private Sub SubMakeNodeStatus(ByVal lFrom As Integer, ByVal lTo As Integer, ByVal lNode As Integer, ByVal strDateField As String, ByVal strOKMsg As String)
+        Dim oCarBillStatus As New Fennoza.AWTruckMain.TrkCarBill_Status
+        oCarBillStatus.SetService(G_objService)
+        For Each strID As String In Split(strMyTrkCarBillID, ",")
+            Dim lCarBillID As Integer = CInt(G_objService.SB_MyVal(strID))
+            If lCarBillID <= 0 OrElse Not oTrkCarBill.LoadFromDB(lCarBillID) Then
+                m_strErrorMsg = "找不到订单信息Key=" & strID
+            ElseIf oTrkCarBill.CarBillStatus <> lFrom Then
+                m_strErrorMsg = "状态不符，无法保存"
+            Else
+                oCarBillStatus.UpDateOrderStatus(lCarBillID, lTo)
+                oOBLNode.MakeEachSave(-1, lCarBillID, lNode, dtOrderNode3Date.Value, "")
+                Dim oCmd As New ADODB.Command
+                oCmd.ActiveConnection = G_objService.DBConnection
+                oCmd.CommandText = "Update TrkCarBill Set CarBillStatus=?," & strDateField & "=? Where TrkCarBillID=?"
+                oCmd.Parameters.Append(oCmd.CreateParameter("CarBillStatus", ADODB.DataTypeEnum.adInteger, , , lTo))
+                oCmd.Parameters.Append(oCmd.CreateParameter(strDateField, ADODB.DataTypeEnum.adDate, , , dtOrderNode3Date.Value))
+                oCmd.Parameters.Append(oCmd.CreateParameter("TrkCarBillID", ADODB.DataTypeEnum.adInteger, , , lCarBillID))
+                oCmd.Execute()
+                m_strErrorMsg = strOKMsg
+            End If
+        Next
+        lok = 1
+    End Sub
+
 End Class

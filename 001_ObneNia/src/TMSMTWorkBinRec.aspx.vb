@@ -16,7 +16,7 @@ Partial Public Class TMSMTWorkBinRec
     ''' Header business object. ShowFrObj copies it to the form and SaveToObj copies the form back,
     ''' so both must list the same fields.
     ''' </summary>
-    Public oContainertype As New MTContainerType
+    Public oContainertype As New AWSvcMain.MTContainerType
     ''' <summary>
     ''' Holds one material-to-container row, which SaveEditGridData fills from a single grid row
     ''' before saving.

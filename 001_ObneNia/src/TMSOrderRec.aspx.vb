@@ -53,6 +53,32 @@ Partial Public Class TMSOrderRec
     ''' paths copy the controls with SaveToObj, resolve CusAgentNo with MakeFeetemplate, and only
     ''' then call SaveToDB, so the fee template is taken from the posted values.
     ''' </summary>
+    '受理(提交):订单状态改为受理,并记录跟踪
+    Private Sub BtnCommit_ServerClick(sender As Object, e As EventArgs) Handles BtnCommit.ServerClick
+        oOBL.SetService(G_objService)
+        oTrkTrace.SetService(G_objService)
+        If oOBL.MakeStatusCommit(Me.m_lKeyID, oTrkTrace) Then
+            Me.m_strErrorMsg = "受理成功"
+        Else
+            Me.m_strErrorMsg = oOBL.ErrorMessage
+        End If
+    End Sub
+
+    '推送:按运单推送的做法经接口推送订单
+    Private Sub BtnOrderPush_ServerClick(sender As Object, e As EventArgs) Handles BtnOrderPush.ServerClick
+        Dim EDIIf As New Fennoza.SysInterface.EDIInterface
+        Dim EDIReceiveMsg As New Fennoza.SysInterface.EDIReceive
+        Dim EDIResultMsg As New Fennoza.SysInterface.EDIResult
+        EDIIf.SetService(G_objService)
+        EDIReceiveMsg.Method = "TMS.SetOrderbill"
+        EDIReceiveMsg.KeyID = Me.m_lKeyID
+        If EDIIf.EDIExecMethod(EDIReceiveMsg, EDIResultMsg) Then
+            Me.m_strErrorMsg = "推送成功！"
+        Else
+            Me.m_strErrorMsg = "推送失败，" & EDIResultMsg.ErrorMessage
+        End If
+    End Sub
+
     Private Sub BtnSave_ServerClick(sender As Object, e As EventArgs) Handles BtnSave.ServerClick
         ''保存的时候要区别主从字段！！
         If Me.m_lKeyID > 0 Then
@@ -92,7 +118,7 @@ Partial Public Class TMSOrderRec
                     End If
                     ' Records in ViewState that the object now matches the database. This is set
                     ' only on success.
-                    Me.ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.FromDB
+                    Me.ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.FromDB
                 Else
                     ' ObjStatus is included in the message so it shows which save state the object
                     ' was in when the save failed.
@@ -476,6 +502,17 @@ Partial Public Class TMSOrderRec
     ''' it takes the first fee group with CreditDebitType 1 and FeeGroupType 3 whose non-empty
     ''' LinerNo equals the mtNotifier2 value, for the sub-customer.
     ''' </summary>
+    '新订单生成一行货物(件数、重量取自订单)
+    Private Sub MakeTrkCargoItem(ByVal lOrderBillID As Integer)
+        oTrkCargoItem.SetService(G_objService)
+        oTrkCargoItem.OrderBillID = lOrderBillID
+        oTrkCargoItem.CargoItemQty = Me.nmCargoItemQty.Value
+        oTrkCargoItem.CargoItemWT = Me.nmCargoItemWT.Value
+        oTrkCargoItem.MakingDate = Now()
+        oTrkCargoItem.MakingPersonNo = G_objService.LG_GetParaStr(101)
+        If Not oTrkCargoItem.SaveToDB() Then Me.m_strErrorMsg = oTrkCargoItem.ErrorMessage
+    End Sub
+
     Private Sub MakeFeetemplate()
 
         '费用模板自动匹配

@@ -43,6 +43,15 @@ Partial Public Class TMSOrderStatusType2
         BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
         BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
     End Sub
+    '保存节点标志:按订单重新装载节点后写回
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        Dim tb As System.Data.DataTable = G_objService.DB_ExecSelectSQLTable("select OrderNodeID from SvcOrderNode where OrderBillID=" + CStr(Me.lMainKey), False)
+        If tb.Rows.Count > 0 AndAlso Me.oNode.LoadFromDB(CInt(tb.Rows(0)("OrderNodeID"))) Then
+            SaveToObj()
+            If Me.oNode.SaveToDB() Then Exit Sub
+        End If
+        m_strErrorMsg = "Save Data Error!" & Me.oNode.ErrorMessage
+    End Sub
     Private Sub ShowFrObj()
         Me.ctOrderNode1Flag.Value = Me.oNode.OrderNode1Flag
         Me.ctOrderNode2Flag.Value = Me.oNode.OrderNode2Flag

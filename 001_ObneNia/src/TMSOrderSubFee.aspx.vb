@@ -43,6 +43,24 @@ Partial Public Class TMSOrderSubFee : Inherits SysPageBase
     ''' again. Otherwise a new fee is built from the linked document IDs in the request and then
     ''' from the form values. Errors go into m_strErrorMsg and no exception is raised here.
     ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oFee.SetService(G_objService)
+        If m_lKeyID > 0 Then
+            If Not oFee.LoadFromDB(m_lKeyID) Then m_strErrorMsg = "Load Data Error!" & oFee.ErrorMessage
+        ElseIf Not IsPostBack Then
+            SubSetAllID(oFee)
+            SubSetDefValue(oFee)
+            oFee.ExchangeRate = 1
+            oFee.MakingDate = Now
+            oFee.MakingPersonNo = G_objService.LG_GetParaStr(101)
+            oFee.DepartmentNo = G_objService.LG_GetParaStr(100)
+        End If
+        If Not IsPostBack Then
+            ShowFrObj()
+            PrvCheck()
+        End If
+    End Sub
+
     Private Sub BtnSave_ServerClick(sender As Object, e As System.EventArgs) Handles BtnSave.ServerClick
         If m_lKeyID > 0 Then
             ' If the reload fails, nothing is copied or saved, and the message records the key

@@ -33,7 +33,7 @@ Public Class TMSABarCodeList
         strCaption = "码位序号[1000/2],位数[1000/2],起始位[1400/2],代表意义[1800/2],说明[6000/2],是否自动编号[13000/2]"
         Ctllistview1.CaptionString = strCaption
         Dim dt As DataTable = getData()
-        Ctllistview1.SetData(dt)
+        Ctllistview1.SetData(dt, False)
         Ctllistview1.DoNewUpdate = 768
 
     End Sub

@@ -62,7 +62,7 @@ Partial Public Class TMSTransCompany
             oOBLNode.OrderNode1PersonNo = G_objService.LG_GetParaStr(SysConst.SessionPara.ePARA_MakingPerson)
             oOBLNode.OrderNode1Date = Now()
             oOBLNode.SaveToDB()
-            oTrkCarBill.SubMakeCarBillStatusChg(oTrkCarBill.TrkCarBillID, TMSCar.SysConst.TMSCarBillStatus.eCarBillStatus_Sent, Now(), False)
+            oTrkCarBill.SubMakeCarBillStatusChg(oTrkCarBill.TrkCarBillID, SysConst.TMSCarBillStatus.eCarBillStatus_Sent, Now(), False)
 
             lNewCarBillID = G_objService.SB_MyVal(oTrkCarBill.TrkCarBillID)
         End If
@@ -156,5 +156,8 @@ Partial Public Class TMSTransCompany
 
         End If
 
+    End Sub
+    Private Sub SaveToObj()
+        oTrkCarBill.TruckCarrierNo = mtTruckCarrierNo.Value
     End Sub
 End Class

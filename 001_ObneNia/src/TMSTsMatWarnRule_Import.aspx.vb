@@ -20,8 +20,13 @@ Partial Public Class TMSTsMatWarnRule_Import
     Protected WithEvents BtnSave As Global.System.Web.UI.HtmlControls.HtmlInputButton
     Protected WithEvents Ctllistview1 As Global.WelraVio.CustomControls.CtlListViewMy
 
-    Dim oMT As New MTFeeGroup
+    Dim oMT As New AWSvcMain.MTFeeGroup
     Dim oTsInPutFee As New TsInputFee
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oMT.SetService(G_objService)
+        oTsInPutFee.SetService(G_objService)
+        Ctllistview1.DoNewUpdate = 512
+    End Sub
     Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As EventArgs) Handles BtnSave.ServerClick
 
         ' Only an empty client file name is rejected here. Content is not checked until NPOI opens
@@ -218,5 +223,45 @@ Partial Public Class TMSTsMatWarnRule_Import
             Next
         Next
         Return dtSql
+    End Function
+    '导入的每一行存为费用模板(按名称找到的MTFeeGroup)的一条费用(TsInputFee); 每行的错误写入最后的错误消息列
+    Private Function SaveToDB(ByVal dt As DataTable) As DataTable
+        dt.Columns.Add("ErrMsg", GetType(String))
+        For Each dr As DataRow In dt.Rows
+            Dim strGroupNo As String = SubGetNo("Select FeeGroupNo From MTFeeGroup Where FeeGroupNameC=?", dr("FeeFroupName"))
+            Dim strFeeTypeNo As String = SubGetNo("Select FeeTypeNo From MTFeeType Where FeeTypeNameC=?", dr("FeeName"))
+            If strGroupNo.Length = 0 Then
+                dr("ErrMsg") = "费用模板不存在"
+            ElseIf strFeeTypeNo.Length = 0 Then
+                dr("ErrMsg") = "费用类型不存在"
+            Else
+                Dim oFee As New TsInputFee
+                oFee.SetService(G_objService)
+                oFee.FeeGroupNo = strGroupNo
+                oFee.FeeTypeNo = strFeeTypeNo
+                oFee.CreditDebitType = IIf(G_objService.SB_MyTrim(dr("Cash")) = "付", 1, 0)
+                oFee.UnitPrice = G_objService.SB_MyVal(dr("UnitPrice"))
+                oFee.UnitPrice1 = G_objService.SB_MyVal(dr("UnitPriceS"))
+                oFee.MinFee = G_objService.SB_MyVal(dr("MinMoney"))
+                oFee.StkFromDayCount = G_objService.SB_MyVal(dr("TheScopeS"))
+                oFee.StkToDayCount = G_objService.SB_MyVal(dr("TheScopeE"))
+                oFee.CarType = G_objService.SB_MyTrim(dr("CarType"))
+                oFee.DepartmentNo = G_objService.SB_MyTrim(dr("Depament"))
+                oFee.ProfitCenterNo = G_objService.SB_MyTrim(dr("ProfitCenter"))
+                oFee.DefObjectNo = G_objService.SB_MyTrim(dr("FeeObject"))
+                oFee.ValidFlag = 1
+                dr("ErrMsg") = IIf(oFee.SaveToDB(), "", oFee.ErrorMessage)
+            End If
+        Next
+        Return dt
+    End Function
+    Private Function SubGetNo(ByVal strSQL As String, ByVal oName As Object) As String
+        Dim oCmd As New ADODB.Command
+        oCmd.ActiveConnection = G_objService.DBConnection
+        oCmd.CommandText = strSQL
+        oCmd.Parameters.Append(oCmd.CreateParameter("Name", ADODB.DataTypeEnum.adVarWChar, , 500, G_objService.SB_MyTrim(oName)))
+        Dim rs As ADODB.Recordset = oCmd.Execute()
+        If rs.EOF Then Return ""
+        Return G_objService.SB_MyTrim(rs.Fields(0).Value)
     End Function
 End Class

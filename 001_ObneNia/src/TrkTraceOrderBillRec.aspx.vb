@@ -8,7 +8,7 @@ Imports Fennoza.AWTruckMain
 Partial Class TrkTraceOrderBillRec
     Inherits WelraVio.SysPageBase
 
-    Public oTrkTrace As New TrkTrace
+    Public oTrkTrace As New AWTruckMain.TrkTrace
     Public oOBL As New TrkOrderBill
     Public strKey, lOBLID, lType As String
 
@@ -18,6 +18,36 @@ Partial Class TrkTraceOrderBillRec
     ''' </summary>
     Public Sub New()
         AddHandler Load, AddressOf Page_Load
+    End Sub
+
+    '订单轨迹:MainKey为轨迹ID,新增时挂在FatherKey订单下
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oTrkTrace.SetService(G_objService)
+        oOBL.SetService(G_objService)
+        strKey = m_lKeyID
+        lOBLID = m_lFatherID
+        lType = G_objService.SB_MyTrim(Request("Type"))
+        If m_lKeyID > 0 Then
+            If oTrkTrace.LoadFromDB(m_lKeyID) Then lOBLID = oTrkTrace.OrderBillID Else m_strErrorMsg = "Load Data Error!" & oTrkTrace.ErrorMessage
+        Else
+            oTrkTrace.MakingDate = Now
+            oTrkTrace.ShowDate = Now
+            oTrkTrace.MakingPersonNo = G_objService.LG_GetParaStr(101)
+        End If
+        If Not IsPostBack Then
+            If oOBL.LoadFromDB(CInt(lOBLID)) Then txtOrderBillCode.Value = oOBL.Obj_OrderBill.OrderBillCode
+            ShowFrObj()
+        End If
+    End Sub
+
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        SaveToObj()
+        oTrkTrace.OrderBillID = CInt(lOBLID)
+        If Not oTrkTrace.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oTrkTrace.ErrorMessage
+        ElseIf m_lKeyID <= 0 Then
+            PageAfterSaveInit(oTrkTrace.TrkTraceID)
+        End If
     End Sub
 
     ''' <summary>

@@ -177,4 +177,18 @@ Partial Public Class TsDangerRec
 
     End Sub
 
+    Private Function DoSave() As Boolean
+        oTdg.SetService(G_objService)
+        If m_strKeyNo.Length > 0 AndAlso Not oTdg.LoadFromDB(m_strKeyNo) Then
+            m_strErrorMsg = "Save Data But Load Error!" & oTdg.ErrorMessage & "Key=" & m_strKeyNo
+            Return False
+        End If
+        SaveToObj()
+        If Not oTdg.SaveToDB() Then
+            m_strErrorMsg = "Save Data Error!" & oTdg.ErrorMessage
+            Return False
+        End If
+        If m_strKeyNo.Length = 0 Then PageAfterSaveInit(oTdg.UnIndex)
+        Return True
+    End Function
 End Class

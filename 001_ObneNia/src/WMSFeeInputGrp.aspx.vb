@@ -151,6 +151,31 @@ Partial Public Class WMSFeeInputGrp
     ''' non-numeric value leaves that fee field untouched, so values already on oFee are never
     ''' overwritten by them.
     ''' </summary>
+    '保存:表格中有费用代码的每一行新增为本单费用
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        Dim oFee As AWSvcMain.SvcOrderFee
+        Dim lCol As Integer
+        lOK = 1
+        For lRow As Integer = 0 To CtlGridEdit1.Rows - 1
+            If G_objService.SB_MyTrim(CtlGridEdit1.CellData(lRow, CtlGridEdit1.CvtColNameToIdx("FeeTypeNo"))).Length > 0 Then
+                oFee = New AWSvcMain.SvcOrderFee
+                oFee.SetService(G_objService)
+                oFee.OrderBillID = lOrderBillID
+                SubSetAllID(oFee)
+                For Each strField As String In New String() {"FeeTypeNo", "FeeObjectNo", "FeeNote", "ClassNo", "CreditDebitType", "AccountType", "CurrencyType", "FeePayType", "UnitType", "Unit", "UnitPrice", "FeeAmount", "TaxAmount"}
+                    lCol = CtlGridEdit1.CvtColNameToIdx(strField)
+                    If lCol >= 0 Then CallByName(oFee, strField, CallType.Let, IIf(strField Like "Fee[TON]*" Or strField = "ClassNo", G_objService.SB_MyTrim(CtlGridEdit1.CellData(lRow, lCol)), G_objService.SB_MyVal(CtlGridEdit1.CellData(lRow, lCol))))
+                Next
+                oFee.MakingDate = Now
+                oFee.MakingPersonNo = G_objService.LG_GetParaStr(101)
+                If Not oFee.SaveToDB() Then
+                    lOK = 0
+                    m_strErrorMsg &= oFee.ErrorMessage
+                End If
+            End If
+        Next
+    End Sub
+
     Private Sub SubSetAllID(ByVal oFee As AWSvcMain.SvcOrderFee)
         If G_objService.SB_MyVal(Request("HBillID")) > 0 Then oFee.HBillID = G_objService.SB_MyVal(Request("HBillID"))
         If G_objService.SB_MyVal(Request("ConBillID")) > 0 Then oFee.ConBillID = G_objService.SB_MyVal(Request("ConBillID"))

@@ -46,7 +46,7 @@ Partial Public Class WMSInItemRec
         End If
 
         Dim lMainID As Integer
-        Dim oObjState As SysConst.SysObjStatusConstants
+        Dim oObjState As CalvoBex.SysConst.SysObjStatusConstants
         oObjState = SysObjStatusConstants.vbObjInit
         If oWMSInItem.LoadFromDB(m_lKeyID) Then
             If oWMSInItem.InItemQty - oWMSInItem.InItemOutQty = 0 Then
@@ -118,7 +118,7 @@ Partial Public Class WMSInItemRec
         DoNew()
     End Sub
     Private Function DoSave() As Boolean
-        Dim oSaveState As SysConst.SysObjStatusConstants
+        Dim oSaveState As CalvoBex.SysConst.SysObjStatusConstants
         Dim lTempID As Integer
         Dim sTempID As String
         oSaveState = G_GetFormObjStatus(Me.ViewState("VS_ObjStatus"))

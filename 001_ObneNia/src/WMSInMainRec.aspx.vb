@@ -209,7 +209,7 @@ Public Class WMSInMainRec
             If oInMain.LoadFromDB(m_lKeyID) Then
                 SaveToObj()
                 If oInMain.SaveToDB(-1) Then
-                    ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.Edited
+                    ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.Edited
                     PageAfterSaveInit(CStr(oInMain.InMainID), "", 0)
                 Else
                     ' The error text starts with the object's ObjStatus as an integer,
@@ -224,7 +224,7 @@ Public Class WMSInMainRec
             ' and the bill IDs come from the request values.
             SaveToObj()
             If oInMain.SaveToDB(-1) Then
-                ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.Edited
+                ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.Edited
                 PageAfterSaveInit(CStr(oInMain.InMainID), "", 0)
             Else
                 m_strErrorMsg = "Save Data Error!" + oInMain.ErrorMessage

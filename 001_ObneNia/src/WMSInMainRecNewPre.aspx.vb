@@ -81,7 +81,7 @@ Partial Public Class WMSInMainRecNewPre
                     ' Only objects flagged as new are tied to the freshly saved header and to the
                     ' request's order. An object loaded from the database keeps the InMainID and
                     ' OrderBillID it was stored with.
-                    If oDelItem.ObjStatus = SysConst.SysObjStatusConstants.ObjStatusNew Then
+                    If oDelItem.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusNew Then
                         '新添加的明晶
                         oDelItem.InMainID = oInMain.InMainID
                         oDelItem.OrderBillID = lOrderBillID

@@ -87,8 +87,8 @@ Public Class WMSInPreItemQuickGroup
         G_objService.Sys_WriteDebug("CtlGridEdit1.Rows", CtlGridEdit1.Rows)
         For i = 0 To CtlGridEdit1.Rows - 1
 
-            If G_objService.SB_MyVal(CtlGridEdit1(i, 0)) > 0 Then '更新数据
-                objInPreItem.LoadFromDB(CtlGridEdit1(i, 0))
+            If G_objService.SB_MyVal(CtlGridEdit1.CellData(i, 0)) > 0 Then '更新数据
+                objInPreItem.LoadFromDB(CtlGridEdit1.CellData(i, 0))
             Else
 
                 objInPreItem.ClearData(False)
@@ -107,11 +107,11 @@ Public Class WMSInPreItemQuickGroup
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemCargoModel") >= 0 Then
-                objInPreItem.InPreItemCargoModel = CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemCargoModel"))
+                objInPreItem.InPreItemCargoModel = CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemCargoModel"))
             End If
             If CtlGridEdit1.CvtColNameToIdx("InPreItemCargoNo") >= 0 Then
-                objInPreItem.InPreItemCargoNo = CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemCargoNo"))
-                rs = G_objService.DB_ExecSelectSQL("SELECT * FROM MTMaterial where MaterialNo='" & Replace(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemCargoNo")) & "", "'", "''") & "' ", False)
+                objInPreItem.InPreItemCargoNo = CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemCargoNo"))
+                rs = G_objService.DB_ExecSelectSQL("SELECT * FROM MTMaterial where MaterialNo='" & Replace(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemCargoNo")) & "", "'", "''") & "' ", False)
                 If Not rs.EOF Then
                     objInPreItem.InPreItemCargoName = G_objService.SB_MyTrim(rs.Fields("MaterialNameC").Value)
                 End If
@@ -119,127 +119,127 @@ Public Class WMSInPreItemQuickGroup
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemQty") >= 0 Then
-                objInPreItem.InPreItemQty = G_objService.SB_MyVal(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemQty")))
+                objInPreItem.InPreItemQty = G_objService.SB_MyVal(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemQty")))
             End If
 
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemDesc") >= 0 Then
-                objInPreItem.InPreItemDesc = (CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemDesc")))
+                objInPreItem.InPreItemDesc = (CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemDesc")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemLength") >= 0 Then
-                objInPreItem.InPreItemLength = G_objService.SB_MyVal(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemLength")))
+                objInPreItem.InPreItemLength = G_objService.SB_MyVal(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemLength")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemWidth") >= 0 Then
-                objInPreItem.InPreItemWidth = G_objService.SB_MyVal(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemWidth")))
+                objInPreItem.InPreItemWidth = G_objService.SB_MyVal(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemWidth")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemHeight") >= 0 Then
-                objInPreItem.InPreItemHeight = G_objService.SB_MyVal(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemHeight")))
+                objInPreItem.InPreItemHeight = G_objService.SB_MyVal(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemHeight")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemVolumn") >= 0 Then
-                objInPreItem.InPreItemVolumn = G_objService.SB_MyVal(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemVolumn")))
+                objInPreItem.InPreItemVolumn = G_objService.SB_MyVal(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemVolumn")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemNetWt") >= 0 Then
-                objInPreItem.InPreItemNetWt = G_objService.SB_MyVal(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemNetWt")))
+                objInPreItem.InPreItemNetWt = G_objService.SB_MyVal(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemNetWt")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemWeight") >= 0 Then
-                objInPreItem.InPreItemWeight = G_objService.SB_MyVal(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemWeight")))
+                objInPreItem.InPreItemWeight = G_objService.SB_MyVal(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemWeight")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemTolWt") >= 0 Then
-                objInPreItem.InPreItemTolWt = G_objService.SB_MyVal(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemTolWt")))
+                objInPreItem.InPreItemTolWt = G_objService.SB_MyVal(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemTolWt")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemTolVol") >= 0 Then
-                objInPreItem.InPreItemTolVol = G_objService.SB_MyVal(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemTolVol")))
+                objInPreItem.InPreItemTolVol = G_objService.SB_MyVal(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemTolVol")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPrePackageID") >= 0 Then
-                objInPreItem.InPrePackageID = G_objService.SB_MyVal(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPrePackageID")))
+                objInPreItem.InPrePackageID = G_objService.SB_MyVal(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPrePackageID")))
             End If
             If CtlGridEdit1.CvtColNameToIdx("InPrePackageQty") >= 0 Then
-                objInPreItem.InPrePackageQty = G_objService.SB_MyVal(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPrePackageQty")))
+                objInPreItem.InPrePackageQty = G_objService.SB_MyVal(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPrePackageQty")))
             End If
             
             If CtlGridEdit1.CvtColNameToIdx("InPreQtyPerPackage") >= 0 Then
-                objInPreItem.InPreQtyPerPackage = G_objService.SB_MyVal(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreQtyPerPackage")))
+                objInPreItem.InPreQtyPerPackage = G_objService.SB_MyVal(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreQtyPerPackage")))
             End If
             
             If CtlGridEdit1.CvtColNameToIdx("InPreItemColor") >= 0 Then
-                objInPreItem.InPreItemColor = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemColor")))
+                objInPreItem.InPreItemColor = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemColor")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemCode") >= 0 Then
-                objInPreItem.InPreItemCode = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemCode")))
+                objInPreItem.InPreItemCode = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemCode")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemPri") >= 0 Then
-                objInPreItem.InPreItemPri = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemPri")))
+                objInPreItem.InPreItemPri = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemPri")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemAmount") >= 0 Then
-                objInPreItem.InPreItemAmount = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemAmount")))
+                objInPreItem.InPreItemAmount = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemAmount")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemNote") >= 0 Then
-                objInPreItem.InPreItemNote = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemNote")))
+                objInPreItem.InPreItemNote = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemNote")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemHSCode") >= 0 Then
-                objInPreItem.InPreItemHSCode = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemHSCode")))
+                objInPreItem.InPreItemHSCode = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemHSCode")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("LocationNote") >= 0 Then
-                objInPreItem.LocationNote = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("LocationNote")))
+                objInPreItem.LocationNote = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("LocationNote")))
             End If
             If CtlGridEdit1.CvtColNameToIdx("InPreItemCodeNo") >= 0 Then
-                objInPreItem.InPreItemCodeNo = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemCodeNo")))
+                objInPreItem.InPreItemCodeNo = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemCodeNo")))
             End If
             If CtlGridEdit1.CvtColNameToIdx("InPreItemStyleNo") >= 0 Then
-                objInPreItem.InPreItemStyleNo = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemStyleNo")))
+                objInPreItem.InPreItemStyleNo = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemStyleNo")))
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("ProductionDate") >= 0 Then
-                objInPreItem.ProductionDate = G_objService.DB_MyDate(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("ProductionDate")))
+                objInPreItem.ProductionDate = G_objService.DB_MyDate(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("ProductionDate")))
                 If objInPreItem.ProductionDate = CDate("1900-01-01") Then
                     objInPreItem.ProductionDate = Now()
                 End If
             End If
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemStatus") >= 0 Then
-                objInPreItem.InPreItemStatus = G_objService.SB_MyVal(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemStatus")))
+                objInPreItem.InPreItemStatus = G_objService.SB_MyVal(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemStatus")))
             End If
 
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemDesc") >= 0 Then
-                objInPreItem.InPreItemDesc = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemDesc")))
+                objInPreItem.InPreItemDesc = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemDesc")))
             End If
             If CtlGridEdit1.CvtColNameToIdx("InPrePCSPerPallet") >= 0 Then
-                objInPreItem.InPrePCSPerPallet = G_objService.SB_MyVal(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPrePCSPerPallet")))
+                objInPreItem.InPrePCSPerPallet = G_objService.SB_MyVal(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPrePCSPerPallet")))
 
             End If
             If CtlGridEdit1.CvtColNameToIdx("PackageName") >= 0 Then
-                objInPreItem.PackageName = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("PackageName")))
+                objInPreItem.PackageName = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("PackageName")))
             End If
             If CtlGridEdit1.CvtColNameToIdx("InPreItemMatch1No") >= 0 Then
-                objInPreItem.InPreItemMatch1No = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemMatch1No")))
+                objInPreItem.InPreItemMatch1No = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemMatch1No")))
             End If
             If CtlGridEdit1.CvtColNameToIdx("InPreItemMatch2No") >= 0 Then
-                objInPreItem.InPreItemMatch2No = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemMatch2No")))
+                objInPreItem.InPreItemMatch2No = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemMatch2No")))
             End If
             If CtlGridEdit1.CvtColNameToIdx("InPreItemMatch3No") >= 0 Then
-                objInPreItem.InPreItemMatch3No = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemMatch3No")))
+                objInPreItem.InPreItemMatch3No = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemMatch3No")))
             End If
             If CtlGridEdit1.CvtColNameToIdx("InPreItemMatch4No") >= 0 Then
-                objInPreItem.InPreItemMatch4No = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemMatch4No")))
+                objInPreItem.InPreItemMatch4No = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemMatch4No")))
             End If
             If CtlGridEdit1.CvtColNameToIdx("InPreItemMatch5No") >= 0 Then
-                objInPreItem.InPreItemMatch5No = G_objService.SB_MyTrim(CtlGridEdit1(i, CtlGridEdit1.CvtColNameToIdx("InPreItemMatch5No")))
+                objInPreItem.InPreItemMatch5No = G_objService.SB_MyTrim(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InPreItemMatch5No")))
             End If
             
             If objInPreItem.ObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_NEW Then
@@ -252,7 +252,7 @@ Public Class WMSInPreItemQuickGroup
             Else
                 If objInPreItem.InPrePackageQty > 0 Then
                     If objInPreItem.SaveToDB() Then
-                        CtlGridEdit1(i, 0) = objInPreItem.InPreItemID
+                        CtlGridEdit1.CellData(i, 0) = objInPreItem.InPreItemID
                     Else
 
                         m_strErrorMsg = objInPreItem.ErrorMessage

@@ -99,10 +99,10 @@ Partial Public Class WMSInPreMainRecNew
     Private Sub SaveEditGrid(oArr As ArrayList)
         G_objService.Sys_WriteDebug("EditGrid_Data", Me.CtlGridEdit1.FormXML)
         Dim lCol As Integer = -1
-        Dim oXMLDoc As New Xml.XmlDocument
+        Dim oXMLDoc As New System.Xml.XmlDocument
         oXMLDoc.LoadXml(Me.CtlGridEdit1.FormXML)
-        Dim objRoot As Xml.XmlElement = oXMLDoc.DocumentElement
-        Dim objList As Xml.XmlNodeList = objRoot.SelectNodes("row")
+        Dim objRoot As System.Xml.XmlElement = oXMLDoc.DocumentElement
+        Dim objList As System.Xml.XmlNodeList = objRoot.SelectNodes("row")
         For I As Int32 = 0 To objList.Count - 1
             Dim oNode As System.Xml.XmlNode = objList.Item(I)
             Dim oItem As New Fennoza.AWWMSMain.WMSInPreItem
@@ -246,7 +246,7 @@ Partial Public Class WMSInPreMainRecNew
         Next
     End Sub
 
-    Public Function SubGetXMLValueByIdx(oNode As Xml.XmlNode, lCol As Integer) As String
+    Public Function SubGetXMLValueByIdx(oNode As System.Xml.XmlNode, lCol As Integer) As String
 
         Dim objNode As System.Xml.XmlNode = oNode.SelectSingleNode("c_" & lCol)
         If objNode IsNot Nothing Then

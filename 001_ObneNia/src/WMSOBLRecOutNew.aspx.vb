@@ -75,7 +75,7 @@ Partial Public Class WMSOBLRecOutNew
                 Call SaveEditGrid(xOutArr)
                 For i = 0 To xOutArr.Count - 1
                     oItem = xOutArr.Item(i)
-                    If oItem.ObjStatus = SysConst.SysObjStatusConstants.conObjStatusDef Then
+                    If oItem.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.conObjStatusDef Then
                         oItem.OrderBillID = oOBL.Obj_OrderBill.OrderBillID '关联ID
                     End If
                     If oItem.OutPreItemQty > 0 Then

@@ -176,7 +176,7 @@ Partial Public Class WMSOBLRecTrans
                         If oPort.SaveToDB(-1, -1) Then
                             ' Only the edit path records Modified in ViewState here; the create
                             ' path below relies on PageAfterSaveInit alone.
-                            Me.ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.Objstatus_Modified
+                            Me.ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.Objstatus_Modified
                             ' PageAfterSaveInit receives the bill ID, the port ID and 0, taken
                             ' from the objects after a successful save.
                             Call PageAfterSaveInit(oOBL.Obj_OrderBill.OrderBillID, oPort.OrderPortID, 0)
@@ -490,7 +490,7 @@ Partial Public Class WMSOBLRecTrans
         ' less. For example, with value "0" and a loaded bill it is locked; with "1", or for a new
         ' empty bill, it stays editable. This matters because SaveToObj writes the box into
         ' OrderBillCode.
-        If G_objService.SB_MyVal(G_objService.DB_GetSystemValue(3)) <= 0 And oOBL.Obj_OrderBill.ObjStatus <> SysConst.SysObjStatusConstants.Objstatus_Empty Then
+        If G_objService.SB_MyVal(G_objService.DB_GetSystemValue(3)) <= 0 And oOBL.Obj_OrderBill.ObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.Objstatus_Empty Then
             PageLockCtrl(txtOrderBillCode)
         End If
     End Sub

@@ -12,7 +12,6 @@ Partial Public Class WMSOrderSubConEditGridNew
     Public lFromType As Integer
 
     Public Sub New()
-        AddHandler BtnSave.ServerClick, AddressOf BtnSave_ServerClick
     End Sub
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -37,5 +36,22 @@ Partial Public Class WMSOrderSubConEditGridNew
 
     Private Sub PrvCheck()
 
+    End Sub
+    '每行(有柜号的)存为订单的一条柜
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        For iRow As Integer = 0 To CtlGridEdit1.Rows - 1
+            If G_objService.SB_MyTrim(CtlGridEdit1.CellData(iRow, CtlGridEdit1.CvtColNameToIdx("ContainerCode"))).Length = 0 Then Continue For
+            Dim oItem As New DorneZo.SvcConBill
+            oItem.SetService(G_objService)
+            Dim lID As Integer = CInt(G_objService.SB_MyVal(CtlGridEdit1.CellData(iRow, CtlGridEdit1.CvtColNameToIdx("ConBillID"))))
+            If lID > 0 AndAlso Not oItem.LoadFromDB(lID) Then Continue For
+            GridRowToObj(CtlGridEdit1, iRow, oItem)
+            If lID <= 0 Then oItem.OrderBillID = lOBLID
+            If Not oItem.SaveToDB() Then
+                m_strErrorMsg = "Save Data Error!" & oItem.ErrorMessage
+                Exit Sub
+            End If
+        Next
+        lOK = 1
     End Sub
 End Class

@@ -203,7 +203,7 @@ Public Class WMSOutMainRec
                 If oOutMain.SaveToDB() = True Then
                     ' Marks the page state as saved in ViewState after a successful update of an
                     ' existing order.
-                    ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.DataSaved
+                    ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.DataSaved
                 Else
                     ' Includes the object's ObjStatus as an integer so the failure message shows
                     ' what state SaveToDB found the object in.

@@ -32,7 +32,7 @@ Partial Public Class WMSOutPreMainRecNew
             If oOutPreMain.SaveToDB() = True Then
                 For I As Integer = 0 To oArr.Count - 1
                     Dim oItem As WMSOutPreItem = oArr(I)
-                    If oItem.ObjStatus = SysConst.SysObjStatusConstants.EditSaved Then
+                    If oItem.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.EditSaved Then
                         oItem.OutPreMainID = oOutPreMain.OutPreMainID
                     End If
                     If oItem.OutPreItemQty > 0 Then

@@ -68,7 +68,7 @@ Partial Public Class WMSPalletRec
 
             ' Status starts as UNDEFINE and becomes LOADED only after a successful load; DoSave
             ' picks its new-or-existing branch from the VS_ObjStatus value stored here.
-            Dim iObjStatus As SysConst.SysObjStatusConstants = SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_CONSTANT_UNDEFINE
+            Dim iObjStatus As CalvoBex.SysConst.SysObjStatusConstants = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_CONSTANT_UNDEFINE
 
             If m_lKeyID > 0 Then
                 ViewState("VS_IDKey") = m_lKeyID
@@ -81,7 +81,7 @@ Partial Public Class WMSPalletRec
                 ' On failure, the error text is written straight to the response and ShowFrObj is
                 ' not called.
                 If oPallet.LoadFromDB(m_lKeyID) Then
-                    iObjStatus = SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_CONSTANT_LOADED
+                    iObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_CONSTANT_LOADED
                     ViewState("VS_ObjStatus") = iObjStatus
                     '校验右键菜单
                     oPallet.CheckTotal(oPallet.PalletID)
@@ -153,7 +153,7 @@ Partial Public Class WMSPalletRec
             ' Existing record: the stored row is reloaded and the form values are laid over it.
             ' Fields that SaveToObj does not copy, such as quantities, cargo names, flow code and
             ' lock fields, keep their stored values.
-            Case SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_CONSTANT_LOADED
+            Case CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_CONSTANT_LOADED
                 If m_lKeyID > 0 Then
 
                     oPallet.SetService(G_objService)
@@ -165,7 +165,7 @@ Partial Public Class WMSPalletRec
                         If oPallet.SaveToDB(1) Then
                             '校验右键菜单
                             oPallet.CheckTotal(oPallet.PalletID)
-                            ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_CONSTANT_LOADED
+                            ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_CONSTANT_LOADED
                         Else
                             m_strErrorMsg = oPallet.ErrorMessage
                         End If
@@ -177,7 +177,7 @@ Partial Public Class WMSPalletRec
             ' New record: no reload. The pallet is tied to the inbound order id kept in ViewState,
             ' and after saving, PageAfterSaveInit gets the new PalletID and a rebuilt query
             ' string, e.g. FromType 2 and InMainID 15 give "FromType=2&InMainID=15".
-            Case SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_CONSTANT_UNDEFINE
+            Case CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_CONSTANT_UNDEFINE
 
                 SaveToObj()
                 oPallet.InMainID = G_objService.SB_MyVal(ViewState("InMainID"))
@@ -269,12 +269,12 @@ Partial Public Class WMSPalletRec
     Private Function DoNew() As Boolean
         '-------------------------------------------------------------
         '
-        ViewState("VS_ObjStatus") = SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_CONSTANT_UNDEFINE
+        ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_CONSTANT_UNDEFINE
         ' Clearing the key and marking both the ViewState and the object as UNDEFINE sends the
         ' next DoSave down the new-record branch.
         ViewState("VS_IDKey") = ""
         m_lKeyID = -1
-        oPallet.ObjStatus = SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_CONSTANT_UNDEFINE
+        oPallet.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_CONSTANT_UNDEFINE
         ShowFrObj()
         '-------------------------------------------------------------
     End Function

@@ -17,6 +17,14 @@ Public Class WMSUseWorkerRec
     ''' The button is hidden for the rest of this response, whatever the outcome, so the returned
     ''' page shows no save button after a click.
     ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        oWMSUseWorker.SetService(G_objService)
+        oOBL.SetService(G_objService)
+        If Not IsPostBack AndAlso m_lKeyID > 0 Then
+            If oWMSUseWorker.LoadFromDB(m_lKeyID) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oWMSUseWorker.ErrorMessage
+        End If
+    End Sub
+
     Private Sub BtnSave_ServerClick(sender As Object, e As System.EventArgs) Handles BtnSave.ServerClick
         BtnSave.Visible = False
         If m_lKeyID > 0 Then

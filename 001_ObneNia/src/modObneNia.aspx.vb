@@ -280,4 +280,20 @@ Public Class TMSTransItemSignQuantity
         SaveToDB()
 
     End Sub
+    '各行签收件数,重量,体积写入运输明细
+    Private Sub SaveToDB()
+        For iRow As Integer = 0 To CtlGridEdit1.Rows - 1
+            If Not oTrkTransItem.LoadFromDB(CInt(G_objService.SB_MyVal(CtlGridEdit1.CellData(iRow, CtlGridEdit1.CvtColNameToIdx("TrkTransItemID"))))) Then Continue For
+            oTrkTransItem.TransItemSignQty = G_objService.SB_MyVal(CtlGridEdit1.CellData(iRow, CtlGridEdit1.CvtColNameToIdx("TransItemSignQty")))
+            oTrkTransItem.TransItemSignWT = G_objService.SB_MyVal(CtlGridEdit1.CellData(iRow, CtlGridEdit1.CvtColNameToIdx("TransItemSignWT")))
+            oTrkTransItem.TransItemSignVol = G_objService.SB_MyVal(CtlGridEdit1.CellData(iRow, CtlGridEdit1.CvtColNameToIdx("TransItemSignVol")))
+            If Not oTrkTransItem.SaveToDB() Then
+                m_strErrorMsg = "Save Data Failed! " & oTrkTransItem.ErrorMessage
+                lok = 1
+                Exit Sub
+            End If
+        Next
+        m_strErrorMsg = "Save Successfully"
+        lok = 1
+    End Sub
 End Class

@@ -16,7 +16,6 @@ Partial Public Class TsFeeQuick
     Public lMyFeeGroupType As Integer = -1
 
     Public Sub New()
-        AddHandler BtnSave.ServerClick, AddressOf BtnSave_ServerClick
     End Sub
 
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -51,4 +50,20 @@ Partial Public Class TsFeeQuick
     End Sub
 
 
+    '每行(有费用代码的)存为该费用组的一条费用
+    Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
+        For iRow As Integer = 0 To CtlGridEdit1.Rows - 1
+            If G_objService.SB_MyTrim(CtlGridEdit1.CellData(iRow, CtlGridEdit1.CvtColNameToIdx("FeeTypeNo"))).Length = 0 Then Continue For
+            Dim oItem As New AWSvcMain.TsInputFee
+            oItem.SetService(G_objService)
+            Dim lID As Integer = CInt(G_objService.SB_MyVal(CtlGridEdit1.CellData(iRow, CtlGridEdit1.CvtColNameToIdx("InputFeeID"))))
+            If lID > 0 AndAlso Not oItem.LoadFromDB(lID) Then Continue For
+            GridRowToObj(CtlGridEdit1, iRow, oItem)
+            oItem.FeeGroupNo = strKey
+            If Not oItem.SaveToDB() Then
+                m_strErrorMsg = "Save Data Error!" & oItem.ErrorMessage
+                Exit Sub
+            End If
+        Next
+    End Sub
 End Class

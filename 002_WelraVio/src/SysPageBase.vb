@@ -43,8 +43,24 @@ Public Class SysPageBase
     End Sub
     Private Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
     End Sub
+    'Load 上同一方法只挂一次: 页面既 AddHandler Load 又 Handles Me.Load/MyBase.Load 时, 各 Page_Load 每次只执行一次
+    Private m_lstLoad As List(Of EventHandler)
+    Public Shadows Custom Event Load As EventHandler
+        AddHandler(ByVal value As EventHandler)
+            If m_lstLoad Is Nothing Then m_lstLoad = New List(Of EventHandler)
+            If m_lstLoad.Contains(value) Then Return
+            m_lstLoad.Add(value)
+            AddHandler MyBase.Load, value
+        End AddHandler
+        RemoveHandler(ByVal value As EventHandler)
+            If m_lstLoad IsNot Nothing Then m_lstLoad.Remove(value)
+            RemoveHandler MyBase.Load, value
+        End RemoveHandler
+        RaiseEvent(ByVal sender As Object, ByVal e As EventArgs)
+        End RaiseEvent
+    End Event
     '2015/12/12 支持多租户系统
-    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         '是否多租户系统？
         Dim bMutil As Boolean
         bMutil = (G_objService.SB_MyVal(G_objService.DB_GetSystemValue(10300)) > 0)
@@ -233,6 +249,19 @@ DBConnectErrorHandler:
             G_objService.Sys_WriteDebug("DBClose Error", ErrorToString())
         End Try
     End Sub
+    '页面直接调用的服务方法
+    Public Function SB_MyTrim(ByVal oValue As Object) As String
+        Return G_objService.SB_MyTrim(oValue)
+    End Function
+    Public Function SB_MyVal(ByVal oValue As Object) As Double
+        Return G_objService.SB_MyVal(oValue)
+    End Function
+    Public Function DB_GetFieldCaption(ByVal lCapIdx As Integer) As String
+        Return G_objService.DB_GetFieldCaption(lCapIdx)
+    End Function
+    Public Function LG_GetParaStr(ByVal lIdx As Integer) As String
+        Return G_objService.LG_GetParaStr(lIdx)
+    End Function
     '跳转系统消息
     Public Sub PageJumpShowMSG(ByVal lMSGID As Integer)
         Response.Redirect("../sysform/SysShowMsg.aspx?MSGID=" & lMSGID.ToString)

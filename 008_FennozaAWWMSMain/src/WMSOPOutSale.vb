@@ -48,6 +48,7 @@ Inherits SysBaseCargo
 	Private strOutSaleCustomerCode As String 	''
 	Private strOutSaleBarCode As String 	''
 	Private lPrcInType As Integer 	''
+	Private strOutSaleRef1No As String 	'关联单位(MTObject.ObjectNo)
 
 	Public Sub New()
 		Call SetDefaultNew()
@@ -541,6 +542,20 @@ Inherits SysBaseCargo
 		End Set
 	End Property
 
+	'功能:获得关联单位
+	'--------------------------------------------------------
+	Public  Property OutSaleRef1No() As String
+		Get
+			OutSaleRef1No = strOutSaleRef1No
+		End Get
+		Set(Value As String)
+			If (strOutSaleRef1No <> Value) Then
+				strOutSaleRef1No = Value
+				Call ChangeObjStatus()
+			End If
+		End Set
+	End Property
+
 
 
 	''' <summary>
@@ -909,6 +924,7 @@ L1:
 		strOutSaleCustomerCode = G_objService.SB_MyTrim(rsReadData.Fields("OutSaleCustomerCode").Value)
 		strOutSaleBarCode = G_objService.SB_MyTrim(rsReadData.Fields("OutSaleBarCode").Value)
 		lPrcInType = G_objService.SB_MyVal(rsReadData.Fields("PrcInType").Value)
+		strOutSaleRef1No = G_objService.SB_MyTrim(rsReadData.Fields("OutSaleRef1No").Value)
 		Exit Function
 L0: 
 		strErrorMsg  = strErrorMsg  & ErrorToString()
@@ -962,7 +978,8 @@ L0:
 		strSQL = strSQL & "DepartmentNo='" & G_objService.SB_FormatSQLString(strDepartmentNo) & "',"
 		strSQL = strSQL & "OutSaleCustomerCode='" & G_objService.SB_FormatSQLString(strOutSaleCustomerCode) & "',"
 		strSQL = strSQL & "OutSaleBarCode='" & G_objService.SB_FormatSQLString(strOutSaleBarCode) & "',"
-		strSQL = strSQL & "PrcInType=" & lPrcInType & ""
+		strSQL = strSQL & "PrcInType=" & lPrcInType & ","
+		strSQL = strSQL & "OutSaleRef1No='" & G_objService.SB_FormatSQLString(strOutSaleRef1No) & "'"
 		' WHrER子句
 		strSQL = strSQL & " Where OutSaleID=" & lOutSaleID
 		GetUpdateSQL = strSQL
@@ -1015,7 +1032,8 @@ L0:
 		strSQL = StrSQL & "DepartmentNo,"
 		strSQL = StrSQL & "OutSaleCustomerCode,"
 		strSQL = StrSQL & "OutSaleBarCode,"
-		strSQL = StrSQL & "PrcInType"
+		strSQL = StrSQL & "PrcInType,"
+		strSQL = StrSQL & "OutSaleRef1No"
 		strSQL = StrSQL & ") Values("
 		strSQL = strSQL & lInOrderBillID & ","
 		strSQL = strSQL & lInPreMainID & ","
@@ -1050,7 +1068,8 @@ L0:
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strDepartmentNo) & "',"
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strOutSaleCustomerCode) & "',"
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strOutSaleBarCode) & "',"
-		strSQL = strSQL & lPrcInType & ""
+		strSQL = strSQL & lPrcInType & ","
+		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strOutSaleRef1No) & "'"
 		strSQL = strSQL & ")"
 		GetInsertSQL = strSQL
 	End Function
@@ -1100,6 +1119,7 @@ L0:
 		strOutSaleCustomerCode = ""
 		strOutSaleBarCode = ""
 		lPrcInType = 0
+		strOutSaleRef1No = ""
 	End Sub
 
 	Private Sub SetDefaultNew()

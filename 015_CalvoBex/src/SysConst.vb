@@ -1241,6 +1241,8 @@ Public Class SysConst
     End Enum
     Public Enum SysParaConstants
         SYS_CURR_USERNO = 101
+        UserNo = 101        '登录人员编号
+        WareHouseNo = 110   '登录人员所属仓库(LGUserWareHouseNo)
     End Enum
     Public Enum SysParaTypeConstants
         C_LOGIN_PERSON_NO = 101

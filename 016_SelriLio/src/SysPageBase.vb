@@ -62,7 +62,23 @@ Public Class SysPageBase
 
     End Sub
 
-    Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    'Load 上同一方法只挂一次: 页面既 AddHandler Load 又 Handles Me.Load/MyBase.Load 时, 各 Page_Load 每次只执行一次
+    Private m_lstLoad As List(Of EventHandler)
+    Public Shadows Custom Event Load As EventHandler
+        AddHandler(ByVal value As EventHandler)
+            If m_lstLoad Is Nothing Then m_lstLoad = New List(Of EventHandler)
+            If m_lstLoad.Contains(value) Then Return
+            m_lstLoad.Add(value)
+            AddHandler MyBase.Load, value
+        End AddHandler
+        RemoveHandler(ByVal value As EventHandler)
+            If m_lstLoad IsNot Nothing Then m_lstLoad.Remove(value)
+            RemoveHandler MyBase.Load, value
+        End RemoveHandler
+        RaiseEvent(ByVal sender As Object, ByVal e As EventArgs)
+        End RaiseEvent
+    End Event
+    Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         '------------------------------------------------------------------------------------------
         '用途:   页面加载时 获取 传入的相关参数，并判断是否是只读等
         '------------------------------------------------------------------------------------------

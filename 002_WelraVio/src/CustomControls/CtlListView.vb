@@ -34,6 +34,7 @@ Public Class CtlListView
     Private m_lMaxRow As Integer = 0
     Private m_bOverFlow As Boolean = False
     Private m_lShowMSGType As Integer = 0
+    Private m_lMsgBarHeight As Integer = 0
     Private m_strColorFunBack As String = ""
     Private m_strColorFunText As String = ""
     Private m_strColorHeader As String = ""
@@ -261,6 +262,25 @@ Public Class CtlListView
         End Get
         Set(value As Integer)
             m_lHeightRow = value
+        End Set
+    End Property
+
+    '消息栏: 类型>0且高度>0时, 表格下显示一行记录数
+    Public Property MsgBarShowType As Integer
+        Get
+            Return m_lShowMSGType
+        End Get
+        Set(value As Integer)
+            m_lShowMSGType = value
+        End Set
+    End Property
+
+    Public Property MsgBarHeight As Integer
+        Get
+            Return m_lMsgBarHeight
+        End Get
+        Set(value As Integer)
+            m_lMsgBarHeight = value
         End Set
     End Property
 
@@ -571,6 +591,9 @@ LocalError:
             oSB.Append("<TR height='100%'><TD width='100%'>")
             oSB.Append(GetGridHTMLScriptExe)
             oSB.Append("</TD></TR>")
+            If m_lShowMSGType > 0 And m_lMsgBarHeight > 0 Then
+                oSB.Append("<TR height='" & m_lMsgBarHeight & "'><TD><span id='lblMsgBar" & m_lFormIndex & "' style='font-weight:bold;color:blue'>" & G_oSvc.DB_GetFieldCaption(6000032) & " " & oForm.RowCount & " " & G_oSvc.DB_GetFieldCaption(6000033) & "</span></TD></TR>")
+            End If
             If (m_lNewUpdate And 32) <> 0 Or (m_lNewUpdate And 2 ^ 15) <> 0 Then
                 Dim sPage As String = GetGridHTMLBottomPage
                 If sPage.Length > 0 Then
