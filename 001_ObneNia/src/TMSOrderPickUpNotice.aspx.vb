@@ -141,7 +141,7 @@ Public Class TMSOrderPickUpNotice
             mail.Fields.Add("http://schemas.microsoft.com/cdo/configuration/sendusername", SendFrom)                                           ' 登录用户名  
             mail.Fields.Add("http://schemas.microsoft.com/cdo/configuration/sendpassword", PassWord)                                           '登录密码  
             mail.Fields.Add("http://schemas.microsoft.com/cdo/configuration/smtpserverport", 465)
-            mail.Fields.Add("http://schemas.microsoft.com/cdo/configuration/smtpserver", "smtp.ee-post.com")                                   '邮件服务器  
+            mail.Fields.Add("http://schemas.microsoft.com/cdo/configuration/smtpserver", If(System.Configuration.ConfigurationManager.AppSettings("SmtpHost"), "smtp.ee-post.com"))                                   '邮件服务器  
             mail.Fields.Add("http://schemas.microsoft.com/cdo/configuration/smtpusessl", "true")     '若使用SSL发送邮件，必须设置为true  
             Dim ma As Web.Mail.MailAttachment
 

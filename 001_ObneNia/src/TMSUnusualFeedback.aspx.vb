@@ -178,7 +178,7 @@ Public Class TMSUnusualFeedback
                         objMsg.Attachments.Add(New Mail.MailAttachment(filename))
                     End If
 
-                    Mail.SmtpMail.SmtpServer = "smtp.ee-post.com"
+                    Mail.SmtpMail.SmtpServer = If(System.Configuration.ConfigurationManager.AppSettings("SmtpHost"), "smtp.ee-post.com")
                     Mail.SmtpMail.Send(objMsg)
                     Return True
                 Catch ex As Exception

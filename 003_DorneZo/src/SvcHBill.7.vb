@@ -284,7 +284,7 @@ Partial Public Class SvcHBill
             '设置邮件的端口号
             objMessage.Fields.Add("http://schemas.microsoft.com/cdo/configuration/smtpserverport", "465")
             '设置邮件的SMTP服务地址
-            objMessage.Fields.Add("http://schemas.microsoft.com/cdo/configuration/smtpserver", "smtp.ee-post.com")
+            objMessage.Fields.Add("http://schemas.microsoft.com/cdo/configuration/smtpserver", If(System.Configuration.ConfigurationManager.AppSettings("SmtpHost"), "smtp.ee-post.com"))
             objMessage.Fields.Add("http://schemas.microsoft.com/cdo/configuration/smtpusessl", "true")
 
             ' A Nothing list sends the mail without attachments.
