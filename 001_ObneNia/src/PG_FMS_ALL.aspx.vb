@@ -1,4 +1,4 @@
-Partial Class PG_FMS_ALL
+Partial Public Class PG_FMS_ALL
     Inherits WelraVio.SysPageBase
     Public strUID As String = ""
     Public lLoginType As Integer = 0

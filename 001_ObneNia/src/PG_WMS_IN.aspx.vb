@@ -1,4 +1,4 @@
-Partial Class PG_WMS_IN
+Partial Public Class PG_WMS_IN
     Inherits WelraVio.SysPageBase
     Public strURLBase As String = ""
     Public strUID As String = ""

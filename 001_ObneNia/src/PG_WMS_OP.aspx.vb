@@ -1,4 +1,4 @@
-Partial Class PG_WMS_OP
+Partial Public Class PG_WMS_OP
     Inherits WelraVio.SysPageBase
     Public strURLBase As String = ""
     Public strUID As String = ""

@@ -1,4 +1,4 @@
-Partial Class PG_WMS_OUT
+Partial Public Class PG_WMS_OUT
     Inherits WelraVio.SysPageBase
     Public strURLBase As String = ""
     Public strUID As String = ""

@@ -1,4 +1,4 @@
-Partial Class PG_WMS_QRY
+Partial Public Class PG_WMS_QRY
     Inherits WelraVio.SysPageBase
     Public strURLBase As String = ""
     Public strUID As String = ""

@@ -3,7 +3,7 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports Fennoza.AWWeiXin
 
-Partial Class WeiXinApp_QueryFrameUI
+Partial Public Class WeiXinApp_QueryFrameUI
     Inherits System.Web.UI.Page
     Protected strOpenID As String
     Protected strType As String = ""
