@@ -18,6 +18,12 @@ dotnet stubs/SqlServer/bin/Debug/SqlServer.dll --port 14330 --schema db >"$work/
 pids+=($!)
 for i in $(seq 1 120); do grep -q "listening on" "$work/sqlserver.log" && break; sleep 0.5; done
 grep -q "listening on" "$work/sqlserver.log" || { cat "$work/sqlserver.log"; exit 1; }
+# The web application on the same stand-in, for the tests that go through the running site.
+WEB_PORT=18090 ./run-web.sh >"$work/web.log" 2>&1 &
+pids+=($!)
+for i in $(seq 1 120); do grep -q "Web application:" "$work/web.log" && break; sleep 0.5; done
+grep -q "Web application:" "$work/web.log" || cat "$work/web.log"
+export WEB_URL=http://127.0.0.1:18090
 # The runner is run from the tests' folder without app domains, so that ApplicationBase (where DB.Config is read) is that folder.
 cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/* tests/bin/Debug/
 # The Windows Forms tests need a display: Xvfb where none is set.

@@ -1,0 +1,7 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.AnalysisWeek" %>
+<form id="Form1" runat="server">
+<cc1:CtlConst id="ctProblemType" runat="server" Width="300" />
+<cc1:CtlConst id="ctProblemDeptNo" runat="server" Width="300" />
+<cc1:CtlQuery id="CtlQuery1" runat="server" />
+<cc1:CtlListViewMy id="Ctllistview1" runat="server" />
+</form>

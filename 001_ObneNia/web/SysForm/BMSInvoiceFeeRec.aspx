@@ -1,0 +1,9 @@
+<%@ Page Language="C#" AutoEventWireup="true" Inherits="ObneNia.BMSInvoiceFeeRec" %>
+<form id="Form1" runat="server">
+<cc1:CtlNumber id="nmUnitPrice" runat="server" Width="300" />
+<cc1:CtlNumber id="nmUnit" runat="server" Width="300" />
+<cc1:CtlNumber id="nmFeeAmount" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

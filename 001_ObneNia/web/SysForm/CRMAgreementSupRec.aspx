@@ -1,0 +1,11 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.CRMAgreementSupRec" %>
+<form id="Form1" runat="server">
+<cc1:CtlText id="txtCRMAgreementSupCode" runat="server" Width="300" />
+<cc1:CtlText id="txtCRMAgreementContent" runat="server" Width="300" />
+<cc1:CtlMT id="mtCRMAgreementOpNo" runat="server" Width="300" />
+<cc1:CtlMT id="mtMakingPersonNo" runat="server" Width="300" />
+<cc1:CtlDate id="dtMakingDate" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

@@ -1,0 +1,11 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.FMSApplication" %>
+<form id="Form1" runat="server">
+<cc1:CtlConst id="ctOHtype" runat="server" Width="300" />
+<cc1:CtlMT id="mtApplyPerSonNo" runat="server" Width="300" />
+<cc1:CtlText id="txtMasterCode" runat="server" Width="300" />
+<cc1:CtlDate id="dtApplyDate" runat="server" Width="300" />
+<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+<input type="button" id="BtnTJ" runat="server" />
+</form>

@@ -1,0 +1,5 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.FMSBusinessprofit" %>
+<form id="Form1" runat="server">
+<cc1:CtlQuery id="CtlQuery1" runat="server" />
+<cc1:CtlListViewMy id="CtlListViewMy1" runat="server" />
+</form>

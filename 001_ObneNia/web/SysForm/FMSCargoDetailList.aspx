@@ -1,0 +1,5 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.FMSCargoDetailList" %>
+<form id="Form1" runat="server">
+<cc1:CtlListView id="Ctllistview1" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

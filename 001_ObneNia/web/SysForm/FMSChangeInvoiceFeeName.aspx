@@ -1,0 +1,9 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.FMSChangeInvoiceFeeName" %>
+<form id="Form1" runat="server">
+<cc1:CtlConst id="ctTaxAmount" runat="server" Width="300" />
+<cc1:CtlText id="txtFeeName" runat="server" Width="300" />
+<cc1:CtlConst id="ctFeeName" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

@@ -1,0 +1,21 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.FMSFeeInnerRec" %>
+<form id="Form1" runat="server">
+<cc1:CtlMT id="mtFeeObjectNo" runat="server" Width="300" />
+<cc1:CtlMT id="mtFeeMakingPersonNo" runat="server" Width="300" />
+<cc1:CtlMT id="mtFeeTypeNo" runat="server" Width="300" />
+<cc1:CtlConst id="ctCreditDebitType" runat="server" Width="300" />
+<cc1:CtlConst id="ctAccountType" runat="server" Width="300" />
+<cc1:CtlMT id="mtCostCenter" runat="server" Width="300" />
+<cc1:CtlMT id="CtlMT3" runat="server" Width="300" />
+<cc1:CtlMT id="mtDepartmentNo" runat="server" Width="300" />
+<cc1:CtlConst id="ctCurrencyType" runat="server" Width="300" />
+<cc1:CtlNumber id="nmAmount" runat="server" Width="300" />
+<cc1:CtlNumber id="nmExchangeRate" runat="server" Width="300" />
+<cc1:CtlConst id="ctIsPrintFlag" runat="server" Width="300" />
+<cc1:CtlMT id="mtCostCenter1" runat="server" Width="300" />
+<cc1:CtlMT id="mtCostBranchNo" runat="server" Width="300" />
+<cc1:CtlMT id="mtDepartmentNo1" runat="server" Width="300" />
+<cc1:CtlText id="txtOrderFeeNote" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

@@ -1,0 +1,13 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.FMSHBLFeeQuickGroup" %>
+<form id="Form1" runat="server">
+<cc1:CtlMT id="mtFeeGroupNo" runat="server" Width="300" />
+<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" />
+<cc1:CtlNumber id="nmIncomeRMB" runat="server" Width="300" />
+<cc1:CtlNumber id="nmCostRMB" runat="server" Width="300" />
+<cc1:CtlNumber id="nmRMBProfit" runat="server" Width="300" />
+<cc1:CtlNumber id="nmIncomeUSD" runat="server" Width="300" />
+<cc1:CtlNumber id="nmCostUSD" runat="server" Width="300" />
+<cc1:CtlNumber id="nmUSDProfit" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

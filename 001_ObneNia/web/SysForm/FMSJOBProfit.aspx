@@ -1,0 +1,6 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.FMSJOBProfit" %>
+<form id="Form1" runat="server">
+<cc1:CtlQuery id="CtlQuery1" runat="server" />
+<cc1:CtlListViewMy id="CtlListViewMy1" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

@@ -1,0 +1,12 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.FMSJOBStatusTypeImHJ" %>
+<form id="Form1" runat="server">
+<cc1:CtlConst id="ctStatusHBillType" runat="server" Width="300" />
+<cc1:CtlConst id="ctChFlag" runat="server" Width="300" />
+<cc1:CtlConst id="ctIOType" runat="server" Width="300" />
+<cc1:CtlConst id="ctCustomRelFlag" runat="server" Width="300" />
+<cc1:CtlConst id="ctOverFlag" runat="server" Width="300" />
+<cc1:CtlConst id="ctFinFlag" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

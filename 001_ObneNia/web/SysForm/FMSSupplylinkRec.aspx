@@ -1,0 +1,42 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.FMSSupplylinkRec" %>
+<form id="Form1" runat="server">
+<cc1:CtlText id="txtPOSONO" runat="server" Width="300" />
+<cc1:CtlMT id="mtMakingPersonNo" runat="server" Width="300" />
+<cc1:CtlDate id="dtMakingDate" runat="server" Width="300" />
+<cc1:CtlMT id="mtCustomerNo" runat="server" Width="300" />
+<cc1:CtlMT id="mtCustomNo" runat="server" Width="300" />
+<cc1:CtlMT id="mtContactorNo" runat="server" Width="300" />
+<cc1:CtlText id="txtContactor" runat="server" Width="300" />
+<cc1:CtlText id="txtTel" runat="server" Width="300" />
+<cc1:CtlText id="txtFAX" runat="server" Width="300" />
+<cc1:CtlText id="txtMail" runat="server" Width="300" />
+<cc1:CtlMT id="mtSupplyNo" runat="server" Width="300" />
+<cc1:CtlMT id="mtLatestPersonNo" runat="server" Width="300" />
+<cc1:CtlDate id="dtLatestDate" runat="server" Width="300" />
+<cc1:CtlMT id="mtContactor1" runat="server" Width="300" />
+<cc1:CtlText id="txtTel1" runat="server" Width="300" />
+<cc1:CtlText id="txtFax1" runat="server" Width="300" />
+<cc1:CtlText id="txtMail1" runat="server" Width="300" />
+<cc1:CtlText id="txtDelivAddress" runat="server" Width="300" />
+<cc1:CtlMT id="mtDelivAgentNo" runat="server" Width="300" />
+<cc1:CtlDate id="dtPayDate" runat="server" Width="300" />
+<cc1:CtlDate id="dtExpDevDate" runat="server" Width="300" />
+<cc1:CtlDate id="dtActDevDate" runat="server" Width="300" />
+<cc1:CtlConst id="ctServiceType" runat="server" Width="300" />
+<cc1:CtlConst id="ctPaymentType" runat="server" Width="300" />
+<cc1:CtlConst id="ctGoodsType" runat="server" Width="300" />
+<cc1:CtlText id="txtShpAddress" runat="server" Width="300" />
+<cc1:CtlConst id="ctCargoType" runat="server" Width="300" />
+<cc1:CtlConst id="ctSupplyType" runat="server" Width="300" />
+<cc1:CtlText id="txtContractCode" runat="server" Width="300" />
+<cc1:CtlMT id="mtSalesNo" runat="server" Width="300" />
+<cc1:CtlMT id="mtDepNo" runat="server" Width="300" />
+<cc1:CtlText id="txtRemarks" runat="server" Width="300" />
+<cc1:CtlNumber id="nmTolPakQty" runat="server" Width="300" />
+<cc1:CtlNumber id="nmTolWeight" runat="server" Width="300" />
+<cc1:CtlNumber id="nmTolGoodsQty" runat="server" Width="300" />
+<cc1:CtlNumber id="nmTolAmount" runat="server" Width="300" />
+<cc1:CtlTabExt id="CtlTabExt1" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+<input type="button" id="BtnLoadOMS" runat="server" />
+</form>

@@ -1,0 +1,8 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.FMSWMSOutItem" %>
+<form id="Form1" runat="server">
+<cc1:CtlDate id="dtStockOutDate" runat="server" Width="300" />
+<cc1:CtlMT id="mtStockOutPerNo" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

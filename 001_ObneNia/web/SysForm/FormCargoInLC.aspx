@@ -1,0 +1,6 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.FormCargoInLC" %>
+<%@ Register TagPrefix="dotnetCHARTING" Namespace="dotnetCHARTING" Assembly="dotnetCHARTING" %>
+<head id="Head1" runat="server"></head>
+<form id="Form1" runat="server">
+<dotnetCHARTING:Chart id="pre" runat="server" />
+</form>

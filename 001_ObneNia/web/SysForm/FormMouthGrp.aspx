@@ -1,0 +1,7 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.FormMouthGrp" %>
+<head id="Head1" runat="server"></head>
+<form id="form1" runat="server">
+<asp:DataList id="DataList1" runat="server" />
+<cc1:CtlQuery id="CtlQuery1" runat="server" />
+<cc1:CtlListViewMy id="Ctllistview1" runat="server" />
+</form>

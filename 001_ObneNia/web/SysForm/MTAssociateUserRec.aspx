@@ -1,0 +1,9 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.MTAssociateUserRec" %>
+<form id="Form1" runat="server">
+<cc1:CtlMT id="mtEmployeeNo" runat="server" Width="300" />
+<cc1:CtlMT id="mtWXPublicOpenID" runat="server" Width="300" />
+<cc1:CtlMT id="mtWXProgramOpenID" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSend1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSend" runat="server" />
+</form>

@@ -1,0 +1,18 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.MTRepairItemRec" %>
+<form id="Form1" runat="server">
+<cc1:CtlText id="txtRepairItemNo" runat="server" Width="300" />
+<cc1:CtlText id="txtRemberCode" runat="server" Width="300" />
+<cc1:CtlText id="txtStandarCode" runat="server" Width="300" />
+<cc1:CtlText id="txtRepairItemNameC" runat="server" Width="300" />
+<cc1:CtlText id="txtRepairItemNameE" runat="server" Width="300" />
+<cc1:CtlConst id="ctValidFlag" runat="server" Width="300" />
+<cc1:CtlMT id="mtMakingPersonNo" runat="server" Width="300" />
+<cc1:CtlDate id="dtMakingDate" runat="server" Width="300" />
+<cc1:CtlNumber id="nmRepairHour" runat="server" Width="300" />
+<cc1:CtlConst id="ctTruckType" runat="server" Width="300" />
+<cc1:CtlNumber id="nmUnitPrice" runat="server" Width="300" />
+<cc1:CtlText id="txtNote" runat="server" Width="300" />
+<input type="button" id="BtnSave" runat="server" />
+<cc1:CtlText id="txtSectionNameC" runat="server" Width="300" />
+<cc1:CtlText id="txtSectionNameE" runat="server" Width="300" />
+</form>

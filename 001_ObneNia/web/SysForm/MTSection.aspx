@@ -1,0 +1,17 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.MTSection" %>
+<form id="Form1" runat="server">
+<cc1:CtlMT id="mtMakingPersonNo" runat="server" Width="300" />
+<cc1:CtlDate id="dtMakingDate" runat="server" Width="300" />
+<cc1:CtlConst id="ctInnerType" runat="server" Width="300" />
+<input type="button" id="BtnSave" runat="server" />
+<cc1:CtlText id="txtSectionNo" runat="server" Width="300" />
+<cc1:CtlText id="txtSectionNameC" runat="server" Width="300" />
+<cc1:CtlText id="txtSectionNameE" runat="server" Width="300" />
+<cc1:CtlText id="txtRemberCode" runat="server" Width="300" />
+<cc1:CtlConst id="ctValidFlag" runat="server" Width="300" />
+<cc1:CtlConst id="ctDeleteFlag" runat="server" Width="300" />
+<cc1:CtlText id="txtNote" runat="server" Width="300" />
+<cc1:CtlText id="txtStandarCode" runat="server" Width="300" />
+<cc1:CtlMT id="mtDepartMentNo" runat="server" Width="300" />
+<cc1:CtlMT id="mtFatherNo" runat="server" Width="300" />
+</form>

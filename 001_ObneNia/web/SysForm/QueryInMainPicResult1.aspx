@@ -1,0 +1,6 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.QueryInMainPicResult1" %>
+<head id="Head1" runat="server"></head>
+<form id="form1" runat="server">
+<asp:Label id="labRecordCount" runat="server" />
+<asp:Repeater id="rDataList" runat="server" />
+</form>

@@ -1,0 +1,10 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.QueryTMSOrderBillRec" %>
+<head id="Head1" runat="server"></head>
+<form id="form1" runat="server">
+<cc2:CtlText id="txtInMainFlowNo" runat="server" Width="300" />
+<cc2:CtlButton id="btnPhoto" runat="server" />
+<cc2:CtlText id="txtInMainOrder" runat="server" Width="300" />
+<cc2:CtlText id="txtInBarCode" runat="server" Width="300" />
+<cc2:CtlMT id="mtInCustomerNo" runat="server" Width="300" />
+<cc2:CtlTabExt id="CtlTabExt1" runat="server" />
+</form>

@@ -1,0 +1,6 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.ReviewNoRec" %>
+<form id="Form1" runat="server">
+<cc1:CtlText id="txtReviewnote" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

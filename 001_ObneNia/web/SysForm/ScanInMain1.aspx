@@ -1,0 +1,18 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.ScanInMain1" %>
+<form id="Form1" runat="server">
+<cc1:CtlText id="txtInMainFlowNo" runat="server" Width="300" />
+<cc1:CtlText id="txtInMainCode" runat="server" Width="300" />
+<cc1:CtlText id="txtCustomerCode" runat="server" Width="300" />
+<cc1:CtlText id="txtTransportCode" runat="server" Width="300" />
+<cc1:CtlText id="txtInMainOrder" runat="server" Width="300" />
+<cc1:CtlMT id="mtInPersonNo" runat="server" Width="300" />
+<cc1:CtlDate id="dtInMainDate" runat="server" Width="300" />
+<cc1:CtlText id="txtInBarCode" runat="server" Width="300" />
+<cc1:CtlMT id="mtInCustomerNo" runat="server" Width="300" />
+<cc1:CtlMT id="mtCustomerContactor" runat="server" Width="300" />
+<cc1:CtlText id="txtCustomerTel" runat="server" Width="300" />
+<asp:HyperLink id="HyperLink2" runat="server" />
+<asp:HyperLink id="HyperLink1" runat="server" />
+<cc1:CtlTabExt id="CtlTabExt1" runat="server" />
+<cc1:CtlListHTML id="Ctllistview1" runat="server" />
+</form>

@@ -1,0 +1,6 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.ScanOrderOperateList" %>
+<head id="Head1" runat="server"></head>
+<form id="Form1" runat="server">
+<cc1:CtlText id="txtOrderBillCode" runat="server" Width="300" />
+<cc1:CtlListHTML id="Ctllistview1" runat="server" />
+</form>

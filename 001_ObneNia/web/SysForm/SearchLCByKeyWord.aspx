@@ -1,0 +1,10 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SearchLCByKeyWord" %>
+<head id="Head1" runat="server"></head>
+<form id="form1" runat="server">
+<table id="table1" runat="server"></table>
+<asp:TextBox id="txtKeyWords" runat="server" />
+<asp:ImageButton id="ImgBtnSearch" runat="server" />
+<asp:DataList id="DataList1" runat="server" />
+<asp:DataList id="DataList2" runat="server" />
+<asp:DataList id="DataList3" runat="server" />
+</form>

@@ -1,0 +1,4 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SetPrvMT" %>
+<form id="Form1" runat="server">
+<cc1:CtlListViewMy id="CtlListViewMy1" runat="server" />
+</form>

@@ -1,0 +1,5 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SvcImportCustomDocEXl" %>
+<head id="Head1" runat="server"></head>
+<form id="Form1" runat="server">
+<input type="button" id="BtnSelect" runat="server" />
+</form>

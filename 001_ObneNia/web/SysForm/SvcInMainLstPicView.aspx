@@ -1,0 +1,6 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SvcInMainLstPicView" %>
+<form id="Form1" runat="server">
+<asp:DataList id="DataList1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<cc1:CtlListView id="Ctllistview1" runat="server" />
+</form>

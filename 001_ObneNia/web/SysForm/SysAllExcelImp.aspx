@@ -1,0 +1,7 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SysAllExcelImp" %>
+<form id="Form1" runat="server">
+<input type="file" id="SelectFile" runat="server" />
+<input type="button" id="BtnPreview" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+<cc1:CtlListViewMy id="Ctllistview1" runat="server" />
+</form>

@@ -1,0 +1,11 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SysConstRec" %>
+<form id="Form1" runat="server">
+<cc1:CtlText id="txtLanguage0" runat="server" Width="300" />
+<cc1:CtlText id="txtLanguage1" runat="server" Width="300" />
+<cc1:CtlText id="txtLanguage2" runat="server" Width="300" />
+<cc1:CtlText id="txtConstValue" runat="server" Width="300" />
+<cc1:CtlNumber id="nmOrderIdx" runat="server" Width="300" />
+<cc1:CtlConst id="ctValidFlag" runat="server" Width="300" />
+<cc1:CtlText id="txtNote" runat="server" Width="300" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

@@ -1,0 +1,12 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SysFinanceRateRec" %>
+<form id="Form1" runat="server">
+<cc1:CtlMT id="mtMakingPersonNo" runat="server" Width="300" />
+<cc1:CtlDate id="dtExchDate" runat="server" Width="300" />
+<cc1:CtlConst id="ctCurrTo" runat="server" Width="300" />
+<cc1:CtlConst id="ctCurrInit" runat="server" Width="300" />
+<cc1:CtlNumber id="nmExchRate" runat="server" Width="300" />
+<cc1:CtlText id="txtExchNote" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

@@ -1,0 +1,7 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SysFramePrvStatus" %>
+<form id="Form1" runat="server">
+<cc1:CtlText id="txtDescription" runat="server" Width="300" />
+<cc1:CtlNumber id="nmDBFieldIndex" runat="server" Width="300" />
+<cc1:CtlConst id="ctValidFlag" runat="server" Width="300" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

@@ -1,0 +1,5 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SysMonthTabDtlAdd" %>
+<form id="Form1" runat="server">
+<cc1:CtlListView id="Ctllistview1" runat="server" />
+<input type="button" id="BtnAdd" runat="server" />
+</form>

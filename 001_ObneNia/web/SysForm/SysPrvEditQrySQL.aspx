@@ -1,0 +1,9 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SysPrvEditQrySQL" %>
+<form id="Form1" runat="server">
+<cc1:CtlText id="txtSQLDesc" runat="server" Width="300" />
+<cc1:CtlText id="txtSQLString" runat="server" Width="300" />
+<cc1:CtlText id="txtPrvValue" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

@@ -1,0 +1,8 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SysPrvSystem" %>
+<form id="Form1" runat="server">
+<cc1:CtlCheckList id="chkObjTypeIdx" runat="server" />
+<cc1:CtlTabExt id="CtlTabExt1" runat="server" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

@@ -1,0 +1,5 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SysTreeTruckBillList" %>
+<form id="Form1" runat="server">
+<cc1:CtlQuery id="CtlQuery1" runat="server" />
+<cc1:CtlListView id="Ctllistview1" runat="server" />
+</form>

@@ -1,0 +1,5 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SysUserGroupOtherSet" %>
+<form id="form1" runat="server">
+<cc1:CtlListView id="Ctllistview1" runat="server" />
+<cc1:CtlListView id="Ctllistview2" runat="server" />
+</form>

@@ -1,0 +1,11 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SystemSetRec" %>
+<form id="Form1" runat="server">
+<cc1:CtlNumber id="nmSetIndex" runat="server" Width="300" />
+<cc1:CtlConst id="ctEditFlag" runat="server" Width="300" />
+<cc1:CtlText id="txtSetDescription" runat="server" Width="300" />
+<cc1:CtlText id="txtSetValue" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+<input type="button" id="BtnNew" runat="server" />
+</form>

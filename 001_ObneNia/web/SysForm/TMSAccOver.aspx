@@ -1,0 +1,11 @@
+<%@ Page Language="C#" AutoEventWireup="true" Inherits="ObneNia.TMSAccOver" %>
+<form id="Form1" runat="server">
+<cc1:CtlConst id="ctOverFlag" runat="server" Width="300" />
+<cc1:CtlDate id="dtCommitDate" runat="server" Width="300" />
+<cc1:CtlNumber id="nmOverFeeAmount" runat="server" Width="300" />
+<cc1:CtlNumber id="nmUnOverFeeAmount" runat="server" Width="300" />
+<cc1:CtlText id="txtAccountNote" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

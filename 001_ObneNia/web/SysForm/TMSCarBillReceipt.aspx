@@ -1,0 +1,10 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.TMSCarBillReceipt" %>
+<form id="Form1" runat="server">
+<cc1:CtlText id="txtReceiptCode" runat="server" Width="300" />
+<cc1:CtlMT id="mtReceiptPersonNo" runat="server" Width="300" />
+<cc1:CtlDate id="dtReceiptDate" runat="server" Width="300" />
+<cc1:CtlText id="txtReceiptNote" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

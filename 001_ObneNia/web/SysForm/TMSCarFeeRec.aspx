@@ -1,0 +1,27 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.TMSCarFeeRec" %>
+<form id="Form1" runat="server">
+<cc1:CtlMT id="mtFeeObjectNo" runat="server" Width="300" />
+<cc1:CtlDate id="dtFeeMakingDate" runat="server" Width="300" />
+<cc1:CtlMT id="mtFeeTypeNo" runat="server" Width="300" />
+<cc1:CtlConst id="ctAccountType" runat="server" Width="300" />
+<cc1:CtlMT id="mtFeeMakingPersonNo" runat="server" Width="300" />
+<cc1:CtlConst id="ctCreditDebitType" runat="server" Width="300" />
+<cc1:CtlConst id="ctTaxRateType" runat="server" Width="300" />
+<cc1:CtlMT id="mtDepartmentNo" runat="server" Width="300" />
+<cc1:CtlConst id="ctInnerFeeType" runat="server" Width="300" />
+<cc1:CtlNumber id="nmUnitPrice" runat="server" Width="300" />
+<cc1:CtlNumber id="nmUnit" runat="server" Width="300" />
+<cc1:CtlNumber id="nmTotalFeeAmount" runat="server" Width="300" />
+<cc1:CtlConst id="ctCurrencyType" runat="server" Width="300" />
+<cc1:CtlNumber id="nmExchangeRate" runat="server" Width="300" />
+<cc1:CtlConst id="ctAccountPayType" runat="server" Width="300" />
+<cc1:CtlConst id="ctExternalAuthority" runat="server" Width="300" />
+<cc1:CtlMT id="mtCostcenter" runat="server" Width="300" />
+<cc1:CtlNumber id="nmTotalTaxAmount" runat="server" Width="300" />
+<cc1:CtlNumber id="nmTaxAmount" runat="server" Width="300" />
+<cc1:CtlMT id="mtCostBranchNo" runat="server" Width="300" />
+<cc1:CtlMT id="mtSectionNo" runat="server" Width="300" />
+<cc1:CtlText id="txtOrderFeeNote" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

@@ -1,0 +1,6 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.TMSCarTravel_import" %>
+<form id="Form1" runat="server">
+<input type="file" id="SelectFile" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+<cc1:CtlListViewMy id="Ctllistview1" runat="server" />
+</form>

@@ -1,0 +1,6 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.TMSCargoItemQuick" %>
+<form id="Form1" runat="server">
+<cc1:CtlNumber id="nmInPreQtyPrePackage" runat="server" Width="300" />
+<cc1:CtlEditGrid id="CtlGridEdit1" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

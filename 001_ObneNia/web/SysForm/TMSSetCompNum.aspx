@@ -1,0 +1,8 @@
+<%@ Page Language="C#" AutoEventWireup="true" Inherits="ObneNia.TMSSetCompNum" %>
+<form id="Form1" runat="server">
+<cc1:CtlNumber id="nmCompensateCount" runat="server" Width="300" />
+<cc1:CtlDate id="dtCompensateDate" runat="server" Width="300" />
+<cc1:CtlMT id="mtCompensatePersonNo" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

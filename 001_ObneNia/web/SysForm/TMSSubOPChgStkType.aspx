@@ -1,0 +1,6 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.TMSSubOPChgStkType" %>
+<form id="Form1" runat="server">
+<cc1:CtlConst id="ctStockItemStkType" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+</form>

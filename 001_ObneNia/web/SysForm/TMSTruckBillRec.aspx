@@ -1,0 +1,28 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.TMSTruckBillRec" %>
+<form id="Form1" runat="server">
+<cc1:CtlText id="txtTruckBillCode" runat="server" Width="300" />
+<cc1:CtlText id="txtBLCode" runat="server" Width="300" />
+<cc1:CtlConst id="ctCargoType" runat="server" Width="300" />
+<cc1:CtlConst id="ctStatusTruckFlag" runat="server" Width="300" />
+<cc1:CtlNumber id="nuBadQtyCount" runat="server" Width="300" />
+<cc1:CtlConst id="ctTransportType" runat="server" Width="300" />
+<cc1:CtlMT id="mtMakingPersonNo" runat="server" Width="300" />
+<cc1:CtlDate id="dtMakingDate" runat="server" Width="300" />
+<cc1:CtlMT id="mtTrkCustomerNo" runat="server" Width="300" />
+<cc1:CtlText id="txtCargoAddress" runat="server" Width="300" />
+<cc1:CtlMT id="mtCusWearHouseNo" runat="server" Width="300" />
+<cc1:CtlText id="txtCusWHAddress" runat="server" Width="300" />
+<cc1:CtlMT id="mtArrangePersonNo" runat="server" Width="300" />
+<cc1:CtlDate id="dtArrangeDate" runat="server" Width="300" />
+<cc1:CtlDate id="dtProcessFrmDate" runat="server" Width="300" />
+<cc1:CtlDate id="dtProcessToDate" runat="server" Width="300" />
+<cc1:CtlDate id="dtOverDate" runat="server" Width="300" />
+<cc1:CtlNumber id="nmTrkQtyCount" runat="server" Width="300" />
+<cc1:CtlNumber id="nmCarQtyCount" runat="server" Width="300" />
+<cc1:CtlNumber id="nmTrkVolumnCount" runat="server" Width="300" />
+<cc1:CtlNumber id="nmTrkWeightCount" runat="server" Width="300" />
+<cc1:CtlText id="txtLinkManNo1" runat="server" Width="300" />
+<cc1:CtlText id="txtLinkTel1" runat="server" Width="300" />
+<input type="button" id="BtnSave" runat="server" />
+<input type="button" id="BtnNew" runat="server" />
+</form>

@@ -1,0 +1,21 @@
+<%@ Page Language="C#" AutoEventWireup="true" Inherits="ObneNia.TrkTraceOrderBillRec" %>
+<head id="Head1" runat="server"></head>
+<form id="Form2" runat="server">
+<cc1:CtlText id="txtOrderBillCode" runat="server" Width="300" />
+<cc1:CtlConst id="ctCurrOBLStatus" runat="server" Width="300" />
+<cc1:CtlConst id="ctTraceVisType" runat="server" Width="300" />
+<cc1:CtlNumber id="nmTrcLongitude" runat="server" Width="300" />
+<cc1:CtlNumber id="nmTrcLatitude" runat="server" Width="300" />
+<cc1:CtlMT id="mtMakingPersonNo" runat="server" Width="300" />
+<cc1:CtlText id="txtTraceAddress" runat="server" Width="300" />
+<cc1:CtlDate id="dtMakingDate" runat="server" Width="300" />
+<cc1:CtlDate id="dtShowDate" runat="server" Width="300" />
+<cc1:CtlText id="txtTraceNote" runat="server" Width="300" />
+<cc1:CtlTabExt id="CtlTabExt1" runat="server" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<cc1:CtlButton id="BtnNew1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="Button1" runat="server" />
+<input type="button" id="BtnNew" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

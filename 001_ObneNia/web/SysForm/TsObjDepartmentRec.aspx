@@ -1,0 +1,11 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.TsObjDepartmentRec" %>
+<form id="Form1" runat="server">
+<cc1:CtlMT id="mtDepartmentNo" runat="server" Width="300" />
+<cc1:CtlText id="txtARU8Code" runat="server" Width="300" />
+<cc1:CtlText id="txtAPU8Code" runat="server" Width="300" />
+<cc1:CtlText id="txtT3InItiemCode" runat="server" Width="300" />
+<cc1:CtlText id="txtT3CostItemCode" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+</form>

@@ -1,0 +1,9 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.WMSMTLocationMixOrder" %>
+<form id="Form1" runat="server">
+<cc1:CtlConst id="ctMixOrderFlag" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+<cc1:CtlNumber id="nmPalletInCount" runat="server" Width="300" />
+<input type="button" id="BtnOK" runat="server" />
+</form>

@@ -1,0 +1,10 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.WMSOPMovePallet" %>
+<form id="form1" runat="server">
+<cc1:CtlMT id="mtLocationFromNo" runat="server" Width="300" />
+<cc1:CtlMT id="mtLocationToNo" runat="server" Width="300" />
+<cc1:CtlText id="txtMoveNote" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+<input type="button" id="BtnNew" runat="server" />
+</form>

@@ -1,0 +1,7 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.WMSOutLocationLst" %>
+<form id="Form1" runat="server">
+<cc1:CtlQuery id="CtlQuery1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+<cc1:CtlListView id="Ctllistview1" runat="server" />
+</form>

@@ -1,0 +1,7 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.WMSOutPreItemDtlViewLst" %>
+<form id="Form1" runat="server">
+<cc1:CtlTabExt id="CtlTabExt1" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+<cc1:CtlListView id="Ctllistview1" runat="server" />
+<cc1:CtlListView id="Ctllistview2" runat="server" />
+</form>

@@ -1,0 +1,8 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.WMSSalesperson" %>
+<form id="Form1" runat="server">
+<cc1:CtlMT id="mtSalesNo" runat="server" Width="300" />
+<cc1:CtlMT id="mtSalesNo1" runat="server" Width="300" />
+<cc1:CtlButton id="BtnSave1" runat="server" />
+<input type="button" id="BtnSave" runat="server" />
+<cc1:CtlButton id="BtnBack" runat="server" />
+</form>

@@ -1,0 +1,12 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.HD_WMS_OBLInRec" %>
+<head id="Head1" runat="server"></head>
+<form id="form1" runat="server">
+<cc2:CtlText id="txtOrderBillCode" runat="server" Width="300" />
+<cc2:CtlButton id="btnPhoto" runat="server" />
+<cc2:CtlMT id="mtWareHouseNo" runat="server" Width="300" />
+<cc2:CtlText id="txtMBarCode" runat="server" Width="300" />
+<cc2:CtlButton id="CtlButton1" runat="server" />
+<cc2:CtlMT id="mtCustomerNo" runat="server" Width="300" />
+<cc2:CtlText id="txtSubOrderBillCode" runat="server" Width="300" />
+<cc2:CtlTabExt id="CtlTabExt1" runat="server" />
+</form>

@@ -1,0 +1,10 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.HD_WMS_OutPalletRec" %>
+<head id="Head1" runat="server"></head>
+<form id="form1" runat="server">
+<cc2:CtlText id="txtOutPalletFlowCode" runat="server" Width="300" />
+<cc2:CtlButton id="btnPhoto" runat="server" />
+<cc2:CtlText id="txtLocationNo" runat="server" Width="300" />
+<cc2:CtlText id="txtOutPalletBoxBarCode" runat="server" Width="300" />
+<cc2:CtlNumber id="nmOutPalletPcsQty" runat="server" Width="300" />
+<cc2:CtlTabExt id="CtlTabExt1" runat="server" />
+</form>

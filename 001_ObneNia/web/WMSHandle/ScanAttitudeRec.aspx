@@ -1,0 +1,9 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.ScanAttitudeRec" %>
+<head id="Head1" runat="server"></head>
+<form id="Form1" runat="server">
+<asp:RadioButtonList id="RdbSvcAttitudeFlag" runat="server" />
+<asp:RadioButtonList id="RdbSvcQualityFlag" runat="server" />
+<asp:RadioButtonList id="RdbSvcScoreFlag" runat="server" />
+<cc1:CtlText id="txtPrcNote" runat="server" Width="300" />
+<asp:ImageButton id="ImageButton1" runat="server" />
+</form>
