@@ -46,11 +46,11 @@ Public Class DRPExpressRetRec
                 ' DepartmentNo and CurrOpSiteNo, and the customer comes from the system value
                 ' DefB2CCustomerNo.
                 oB2CExpress.MakeingDate = Now
-                oB2CExpress.MakeingPerson = G_objService.LG_GetParaStr("UserNo")
-                oB2CExpress.DepartmentNo = G_objService.LG_GetParaStr("DepartmentNo")
-                oB2CExpress.CurrOpSiteNo = G_objService.LG_GetParaStr("DepartmentNo")
-                oB2CExpress.WareHouseNo = G_objService.LG_GetParaStr("WareHouseNo")
-                oB2CExpress.B2CCustomerNo = G_objService.DB_GetSystemValue("DefB2CCustomerNo")
+                oB2CExpress.MakeingPerson = G_objService.LG_GetParaStr(101)
+                oB2CExpress.DepartmentNo = G_objService.LG_GetParaStr(100)
+                oB2CExpress.CurrOpSiteNo = G_objService.LG_GetParaStr(100)
+                oB2CExpress.WareHouseNo = G_objService.LG_GetParaStr(110)
+                oB2CExpress.B2CCustomerNo = G_objService.DB_GetSystemValue(21070)
                 ' The default rate is rounded to two places before it is stored and shown, so a
                 ' returned 7.1268 is displayed as 7.13.
                 oB2CExpress.FeeExchRate = Math.Round(G_objService.SV_GetDefTsExchRate(1, 0, Now.Today), 2)

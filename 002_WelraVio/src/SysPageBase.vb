@@ -40,8 +40,10 @@ Public Class SysPageBase
     End Sub
     Private Sub Page_PreRender(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.PreRender
         AddValidatorCtl()
+        Response.Charset = Response.ContentEncoding.WebName
     End Sub
     Private Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
+        DBClose()
     End Sub
     'Load 上同一方法只挂一次: 页面既 AddHandler Load 又 Handles Me.Load/MyBase.Load 时, 各 Page_Load 每次只执行一次
     Private m_lstLoad As List(Of EventHandler)

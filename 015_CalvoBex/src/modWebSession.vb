@@ -25,6 +25,7 @@ Module modWebSession
         End If
         oForm.Response.ContentEncoding = System.Text.Encoding.GetEncoding(iCodePage)
         oForm.Request.ContentEncoding = System.Text.Encoding.GetEncoding(iCodePage)
+        oForm.Response.Charset = oForm.Response.ContentEncoding.WebName
 
         lErrorType = 0
         Return True

@@ -442,11 +442,8 @@ LoadFromDB_Err:
             Select Case lObjStatus
                 Case SysObjStatusConstants.CONST_OBJSTATUS_NEEDINSERT	' 要插入
                     strSQL = GetInsertSQL()
-                    ' lFlowNoIndex is overwritten by the returned ID before it is checked. A
-                    ' failed insert therefore leaves it at that returned value (zero or less), and
-                    ' the status stays NEEDINSERT.
-                    lFlowNoIndex = G_objService.DB_GetInsertID(strSQL, False)
-                    If lFlowNoIndex > 0 Then
+                    ' FlowNoIndex is entered, not an identity: the insert's own result tells success.
+                    If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                         lObjStatus = SysObjStatusConstants.CONST_OBJSTATUS_NOCHOG
                         SaveToDB = True
                     Else

@@ -127,10 +127,8 @@ Err:
       Select Case lObjStatus
         Case ObjStatusNew
           strSQL = GetInsertSQL()
-          ' The row is written with the current SetIndex, then SetIndex takes the ID returned by
-          ' DB_GetInsertID; zero or less counts as failure.
-          lSetIndex = G_objService.DB_GetInsertID(strSQL, False)
-          If lSetIndex > 0 Then
+          ' SetIndex is entered, not an identity: the insert's own result tells success.
+          If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
             lObjStatus = ObjStatusLoad
             SaveToDB = True
           Else

@@ -24,7 +24,7 @@
 <cc1:CtlText id="txtIDAddress" runat="server" Width="300" />
 <cc1:CtlDate id="dtWorkDate" runat="server" Width="300" />
 <cc1:CtlText id="txtCity" runat="server" Width="300" />
-<cc1:CtlConst id="ctSexType" runat="server" Width="300" />
+<cc1:CtlConst id="ctSexType" runat="server" Width="300" ConstType="12" />
 <cc1:CtlMT id="mtMTCustomerNo" runat="server" Width="300" />
 <cc1:CtlMT id="mtContactNo" runat="server" Width="300" />
 <cc1:CtlMT id="mtWareHouseNo" runat="server" Width="300" />
@@ -34,7 +34,7 @@
 <cc1:CtlText id="txtEmployeeNote" runat="server" Width="300" />
 <cc1:CtlConst id="ctPwdChangeType" runat="server" Width="300" />
 <cc1:CtlConst id="ctUserLockType" runat="server" Width="300" />
-<cc1:CtlConst id="ctUserType" runat="server" Width="300" />
+<cc1:CtlConst id="ctUserType" runat="server" Width="300" ConstType="23" />
 <cc1:CtlCheckList id="chkInetFlag" runat="server" />
 <cc1:CtlCheckList id="chkTimeInetWeek" runat="server" />
 <cc1:CtlCheckList id="chkTimeInet" runat="server" />

@@ -5,23 +5,23 @@
 <cc1:CtlText id="txtDescription" runat="server" Width="300" />
 <cc1:CtlText id="txtFlowNoLength" runat="server" Width="300" />
 <cc1:CtlNumber id="nmCurrentCount" runat="server" Width="300" />
-<cc1:CtlConst id="ctIntervalType" runat="server" Width="300" />
+<cc1:CtlConst id="ctIntervalType" runat="server" Width="300" ConstType="4" />
 <cc1:CtlNumber id="nmStepCount" runat="server" Width="300" />
 <cc1:CtlText id="txtConstHead1" runat="server" Width="300" />
 <cc1:CtlConst id="ctBackFlag" runat="server" Width="300" />
 <cc1:CtlText id="txtConstHead2" runat="server" Width="300" />
 <cc1:CtlText id="txtConstHead3" runat="server" Width="300" />
-<cc1:CtlConst id="ctFlowIndex1" runat="server" Width="300" />
-<cc1:CtlConst id="ctFlowIndex2" runat="server" Width="300" />
-<cc1:CtlConst id="ctFlowIndex3" runat="server" Width="300" />
-<cc1:CtlConst id="ctFlowIndex4" runat="server" Width="300" />
-<cc1:CtlConst id="ctFlowIndex5" runat="server" Width="300" />
-<cc1:CtlConst id="ctFlowIndex6" runat="server" Width="300" />
-<cc1:CtlConst id="ctFlowIndex7" runat="server" Width="300" />
-<cc1:CtlConst id="ctFlowIndex8" runat="server" Width="300" />
-<cc1:CtlConst id="ctFlowIndex9" runat="server" Width="300" />
-<cc1:CtlConst id="ctDateFormatType" runat="server" Width="300" />
-<cc1:CtlConst id="ctFlowIndex10" runat="server" Width="300" />
+<cc1:CtlConst id="ctFlowIndex1" runat="server" Width="300" ConstType="11" />
+<cc1:CtlConst id="ctFlowIndex2" runat="server" Width="300" ConstType="11" />
+<cc1:CtlConst id="ctFlowIndex3" runat="server" Width="300" ConstType="11" />
+<cc1:CtlConst id="ctFlowIndex4" runat="server" Width="300" ConstType="11" />
+<cc1:CtlConst id="ctFlowIndex5" runat="server" Width="300" ConstType="11" />
+<cc1:CtlConst id="ctFlowIndex6" runat="server" Width="300" ConstType="11" />
+<cc1:CtlConst id="ctFlowIndex7" runat="server" Width="300" ConstType="11" />
+<cc1:CtlConst id="ctFlowIndex8" runat="server" Width="300" ConstType="11" />
+<cc1:CtlConst id="ctFlowIndex9" runat="server" Width="300" ConstType="11" />
+<cc1:CtlConst id="ctDateFormatType" runat="server" Width="300" ConstType="3" />
+<cc1:CtlConst id="ctFlowIndex10" runat="server" Width="300" ConstType="11" />
 <cc1:CtlDate id="dtSetDate" runat="server" Width="300" />
 <cc1:CtlDate id="dtLatestDate" runat="server" Width="300" />
 <input type="button" id="BtnSave" runat="server" />
