@@ -633,3 +633,32 @@ GO
 INSERT INTO dbo.MTEmployee (EmployeeNo,EmployeeNameC,EmployeeNameE,RemberCode,Password,CryPassword,ValidFlag,DeleteFlag,UserLockType,PreviligeID,EmployeeType,UserType,InetFlag,MakingDate,MakingPersonNo) VALUES
     ('admin',N'系统管理员','Administrator','admin','admin','',1,0,0,1,0,0,1,GETDATE(),'admin')
 GO
+
+-- SysConst group 20: a SvcIDOrderBill bit -> the column of SvcOrderBill/SvcHBill/SvcPreOrder that holds that sub-record's
+-- ID (015 FC_GetSubOrderBillID converts with it, e.g. when SvcOrderFee.SaveToDB finds its order bill).
+SET IDENTITY_INSERT dbo.SysConstType ON
+INSERT INTO dbo.SysConstType (ConstTypeID,ListIdx,ConvertIdx,ConstTypeName,AppType,SystemType,SubCount) VALUES
+    (36,20,20,N'订单子表ID',0,0,19)
+SET IDENTITY_INSERT dbo.SysConstType OFF
+GO
+INSERT INTO dbo.SysConst (ConstTypeID,ListIdx,ConvertIdx,ConstValue,Language0,Language1,ValidFlag,OrderIdx) VALUES
+    (36,20,20,1,'OrderCargoNameID','OrderCargoNameID',1,1),
+    (36,20,20,2,'OrderCustomID','OrderCustomID',1,2),
+    (36,20,20,4,'OrderCustomerID','OrderCustomerID',1,3),
+    (36,20,20,8,'OrderQuantityID','OrderQuantityID',1,4),
+    (36,20,20,16,'OrderShipperID','OrderShipperID',1,5),
+    (36,20,20,32,'OrderAirID','OrderAirID',1,6),
+    (36,20,20,64,'OrderPortID','OrderPortID',1,7),
+    (36,20,20,128,'OrderDangerID','OrderDangerID',1,8),
+    (36,20,20,256,'OrderStockID','OrderStockID',1,9),
+    (36,20,20,512,'OrderProfitID','OrderProfitID',1,10),
+    (36,20,20,1024,'OrderSeaID','OrderSeaID',1,11),
+    (36,20,20,2048,'TruckBillID','TruckBillID',1,12),
+    (36,20,20,4096,'OrderDisVslvoyageID','OrderDisVslvoyageID',1,13),
+    (36,20,20,8192,'OrderSubQtyID','OrderSubQtyID',1,14),
+    (36,20,20,16384,'OrderVslvoyageID','OrderVslvoyageID',1,15),
+    (36,20,20,32768,'OrderOperateID','OrderOperateID',1,16),
+    (36,20,20,65536,'OrderCusQtyID','OrderCusQtyID',1,17),
+    (36,20,20,1048576,'OrderBillID','OrderBillID',1,18),
+    (36,20,20,2097152,'HBillID','HBillID',1,19)
+GO

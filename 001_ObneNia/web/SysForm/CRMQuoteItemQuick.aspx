@@ -2,7 +2,7 @@
 <head id="Head1" runat="server"></head>
 <form id="Form1" runat="server">
 <cc1:CtlMT id="mtQuotationHistoryNo" runat="server" Width="300" />
-<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" />
+<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" GridIdx="2005" />
 <cc1:CtlButton id="BtnSave1" runat="server" />
 <cc1:CtlButton id="BtnBack" runat="server" />
 <input type="button" id="BtnSave" runat="server" />

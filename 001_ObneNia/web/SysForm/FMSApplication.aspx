@@ -4,7 +4,7 @@
 <cc1:CtlMT id="mtApplyPerSonNo" runat="server" Width="300" />
 <cc1:CtlText id="txtMasterCode" runat="server" Width="300" />
 <cc1:CtlDate id="dtApplyDate" runat="server" Width="300" />
-<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" />
+<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" GridIdx="2004" NewRowCount="5" />
 <cc1:CtlButton id="BtnSave1" runat="server" />
 <input type="button" id="BtnSave" runat="server" />
 <input type="button" id="BtnTJ" runat="server" />

@@ -1,7 +1,7 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.FMSHBLFeeQuickGroup" %>
 <form id="Form1" runat="server">
 <cc1:CtlMT id="mtFeeGroupNo" runat="server" Width="300" />
-<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" />
+<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" GridIdx="2006" NewRowCount="5" />
 <cc1:CtlNumber id="nmIncomeRMB" runat="server" Width="300" />
 <cc1:CtlNumber id="nmCostRMB" runat="server" Width="300" />
 <cc1:CtlNumber id="nmRMBProfit" runat="server" Width="300" />

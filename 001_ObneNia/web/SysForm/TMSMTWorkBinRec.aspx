@@ -16,6 +16,6 @@
 <cc1:CtlText id="txtOuterWid" runat="server" Width="300" />
 <cc1:CtlText id="txtOuterHei" runat="server" Width="300" />
 <cc1:CtlText id="txtNote" runat="server" Width="300" />
-<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" />
+<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" GridIdx="2106" />
 <input type="button" id="BtnSave" runat="server" />
 </form>

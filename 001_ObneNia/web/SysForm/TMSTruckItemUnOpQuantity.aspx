@@ -1,7 +1,7 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.TMSTruckItemUnOpQuantity" %>
 <form id="Form1" runat="server">
 <cc1:CtlDate id="dtOrderNode9Date" runat="server" Width="300" />
-<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" />
+<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" GridIdx="2105" />
 <cc1:CtlButton id="BtnSave1" runat="server" />
 <input type="button" id="BtnSave" runat="server" />
 </form>

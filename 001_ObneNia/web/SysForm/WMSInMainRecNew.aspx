@@ -64,6 +64,6 @@
 <cc1:CtlNumber id="nmInMainWT" runat="server" Width="300" />
 <cc1:CtlConst id="ctWMSInnerType" runat="server" Width="300" />
 <cc1:CtlConst id="ctInFeePayType" runat="server" Width="300" />
-<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" />
+<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" GridIdx="2203" />
 <input type="button" id="BtnSave" runat="server" />
 </form>

@@ -3,5 +3,5 @@
 <cc1:CtlButton id="BtnSave1" runat="server" />
 <cc1:CtlButton id="BtnBack" runat="server" />
 <input type="button" id="BtnSave" runat="server" />
-<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" />
+<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" GridIdx="2204" />
 </form>

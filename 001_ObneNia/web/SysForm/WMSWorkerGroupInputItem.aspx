@@ -10,7 +10,7 @@
 <cc1:CtlNumber id="nmBasePrice" runat="server" Width="300" />
 <cc1:CtlNumber id="nmFeeAmount" runat="server" Width="300" />
 <cc1:CtlText id="nmWorkLoad" runat="server" Width="300" />
-<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" />
+<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" GridIdx="2208" NewRowCount="5" />
 <cc1:CtlButton id="BtnSave1" runat="server" />
 <cc1:CtlButton id="BtnBack" runat="server" />
 <input type="button" id="BtnSave" runat="server" />

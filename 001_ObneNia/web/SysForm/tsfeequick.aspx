@@ -1,7 +1,7 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.TsFeeQuick" %>
 <head id="Head1" runat="server"></head>
 <form id="Form1" runat="server">
-<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" />
+<cc1:CtlGridEdit id="CtlGridEdit1" runat="server" GridIdx="2101" />
 <cc1:CtlButton id="BtnSave1" runat="server" />
 <cc1:CtlButton id="BtnBack" runat="server" />
 <input type="button" id="BtnSave" runat="server" />
