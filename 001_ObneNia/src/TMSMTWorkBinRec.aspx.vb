@@ -31,6 +31,31 @@ Partial Public Class TMSMTWorkBinRec
     End Sub
 
     ''' <summary>
+    ''' Reads the container type code from MainKey (empty for a new type). The first request shows the
+    ''' stored type and its material rows; a postback leaves the posted values for the save.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oContainertype.SetService(G_objService)
+        oTsMatContainer.SetService(G_objService)
+        strKey = G_objService.SB_MyTrim(Request("MainKey"))
+        If Not IsPostBack Then
+            If strKey.Length > 0 Then
+                If oContainertype.LoadFromDB(strKey) Then
+                    txtContainerTypeNo.Locked = True
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oContainertype.ErrorMessage
+                End If
+            End If
+            ' A new type shows the blank object too, so the number boxes post 0 rather than empty.
+            Call ShowFrObj()
+            Call ShowEditGridData()
+            Call PrvCheck()
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+    End Sub
+
+    ''' <summary>
     ''' An edit reloads the stored record first, so SaveToObj overwrites the loaded fields before
     ''' SaveToDB. The material grid is saved only after the header save succeeds, and any failure
     ''' leaves its text in m_strErrorMsg.
