@@ -6,10 +6,10 @@ Imports CalvoBex
 
 ''' <summary>
 ''' SQL with ? markers whose values travel as command parameters (bound in order) on the
-''' service's own connection; used by the MMS outbound classes for the SQL they write.
+''' service's own connection; used by the MMS outbound classes for the SQL they write, and by 025's B2CExpress.
 ''' </summary>
-Module modParaSQL
-    Friend Function SubParaSQL(ByVal G_objService As SysServer, ByVal strSQL As String, ByVal ParamArray oValues() As Object) As ADODB.Recordset
+Public Module modParaSQL
+    Public Function SubParaSQL(ByVal G_objService As SysServer, ByVal strSQL As String, ByVal ParamArray oValues() As Object) As ADODB.Recordset
         Dim cmdTemp As New ADODB.Command
         cmdTemp.ActiveConnection = G_objService.DBConnection
         cmdTemp.CommandText = strSQL
