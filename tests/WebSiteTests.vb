@@ -2,10 +2,39 @@ Imports Xunit
 
 ' The web application through the running site (run-web.sh; run-tests.sh starts it and sets WEB_URL): login, first screen, a record page.
 Public Class WebSiteTests
+    Private ReadOnly m_oSite As New SiteSession
+
+    <Fact>
+    Public Sub WrongPasswordStaysOnLoginWithError()
+        Dim strLocation As String = ""
+        Dim strHtml As String = m_oSite.Login("wrong", strLocation)
+        Assert.True(String.IsNullOrEmpty(strLocation))
+        Assert.Matches("<span id=""lblMsg"">[^<]+</span>", strHtml)
+        m_oSite.Send("SysMain.aspx", Nothing, strLocation)
+        Assert.Contains("SysLogin.aspx", strLocation)                      ' not logged in: sent to the login page
+        Assert.Contains("<span id=""lblMsg""></span>", m_oSite.Send("SysShowMsg.aspx?MSGID=987650001"))   ' unknown MSGID: empty message
+    End Sub
+
+    <Fact>
+    Public Sub AdminReachesMenuAndSavesBCOrder()
+        Dim strLocation As String = ""
+        m_oSite.Login("admin", strLocation)
+        Assert.Contains("SysMain.aspx", strLocation)
+        Assert.Contains("'../SysForm/BCOrderRec.aspx'", m_oSite.Send("SysMain.aspx"))     ' the menu item of the first screen
+        Dim strCode As String = "W" & Now.Ticks.ToString
+        m_oSite.PostBack("BCOrderRec.aspx", m_oSite.Send("BCOrderRec.aspx"), "BtnSave", "txtBCOrderCode%24ctlMain=" & strCode & "&nmMakeCount%24ctlMain=3", strLocation)
+        Dim strKey As String = Text.RegularExpressions.Regex.Match(strLocation, "MainKey=(\d+)").Groups(1).Value
+        Assert.NotEqual("", strKey)
+        Assert.Contains("value=""" & strCode & """", m_oSite.Send("BCOrderRec.aspx?MainKey=" & strKey))
+    End Sub
+End Class
+
+' A browser's session on the running site (WEB_URL, the address run-web.sh prints, without the page): cookies kept,
+' redirects not followed (their Location can be checked), the page read in the charset its header names (GBK where none).
+Public Class SiteSession
     Private ReadOnly m_oCookies As New Net.CookieContainer
 
-    ' One request; redirects are not followed, so that their Location can be checked.
-    Private Function Send(ByVal strPage As String, Optional ByVal strPost As String = Nothing, Optional ByRef strLocation As String = "") As String
+    Public Function Send(ByVal strPage As String, Optional ByVal strPost As String = Nothing, Optional ByRef strLocation As String = "", Optional ByRef strType As String = "") As String
         Dim strURL As String = Environment.GetEnvironmentVariable("WEB_URL")
         Assert.False(String.IsNullOrEmpty(strURL), "WEB_URL (the address run-web.sh prints, without the page) is not set")
         Dim oReq As Net.HttpWebRequest = Net.WebRequest.Create(strURL.TrimEnd("/"c) & "/SysForm/" & strPage)
@@ -19,44 +48,22 @@ Public Class WebSiteTests
         End If
         Using oResp As Net.HttpWebResponse = oReq.GetResponse()
             strLocation = oResp.Headers("Location")
+            strType = oResp.ContentType
             Assert.True(oResp.StatusCode = Net.HttpStatusCode.OK Or oResp.StatusCode = Net.HttpStatusCode.Found, strPage & ": " & oResp.StatusCode)
-            Using oRd As New IO.StreamReader(oResp.GetResponseStream(), Text.Encoding.GetEncoding(936))
+            Dim strCharset As String = Text.RegularExpressions.Regex.Match(strType, "charset=([\w-]+)").Groups(1).Value
+            Using oRd As New IO.StreamReader(oResp.GetResponseStream(), If(strCharset = "", Text.Encoding.GetEncoding(936), Text.Encoding.GetEncoding(strCharset)))
                 Return oRd.ReadToEnd()
             End Using
         End Using
     End Function
 
     ' Posts the page's form back with its view state, as its button does (__doPostBack).
-    Private Function PostBack(ByVal strPage As String, ByVal strHtml As String, ByVal strButton As String, ByVal strFields As String, Optional ByRef strLocation As String = "") As String
+    Public Function PostBack(ByVal strPage As String, ByVal strHtml As String, ByVal strButton As String, ByVal strFields As String, Optional ByRef strLocation As String = "") As String
         Dim strVS As String = Text.RegularExpressions.Regex.Match(strHtml, "id=""__VIEWSTATE"" value=""([^""]*)""").Groups(1).Value
         Return Send(strPage, "__VIEWSTATE=" & Uri.EscapeDataString(strVS) & "&__EVENTTARGET=" & strButton & "&__EVENTARGUMENT=&" & strFields, strLocation)
     End Function
 
-    Private Function Login(ByVal strPwd As String, ByRef strLocation As String) As String
+    Public Function Login(ByVal strPwd As String, Optional ByRef strLocation As String = "") As String
         Return PostBack("SysLogin.aspx", Send("SysLogin.aspx"), "BtnLogin", "txtUID=admin&txtPWD=" & strPwd, strLocation)
     End Function
-
-    <Fact>
-    Public Sub WrongPasswordStaysOnLoginWithError()
-        Dim strLocation As String = ""
-        Dim strHtml As String = Login("wrong", strLocation)
-        Assert.True(String.IsNullOrEmpty(strLocation))
-        Assert.Matches("<span id=""lblMsg"">[^<]+</span>", strHtml)
-        Send("SysMain.aspx", Nothing, strLocation)
-        Assert.Contains("SysLogin.aspx", strLocation)                      ' not logged in: sent to the login page
-        Assert.Contains("<span id=""lblMsg""></span>", Send("SysShowMsg.aspx?MSGID=987650001"))   ' unknown MSGID: empty message
-    End Sub
-
-    <Fact>
-    Public Sub AdminReachesMenuAndSavesBCOrder()
-        Dim strLocation As String = ""
-        Login("admin", strLocation)
-        Assert.Contains("SysMain.aspx", strLocation)
-        Assert.Contains("'../SysForm/BCOrderRec.aspx'", Send("SysMain.aspx"))     ' the menu item of the first screen
-        Dim strCode As String = "W" & Now.Ticks.ToString
-        PostBack("BCOrderRec.aspx", Send("BCOrderRec.aspx"), "BtnSave", "txtBCOrderCode%24ctlMain=" & strCode & "&nmMakeCount%24ctlMain=3", strLocation)
-        Dim strKey As String = Text.RegularExpressions.Regex.Match(strLocation, "MainKey=(\d+)").Groups(1).Value
-        Assert.NotEqual("", strKey)
-        Assert.Contains("value=""" & strCode & """", Send("BCOrderRec.aspx?MainKey=" & strKey))
-    End Sub
 End Class
