@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.FMSPakingList" %>
 <form id="Form1" runat="server">
-<cc1:CtlListView id="Ctllistview1" runat="server" />
+<cc1:CtlListView id="Ctllistview1" runat="server" FormIndex="3003" />
 <cc1:CtlGridEdit id="CtlGridEdit1" runat="server" GridIdx="2001" />
 <cc1:CtlButton id="BtnSave1" runat="server" />
 <cc1:CtlButton id="BtnBack" runat="server" />

@@ -1,5 +1,5 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.FMSTransportList" %>
 <form id="Form1" runat="server">
-<cc1:CtlListView id="Ctllistview1" runat="server" />
+<cc1:CtlListView id="Ctllistview1" runat="server" FormIndex="3004" />
 <input type="button" id="BtnSave" runat="server" />
 </form>

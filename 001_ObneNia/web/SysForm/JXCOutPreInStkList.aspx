@@ -1,5 +1,5 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.JXCOutPreInStkList" %>
 <form id="Form1" runat="server">
 <cc1:CtlQuery id="CtlQuery1" runat="server" />
-<cc1:CtlListView id="Ctllistview1" runat="server" />
+<cc1:CtlListView id="Ctllistview1" runat="server" FormIndex="3008" />
 </form>
