@@ -2,6 +2,6 @@
 <form id="Form1" runat="server">
 <cc1:CtlTabExt id="CtlTabExt1" runat="server" />
 <cc1:CtlButton id="BtnBack" runat="server" />
-<cc1:CtlListView id="Ctllistview1" runat="server" />
-<cc1:CtlListView id="Ctllistview2" runat="server" />
+<cc1:CtlListView id="Ctllistview1" runat="server" FormIndex="3103" />
+<cc1:CtlListView id="Ctllistview2" runat="server" FormIndex="3104" />
 </form>
