@@ -2096,7 +2096,8 @@ CREATE TABLE dbo.MTInvoNoterul (
     ValidFlag int,
     MakingPersonNo nvarchar(200),
     Makingdate datetime,
-    InvoNoterulNo nvarchar(max)
+    InvoNoterulNo nvarchar(max),
+    BillingInfoNo nvarchar(200)
 )
 GO
 

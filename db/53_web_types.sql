@@ -31,6 +31,6 @@ GO
 -- Maintain type 68 (RepairItemRec: new numbers by SB_GetNextIndex over this table and key).
 SET IDENTITY_INSERT dbo.SysMT ON
 INSERT INTO dbo.SysMT (MTIndex,TableName,MainNo,MainName,SubNo,SubName,ValidFlag,MTSQLLan0,OrderIdx) VALUES
-    (68,'MTRepairItem','RepairItemNo','RepairItemNameC','RemberCode','RepairItemNameE',1,'Select RepairItemNo,RemberCode,RepairItemNameC,RepairItemNameE From MTRepairItem Where ValidFlag=1',68)
+    (68,'MTRepairItem','RepairItemNo','RepairItemNameC','RemberCode','RepairItemNameE',1,'Select RepairItemNo,RemberCode,RepairItemNameC,RepairItemNameE From MTRepairItem',68)
 SET IDENTITY_INSERT dbo.SysMT OFF
 GO

@@ -536,28 +536,28 @@ GO
 -- SysMT: lookup definitions by SysConst.MaintainTypeConstants (table, key, short code, names, the selection SQL per language)
 SET IDENTITY_INSERT dbo.SysMT ON
 INSERT INTO dbo.SysMT (MTIndex,TableName,MainNo,MainName,SubNo,SubName,ValidFlag,MTSQLLan0,MTSQLLan1,OrderIdx) VALUES
-    (0,'MTContainerType','ContainerTypeNo','ContainerTypeNameC','RemberCode','ContainerTypeNameE',1,'Select ContainerTypeNo,RemberCode,ContainerTypeNameC,ContainerTypeNameE From MTContainerType Where ValidFlag=1','Select ContainerTypeNo,RemberCode,ContainerTypeNameE,ContainerTypeNameC From MTContainerType Where ValidFlag=1',1),
-    (1,'MTCountry','CountryNo','CountryNameC','CountryNo','CountryNameC',1,'Select CountryNo,CountryNo,CountryNameC,CountryNameC From MTCountry Where 1=1',NULL,2),
-    (2,'MTCustomDoc','CustomDocNo','CustomDocNameC','RemberCode','CustomDocNameE',1,'Select CustomDocNo,RemberCode,CustomDocNameC,CustomDocNameE From MTCustomDoc Where ValidFlag=1','Select CustomDocNo,RemberCode,CustomDocNameE,CustomDocNameC From MTCustomDoc Where ValidFlag=1',2),
-    (3,'MTDepartment','DepartmentNo','DepartmentNameC','RemberCode','DepartmentNameE',1,'Select DepartmentNo,RemberCode,DepartmentNameC,DepartmentNameE From MTDepartment Where ValidFlag=1','Select DepartmentNo,RemberCode,DepartmentNameE,DepartmentNameC From MTDepartment Where ValidFlag=1',3),
-    (4,'MTEmployee','EmployeeNo','EmployeeNameC','RemberCode','EmployeeNameE',1,'Select EmployeeNo,RemberCode,EmployeeNameC,EmployeeNameE From MTEmployee Where ValidFlag=1','Select EmployeeNo,RemberCode,EmployeeNameE,EmployeeNameC From MTEmployee Where ValidFlag=1',4),
-    (5,'MTFeeType','FeeTypeNo','FeeTypeNameC','RemberCode','FeeTypeNameE',1,'Select FeeTypeNo,RemberCode,FeeTypeNameC,FeeTypeNameE From MTFeeType Where ValidFlag=1','Select FeeTypeNo,RemberCode,FeeTypeNameE,FeeTypeNameC From MTFeeType Where ValidFlag=1',5),
-    (6,'MTLiner','LinerNo','LinerNameC','RemberCode','LinerNameE',1,'Select LinerNo,RemberCode,LinerNameC,LinerNameE From MTLiner Where ValidFlag=1','Select LinerNo,RemberCode,LinerNameE,LinerNameC From MTLiner Where ValidFlag=1',6),
-    (7,'MTObject','ObjectNo','ObjectNameC','RemberCode','ObjectNameE',1,'Select ObjectNo,RemberCode,ObjectNameC,ObjectNameE From MTObject Where ValidFlag=1','Select ObjectNo,RemberCode,ObjectNameE,ObjectNameC From MTObject Where ValidFlag=1',7),
-    (8,'MTPackage','PackageNo','PackageNameC','RemberCode','PackageNameE',1,'Select PackageNo,RemberCode,PackageNameC,PackageNameE From MTPackage Where ValidFlag=1','Select PackageNo,RemberCode,PackageNameE,PackageNameC From MTPackage Where ValidFlag=1',8),
-    (9,'MTPort','PortNo','PortNameC','RemberCode','PortNameE',1,'Select PortNo,RemberCode,PortNameC,PortNameE From MTPort Where ValidFlag=1','Select PortNo,RemberCode,PortNameE,PortNameC From MTPort Where ValidFlag=1',9),
-    (10,'MTVessle','VessleNo','VessleNameC','RemberCode','VessleNameE',1,'Select VessleNo,RemberCode,VessleNameC,VessleNameE From MTVessle Where ValidFlag=1','Select VessleNo,RemberCode,VessleNameE,VessleNameC From MTVessle Where ValidFlag=1',10),
-    (11,'MTWorkerGroup','WorkerGroupNo','WorkerGroupNameC','RemberCode','WorkerGroupNameE',1,'Select WorkerGroupNo,RemberCode,WorkerGroupNameC,WorkerGroupNameE From MTWorkerGroup Where ValidFlag=1','Select WorkerGroupNo,RemberCode,WorkerGroupNameE,WorkerGroupNameC From MTWorkerGroup Where ValidFlag=1',11),
-    (12,'MTFeeGroup','FeeGroupNo','FeeGroupNameC','RemberCode','FeeGroupNameE',1,'Select FeeGroupNo,RemberCode,FeeGroupNameC,FeeGroupNameE From MTFeeGroup Where ValidFlag=1','Select FeeGroupNo,RemberCode,FeeGroupNameE,FeeGroupNameC From MTFeeGroup Where ValidFlag=1',12),
-    (14,'MTUserGroup','UserGroupNo','UserGroupNameC','RemberCode','UserGroupNameE',1,'Select UserGroupNo,RemberCode,UserGroupNameC,UserGroupNameE From MTUserGroup Where ValidFlag=1','Select UserGroupNo,RemberCode,UserGroupNameE,UserGroupNameC From MTUserGroup Where ValidFlag=1',13),
-    (15,'MTCity','CityNo','CityNameC','RemberCode','CityNameE',1,'Select CityNo,RemberCode,CityNameC,CityNameE From MTCity Where ValidFlag=1','Select CityNo,RemberCode,CityNameE,CityNameC From MTCity Where ValidFlag=1',14),
-    (16,'MTContact','ContactNo','ContactNameC','RemberCode','ContactNameE',1,'Select ContactNo,RemberCode,ContactNameC,ContactNameE From MTContact Where ValidFlag=1','Select ContactNo,RemberCode,ContactNameE,ContactNameC From MTContact Where ValidFlag=1',15),
-    (17,'MTMaterial','MaterialNo','MaterialNameC','RemberCode','MaterialNameE',1,'Select MaterialNo,RemberCode,MaterialNameC,MaterialNameE From MTMaterial Where ValidFlag=1','Select MaterialNo,RemberCode,MaterialNameE,MaterialNameC From MTMaterial Where ValidFlag=1',16),
-    (102,'MTLocation','LocationNo','LocationNameC','RemberCode','LocationNameE',1,'Select LocationNo,RemberCode,LocationNameC,LocationNameE From MTLocation Where ValidFlag=1','Select LocationNo,RemberCode,LocationNameE,LocationNameC From MTLocation Where ValidFlag=1',17),
-    (103,'MTWareHouse','WareHouseNo','WareHouseNameC','RemberCode','WareHouseNameE',1,'Select WareHouseNo,RemberCode,WareHouseNameC,WareHouseNameE From MTWareHouse Where ValidFlag=1','Select WareHouseNo,RemberCode,WareHouseNameE,WareHouseNameC From MTWareHouse Where ValidFlag=1',18),
-    (104,'MTVehicle','VehicleNo','VehicleNameC','RemberCode','VehicleNameE',1,'Select VehicleNo,RemberCode,VehicleNameC,VehicleNameE From MTVehicle Where ValidFlag=1','Select VehicleNo,RemberCode,VehicleNameE,VehicleNameC From MTVehicle Where ValidFlag=1',19),
-    (200,'MTFinItem','FinItemNo','FinItemNameC','FinItemNo','FinItemNameE',1,'Select FinItemNo,FinItemNo,FinItemNameC,FinItemNameE From MTFinItem Where ValidFlag=1','Select FinItemNo,FinItemNo,FinItemNameE,FinItemNameC From MTFinItem Where ValidFlag=1',22),
-    (201,'MTProject','ProjectNo','ProjectNameC','RemberCode','ProjectNameE',1,'Select ProjectNo,RemberCode,ProjectNameC,ProjectNameE From MTProject Where ValidFlag=1','Select ProjectNo,RemberCode,ProjectNameE,ProjectNameC From MTProject Where ValidFlag=1',20)
+    (0,'MTContainerType','ContainerTypeNo','ContainerTypeNameC','RemberCode','ContainerTypeNameE',1,'Select ContainerTypeNo,RemberCode,ContainerTypeNameC,ContainerTypeNameE From MTContainerType','Select ContainerTypeNo,RemberCode,ContainerTypeNameE,ContainerTypeNameC From MTContainerType',1),
+    (1,'MTCountry','CountryNo','CountryNameC','CountryNo','CountryNameC',1,'Select CountryNo,CountryNo,CountryNameC,CountryNameC From MTCountry',NULL,2),
+    (2,'MTCustomDoc','CustomDocNo','CustomDocNameC','RemberCode','CustomDocNameE',1,'Select CustomDocNo,RemberCode,CustomDocNameC,CustomDocNameE From MTCustomDoc','Select CustomDocNo,RemberCode,CustomDocNameE,CustomDocNameC From MTCustomDoc',2),
+    (3,'MTDepartment','DepartmentNo','DepartmentNameC','RemberCode','DepartmentNameE',1,'Select DepartmentNo,RemberCode,DepartmentNameC,DepartmentNameE From MTDepartment','Select DepartmentNo,RemberCode,DepartmentNameE,DepartmentNameC From MTDepartment',3),
+    (4,'MTEmployee','EmployeeNo','EmployeeNameC','RemberCode','EmployeeNameE',1,'Select EmployeeNo,RemberCode,EmployeeNameC,EmployeeNameE From MTEmployee','Select EmployeeNo,RemberCode,EmployeeNameE,EmployeeNameC From MTEmployee',4),
+    (5,'MTFeeType','FeeTypeNo','FeeTypeNameC','RemberCode','FeeTypeNameE',1,'Select FeeTypeNo,RemberCode,FeeTypeNameC,FeeTypeNameE From MTFeeType','Select FeeTypeNo,RemberCode,FeeTypeNameE,FeeTypeNameC From MTFeeType',5),
+    (6,'MTLiner','LinerNo','LinerNameC','RemberCode','LinerNameE',1,'Select LinerNo,RemberCode,LinerNameC,LinerNameE From MTLiner','Select LinerNo,RemberCode,LinerNameE,LinerNameC From MTLiner',6),
+    (7,'MTObject','ObjectNo','ObjectNameC','RemberCode','ObjectNameE',1,'Select ObjectNo,RemberCode,ObjectNameC,ObjectNameE From MTObject','Select ObjectNo,RemberCode,ObjectNameE,ObjectNameC From MTObject',7),
+    (8,'MTPackage','PackageNo','PackageNameC','RemberCode','PackageNameE',1,'Select PackageNo,RemberCode,PackageNameC,PackageNameE From MTPackage','Select PackageNo,RemberCode,PackageNameE,PackageNameC From MTPackage',8),
+    (9,'MTPort','PortNo','PortNameC','RemberCode','PortNameE',1,'Select PortNo,RemberCode,PortNameC,PortNameE From MTPort','Select PortNo,RemberCode,PortNameE,PortNameC From MTPort',9),
+    (10,'MTVessle','VessleNo','VessleNameC','RemberCode','VessleNameE',1,'Select VessleNo,RemberCode,VessleNameC,VessleNameE From MTVessle','Select VessleNo,RemberCode,VessleNameE,VessleNameC From MTVessle',10),
+    (11,'MTWorkerGroup','WorkerGroupNo','WorkerGroupNameC','RemberCode','WorkerGroupNameE',1,'Select WorkerGroupNo,RemberCode,WorkerGroupNameC,WorkerGroupNameE From MTWorkerGroup','Select WorkerGroupNo,RemberCode,WorkerGroupNameE,WorkerGroupNameC From MTWorkerGroup',11),
+    (12,'MTFeeGroup','FeeGroupNo','FeeGroupNameC','RemberCode','FeeGroupNameE',1,'Select FeeGroupNo,RemberCode,FeeGroupNameC,FeeGroupNameE From MTFeeGroup','Select FeeGroupNo,RemberCode,FeeGroupNameE,FeeGroupNameC From MTFeeGroup',12),
+    (14,'MTUserGroup','UserGroupNo','UserGroupNameC','RemberCode','UserGroupNameE',1,'Select UserGroupNo,RemberCode,UserGroupNameC,UserGroupNameE From MTUserGroup','Select UserGroupNo,RemberCode,UserGroupNameE,UserGroupNameC From MTUserGroup',13),
+    (15,'MTCity','CityNo','CityNameC','RemberCode','CityNameE',1,'Select CityNo,RemberCode,CityNameC,CityNameE From MTCity','Select CityNo,RemberCode,CityNameE,CityNameC From MTCity',14),
+    (16,'MTContact','ContactNo','ContactNameC','RemberCode','ContactNameE',1,'Select ContactNo,RemberCode,ContactNameC,ContactNameE From MTContact','Select ContactNo,RemberCode,ContactNameE,ContactNameC From MTContact',15),
+    (17,'MTMaterial','MaterialNo','MaterialNameC','RemberCode','MaterialNameE',1,'Select MaterialNo,RemberCode,MaterialNameC,MaterialNameE From MTMaterial','Select MaterialNo,RemberCode,MaterialNameE,MaterialNameC From MTMaterial',16),
+    (102,'MTLocation','LocationNo','LocationNameC','RemberCode','LocationNameE',1,'Select LocationNo,RemberCode,LocationNameC,LocationNameE From MTLocation','Select LocationNo,RemberCode,LocationNameE,LocationNameC From MTLocation',17),
+    (103,'MTWareHouse','WareHouseNo','WareHouseNameC','RemberCode','WareHouseNameE',1,'Select WareHouseNo,RemberCode,WareHouseNameC,WareHouseNameE From MTWareHouse','Select WareHouseNo,RemberCode,WareHouseNameE,WareHouseNameC From MTWareHouse',18),
+    (104,'MTVehicle','VehicleNo','VehicleNameC','RemberCode','VehicleNameE',1,'Select VehicleNo,RemberCode,VehicleNameC,VehicleNameE From MTVehicle','Select VehicleNo,RemberCode,VehicleNameE,VehicleNameC From MTVehicle',19),
+    (200,'MTFinItem','FinItemNo','FinItemNameC','FinItemNo','FinItemNameE',1,'Select FinItemNo,FinItemNo,FinItemNameC,FinItemNameE From MTFinItem','Select FinItemNo,FinItemNo,FinItemNameE,FinItemNameC From MTFinItem',22),
+    (201,'MTProject','ProjectNo','ProjectNameC','RemberCode','ProjectNameE',1,'Select ProjectNo,RemberCode,ProjectNameC,ProjectNameE From MTProject','Select ProjectNo,RemberCode,ProjectNameE,ProjectNameC From MTProject',20)
 SET IDENTITY_INSERT dbo.SysMT OFF
 GO
 
@@ -611,7 +611,7 @@ INSERT INTO dbo.SysFlowNo (FlowNoIndex,ConstHead1,Description,ValidFlag,FlowInde
     (1321,'T',N'车单条码',1,1,7,4,12,5,0,5,0,1,0,0),
     (1322,'CY',N'承运商编号',1,1,7,4,5,0,0,4,1,1,0,0),
     (1402,'LX',N'合同联系人编号',1,1,7,4,5,0,0,4,1,1,0,0),
-    (1404,'KH',N'潜在客户编号',1,1,7,4,5,0,0,4,1,1,0,0),
+    (1404,'XM',N'项目编号',1,1,7,4,5,0,0,4,1,1,0,0),
     (1500,'YH',N'银行收支编号',1,1,7,4,5,0,0,4,1,1,0,0),
     (2500,'GZ',N'工作编号',1,1,7,4,5,0,0,4,1,1,0,0),
     (2510,'WD',N'文档编号',1,1,7,4,5,0,0,4,1,1,0,0),
@@ -630,8 +630,8 @@ GO
 INSERT INTO dbo.SysPrevilige (PreviligeID,MessageLevel,DocumentLevel,OBLStatusLevel,ObjTypePrv,PrvChar) VALUES
     (1,99,99,50,-1,'-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1,-1')
 GO
-INSERT INTO dbo.MTEmployee (EmployeeNo,EmployeeNameC,EmployeeNameE,RemberCode,Password,CryPassword,ValidFlag,DeleteFlag,UserLockType,PreviligeID,EmployeeType,UserType,InetFlag,MakingDate,MakingPersonNo) VALUES
-    ('admin',N'系统管理员','Administrator','admin','admin','',1,0,0,1,0,0,1,GETDATE(),'admin')
+INSERT INTO dbo.MTEmployee (EmployeeNo,EmployeeNameC,EmployeeNameE,RemberCode,Password,CryPassword,ValidFlag,DeleteFlag,UserLockType,PreviligeID,EmployeeType,UserType,InetFlag,MakingDate,MakingPersonNo,DepartmentNo) VALUES
+    ('admin',N'系统管理员','Administrator','admin','admin','',1,0,0,1,0,0,1,GETDATE(),'admin','01')
 GO
 
 -- SysConst group 20: a SvcIDOrderBill bit -> the column of SvcOrderBill/SvcHBill/SvcPreOrder that holds that sub-record's

@@ -32,6 +32,7 @@ Partial Public Class SetPrvMenu
             InitMenuTree(G_objService.SB_MyVal(oRs.Fields("ItemMstType").Value), oData)
             oRs.MoveNext()
         End While
+        CtlListViewMy1.CaptionString = "编号[0/0],Type[0/0],菜单[2800/0],权限[600/2],Prv[0/0],Val[600/2],Bit[600/2]"
         CtlListViewMy1.SetData(oData, False)
     End Sub
 

@@ -36,6 +36,7 @@ Partial Public Class SetPrvOP
             oRow("7") = G_objService.SB_MyTrim(oRs.Fields("PrvBtnBitIdx").Value)
             oRs.MoveNext()
         End While
+        CtlListViewMy1.CaptionString = "编号[0/0],Type[0/0],按钮[2800/0],权限[600/2],Prv[0/0],Val[600/2],Bit[600/2]"
         CtlListViewMy1.SetData(oData, False)
     End Sub
 
