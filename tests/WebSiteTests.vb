@@ -63,6 +63,13 @@ Public Class SiteSession
         Return Send(strPage, "__VIEWSTATE=" & Uri.EscapeDataString(strVS) & "&__EVENTTARGET=" & strButton & "&__EVENTARGUMENT=&" & strFields, strLocation)
     End Function
 
+    ' The answer's bytes (a PDF, a picture).
+    Public Function SendBytes(ByVal strPage As String) As Byte()
+        Dim oWeb As New Net.WebClient
+        oWeb.Headers(Net.HttpRequestHeader.Cookie) = m_oCookies.GetCookieHeader(New Uri(Environment.GetEnvironmentVariable("WEB_URL")))
+        Return oWeb.DownloadData(Environment.GetEnvironmentVariable("WEB_URL").TrimEnd("/"c) & "/SysForm/" & strPage)
+    End Function
+
     Public Function Login(ByVal strPwd As String, Optional ByRef strLocation As String = "") As String
         Return PostBack("SysLogin.aspx", Send("SysLogin.aspx"), "BtnLogin", "txtUID=admin&txtPWD=" & strPwd, strLocation)
     End Function

@@ -1,0 +1,37 @@
+Imports Xunit
+
+' Jobs that rest on db/'s rows and the site's files (issue 23), through the running site (WEB_URL).
+Public Class WebDataJobsTests
+    Private ReadOnly m_oSite As New SiteSession
+
+    ' The master-data lookup reads SysMT's "Select ... From Table": as a list (XML) and as json (the table name is its last word).
+    <Fact>
+    Public Sub LookupAnswersMasterDataAsListAndJson()
+        m_oSite.Login("admin")
+        Dim strList As String = m_oSite.Send("../SysBase/SysData/GetDataMTReq.aspx?ParaMTType=4")
+        Assert.Contains("<C0>admin</C0>", strList)
+        Dim strJson As String = m_oSite.Send("../SysBase/SysData/GetDataMTReq.aspx?ParaMTType=4&ResType=json&rows=10&page=1")
+        Dim oJson = Newtonsoft.Json.Linq.JObject.Parse(strJson)
+        Assert.Equal(1, CInt(oJson("total")))
+        Assert.Equal("admin", CStr(oJson("rows")(0)("C0")))
+        Assert.Contains("<Recordset />", m_oSite.Send("../SysBase/SysData/GetDataMTReq.aspx?ParaMTType=4&ParaSQL=" & Convert.ToBase64String(Text.Encoding.ASCII.GetBytes("nobody"))))
+    End Sub
+
+    ' TMSOrderPickUpNotice: template 2327, the header picture under C:\AWService and the CJK font: a PDF with the car bill's number.
+    <Fact>
+    Public Sub PickUpNoticeIsAPdfWithTheCarBillNumber()
+        Dim o = TestDB.Service()
+        Dim strNo As String = "CD" & Now.Ticks.ToString
+        o.DB_ExecUpdateSQL("Insert Into MTObject (ObjectNo,ObjectNameC,ValidFlag) Values ('PU-C',N'客户甲',1)", False)
+        Dim lCar As Integer = o.DB_GetInsertID("Insert Into TrkCarBill (CarBillFlowNo,TruckCarrierNo) Values ('" & strNo & "','PU-C')")
+        Dim lShipper As Integer = o.DB_GetInsertID("Insert Into SvcOrderShipper (Shipper,Consignee,ActConsigneeNo,ConsigneeTel) Values (N'发货人',N'收货人','A1','123')")
+        Dim lCust As Integer = o.DB_GetInsertID("Insert Into SvcOrderCustomer (CustomerNo) Values ('PU-C')")
+        Dim lOBL As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (OBLInnerType,OrderShipperID,OrderCustomerID) Values (182," & lShipper & "," & lCust & ")")
+        o.DB_GetInsertID("Insert Into TrkTransBill (TrkCarBillID,OrderBillID) Values (" & lCar & "," & lOBL & ")")
+        m_oSite.Login("admin")
+        Dim bPDF() As Byte = m_oSite.SendBytes("TMSOrderPickUpNotice.aspx?TrkCarBillID=" & lCar)
+        Using oDoc = UglyToad.PdfPig.PdfDocument.Open(bPDF)
+            Assert.Contains(strNo, oDoc.GetPage(1).Text)
+        End Using
+    End Sub
+End Class
