@@ -74,3 +74,4 @@
 <cc1:CtlMT id="nmFatherNo" runat="server" Width="300" />
 <cc1:CtlConst id="mtClassNo" runat="server" Width="300" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

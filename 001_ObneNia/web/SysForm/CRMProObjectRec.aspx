@@ -20,3 +20,4 @@
 <input type="button" id="BtnProCon" runat="server" />
 <cc1:CtlTabExt id="CtlTabExt1" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -2,3 +2,4 @@
 <form id="Form1" runat="server">
 <cc1:CtlListViewMy id="CtlListViewMy1" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

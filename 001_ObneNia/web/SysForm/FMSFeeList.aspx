@@ -11,3 +11,4 @@
 <cc1:CtlConst id="ctProfitUSD" runat="server" Width="300" />
 <cc1:CtlDate id="dtOverDate" runat="server" Width="300" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -37,3 +37,4 @@
 <cc1:CtlNumber id="CtlNumber2" runat="server" Width="300" />
 <input type="button" id="BtnSave" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

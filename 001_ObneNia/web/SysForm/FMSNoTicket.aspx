@@ -3,3 +3,4 @@
 <cc1:CtlQuery id="CtlQuery1" runat="server" />
 <cc1:CtlListViewMy id="CtlListViewMy1" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

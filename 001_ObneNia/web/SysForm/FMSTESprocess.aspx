@@ -46,3 +46,4 @@
 <cc1:CtlDate id="CtlDate65" runat="server" Width="300" />
 <cc1:CtlMT id="CtlMT78" runat="server" Width="300" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -1,4 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.HandleAllSubList" %>
 <form id="Form1" runat="server">
 <cc2:CtlListHTML id="Ctllisthtml1" runat="server" />
+<%= strURLBase %>
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -14,3 +14,4 @@
 <input type="button" id="BtnSave" runat="server" />
 <input type="button" id="BtnNew" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

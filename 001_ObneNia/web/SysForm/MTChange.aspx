@@ -10,3 +10,4 @@
 <cc1:CtlMT id="Ctlmt1" runat="server" Width="300" />
 <cc1:CtlMT id="Ctlmt2" runat="server" Width="300" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -26,4 +26,6 @@
 <cc1:CtlText id="txtNote" runat="server" Width="300" />
 <asp:CustomValidator id="CustomValidator1" runat="server" />
 <input type="button" id="BtnSave" runat="server" />
+<%= strCheckForm %>
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

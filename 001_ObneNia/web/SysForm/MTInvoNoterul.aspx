@@ -15,3 +15,4 @@
 <cc1:CtlMT id="mtLatestPersonNo" runat="server" Width="300" />
 <cc1:CtlDate id="dtLatestDate" runat="server" Width="300" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

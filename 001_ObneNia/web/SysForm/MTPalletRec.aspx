@@ -23,3 +23,4 @@
 <cc1:CtlText id="txtRF3Code" runat="server" Width="300" />
 <cc1:CtlText id="txtRF4Code" runat="server" Width="300" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

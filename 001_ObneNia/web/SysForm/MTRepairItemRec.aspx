@@ -16,3 +16,4 @@
 <cc1:CtlText id="txtSectionNameC" runat="server" Width="300" />
 <cc1:CtlText id="txtSectionNameE" runat="server" Width="300" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

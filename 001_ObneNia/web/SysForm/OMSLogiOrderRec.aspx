@@ -56,4 +56,6 @@
 <cc1:CtlText id="txtConsiGneeNo" runat="server" Width="300" />
 <cc1:CtlTabExt id="CtlTabExt1" runat="server" />
 <input type="button" id="BtnSave" runat="server" />
+<%= PLTCustomerNos %>
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -8,3 +8,4 @@
 <cc2:CtlMT id="mtInCustomerNo" runat="server" Width="300" />
 <cc2:CtlTabExt id="CtlTabExt1" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

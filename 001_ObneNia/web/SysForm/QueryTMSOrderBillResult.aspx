@@ -4,3 +4,4 @@
 <asp:Label id="labRecordCount" runat="server" />
 <asp:Repeater id="rDataList" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

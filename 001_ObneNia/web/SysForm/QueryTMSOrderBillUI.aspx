@@ -10,3 +10,4 @@
 <cc2:CtlDate id="dtToDate" runat="server" Width="300" />
 <cc2:CtlButton id="btnQuery" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -9,3 +9,4 @@
 <cc1:CtlText id="txtCustomerTel" runat="server" Width="300" />
 <asp:HyperLink id="HyperLink1" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -15,3 +15,4 @@
 <asp:HyperLink id="HyperLink1" runat="server" />
 <asp:HyperLink id="HyperLink2" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -4,3 +4,4 @@
 <cc1:CtlText id="txtOrderBillCode" runat="server" Width="300" />
 <cc1:CtlListHTML id="Ctllistview1" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -16,3 +16,4 @@
 <cc1:CtlText id="txtOp14Note" runat="server" Width="300" />
 <asp:ImageButton id="ImageButton4" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

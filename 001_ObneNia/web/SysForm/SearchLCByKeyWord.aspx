@@ -7,4 +7,6 @@
 <asp:DataList id="DataList1" runat="server" />
 <asp:DataList id="DataList2" runat="server" />
 <asp:DataList id="DataList3" runat="server" />
+<%= strTitle %>
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

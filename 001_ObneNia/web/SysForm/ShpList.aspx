@@ -1,5 +1,7 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.ShpList" %>
 <form id="Form1" runat="server">
+<%= strParaAttSQL %>
 <cc1:CtlQuery id="CtlQuery1" runat="server" />
 <cc1:CtlListViewMy id="Ctllistview1" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -1,6 +1,8 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SvcInMainLstPicViewNew" %>
 <form id="Form1" runat="server">
+<%= strCRMBaseNo %><%= strCRMAgreementNo %><%= strQuotedPriceCode %><%= strVisitcode %>
 <asp:DataList id="DataList1" runat="server" />
 <cc1:CtlButton id="BtnBack" runat="server" />
 <cc1:CtlListView id="Ctllistview1" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -12,3 +12,4 @@
 <cc1:CtlConst id="ctPicFromType" runat="server" Width="300" />
 <cc1:CtlConst id="CtlPicShowType" runat="server" Width="300" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

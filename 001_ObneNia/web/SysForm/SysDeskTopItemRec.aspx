@@ -12,3 +12,4 @@
 <cc1:CtlNumber id="nmOrderIndex" runat="server" Width="300" />
 <cc1:CtlConst id="ctValidFlag" runat="server" Width="300" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -19,3 +19,4 @@
 <cc1:CtlConst id="ctFrequencyDay" runat="server" Width="300" />
 <cc1:CtlNumber id="nmSysPrtFileID" runat="server" Width="300" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

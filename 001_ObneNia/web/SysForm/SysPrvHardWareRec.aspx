@@ -9,3 +9,4 @@
 <cc1:CtlDate id="dtMakingDate" runat="server" Width="300" />
 <cc1:CtlText id="txtHardWareNote" runat="server" Width="300" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

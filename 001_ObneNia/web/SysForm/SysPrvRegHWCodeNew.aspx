@@ -4,4 +4,6 @@
 <cc1:CtlMT id="mtEmployeeNo" runat="server" Width="300" />
 <cc1:CtlText id="txtHWCode" runat="server" Width="300" />
 <cc1:CtlText id="txtHardWareNote" runat="server" Width="300" />
+<%= strMsg %>
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

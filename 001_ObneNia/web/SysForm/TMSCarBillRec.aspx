@@ -107,4 +107,6 @@
 <cc1:CtlMT id="mtOrderNode10PersonNo" runat="server" Width="300" />
 <cc1:CtlDate id="dtOrderNode10Date" runat="server" Width="300" />
 <cc1:CtlDate id="dtOrderNode10ActualDate" runat="server" Width="300" />
+<%= TitleName %>
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

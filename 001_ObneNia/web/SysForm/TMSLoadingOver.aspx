@@ -3,4 +3,6 @@
 <cc1:CtlDate id="dtOrderNode3Date" runat="server" Width="300" />
 <cc1:CtlButton id="BtnSave1" runat="server" />
 <input type="button" id="BtnSave" runat="server" />
+<%= strMyTitle %>
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -17,3 +17,4 @@
 <cc1:CtlText id="txtNote" runat="server" Width="300" />
 <input type="button" id="BtnSave" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -11,3 +11,4 @@
 <cc1:CtlButton id="BtnUpload" runat="server" />
 <cc1:CtlButton id="CtlButton1" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -1,3 +1,5 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.TMSPicOrderSubList" %>
 <form id="Form1" runat="server">
+<%= strURL %>
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

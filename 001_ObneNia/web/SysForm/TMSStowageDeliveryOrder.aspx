@@ -1,3 +1,4 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.TMSStowageDeliveryOrder" %>
 <form id="Form1" runat="server">
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

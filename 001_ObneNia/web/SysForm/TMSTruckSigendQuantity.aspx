@@ -4,4 +4,6 @@
 <cc1:CtlGridEdit id="CtlGridEdit1" runat="server" GridIdx="2104" />
 <cc1:CtlButton id="BtnSave1" runat="server" />
 <input type="button" id="BtnSave" runat="server" />
+<%= strTitle %>
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

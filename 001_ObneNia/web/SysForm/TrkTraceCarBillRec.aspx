@@ -14,4 +14,6 @@
 <cc1:CtlTabExt id="CtlTabExt1" runat="server" />
 <cc1:CtlButton id="BtnSave1" runat="server" />
 <input type="button" id="BtnSave" runat="server" />
+<%= lType %>
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -18,4 +18,6 @@
 <input type="button" id="Button1" runat="server" />
 <input type="button" id="BtnNew" runat="server" />
 <input type="button" id="BtnSave" runat="server" />
+<%= lType %>
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

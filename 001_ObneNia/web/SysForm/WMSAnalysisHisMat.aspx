@@ -14,3 +14,4 @@
 <cc1:CtlText id="txtMaterialNameC" runat="server" Width="300" />
 <cc1:CtlListViewGrid id="CtlListviewGrid1" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -5,3 +5,4 @@
 <input type="button" id="BtnSave" runat="server" />
 <cc1:CtlGridEdit id="CtlGridEdit1" runat="server" GridIdx="2203" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -16,3 +16,4 @@
 <cc1:CtlTabExt id="ctlTab1" runat="server" />
 <input type="button" id="BtnSave" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -7,3 +7,4 @@
 <cc1:CtlNumber id="nmPalletInCount" runat="server" Width="300" />
 <input type="button" id="BtnOK" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

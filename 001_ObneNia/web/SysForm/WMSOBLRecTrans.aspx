@@ -77,4 +77,6 @@
 <cc1:CtlConst id="ctImExType" runat="server" Width="300" />
 <cc1:CtlConst id="ctStatusOrderBillType" runat="server" Width="300" />
 <input type="button" id="BtnSave" runat="server" />
+<%= lTrkCarBillID %>
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

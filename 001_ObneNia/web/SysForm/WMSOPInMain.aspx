@@ -8,4 +8,6 @@
 <asp:TextBox id="txtKeyWords" runat="server" />
 <asp:ImageButton id="ImgBtnSearch" runat="server" />
 <asp:DataList id="DataList1" runat="server" />
+<%= strDisHtml %><%= strImg %>
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

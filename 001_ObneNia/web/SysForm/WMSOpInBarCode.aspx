@@ -3,4 +3,6 @@
 <cc1:CtlQuery id="Ctlquery1" runat="server" />
 <asp:ImageButton id="ImageButton1" runat="server" />
 <cc1:CtlText id="txtDtlBarCode" runat="server" Width="300" />
+<%= strAttSQL %>
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -45,3 +45,4 @@
 <cc1:CtlText id="txtOutPreMainNote" runat="server" Width="300" />
 <asp:GridView id="grdMessage" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

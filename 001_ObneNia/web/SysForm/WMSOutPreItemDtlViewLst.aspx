@@ -5,3 +5,4 @@
 <cc1:CtlListView id="Ctllistview1" runat="server" FormIndex="3103" />
 <cc1:CtlListView id="Ctllistview2" runat="server" FormIndex="3104" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -71,3 +71,4 @@
 <cc1:CtlMT id="mtPreVenderNo" runat="server" Width="300" />
 <input type="button" id="BtnSave" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -9,3 +9,4 @@
 <cc1:CtlMT id="mtToLocationNo" runat="server" Width="300" />
 <input type="button" id="BtnBack" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

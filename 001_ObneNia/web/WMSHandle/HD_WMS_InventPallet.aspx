@@ -3,3 +3,4 @@
 <asp:Label id="Label1" runat="server" />
 <cc2:CtlTabExt id="CtlTabExt1" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

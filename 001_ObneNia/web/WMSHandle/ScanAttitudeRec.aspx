@@ -7,3 +7,4 @@
 <cc1:CtlText id="txtPrcNote" runat="server" Width="300" />
 <asp:ImageButton id="ImageButton1" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

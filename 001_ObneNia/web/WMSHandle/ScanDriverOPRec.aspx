@@ -20,3 +20,4 @@
 <cc1:CtlText id="txtOverNote" runat="server" Width="300" />
 <asp:ImageButton id="ImageButton3" runat="server" />
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

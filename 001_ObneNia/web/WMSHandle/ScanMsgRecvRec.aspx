@@ -9,4 +9,6 @@
 <cc1:CtlDate id="dtValidToDate" runat="server" Width="300" />
 <cc1:CtlMT id="mtToPersonNo" runat="server" Width="300" />
 <cc1:CtlConst id="ctReadFlag" runat="server" Width="300" />
+<%= strUrlBase %>
 </form>
+<% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>
