@@ -1,0 +1,33 @@
+Imports Xunit
+
+' What the pages' classes set for their markup, the links between pages and the site's static pieces (issues 20, 22), through the running site.
+Public Class WebMarkupTests
+    Private ReadOnly m_oSite As New SiteSession
+
+    <Fact>
+    Public Sub RefusedSaveShowsItsMessage()
+        m_oSite.Login("admin")
+        Dim strHtml As String = m_oSite.Send("MTEmployee.aspx")
+        Assert.Contains("</form>" & vbLf & "部门不能为空", m_oSite.PostBack("MTEmployee.aspx", strHtml, "BtnSave", "txtEmployeeNo%24ctlMain=E" & Now.Ticks.ToString))   ' caption 50261100, department empty
+        strHtml = m_oSite.Send("WMSAnalysisHisInItem.aspx")
+        Assert.Contains("请输入开始日期和结束日期！", m_oSite.PostBack("WMSAnalysisHisInItem.aspx", strHtml, "", "dtDateFrom%24ctlMain=&dtDateTo%24ctlMain=2026-12-18"))
+    End Sub
+
+    <Fact>
+    Public Sub PageShowsItsBuiltHtml()
+        ' a warehouse without a picture: strImg, the built background of its locations
+        Assert.Contains("<img src='../SysBase/Images/WareHouse/bg.jpg'  border='0' usemap='#Map' />", m_oSite.Send("VisualLocation.aspx?FatherNo=W" & Now.Ticks.ToString))
+    End Sub
+
+    <Fact>
+    Public Sub JumpTargetsLandOnTheirPages()
+        m_oSite.Login("admin")
+        For Each strPage As String In {"../WMSNew/WMSOBLRecIn.aspx", "../WMSNew/WMSOBLRecOut.aspx", "FMScustomHBL.aspx"}
+            Assert.Contains("__VIEWSTATE", m_oSite.Send(strPage))
+        Next
+        Dim strLocation As String = ""
+        m_oSite.Send("SysAction.aspx?OPType=1", Nothing, strLocation)
+        Assert.EndsWith("SysLogOut.htm", strLocation)
+        Assert.Contains("SysLogin.aspx", m_oSite.Send("SysLogOut.htm"))
+    End Sub
+End Class
