@@ -28,6 +28,17 @@ Public Class FMSInvoiceRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oInvo.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If lMainKey > 0 Then
+                If oInvo.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oInvo.ErrorMessage
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
 #Region " Web 窗体设计器生成的代码 "
     '该调用是 Web 窗体设计器所必需的。
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()

@@ -24,6 +24,17 @@ Partial Public Class FMSVoyageNewsRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        SOI.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If lMainKey > 0 Then
+                If SOI.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & SOI.ErrorMessage
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
     Private Sub Page_Init(sender As Object, e As EventArgs) Handles Me.Init
         '
         'CODEGEN: 该调用是 Web 窗体设计器所必需的。

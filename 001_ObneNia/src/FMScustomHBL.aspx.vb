@@ -44,6 +44,28 @@ Public Class FMScustomHBL
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        Me.oHBL.SetService(Me.G_objService)
+        Me.lMainKey = Me.G_objService.SB_MyVal(Request("MainKey"))
+        ' FMSJump passes type (0, 2, -1, 3); without it ltype keeps its -1.
+        If Me.G_objService.SB_MyTrim(Request("type")).Length > 0 Then Me.ltype = Me.G_objService.SB_MyVal(Request("type"))
+        If Not IsPostBack Then
+            If Me.lMainKey > 0 Then
+                If Me.oHBL.LoadFromDB(Me.lMainKey) Then
+                    ' DoSave compares these with the bill it reloads (page expired check, quantity log).
+                    Me.ViewState("TimeStamp") = CType(Me.oHBL.Obj_HBill, SvcHBill).EditTimeStamp
+                    Me.ViewState("PreQty") = CType(Me.oHBL.Obj_HBill, SvcHBill).PreQty
+                    Me.ViewState("PreWT") = CType(Me.oHBL.Obj_HBill, SvcHBill).PreWT
+                    Me.ViewState("PreVol") = CType(Me.oHBL.Obj_HBill, SvcHBill).PreVol
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & Me.oHBL.ErrorMessage
+                End If
+            End If
+            Call PrvCheck()
+        End If
+    End Sub
+
 #Region " Web 窗体设计器生成的代码 "
 
     '该调用是 Web 窗体设计器所必需的。

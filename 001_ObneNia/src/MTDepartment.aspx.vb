@@ -16,6 +16,22 @@ Partial Public Class MTDepartment
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oMT.SetService(G_objService)
+        Dim strKey As String = G_objService.SB_MyTrim(Request("MainKey"))
+        lMaintainType = CType(CInt(G_objService.SB_MyVal(Request("MTType"))), MaintainTypeConstants)
+        lOPType = CInt(G_objService.SB_MyVal(Request("OPType")))
+        If Not IsPostBack Then
+            If strKey.Length > 0 Then
+                If oMT.LoadFromDB(strKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oMT.ErrorMessage
+            Else
+                oMT.ValidFlag = 1
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
 #Region " Web Form Designer Generated Code "
 
     'This call is required by the Web Form Designer.
@@ -159,7 +175,6 @@ Partial Public Class MTDepartment
         oMT.CompanyNo = mtCompanyNo.Value
         oMT.LocatePortNo = mtLocatePortNo.Value
 
-        oMT.LocatePortNo = mtLeaderNo.Value
         oMT.USDBankName = txtUSDBankName.Value
         oMT.USDBankCode = txtUSDBankCode.Value
         oMT.RMBBankName = txtRMBBankName.Value
