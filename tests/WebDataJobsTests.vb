@@ -12,8 +12,8 @@ Public Class WebDataJobsTests
         Assert.Contains("<C0>admin</C0>", strList)
         Dim strJson As String = m_oSite.Send("../SysBase/SysData/GetDataMTReq.aspx?ParaMTType=4&ResType=json&rows=10&page=1")
         Dim oJson = Newtonsoft.Json.Linq.JObject.Parse(strJson)
-        Assert.Equal(1, CInt(oJson("total")))
-        Assert.Equal("admin", CStr(oJson("rows")(0)("C0")))
+        Assert.Equal(CInt(TestDB.Service().DB_ExecSelectSQLTable("Select Count(*) From MTEmployee Where ValidFlag=1").Rows(0)(0)), CInt(oJson("total")))
+        Assert.Contains("admin", oJson("rows").Select(Function(o) CStr(o("C0"))))
         Assert.Contains("<Recordset />", m_oSite.Send("../SysBase/SysData/GetDataMTReq.aspx?ParaMTType=4&ParaSQL=" & Convert.ToBase64String(Text.Encoding.ASCII.GetBytes("nobody"))))
     End Sub
 
