@@ -42,6 +42,36 @@ Partial Public Class TMSOrderRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    ''' <summary>
+    ''' Binds the order bill, its nodes and trace to the service, takes FieldType and OMSLSID from the
+    ''' request; the first request shows the stored order (by MainKey) or the blank new one.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oOBL.SetService(G_objService)
+        oOBLNode.SetService(G_objService)
+        oTrkTrace.SetService(G_objService)
+        lFieldType = Val(Request.Item("FieldType"))
+        If Val(Request.Item("OMSLSID")) > 0 Then lMyOMSLSID = Val(Request.Item("OMSLSID"))
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oOBL.LoadFromDB(m_lKeyID) Then
+                    Dim dt As DataTable = G_objService.DB_ExecSelectSQLTable("select OrderNodeID from SvcOrderNode where OrderBillID=" & m_lKeyID, False)
+                    If dt.Rows.Count > 0 Then
+                        oOBLNode.LoadFromDB(CInt(dt.Rows(0).Item("OrderNodeID")))
+                    End If
+                    ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oOBL.ErrorMessage
+                End If
+            Else
+                ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        PrvCheck()
+    End Sub
+
     Private Sub BtnNew_ServerClick(sender As Object, e As EventArgs) Handles BtnNew.ServerClick
         ' Starts a new order by redirecting to the same page with FatherKey=-1 and MatchIndex=-1
         ' instead of clearing the controls, so the blank form comes from a fresh request.

@@ -74,7 +74,7 @@ Public Class SysConst
         sysOBJ_STATUS_NEW = 0 : SysObjCreate = 0 : SysObjCreated = 0 : SYSOBJECT_STATUS_NEW = 0 : SysObjEmpty = 0 : SysObjInit = 0
         SysObjInitNew = 0 : SysObjNew = 0 : SysObjNew_e = 0 : SysObjNewRecord = 0 : SysObjNewStatus = 0 : SysObjNotSav = 0
         SysObjStat_New = 0 : SysObjStateNew = 0 : SysObjStatNew = 0 : SysObjStatus_Add = 0 : SysObjStatus_AddNew = 0 : SysObjStatus_CanInsert = 0
-        SysObjStatus_Created = 0 : SysObjStatus_Default = 0 : SysObjStatus_EditNew = 0 : SysObjStatus_EmptyNew = 0 : SysObjStatus_Init = 0 : SysObjStatus_New = 0
+        SysObjStatus_Created = 0 : SysObjStatus_Default = 0 : SysObjStatus_EditNew = 0 : SysObjStatus_EmptyNew = 0 : SysObjStatus_Init = 0 : SysObjStatus_New = 0 : SysObjStatus_Standby = 0
         SysObjStatus_New_0 = 0 : SysObjStatus_NewChanged = 0 : SysObjStatus_ReadyNew = 0 : SysObjStatus_Status0 = 0 : SysObjStatus_UnReady = 0 : SysObjStatus_UpdateNew = 0
         SysObjStatusAdd = 0 : SysObjStatusAppend = 0 : SysObjStatusConstants_New = 0 : SysObjStatusCreateNew = 0 : SysObjStatusDefault = 0 : SysObjStatusIsNew = 0
         SysObjStatusMemory = 0 : SysObjStatusNew = 0 : SysObjStatusNewConsult = 0 : SysObjStatusNewCopy = 0 : SysObjStatusNewItem_c = 0 : SysObjStatusNewNoSave = 0
@@ -262,7 +262,7 @@ Public Class SysConst
         StatusNull = 4 : svcObjEmpty = 4 : syOSTEmpty = 4 : SYS_IS_NEW_Duplicate = 4 : SYS_OBJ_Error = 4 : SYS_OBJ_STATUS_CONSTANT_UNDEFINE = 4
         SYS_OBJ_STATUS_DEFAULT = 4 : SYS_OBJ_STATUS_EMPTY = 4 : SYS_OBJSTATUS_NONE = 4 : Sys_ObjStatusEmpty = 4 : SYS_UNCHANGED = 4 : SysErrorStatus = 4
         SysObj_Error = 4 : SysObj_NewDefault = 4 : SysObjNullStatus = 4 : sysObjStatus_NoExist = 4 : SysObjStatus_None = 4 : SysObjStatus_Null = 4
-        SysObjStatus_Null_3 = 4 : SysObjStatus_Standby = 4 : SysObjStatus_UnSync = 4 : SysObjStatusError = 4 : SysObjStatusNoInit = 4 : SysObjStatusNone = 4
+        SysObjStatus_Null_3 = 4 : SysObjStatus_UnSync = 4 : SysObjStatusError = 4 : SysObjStatusNoInit = 4 : SysObjStatusNone = 4
         SysObjStatusNothing = 4 : SysObjStatusUnknown = 4 : SysObjStatusUnload = 4 : SysObjStatusVoid = 4 : SYSOSEmpty = 4 : SysStatusEmpty = 4
         SysStatusInit = 4 : sysStatusNone = 4 : SysStatusNull = 4 : sysUndefine = 4 : Temp = 4 : ToDB = 4
         TS_OJB_LOST = 4 : UNKNOWN = 4 : Virtual_Record = 4
