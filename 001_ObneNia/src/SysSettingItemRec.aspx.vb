@@ -18,6 +18,26 @@ Partial Public Class SysSettingItemRec
     Public Sub New()
         AddHandler Load, AddressOf Page_Load
     End Sub
+
+    ''' <summary>
+    ''' Binds oVoucher to the service; the first request shows the stored record (MainKey) or the blank new one.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oVoucher.SetService(G_objService)
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oVoucher.LoadFromDB(m_lKeyID) Then
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oVoucher.ErrorMessage
+                End If
+            Else
+                Call ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+    End Sub
     ''' <summary>
     ''' BtnSave is a plain HTML input button, so its ServerClick on postback is what leads to
     ''' DoSave.

@@ -30,6 +30,27 @@ Partial Public Class TMSCarBillRecNew
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    ''' <summary>
+    ''' Binds oTrkCarBill to the service; the first request shows the stored record (MainKey) or the blank new one.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oTrkCarBill.SetService(G_objService)
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oTrkCarBill.LoadFromDB(m_lKeyID) Then
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oTrkCarBill.ErrorMessage
+                End If
+            Else
+                Call ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        Call PrvCheck()
+    End Sub
+
     Private Sub BtnSave_ServerClick(sender As Object, e As EventArgs) Handles BtnSave.ServerClick
 
         ' Nothing is saved when m_lKeyID is zero or negative, or when LoadFromDB returns False;

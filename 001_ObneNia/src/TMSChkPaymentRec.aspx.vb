@@ -12,6 +12,27 @@ Partial Public Class TMSChkPaymentRec
     Public Sub New()
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
+
+    ''' <summary>
+    ''' Binds oChk to the service; the first request shows the stored record (MainKey) or the blank new one.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oChk.SetService(G_objService)
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oChk.LoadFromDB(m_lKeyID) Then
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oChk.ErrorMessage
+                End If
+            Else
+                Call ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        Call PrvCheck()
+    End Sub
     ''' <summary>
     ''' The click only delegates to DoSave and changes no state itself.
     ''' </summary>

@@ -22,6 +22,28 @@ Partial Public Class TMSMTCarTypeRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    ''' <summary>
+    ''' Binds oContainertype to the service; the first request shows the stored record (MainKey) or the blank new one.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oContainertype.SetService(G_objService)
+        strKey = G_objService.SB_MyTrim(Request("MainKey"))
+        If Not IsPostBack Then
+            If strKey.Length > 0 Then
+                If oContainertype.LoadFromDB(strKey) Then
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oContainertype.ErrorMessage
+                End If
+            Else
+                Call ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        Call PrvCheck()
+    End Sub
+
 
     ''' <summary>
     ''' For an existing key, the record is loaded from the database before the form values are

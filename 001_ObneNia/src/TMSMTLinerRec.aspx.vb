@@ -17,6 +17,27 @@ Partial Public Class TMSMTLinerRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    ''' <summary>
+    ''' Binds oMTLiner to the service; the first request shows the stored record (MainKey) or the blank new one.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oMTLiner.SetService(G_objService)
+        strKey = G_objService.SB_MyTrim(Request("MainKey"))
+        If Not IsPostBack Then
+            If strKey.Length > 0 Then
+                If oMTLiner.LoadFromDB(strKey) Then
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oMTLiner.ErrorMessage
+                End If
+            Else
+                Call ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+    End Sub
+
 
     ''' <summary>
     ''' Same load-then-overlay-then-save flow as the container type page, with errors collected in

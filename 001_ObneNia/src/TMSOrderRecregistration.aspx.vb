@@ -9,6 +9,26 @@ Partial Public Class TMSOrderRecregistration
     End Sub
 
     ''' <summary>
+    ''' Binds oOBL to the service; the first request shows the stored record (MainKey) or the blank new one.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oOBL.SetService(G_objService)
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oOBL.LoadFromDB(m_lKeyID) Then
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oOBL.ErrorMessage
+                End If
+            Else
+                Call ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+    End Sub
+
+    ''' <summary>
     ''' oOBL holds the order bill this page edits: SaveToObj copies the form into its Obj_OrderBill,
     ''' ShowFrObj copies it back out, and SaveToDB writes it to the database.
     ''' </summary>

@@ -28,6 +28,26 @@ Partial Public Class WMSSubTruckBillRec
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    ''' <summary>
+    ''' Binds oSvcTruckBill to the service; the first request shows the stored record (MainKey) or the blank new one.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oSvcTruckBill.SetService(G_objService)
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oSvcTruckBill.LoadFromDB(m_lKeyID) Then
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oSvcTruckBill.ErrorMessage
+                End If
+            Else
+                Call ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+    End Sub
+
     '**************************************************************
     ' 功能说明：单击【保存】按钮事件
     '**************************************************************
