@@ -23,6 +23,28 @@ Public Class OMSLogiOrderRec
         PLTCustomerNos = ""
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
+
+    ''' <summary>
+    ''' Binds oSvcReport to the service; the first request shows the stored record (MainKey) or the blank new one.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oSvcReport.SetService(G_objService)
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oSvcReport.LoadFromDB(m_lKeyID) Then
+                    Me.ViewState("TimeStamp") = oSvcReport.TimeType
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oSvcReport.ErrorMessage
+                End If
+            Else
+                Call ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        Call PrvCheck()
+    End Sub
  
     ''' <summary>
     ''' Updates an existing record when m_lKeyID is positive and inserts a new one otherwise. Both
