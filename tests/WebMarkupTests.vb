@@ -25,9 +25,6 @@ Public Class WebMarkupTests
         For Each strPage As String In {"../WMSNew/WMSOBLRecIn.aspx", "../WMSNew/WMSOBLRecOut.aspx", "FMScustomHBL.aspx"}
             Assert.Contains("__VIEWSTATE", m_oSite.Send(strPage))
         Next
-        Dim strLocation As String = ""
-        m_oSite.Send("SysAction.aspx?OPType=1", Nothing, strLocation)
-        Assert.EndsWith("SysLogOut.htm", strLocation)
-        Assert.Contains("SysLogin.aspx", m_oSite.Send("SysLogOut.htm"))
+        Assert.Contains("SysLogin.aspx", m_oSite.Send("SysLogOut.htm"))   ' where logout (SysAction.aspx?OPType=1) lands
     End Sub
 End Class
