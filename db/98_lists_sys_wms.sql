@@ -22,7 +22,14 @@ INSERT INTO dbo.SysCaption (CaptionIndex,Caption0,Caption1) VALUES
     (9750014,N'车辆单ID','Car Bill ID'),
     (9750015,N'车辆单号','Car Bill No'),
     (9750016,N'车牌号','Car No'),
-    (9750017,N'司机','Driver')
+    (9750017,N'司机','Driver'),
+    (97050106,N'任务接收人','Task Recipients'),
+    (97050107,N'卡板明细','Pallet Lines'),
+    (9750018,N'接收ID','Recipient ID'),
+    (9750019,N'接收人','Recipient'),
+    (9750020,N'接收人名称','Recipient Name'),
+    (9750021,N'完成','Done'),
+    (9750022,N'卡板ID','Pallet ID')
 GO
 SET IDENTITY_INSERT dbo.SysFormList ON
 INSERT INTO dbo.SysFormList (FormListIndex,FormName,FormCaptionIdx,FrameIndex,FormType,Description,AllTable,TableRelation,WhereString,OrderByString,GroupByString,TotalCols,DoNewUpdate,PvValIndex,PvBitIndex,PreviligeFlag,PrvStatusFlag,FormScript) VALUES
@@ -30,7 +37,10 @@ INSERT INTO dbo.SysFormList (FormListIndex,FormName,FormCaptionIdx,FrameIndex,Fo
     (3102,'WMSOutPreAllocItemDtlList',97050102,0,0,N'预配库存 (WMSOutPreAllocItemDtl.aspx)','WMSInMain,WMSInItem,WMSPalletDtl,WMSPallet','WMSInItem.InMainID=WMSInMain.InMainID And WMSPalletDtl.InItemID=WMSInItem.InItemID And WMSPallet.PalletID=WMSPalletDtl.PalletID','','WMSPallet.LocationNo','','',0,0,0,0,0,''),
     (3103,'WMSOutPreItemDtlViewLstList',97050103,0,0,N'预出库分配明细 (WMSOutPreItemDtlViewLst.aspx)','WMSOutPreItemDtl','','','WMSOutPreItemDtl.OutPreItemDtlID','','',0,0,0,0,0,''),
     (3104,'WMSOutPreItemDtlViewLstDtl',97050104,0,0,N'预出库条码明细 (WMSOutPreItemDtlViewLst.aspx)','WMSInItemDtl','','','WMSInItemDtl.ItemDtlID','','',0,0,0,0,0,''),
-    (3105,'TrkCarListAddList',97050105,0,0,N'车辆单 (TrkCarListAdd.aspx)','TrkCarBill','','','TrkCarBill.TrkCarBillID Desc','','',0,0,0,0,0,'')
+    (3105,'TrkCarListAddList',97050105,0,0,N'车辆单 (TrkCarListAdd.aspx)','TrkCarBill','','','TrkCarBill.TrkCarBillID Desc','','',0,0,0,0,0,''),
+    (3106,'SysTaskRecList',97050106,0,0,N'任务接收人 (SysTaskRec.aspx)','SysTaskToPerson','','','SysTaskToPerson.TaskToPersonID','','',0,0,0,0,0,''),
+    (3107,'WMSInItemQuickGroupList',97050107,0,0,N'卡板明细 (WMSInItemQuickGroup.aspx)','WMSPalletDtl','','','WMSPalletDtl.PalletDtlID','','',0,0,0,0,0,''),
+    (3108,'WMSInItemMultiQuickGroupList',97050107,0,0,N'卡板明细 (WMSInItemMultiQuickGroup.aspx)','WMSPalletDtl','','','WMSPalletDtl.PalletDtlID','','',0,0,0,0,0,'')
 SET IDENTITY_INSERT dbo.SysFormList OFF
 GO
 SET IDENTITY_INSERT dbo.SysDBField ON
@@ -51,7 +61,12 @@ INSERT INTO dbo.SysDBField (DBFieldIndex,TableName,FieldName,FieldType,DataType,
     (9750014,'TrkCarBill','TrkCarBillID',0,5,0,0,'TrkCarBillID'),
     (9750015,'TrkCarBill','CarBillCode',0,2,0,0,'CarBillCode'),
     (9750016,'TrkCarBill','CarCode',0,2,0,0,'CarCode'),
-    (9750017,'TrkCarBill','DriverNo',0,2,0,0,'DriverNo')
+    (9750017,'TrkCarBill','DriverNo',0,2,0,0,'DriverNo'),
+    (9750018,'SysTaskToPerson','TaskToPersonID',0,5,0,0,'TaskToPersonID'),
+    (9750019,'SysTaskToPerson','ToPersonNo',0,2,0,0,'ToPersonNo'),
+    (9750020,'SysTaskToPerson','SendToName',0,2,0,0,'SendToName'),
+    (9750021,'SysTaskToPerson','OverFlag',0,0,1,0,'OverFlag'),
+    (9750022,'WMSPalletDtl','PalletID',0,5,0,0,'PalletID')
 SET IDENTITY_INSERT dbo.SysDBField OFF
 GO
 INSERT INTO dbo.SysListDetail (FormListIndex,DBFieldIndex,OrderIndex,Width,SQLOperator,DefaultSet,DeleteFlag,BracketLeft,BracketRight,ConditionType) VALUES
@@ -77,5 +92,17 @@ INSERT INTO dbo.SysListDetail (FormListIndex,DBFieldIndex,OrderIndex,Width,SQLOp
     (3105,9750014,1,0,0,'',0,0,0,0),
     (3105,9750015,2,1500,0,'',0,0,0,0),
     (3105,9750016,3,1200,0,'',0,0,0,0),
-    (3105,9750017,4,1200,0,'',0,0,0,0)
+    (3105,9750017,4,1200,0,'',0,0,0,0),
+    (3106,9750018,1,0,0,'',0,0,0,0),
+    (3106,9750019,2,1200,0,'',0,0,0,0),
+    (3106,9750020,3,2000,0,'',0,0,0,0),
+    (3106,9750021,4,800,0,'',0,0,0,0),
+    (3107,9750001,1,0,0,'',0,0,0,0),
+    (3107,9750022,2,1000,0,'',0,0,0,0),
+    (3107,9750005,3,1000,0,'',0,0,0,0),
+    (3107,9750006,4,1000,0,'',0,0,0,0),
+    (3108,9750001,1,0,0,'',0,0,0,0),
+    (3108,9750022,2,1000,0,'',0,0,0,0),
+    (3108,9750005,3,1000,0,'',0,0,0,0),
+    (3108,9750006,4,1000,0,'',0,0,0,0)
 GO

@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SysTaskRec" %>
 <form id="Form1" runat="server">
-<cc1:CtlListView id="Ctllistview1" runat="server" />
+<cc1:CtlListView id="Ctllistview1" runat="server" FormIndex="3106" />
 <input type="button" id="BtnSave" runat="server" />
 <cc1:CtlText id="txtTaskName" runat="server" Width="300" />
 <cc1:CtlDate id="dtMakingDate" runat="server" Width="300" />

@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.WMSInItemQuickGroup" %>
 <form id="Form1" runat="server">
-<cc1:CtlListView id="Ctllistview1" runat="server" />
+<cc1:CtlListView id="Ctllistview1" runat="server" FormIndex="3107" />
 <cc1:CtlButton id="BtnSave1" runat="server" />
 <cc1:CtlButton id="BtnBack" runat="server" />
 <input type="button" id="BtnSave" runat="server" />
