@@ -29,7 +29,11 @@ INSERT INTO dbo.SysCaption (CaptionIndex,Caption0,Caption1) VALUES
     (9750019,N'接收人','Recipient'),
     (9750020,N'接收人名称','Recipient Name'),
     (9750021,N'完成','Done'),
-    (9750022,N'卡板ID','Pallet ID')
+    (9750022,N'卡板ID','Pallet ID'),
+    (97050109,N'可出库入库单','Receipts to Ship'),
+    (97050110,N'月度提醒','Monthly Alerts'),
+    (9750023,N'提醒ID','Alert ID'),
+    (9750024,N'接收人','Recipient')
 GO
 SET IDENTITY_INSERT dbo.SysFormList ON
 INSERT INTO dbo.SysFormList (FormListIndex,FormName,FormCaptionIdx,FrameIndex,FormType,Description,AllTable,TableRelation,WhereString,OrderByString,GroupByString,TotalCols,DoNewUpdate,PvValIndex,PvBitIndex,PreviligeFlag,PrvStatusFlag,FormScript) VALUES
@@ -40,7 +44,9 @@ INSERT INTO dbo.SysFormList (FormListIndex,FormName,FormCaptionIdx,FrameIndex,Fo
     (3105,'TrkCarListAddList',97050105,0,0,N'车辆单 (TrkCarListAdd.aspx)','TrkCarBill','','','TrkCarBill.TrkCarBillID Desc','','',0,0,0,0,0,''),
     (3106,'SysTaskRecList',97050106,0,0,N'任务接收人 (SysTaskRec.aspx)','SysTaskToPerson','','','SysTaskToPerson.TaskToPersonID','','',0,0,0,0,0,''),
     (3107,'WMSInItemQuickGroupList',97050107,0,0,N'卡板明细 (WMSInItemQuickGroup.aspx)','WMSPalletDtl','','','WMSPalletDtl.PalletDtlID','','',0,0,0,0,0,''),
-    (3108,'WMSInItemMultiQuickGroupList',97050107,0,0,N'卡板明细 (WMSInItemMultiQuickGroup.aspx)','WMSPalletDtl','','','WMSPalletDtl.PalletDtlID','','',0,0,0,0,0,'')
+    (3108,'WMSInItemMultiQuickGroupList',97050107,0,0,N'卡板明细 (WMSInItemMultiQuickGroup.aspx)','WMSPalletDtl','','','WMSPalletDtl.PalletDtlID','','',0,0,0,0,0,''),
+    (3109,'WMSOutPoListList',97050109,0,0,N'可出库入库单 (WMSOutPoList.aspx)','WMSInMain','','','WMSInMain.InMainID Desc','','',0,0,0,0,0,''),
+    (3110,'SysMonthAlertListList',97050110,0,0,N'月度提醒 (SysMonthAlertList.aspx)','SysMonthSend','','','SysMonthSend.MonthSendID','','',0,0,0,0,0,'')
 SET IDENTITY_INSERT dbo.SysFormList OFF
 GO
 SET IDENTITY_INSERT dbo.SysDBField ON
@@ -66,7 +72,9 @@ INSERT INTO dbo.SysDBField (DBFieldIndex,TableName,FieldName,FieldType,DataType,
     (9750019,'SysTaskToPerson','ToPersonNo',0,2,0,0,'ToPersonNo'),
     (9750020,'SysTaskToPerson','SendToName',0,2,0,0,'SendToName'),
     (9750021,'SysTaskToPerson','OverFlag',0,0,1,0,'OverFlag'),
-    (9750022,'WMSPalletDtl','PalletID',0,5,0,0,'PalletID')
+    (9750022,'WMSPalletDtl','PalletID',0,5,0,0,'PalletID'),
+    (9750023,'SysMonthSend','MonthSendID',0,5,0,0,'MonthSendID'),
+    (9750024,'SysMonthSend','ToPersonNo',0,2,0,0,'ToPersonNo')
 SET IDENTITY_INSERT dbo.SysDBField OFF
 GO
 INSERT INTO dbo.SysListDetail (FormListIndex,DBFieldIndex,OrderIndex,Width,SQLOperator,DefaultSet,DeleteFlag,BracketLeft,BracketRight,ConditionType) VALUES
@@ -104,5 +112,11 @@ INSERT INTO dbo.SysListDetail (FormListIndex,DBFieldIndex,OrderIndex,Width,SQLOp
     (3108,9750001,1,0,0,'',0,0,0,0),
     (3108,9750022,2,1000,0,'',0,0,0,0),
     (3108,9750005,3,1000,0,'',0,0,0,0),
-    (3108,9750006,4,1000,0,'',0,0,0,0)
+    (3108,9750006,4,1000,0,'',0,0,0,0),
+    (3109,9100007,1,0,0,'',0,0,0,0),
+    (3109,9100008,2,1500,0,'',0,0,0,0),
+    (3109,9100010,3,1200,0,'',0,0,0,0),
+    (3109,9100011,4,1500,0,'',0,0,0,0),
+    (3110,9750023,1,0,0,'',0,0,0,0),
+    (3110,9750024,2,1500,0,'',0,0,0,0)
 GO
