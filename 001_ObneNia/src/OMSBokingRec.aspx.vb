@@ -38,6 +38,30 @@ Public Class OMSBokingRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    ''' <summary>
+    ''' Binds the booking to the service and takes MainKey/OldKey from the request; the first request shows
+    ''' the stored booking, the one BtnCopy opened by OldKey (saved as a new booking), or the blank new one.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oOMSLS.SetService(G_objService)
+        lMainKey = CInt(G_objService.SB_MyVal(Request("MainKey")))
+        lOldKey = CInt(G_objService.SB_MyVal(Request("OldKey")))
+        If Not IsPostBack Then
+            If lMainKey > 0 Or lOldKey > 0 Then
+                If oOMSLS.LoadFromDB(If(lMainKey > 0, lMainKey, lOldKey)) Then
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oOMSLS.ErrorMessage
+                End If
+            Else
+                Call ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        Call PrvCheck()
+    End Sub
+
     '自动生成的事件处理
     '注意: 下面的方法声明是 Web 窗体设计器所必需的
     '请不要删除或移动它们。

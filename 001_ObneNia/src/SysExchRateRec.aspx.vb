@@ -20,6 +20,26 @@ Partial Public Class SysExchRateRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    ''' <summary>
+    ''' Binds oExchRate to the service; the first request shows the stored record (MainKey) or the blank new one.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oExchRate.SetService(G_objService)
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oExchRate.LoadFromDB(m_lKeyID) Then
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oExchRate.ErrorMessage
+                End If
+            Else
+                Call ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+    End Sub
+
 #Region " Web 窗体设计器生成的代码 "
 
     '该调用是 Web 窗体设计器所必需的。

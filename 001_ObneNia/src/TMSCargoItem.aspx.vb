@@ -25,6 +25,20 @@ Partial Public Class TMSCargoItem
     End Sub
 
     ''' <summary>
+    ''' Binds the import's objects to the service and takes the order (OrderBillID) the cargo lines join,
+    ''' with its customer for new materials.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oOBL.SetService(G_objService)
+        oMTMaterial.SetService(G_objService)
+        oWMSMTPackage.SetService(G_objService)
+        oTrkCargoItem.SetService(G_objService)
+        lMyOrderBillID = CInt(G_objService.SB_MyVal(Request("OrderBillID")))
+        Dim rs As ADODB.Recordset = G_objService.DB_ExecSelectSQL("Select CustomerNo From SvcOrderBill,SvcOrderCustomer Where SvcOrderBill.OrderCustomerID=SvcOrderCustomer.OrderCustomerID And SvcOrderBill.OrderBillID=" & lMyOrderBillID, False)
+        If Not rs.EOF Then strMyCustomer = G_objService.SB_MyTrim(rs.Fields(0).Value)
+    End Sub
+
+    ''' <summary>
     ''' Runs when Save is clicked. It checks that a file was chosen and that it is an Excel file,
     ''' then reads the first sheet with the reader for that format. The rows go through SaveToDB,
     ''' and the list view shows only the rows that come back from it: the rejected ones, each with

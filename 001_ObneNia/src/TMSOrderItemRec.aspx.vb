@@ -66,6 +66,30 @@ Partial Public Class TMSOrderItemRec
     End Sub
 
     ''' <summary>
+    ''' Binds the cargo line and its order to the service; the first request shows the stored line (MainKey)
+    ''' or a new line of the order in OrderBillID, prefilled with the order's shipper and consignee.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oTrkCargoItem.SetService(G_objService)
+        oOBL.SetService(G_objService)
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oTrkCargoItem.LoadFromDB(m_lKeyID) Then
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oTrkCargoItem.ErrorMessage
+                End If
+            Else
+                Call MakeOrderaddress(CInt(G_objService.SB_MyVal(Request("OrderBillID"))))
+                Call ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        Call PrvCheck()
+    End Sub
+
+    ''' <summary>
     ''' Saves the form in one of two ways, chosen by m_lKeyID. Above zero, it updates that existing
     ''' line and logs the change. Zero or less, it inserts a new line under the order bill named in
     ''' the request. Success sets VS_ObjStatus to the work state and writes a script that alerts and

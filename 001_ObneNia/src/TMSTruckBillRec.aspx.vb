@@ -25,6 +25,27 @@ Partial Public Class TMSTruckBillRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    ''' <summary>
+    ''' Binds the truck bill and its order to the service; the first request shows the stored truck bill
+    ''' (MainKey) with the cargo type of its order.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oTruckBill.SetService(G_objService)
+        oOBL.SetService(G_objService)
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oTruckBill.LoadFromDB(m_lKeyID) Then
+                    oOBL.LoadFromDB(oTruckBill.OrderBillID)
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oTruckBill.ErrorMessage
+                End If
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+    End Sub
+
     Private Sub BtnSave_ServerClick(sender As Object, e As EventArgs) Handles BtnSave.ServerClick
         ' A key of zero or less, or a failed load, ends the click with no save and no error
         ' message.

@@ -37,6 +37,27 @@ Partial Public Class TsDangerRec
     End Sub
 
     ''' <summary>
+    ''' Binds oTdg to the service; the first request shows the stored record (MainKey) or the blank new one.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oTdg.SetService(G_objService)
+        If Not IsPostBack Then
+            If m_strKeyNo.Length > 0 Then
+                If oTdg.LoadFromDB(m_strKeyNo) Then
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oTdg.ErrorMessage
+                End If
+            Else
+                Call ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        Call PrvCheck()
+    End Sub
+
+    ''' <summary>
     ''' Init fires before Load, so anything set up in InitializeComponent is ready before Page_Load
     ''' and the button handlers run.
     ''' </summary>

@@ -17,6 +17,17 @@ Partial Public Class WMSInPreMainRecNew
     End Sub
 
     ''' <summary>
+    ''' Binds oInPreMain to the service and takes the order (OrderBillID) that the new plan is saved under.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oInPreMain.SetService(G_objService)
+        lOrderBillID = G_objService.SB_MyVal(Request("OrderBillID"))
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        Call PrvCheck()
+    End Sub
+
+    ''' <summary>
     ''' Save main form
     ''' </summary>
     Private Sub BtnSave_ServerClick(sender As Object, e As EventArgs) Handles BtnSave.ServerClick

@@ -15,6 +15,17 @@ Partial Public Class WMSOutPreMainRecNew
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    ''' <summary>
+    ''' Binds oOutPreMain to the service and takes the order (OrderBillID) that the new plan is saved under.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oOutPreMain.SetService(G_objService)
+        lOrderBillID = G_objService.SB_MyVal(Request("OrderBillID"))
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        Call PrvCheck()
+    End Sub
+
     Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
 
         If m_lKeyID > 0 Then
