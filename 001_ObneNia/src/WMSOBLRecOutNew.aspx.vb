@@ -25,6 +25,28 @@ Partial Public Class WMSOBLRecOutNew
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    ''' <summary>
+    ''' Binds the order to the service and takes MainKey from the request; the first request shows the
+    ''' stored order or the blank new one.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oOBL.SetService(G_objService)
+        lMainKey = CStr(G_objService.SB_MyVal(Request("MainKey")))
+        If Not IsPostBack Then
+            If CDbl(lMainKey) > 0 Then
+                If oOBL.LoadFromDB(CInt(lMainKey)) Then
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oOBL.ErrorMessage
+                End If
+            Else
+                Call ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+    End Sub
+
     Private Sub BtnSave_ServerClick(sender As Object, e As EventArgs) Handles BtnSave.ServerClick
         DoSave()
     End Sub
