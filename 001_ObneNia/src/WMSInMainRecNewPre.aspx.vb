@@ -27,6 +27,22 @@ Partial Public Class WMSInMainRecNewPre
     End Sub
 
     ''' <summary>
+    ''' Binds the receipt objects to the service and takes the order (OrderBillID) from the request;
+    ''' the first request keeps it in ViewState("OBLID"), where SaveToObj reads the receipt's order.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oInPreMain.SetService(G_objService)
+        oInMain.SetService(G_objService)
+        lOrderBillID = G_objService.SB_MyVal(Request("OrderBillID"))
+        If Not IsPostBack Then
+            ViewState("OBLID") = lOrderBillID
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        Call PrvCheck()
+    End Sub
+
+    ''' <summary>
     ''' DoSave's Boolean result is discarded here. Whether the save worked shows to the user only
     ''' through the script alert or the follow-up page that DoSave sets up.
     ''' </summary>

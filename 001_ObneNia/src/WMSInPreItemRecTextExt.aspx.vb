@@ -18,6 +18,19 @@ Partial Class WMSInPreItemRecTextExt
     End Sub
 
     ''' <summary>
+    ''' Binds the receipt objects to the service and takes the order (OrderBillID) from the request;
+    ''' the save reads it there again.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oInPreMain.SetService(G_objService)
+        oInMain.SetService(G_objService)
+        lOrderBillID = G_objService.SB_MyVal(Request("OrderBillID"))
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        Call PrvCheck()
+    End Sub
+
+    ''' <summary>
     ''' The postback from the save button runs DoSave, and its Boolean result is not used.
     ''' </summary>
     Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick

@@ -29,6 +29,30 @@ Partial Public Class WMSInPreItemSepRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    ''' <summary>
+    ''' Binds the item to the service and takes its key (MainKey) as lKey, which the split reads; the
+    ''' first request shows the item, as WMSInItemSepRec does.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oWMSInPreItem.SetService(G_objService)
+        lKey = G_objService.SB_MyVal(Request("MainKey"))
+        If Not IsPostBack Then
+            If lKey > 0 Then
+                If oWMSInPreItem.LoadFromDB(lKey) Then
+                    ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" + oWMSInPreItem.ErrorMessage
+                End If
+            Else
+                ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        strCheckForm = G_objService.CK_GetFormInputChk(CheckValue)
+        Call PrvCheck()
+    End Sub
+
     Private Sub BtnSave_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         ' The Boolean result of DoSave is ignored. DoSave never assigns a return value, so it
         ' always yields False.

@@ -19,6 +19,29 @@ Partial Public Class WMSOPProcessRec
 		' Page_Load is attached here in the constructor, not with a Handles clause.
 		AddHandler Me.Load, AddressOf Page_Load
 	End Sub
+
+	''' <summary>
+	''' Binds oOutSale to the service and takes the order (OrderBillID) a new process order links to; the
+	''' first request shows the stored record (MainKey) or the blank new one.
+	''' </summary>
+	Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+		oOutSale.SetService(G_objService)
+		lOrderbillID = CInt(G_objService.SB_MyVal(Request("OrderBillID")))
+		If Not IsPostBack Then
+			If m_lKeyID > 0 Then
+				If oOutSale.LoadFromDB(m_lKeyID) Then
+					Call ShowFrObj()
+				Else
+					m_strErrorMsg = "Load Data Error!" & oOutSale.ErrorMessage
+				End If
+			Else
+				Call ShowFrObj()
+			End If
+		End If
+		BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+		BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+		Call PrvCheck()
+	End Sub
 	Private Sub BtnSave_ServerClick(sender As Object, e As EventArgs) Handles BtnSave.ServerClick
 		DoSave()
 	End Sub

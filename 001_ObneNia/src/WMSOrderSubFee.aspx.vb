@@ -58,6 +58,29 @@ Partial Public Class WMSOrderSubFee
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    ''' <summary>
+    ''' Binds oFee to the service; the first request shows the stored fee (MainKey) or a new one with the
+    ''' defaults SubSetDefValue takes from the address.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oFee.SetService(G_objService)
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oFee.LoadFromDB(m_lKeyID) Then
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oFee.ErrorMessage
+                End If
+            Else
+                SubSetDefValue(oFee)
+                Call ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        Call PrvCheck()
+    End Sub
+
 #Region " Web 窗体设计器生成的代码 "
 
     ''' <summary>
