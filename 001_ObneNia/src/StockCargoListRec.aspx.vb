@@ -26,6 +26,26 @@ Partial Class TMSStockItemSmallRec
     End Sub
 
     ''' <summary>
+    ''' Takes the stock item (MainKey) that the save updates and loads it, so the save finds its TrkStock
+    ''' row by TrkStockID.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oTrkStockItem.SetService(G_objService)
+        oTrkCargoItem.SetService(G_objService)
+        lMyTrkStockItemID = m_lKeyID
+        If lMyTrkStockItemID > 0 Then
+            If oTrkStockItem.LoadFromDB(lMyTrkStockItemID) Then
+                lMyTrkStockID = oTrkStockItem.TrkStockID
+            Else
+                m_strErrorMsg = "Load Data Error!" & oTrkStockItem.ErrorMessage
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        Call PrvCheck()
+    End Sub
+
+    ''' <summary>
     ''' Does nothing unless lMyTrkStockItemID is positive. Only the first TrkStockDetail row found
     ''' for that stock item is updated, and nothing is saved if no row exists or LoadFromDB returns
     ''' False.

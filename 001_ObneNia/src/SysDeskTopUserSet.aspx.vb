@@ -17,6 +17,22 @@ Partial Class SysDeskTopUserSet
     Public Sub New()
         AddHandler Load, AddressOf Page_Load
     End Sub
+
+    ''' <summary>
+    ''' Binds oEmployee to the service; the first request shows the employee named by MainKey (as
+    ''' MTEmployee loads it) or the blank one.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oEmployee.SetService(G_objService)
+        If Not IsPostBack Then
+            If m_strKeyNo.Length > 0 Then
+                If oEmployee.LoadFromDB(m_strKeyNo) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oEmployee.ErrorMessage
+            Else
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
     
 #Region " Web 窗体设计器生成的代码 "
 

@@ -14,6 +14,18 @@ Partial Public Class SysPrvSystem
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    ''' <summary>
+    ''' Takes the privilege (MainKey) as the SetPrv pages do and binds oPrv to the service; the first
+    ''' request shows its object-type privilege.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        lPrvID = m_lKeyID
+        oPrv.SetService(G_objService)
+        If Not IsPostBack Then
+            If oPrv.LoadFromDB(lPrvID) Then chkObjTypeIdx.Value = oPrv.ObjTypePrv
+        End If
+    End Sub
+
     Private Sub BtnSave_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         If lPrvID > 0 Then
             Dim bRet As Boolean
