@@ -184,7 +184,7 @@ Partial Public Class TMSOrderItemRec
         nmCargoItemAmount.Value = CDbl(oTrkCargoItem.CargoItemAmount)
         dtMakingDate.Value = oTrkCargoItem.MakingDate
         mtMakingPersonNo.Value = oTrkCargoItem.MakingPersonNo
-        ctDangerousLevel.Value = oTrkCargoItem.DangerousLevel
+        ctDangerousLevel.Value = G_objService.SB_MyVal(oTrkCargoItem.DangerousLevel)
 
         nmPageNumber.Value = CDbl(oTrkCargoItem.PageNumber)
         txtUnNo.Value = oTrkCargoItem.UnNo

@@ -108,9 +108,9 @@ Partial Public Class TsDangerRec
             txtclassOrDiv.Value = .classOrDiv
             txtSubsidiaryRisk.Value = .SubsidiaryRisk
 
-            ' The CtlConst control takes an integer. If the property is text, CInt turns "2" into
-            ' 2 and throws on text that is not a number.
-            ctClearLvQrt.Value = CInt(.ClearLvQrt)
+            ' The CtlConst control takes an integer; the text goes through SB_MyVal, so "2" shows as
+            ' 2 and the empty text of a new record as 0.
+            ctClearLvQrt.Value = CInt(G_objService.SB_MyVal(.ClearLvQrt))
 
             txtSourcesOfHeat.Value = .SourcesOfHeat
             txtFoodStuffs.Value = .FoodStuffs
