@@ -113,6 +113,7 @@ Public Class SysEDIObjFieldRec
 
         Me.oSysEDIObject.ObjPropertyName = Me.txtObjPropertyName.Value
         Me.oSysEDIObject.ValidFlag = Me.ctValidFlag.Value
+        Me.oSysEDIObject.MustFlag = Me.ctMustFlag.Value
         Me.oSysEDIObject.FieldName = Me.txtFieldName.Value
     End Sub
 

@@ -97,6 +97,7 @@ Public Class TempletSave
 
             End If
         End If
+        On Error GoTo 0     'Response.End 的中止不再转入 SendError
         XMLSendResult(res, bIsOK, lTempletID, Me.strErrorMSG)
 
         Exit Sub

@@ -49,6 +49,7 @@ Namespace CustomControls
         End Property
         Public Property Rows() As Integer
             Get
+                CheckReadData()
                 Return oData.Rows.Count
             End Get
             Set(ByVal Value As Integer)
