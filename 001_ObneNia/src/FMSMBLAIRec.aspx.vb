@@ -194,7 +194,7 @@ Partial Class FMSMBLAIRec
 
                 ' The current key is passed so the bill is not counted as its own duplicate; the
                 ' add path passes -1.
-                If oOBL.Obj_OrderBill.ISRepeat(oOBL.Obj_OrderBill.AirSeaType, oOBL.Obj_OrderBill.DRCode, lMainKey) Then
+                If Not oOBL.Obj_OrderBill.ISRepeat(oOBL.Obj_OrderBill.AirSeaType, oOBL.Obj_OrderBill.DRCode, lMainKey) Then
                     Response.Write("<script>alert('" & oOBL.Obj_OrderBill.ErrorMessage & "');</script>")
                     Return False
                 End If
@@ -229,7 +229,7 @@ Partial Class FMSMBLAIRec
             oOBL.Obj_OrderBill.MakingDate = Now
             oOBL.Obj_OrderBill.AirSeaType = 1
             oOBL.Obj_OrderBill.ImExType = 1
-            If oOBL.Obj_OrderBill.ISRepeat(oOBL.Obj_OrderBill.AirSeaType, oOBL.Obj_OrderBill.DRCode, -1) Then
+            If Not oOBL.Obj_OrderBill.ISRepeat(oOBL.Obj_OrderBill.AirSeaType, oOBL.Obj_OrderBill.DRCode, -1) Then
                 Response.Write("<script>alert('" & oOBL.Obj_OrderBill.ErrorMessage & "');</script>")
                 Return False
             End If

@@ -234,7 +234,7 @@ Partial Public Class FMSMBLSERec
 
                 ' The edit path passes its own key, while the new-bill path passes -1. The error
                 ' text from ISRepeat is placed inside a script alert as it stands.
-                If oOBL.Obj_OrderBill.ISRepeat(oOBL.Obj_OrderBill.AirSeaType, oOBL.Obj_OrderBill.DRCode, lMainKey) Then
+                If Not oOBL.Obj_OrderBill.ISRepeat(oOBL.Obj_OrderBill.AirSeaType, oOBL.Obj_OrderBill.DRCode, lMainKey) Then
                     Me.Response.Write("<script>alert('" & oOBL.Obj_OrderBill.ErrorMessage & "');</script>")
                     Return False
                 End If
@@ -273,7 +273,7 @@ Partial Public Class FMSMBLSERec
             oOBL.Obj_OrderBill.ImExType = 0
 
             ' -1 is passed as the key when checking DRCode for a bill that does not exist yet.
-            If oOBL.Obj_OrderBill.ISRepeat(oOBL.Obj_OrderBill.AirSeaType, oOBL.Obj_OrderBill.DRCode, -1) Then
+            If Not oOBL.Obj_OrderBill.ISRepeat(oOBL.Obj_OrderBill.AirSeaType, oOBL.Obj_OrderBill.DRCode, -1) Then
                 Me.Response.Write("<script>alert('" & oOBL.Obj_OrderBill.ErrorMessage & "');</script>")
                 Return False
             End If

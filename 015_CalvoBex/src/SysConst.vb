@@ -82,6 +82,7 @@ Public Class SysConst
         SysOSCreate = 0 : sysOSNew = 0 : SysStatusAddNew = 0 : SysStatusClear = 0 : SysStatusNew = 0 : System_Obj_Add = 0
         TS_OJB_NEW = 0 : Unready = 0 : vAdd = 0 : vbObjInit = 0 : vbsSysNew = 0 : vOT_NEW = 0
         WS_STAT_NEW = 0 : WS_STAT_NEWEDIT = 0 : 初始化 = 0
+        SysObjStatNoChanged = 0 : SYSOSEmpty = 0 : Co_SysObjStatus_None = 0 : GreenForSys = 0 : conObjStatusDef = 0
         active = 1 : actStatusNormal = 1 : att_Formal = 1 : AW_JUSTLOADED = 1 : AWSysLoaded = 1 : BOTH = 1
         Browsing = 1 : c_DATA_STATUS_LOADED = 1 : C_OS_Saved = 1 : C_OSC_UNCHANGE = 1 : catObjStatusFinish = 1 : cdoDBValid = 1
         Clean = 1 : cnstObjUnchange = 1 : cObjFromDB = 1 : cObjStatus_Saved = 1 : CodeAfterSave = 1 : COM_OBJ_LOADED = 1
@@ -147,7 +148,7 @@ Public Class SysConst
         SYSOBJECT_STATUS_LOAD = 1 : sysObjExist = 1 : SysObjFromDB_e = 1 : SysObjinvalid = 1 : SysObjIsSaved = 1 : SysObjLoad = 1
         sysObjLoaded = 1 : SysObjLoadFromDb = 1 : sysObjNoChanged = 1 : SysObjNoneLoad = 1 : SysObjNormal = 1 : SysObjOK = 1
         SysObjOriginal = 1 : sysObjOriginalStatus = 1 : SysObjReadyStatus = 1 : SysObjSaved = 1 : SysObjSavedStatus = 1 : SysObjStatLoad = 1
-        SysObjStatNoChanged = 1 : SysObjStatuLoaded = 1 : SysObjStatus_DBLoad = 1 : SysObjStatus_DBValue = 1 : SysObjStatus_Download = 1 : SysObjStatus_Exist = 1
+        SysObjStatuLoaded = 1 : SysObjStatus_DBLoad = 1 : SysObjStatus_DBValue = 1 : SysObjStatus_Download = 1 : SysObjStatus_Exist = 1
         SysObjStatus_Load = 1 : SysObjStatus_Loaded = 1 : SysObjStatus_LoadedOK = 1 : sysObjStatus_LoadFromDB = 1 : SysObjStatus_Loading = 1 : SysObjStatus_NewLoaded = 1
         SysObjStatus_Normal = 1 : SysObjStatus_Nothing = 1 : SysObjStatus_OK = 1 : SysObjStatus_Old = 1 : SysObjStatus_Original = 1 : SysObjStatus_Readed = 1
         SysObjStatus_ReadOnly = 1 : SysObjStatus_Ready = 1 : SysObjStatus_ReadyNoChange = 1 : SysObjStatus_Save = 1 : SysObjStatus_SaveAndReady = 1 : SysObjStatus_Saved = 1
@@ -249,7 +250,7 @@ Public Class SysConst
         SysObjStatus_ToBeDelete = 3 : SysObjStatus_UnDeleted = 3 : sysobjstatusconstants_DELETE = 3 : SysObjStatusConstants_Deleted = 3 : SysObjStatusDel = 3 : SysObjStatusDelete = 3
         SysObjStatusDeleted = 3 : SysObjStatusDestroyed = 3 : SysObjStatusWasDeleted = 3 : SysOS_Del = 3 : SysStatusDelete = 3 : SysStatusDeleted = 3
         ToDBDel = 3 : vbsSysDeleted = 3 : vDelete = 3 : WS_STAT_DEL = 3
-        AWOBJSTATUS_NONE = 4 : c_DATA_STATUS_NULL = 4 : C_OS_UnLoad = 4 : Co_SysObjStatus_None = 4 : cObjNew = 4 : cstObjEmpty = 4
+        AWOBJSTATUS_NONE = 4 : c_DATA_STATUS_NULL = 4 : C_OS_UnLoad = 4 : cObjNew = 4 : cstObjEmpty = 4
         daoObjNew = 4 : E_Uninit = 4 : enuClearCompleted = 4 : enuObjError = 4 : [Error] = 4 : G_Sys_ObjStatus_Blank = 4
         K_OBJ_STATUS_EMPTY = 4 : lcSOC_ChangeNotInit = 4 : lOBJSTATUS_Null = 4 : lObjStatusNone = 4 : M_Empty = 4 : MO_statusEmpty = 4
         MODE_NONE = 4 : NewObject = 4 : NoneStatus = 4 : NotExists = 4 : OBJ_Add = 4 : OBJ_NOEXIST = 4
@@ -263,11 +264,11 @@ Public Class SysConst
         SYS_OBJ_STATUS_DEFAULT = 4 : SYS_OBJ_STATUS_EMPTY = 4 : SYS_OBJSTATUS_NONE = 4 : Sys_ObjStatusEmpty = 4 : SYS_UNCHANGED = 4 : SysErrorStatus = 4
         SysObj_Error = 4 : SysObj_NewDefault = 4 : SysObjNullStatus = 4 : sysObjStatus_NoExist = 4 : SysObjStatus_None = 4 : SysObjStatus_Null = 4
         SysObjStatus_Null_3 = 4 : SysObjStatus_UnSync = 4 : SysObjStatusError = 4 : SysObjStatusNoInit = 4 : SysObjStatusNone = 4
-        SysObjStatusNothing = 4 : SysObjStatusUnknown = 4 : SysObjStatusUnload = 4 : SysObjStatusVoid = 4 : SYSOSEmpty = 4 : SysStatusEmpty = 4
+        SysObjStatusNothing = 4 : SysObjStatusUnknown = 4 : SysObjStatusUnload = 4 : SysObjStatusVoid = 4 : SysStatusEmpty = 4
         SysStatusInit = 4 : sysStatusNone = 4 : SysStatusNull = 4 : sysUndefine = 4 : Temp = 4 : ToDB = 4
         TS_OJB_LOST = 4 : UNKNOWN = 4 : Virtual_Record = 4
-        BranchState = 5 : conObjStatusDef = 5 : Copied = 5 : CurrencyDisabled = 5 : enmSysObjWork = 5 : EOF = 5
-        FromMemory = 5 : GreenForSys = 5 : Locked = 5 : OBJ_KILL = 5 : OBJ_NOUSED = 5 : OBJ_STATUS_ABORT = 5
+        BranchState = 5 : Copied = 5 : CurrencyDisabled = 5 : enmSysObjWork = 5 : EOF = 5
+        FromMemory = 5 : Locked = 5 : OBJ_KILL = 5 : OBJ_NOUSED = 5 : OBJ_STATUS_ABORT = 5
         OBJ_STATUS_DISABLED = 5 : ObjCopy = 5 : objRefUsed = 5 : ObjStatus_Lock = 5 : OBJSTATUS_USING = 5 : Orginal = 5
         RecordMissed = 5 : ROPtrStatus = 5 : SalOver = 5 : soCopy = 5 : sosBAD = 5 : soscMulti = 5
         SS_STATUS_LOCK = 5 : STATUS_MEMORY = 5 : [STOP] = 5 : svcObjCopyed = 5 : SvcObjWaiting = 5 : SYS_CARGO_STATUS_MIRROR = 5
