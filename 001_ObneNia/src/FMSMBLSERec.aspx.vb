@@ -254,7 +254,7 @@ Partial Public Class FMSMBLSERec
                     '21140427----end-----记录航名-中文--航次-外文的--修改记录
 
                     '填写 lMainKey = xxx;
-                    PageAfterSaveInit(oOBL.Obj_OrderBill.OrderBillID, Nothing, 0)  ''20140507
+                    PageAfterSaveInit(oOBL.Obj_OrderBill.OrderBillID, "", 0)  ''20140507
                 End If
             End If
 
@@ -283,7 +283,7 @@ Partial Public Class FMSMBLSERec
                 Exit Function
             Else
                 '填写 lMainKey = xxx;
-                PageAfterSaveInit(oOBL.Obj_OrderBill.OrderBillID, Nothing, 0)  ''20140507
+                PageAfterSaveInit(oOBL.Obj_OrderBill.OrderBillID, "", 0)  ''20140507
             End If
         End If
     End Function
