@@ -82,7 +82,7 @@ Public Class SysConst
         SysOSCreate = 0 : sysOSNew = 0 : SysStatusAddNew = 0 : SysStatusClear = 0 : SysStatusNew = 0 : System_Obj_Add = 0
         TS_OJB_NEW = 0 : Unready = 0 : vAdd = 0 : vbObjInit = 0 : vbsSysNew = 0 : vOT_NEW = 0
         WS_STAT_NEW = 0 : WS_STAT_NEWEDIT = 0 : 初始化 = 0
-        SysObjStatNoChanged = 0 : SYSOSEmpty = 0 : Co_SysObjStatus_None = 0 : GreenForSys = 0 : conObjStatusDef = 0
+        SysObjStatNoChanged = 0 : SYSOSEmpty = 0 : Co_SysObjStatus_None = 0 : GreenForSys = 0 : conObjStatusDef = 0 : ToDB = 0
         active = 1 : actStatusNormal = 1 : att_Formal = 1 : AW_JUSTLOADED = 1 : AWSysLoaded = 1 : BOTH = 1
         Browsing = 1 : c_DATA_STATUS_LOADED = 1 : C_OS_Saved = 1 : C_OSC_UNCHANGE = 1 : catObjStatusFinish = 1 : cdoDBValid = 1
         Clean = 1 : cnstObjUnchange = 1 : cObjFromDB = 1 : cObjStatus_Saved = 1 : CodeAfterSave = 1 : COM_OBJ_LOADED = 1
@@ -265,7 +265,7 @@ Public Class SysConst
         SysObj_Error = 4 : SysObj_NewDefault = 4 : SysObjNullStatus = 4 : sysObjStatus_NoExist = 4 : SysObjStatus_None = 4 : SysObjStatus_Null = 4
         SysObjStatus_Null_3 = 4 : SysObjStatus_UnSync = 4 : SysObjStatusError = 4 : SysObjStatusNoInit = 4 : SysObjStatusNone = 4
         SysObjStatusNothing = 4 : SysObjStatusUnknown = 4 : SysObjStatusUnload = 4 : SysObjStatusVoid = 4 : SysStatusEmpty = 4
-        SysStatusInit = 4 : sysStatusNone = 4 : SysStatusNull = 4 : sysUndefine = 4 : Temp = 4 : ToDB = 4
+        SysStatusInit = 4 : sysStatusNone = 4 : SysStatusNull = 4 : sysUndefine = 4 : Temp = 4
         TS_OJB_LOST = 4 : UNKNOWN = 4 : Virtual_Record = 4
         BranchState = 5 : Copied = 5 : CurrencyDisabled = 5 : enmSysObjWork = 5 : EOF = 5
         FromMemory = 5 : Locked = 5 : OBJ_KILL = 5 : OBJ_NOUSED = 5 : OBJ_STATUS_ABORT = 5
