@@ -20,6 +20,16 @@ Partial Public Class FMSChkPaymentRec
     Public Sub New()
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oChk.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If lMainKey > 0 Then
+                If oChk.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oChk.ErrorMessage
+            End If
+            PrvCheck()
+        End If
+    End Sub
 
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 

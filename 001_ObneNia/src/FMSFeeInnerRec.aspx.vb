@@ -27,6 +27,16 @@ Partial Public Class FMSFeeInnerRec
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oFinFee.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If lMainKey > 0 Then
+                If oFinFee.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oFinFee.ErrorMessage
+            End If
+        End If
+    End Sub
+
     ''' <summary>
     ''' The HTML input button posts back to the server, which routes the click to DoSave.
     ''' </summary>

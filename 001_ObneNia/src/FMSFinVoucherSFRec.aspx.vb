@@ -20,6 +20,17 @@ Partial Public Class FMSFinVoucherSFRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oVoucher.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If lMainKey > 0 Then
+                If oVoucher.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oVoucher.ErrorMessage
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
     ''' <summary>
     ''' Save and confirm clicks only hand off to DoSave and DoOK.
     ''' </summary>
