@@ -30,6 +30,17 @@ Public Class CRMAgreementRec : Inherits WelraVio.SysPageBase
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oCRMAgreement.SetService(G_objService)
+        strCRMAgreementNo = G_objService.SB_MyTrim(Request("MainKey"))
+        If Not IsPostBack Then
+            If strCRMAgreementNo.Length > 0 Then
+                If oCRMAgreement.LoadFromDB(strCRMAgreementNo) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oCRMAgreement.ErrorMessage
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
     Private Sub BtnSave_ServerClick(sender As Object, e As EventArgs) Handles BtnSave.ServerClick
         ' The range check runs only when both dates are later than 1900-01-01. Otherwise it is
         ' skipped. This also keeps ToFileTime from failing on dates before 1601.

@@ -29,6 +29,17 @@ Partial Public Class CRMAgreementRecBC
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oCRMAgreement.SetService(G_objService)
+        strMainKey = G_objService.SB_MyTrim(Request("MainKey"))
+        If Not IsPostBack Then
+            If strMainKey.Length > 0 Then
+                If oCRMAgreement.LoadFromDB(strMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oCRMAgreement.ErrorMessage
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
     Private Sub BtnSave_ServerClick(sender As Object, e As EventArgs) Handles BtnSave.ServerClick
         ' The date order is checked only when both dates are later than 1900-01-01, so a blank or
         ' unset date skips the check and the save goes ahead.
