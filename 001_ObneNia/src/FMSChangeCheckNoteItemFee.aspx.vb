@@ -8,6 +8,10 @@ Public Class FMSChangeCheckNoteItemFee
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oChk.SetService(G_objService)
+    End Sub
+
     '保存
     Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         strMainKeys = G_objService.SB_MyTrim(Me.Request("MainKeys"))

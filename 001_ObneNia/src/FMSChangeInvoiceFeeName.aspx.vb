@@ -12,6 +12,10 @@ Public Class FMSChangeInvoiceFeeName
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oInv.SetService(G_objService)
+    End Sub
+
     ''' <summary>
     ''' 保存按钮
     ''' </summary>
