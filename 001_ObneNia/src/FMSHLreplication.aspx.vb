@@ -27,6 +27,16 @@ Public Class FMSHLreplication
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oExchRate.SetService(G_objService)
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oExchRate.LoadFromDB(m_lKeyID) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oExchRate.ErrorMessage
+            End If
+            PrvChkForm()
+        End If
+    End Sub
+
 
 #Region " Web 窗体设计器生成的代码 "
 

@@ -22,6 +22,17 @@ Public Class FMSTruckRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oTrkCB.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oTrkCB.LoadFromDB(m_lKeyID) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oTrkCB.ErrorMessage
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub

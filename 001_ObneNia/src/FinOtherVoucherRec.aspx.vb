@@ -20,6 +20,17 @@ Partial Public Class FinOtherVoucherRec
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oVoucher.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oVoucher.LoadFromDB(m_lKeyID) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oVoucher.ErrorMessage
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
     Private Sub BtnSave_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         DoSave()
     End Sub
