@@ -16,6 +16,20 @@ Partial Public Class MTCustomDocRec
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oCustomDoc.SetService(G_objService)
+        lMainKey = G_objService.SB_MyTrim(Request("MainKey"))
+        If Not IsPostBack Then
+            If lMainKey.Length > 0 Then
+                If oCustomDoc.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oCustomDoc.ErrorMessage
+            Else
+                oCustomDoc.ValidFlag = 1
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
     Private Sub BtnSave_ServerClick(sender As Object, e As System.EventArgs) Handles BtnSave.ServerClick
         DoSave()
     End Sub

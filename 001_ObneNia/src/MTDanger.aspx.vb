@@ -19,6 +19,16 @@ Partial Public Class MTDanger
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oMT.SetService(G_objService)
+        strKey = G_objService.SB_MyTrim(Request("MainKey"))
+        lMaintainType = CType(CInt(G_objService.SB_MyVal(Request("MTType"))), MaintainTypeConstants)
+        lOPType = CInt(G_objService.SB_MyVal(Request("OPType")))
+        If Not IsPostBack Then
+            PrvCheck()
+        End If
+    End Sub
+
 #Region " Web Form Designer Generated Code "
 
     'This call is required by the Web Form Designer.

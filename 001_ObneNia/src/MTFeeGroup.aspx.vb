@@ -25,6 +25,20 @@ Partial Public Class MTFeeGroup
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oMT.SetService(G_objService)
+        strKey = G_objService.SB_MyTrim(Request("MainKey"))
+        If Not IsPostBack Then
+            If strKey.Length > 0 Then
+                If oMT.LoadFromDB(strKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oMT.ErrorMessage
+            Else
+                oMT.ValidFlag = 1
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
     Private Sub BtnSave_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         ' The Boolean result of DoSave is not used here; failures show up only through
         ' m_strErrorMsg.

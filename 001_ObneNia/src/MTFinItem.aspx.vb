@@ -43,6 +43,23 @@ Partial Public Class MTFinItem
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oMT.SetService(G_objService)
+        Dim strKey As String = G_objService.SB_MyTrim(Request("MainKey"))
+        lMaintainType = CType(CInt(G_objService.SB_MyVal(Request("MTType"))), MaintainTypeConstants)
+        If Not IsPostBack Then
+            If strKey.Length > 0 Then
+                If oMT.LoadFromDB(strKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oMT.ErrorMessage
+            Else
+                oMT.ValidFlag = 1
+                oMT.MakingDate = Now
+                oMT.MakingPersonNo = G_objService.LG_GetParaStr(101)
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
     ''' <summary>
     ''' A click on the save button posts back and runs DoSave; its Boolean result is ignored, and
     ''' any error text is left in m_strErrorMsg.

@@ -32,6 +32,24 @@ Public Class MTSection
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oMT.SetService(G_objService)
+        Dim strKey As String = G_objService.SB_MyTrim(Request("MainKey"))
+        lMaintainType = CType(CInt(G_objService.SB_MyVal(Request("MTType"))), CalvoBex.SysConst.MaintainTypeConstants)
+        lOPType = CInt(G_objService.SB_MyVal(Request("OPType")))
+        If Not IsPostBack Then
+            If strKey.Length > 0 Then
+                If oMT.LoadFromDB(strKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oMT.ErrorMessage
+            Else
+                oMT.ValidFlag = 1
+                oMT.MakingDate = Now
+                oMT.MakingPersonNo = G_objService.LG_GetParaStr(101)
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
 
     Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         DoSave()

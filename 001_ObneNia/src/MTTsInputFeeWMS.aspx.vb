@@ -25,6 +25,15 @@ Partial Public Class MTTsInputFeeWMS
 		AddHandler Me.Load, AddressOf Page_Load
 	End Sub
 
+	Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+		oDan.SetService(G_objService)
+		If Not IsPostBack Then
+			If m_lKeyID > 0 Then
+				If oDan.LoadFromDB(m_lKeyID) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oDan.ErrorMessage
+			End If
+		End If
+	End Sub
+
 	Private Sub BtnSave_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
 		DoSave()
 
