@@ -17,6 +17,17 @@ Partial Public Class CustomerOrderRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oOMSCus.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If lMainKey > 0 Then
+                If oOMSCus.LoadFromDB(lMainKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oOMSCus.ErrorMessage
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub

@@ -18,6 +18,15 @@ Partial Public Class DeclareCustomRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        ocu.SetService(G_objService)
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If ocu.LoadFromDB(m_lKeyID) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & ocu.ErrorMessage
+            End If
+        End If
+    End Sub
+
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub
