@@ -24,6 +24,17 @@ Partial Public Class FMSMBLPakingRec
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oCon.SetService(G_objService)
+        lMainKey = m_lKeyID
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oCon.LoadFromDB(m_lKeyID) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oCon.ErrorMessage
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
 #Region " Web 窗体设计器生成的代码 "
 
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()

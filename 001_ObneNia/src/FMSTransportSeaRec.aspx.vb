@@ -36,6 +36,20 @@ Public Class FMSTransportSeaRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oTruck.SetService(G_objService)
+        lMainKey = m_lKeyID
+        lHBillID = G_objService.SB_MyVal(Request("HBillID"))
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oTruck.LoadFromDB(m_lKeyID) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oTruck.ErrorMessage
+            Else
+                SetDefault()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
 #Region " Web 窗体设计器生成的代码 "
 
     '该调用是 Web 窗体设计器所必需的。
