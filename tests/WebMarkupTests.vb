@@ -15,8 +15,12 @@ Public Class WebMarkupTests
 
     <Fact>
     Public Sub PageShowsItsBuiltHtml()
-        ' a warehouse without a picture: strImg, the built background of its locations
-        Assert.Contains("<img src='../SysBase/Images/WareHouse/bg.jpg'  border='0' usemap='#Map' />", m_oSite.Send("VisualLocation.aspx?FatherNo=W" & Now.Ticks.ToString))
+        ' a warehouse without a picture: strImg, the built background of its locations; strHTML, a box per location linking its pallet
+        Dim strWH As String = "W" & Now.Ticks.ToString
+        TestDB.Service().DB_ExecUpdateSQL("Insert Into MTLocation (LocationNo,FatherNo,StandarCode,PalletID,ValidFlag,LCStatus,LCTop,LCLeft,LCLen,LCWid) Values ('L" & strWH & "','" & strWH & "','SC-L1',77,1,0,10,20,30,40)", False)
+        Dim strHtml As String = m_oSite.Send("VisualLocation.aspx?FatherNo=" & strWH)
+        Assert.Contains("<img src='../SysBase/Images/WareHouse/bg.jpg'  border='0' usemap='#Map' />", strHtml)
+        Assert.Contains("<a href='VisualPallet.aspx?FatherNo=" & strWH & "&PalletID=77' onclick='omover(1)'>SC-L1</a>", strHtml)
     End Sub
 
     <Fact>
