@@ -932,6 +932,7 @@ CREATE TABLE dbo.SysPrvAllItemSub (
 GO
 
 CREATE TABLE dbo.SysPrvControl (
+    PrvControlID int IDENTITY(1,1) PRIMARY KEY,
     PreviligeID int,
     FormListIndex int,
     ControlName nvarchar(500),
@@ -941,6 +942,7 @@ CREATE TABLE dbo.SysPrvControl (
 GO
 
 CREATE TABLE dbo.SysPrvControlItem (
+    PrvControlItemID int IDENTITY(1,1) PRIMARY KEY,
     FormListIndex int,
     ControlName nvarchar(500),
     ControlDesc nvarchar(max)
