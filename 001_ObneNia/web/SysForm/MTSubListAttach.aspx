@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.MTSubListAttach" %>
 <form id="Form1" runat="server">
-<cc1:CtlListView id="Ctllistview1" runat="server" />
+<cc1:CtlListView id="Ctllistview1" runat="server" FormIndex="3201" />
 <cc1:CtlMT id="mtPicDocumentNo" runat="server" Width="300" />
 <cc1:CtlConst id="ctPicFromType" runat="server" Width="300" />
 <cc1:CtlCheckList id="chkPicShowType" runat="server" />

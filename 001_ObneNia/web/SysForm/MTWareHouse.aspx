@@ -25,7 +25,7 @@
 <cc1:CtlMT id="mtSectionNo" runat="server" Width="300" />
 <cc1:CtlText id="txtNote" runat="server" Width="300" />
 <cc1:CtlTabExt id="CtlTabExt1" runat="server" />
-<cc1:CtlListView id="Ctllistview3" runat="server" />
+<cc1:CtlListView id="Ctllistview3" runat="server" FormIndex="3202" />
 <input type="button" id="BtnSave" runat="server" />
 </form>
 <% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -13,7 +13,7 @@
 <cc1:CtlConst id="ctAutoDelFlag" runat="server" Width="300" />
 <cc1:CtlConst id="ctMSGStatus" runat="server" Width="300" />
 <cc1:CtlDate id="dtValidFromDate" runat="server" Width="300" />
-<cc1:CtlListView id="CtlListView1" runat="server" />
+<cc1:CtlListView id="CtlListView1" runat="server" FormIndex="3203" />
 <cc1:CtlListView id="CtlListView2" runat="server" />
 <input type="button" id="BtnSave" runat="server" />
 <input type="button" id="BtnSend" runat="server" />
