@@ -26,6 +26,46 @@ Partial Public Class FMSHBLFeeQuickGroup
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oMakeFee.SetService(G_objService)
+        lOrderBillID = CInt(G_objService.SB_MyVal(Request("OrderBillID")))
+        Otype = CInt(G_objService.SB_MyVal(Request("CreditDebitType")))
+        If lOrderBillID < 1 Then
+            mtFeeGroupNo.Locked = True
+            BtnSave.Disabled = True
+            m_strErrorMsg = "参数OrderBillID不能为空!"
+            Exit Sub
+        End If
+        Dim rs As ADODB.Recordset = G_objService.DB_ExecSelectSQL("Select CustomerNo From SvcOrderBill,SvcOrderCustomer Where SvcOrderBill.OrderCustomerID=SvcOrderCustomer.OrderCustomerID And SvcOrderBill.OrderBillID=" & lOrderBillID, False)
+        If Not rs.EOF Then
+            strCustomerNo = G_objService.SB_MyTrim(rs.Fields(0).Value)
+            mtFeeGroupNo.AttSQL = " And (CustomerNo='" & Replace(strCustomerNo, "'", "''") & "' Or CustomerNo='')"
+        End If
+        strFeeGroupNo = mtFeeGroupNo.Value
+        If strFeeGroupNo.Length > 0 And ViewState("FeeGroupNo") <> strFeeGroupNo Then
+            '重新载入费用组
+            CtlGridEdit1.ClearGridCtl(0)
+            oMakeFee.LoadFromFeeGroup(strFeeGroupNo, 0, lOrderBillID, 1)
+            For i As Integer = 0 To oMakeFee.PriceFeeItems.Count - 1
+                CtlGridEdit1.AddRow()
+                CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("FeeTypeNo")) = oMakeFee.PriceFeeItems(i).FeeTypeNo
+                CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("FeeObjectNo")) = oMakeFee.PriceFeeItems(i).FeeObjectNo
+                CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("CreditDebitType")) = Otype
+                CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("AccountType")) = oMakeFee.PriceFeeItems(i).AccountType
+                CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("CurrencyType")) = oMakeFee.PriceFeeItems(i).CurrencyType
+                CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("Unit")) = oMakeFee.PriceFeeItems(i).Unit
+                CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("UnitPrice")) = oMakeFee.PriceFeeItems(i).UnitPrice
+                CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("FeeAmount")) = oMakeFee.PriceFeeItems(i).FeeAmount
+                CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("TaxAmount")) = oMakeFee.PriceFeeItems(i).TaxAmount
+                CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("FeeNote")) = oMakeFee.PriceFeeItems(i).FeeNote
+            Next
+            ViewState("FeeGroupNo") = strFeeGroupNo
+        End If
+        If Not IsPostBack Then CtlGridEdit1.NewRowCount = 5
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+    End Sub
+
     Private Sub BtnSave_ServerClick(sender As Object, e As EventArgs) Handles BtnSave.ServerClick
 
 

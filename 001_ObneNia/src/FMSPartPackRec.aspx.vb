@@ -28,6 +28,16 @@ Partial Public Class FMSPartPackRec
     Public oCon As New DorneZo.SvcConBill
     Public lMainKey, lOrderBillID, lConBillID As Integer
     Public tQty, tWt, tVol As Decimal
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oCon.SetService(G_objService)
+        lMainKey = m_lKeyID
+        lOrderBillID = G_objService.SB_MyVal(Request("lOrderBillID"))
+        lConBillID = G_objService.SB_MyVal(Request("lConBillID"))
+        If Not IsPostBack Then
+            ShowFrObj()
+            PrvCheck()
+        End If
+    End Sub
     Private Sub BtnSave_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         Call DoSave()
     End Sub

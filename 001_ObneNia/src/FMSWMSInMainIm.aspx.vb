@@ -43,6 +43,15 @@ Public Class FMSWMSInMainIm
 #End Region
 
 #Region "页面载入及事件处理"
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oInMain.SetService(G_objService)
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oInMain.LoadFromDB(m_lKeyID) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oInMain.ErrorMessage
+            End If
+        End If
+    End Sub
+
     Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         DoSave()
     End Sub

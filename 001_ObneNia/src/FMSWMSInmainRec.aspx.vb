@@ -21,6 +21,17 @@ Partial Public Class FMSWMSInmainRec
         '此调用是由 Web 窗体设计器所必需的。
         InitializeComponent()
     End Sub
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oInMain.SetService(G_objService)
+        lSelType = G_objService.SB_MyVal(Request("SelType"))
+        If Not IsPostBack Then
+            If m_lKeyID > 0 Then
+                If oInMain.LoadFromDB(m_lKeyID) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oInMain.ErrorMessage
+            End If
+            ' BtnSel 跳回本页 SelType=1&MBLCode=...: 按主单带出分单
+            If lSelType = 1 Then DoSelect() Else ShowData(m_lKeyID)
+        End If
+    End Sub
     ''' <summary>
     ''' Saving is handed off entirely to DoSave, so the button adds no checks of its own before the
     ''' save runs.

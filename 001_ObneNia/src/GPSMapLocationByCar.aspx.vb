@@ -19,6 +19,11 @@ Partial Public Class GPSMapLocationByCar
         Me.m_bCheckLogin = False
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        lFromType = G_objService.SB_MyVal(Request("FromType"))
+        GetCarLocation()
+    End Sub
+
     Private Sub GetCarLocation()
         ' 获取车辆位置给客户端使用
   

@@ -89,6 +89,29 @@ Partial Public Class WMSOBLRecOut
     End Sub
 
     ''' <summary>
+    ''' Binds the order to the service and takes MainKey from the request; the first request shows the
+    ''' stored order or the blank new one.
+    ''' </summary>
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oOBL.SetService(G_objService)
+        lMainKey = CStr(G_objService.SB_MyVal(Request("MainKey")))
+        If Not IsPostBack Then
+            If CDbl(lMainKey) > 0 Then
+                If oOBL.LoadFromDB(CInt(lMainKey)) Then
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oOBL.ErrorMessage
+                End If
+            Else
+                Call ShowFrObj()
+            End If
+        End If
+        BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
+        BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
+        Call PrvCheck()
+    End Sub
+
+    ''' <summary>
     ''' Saving is started only from this button. The result is reported through m_strErrorMsg or
     ''' PageAfterSaveInit rather than a return value.
     ''' </summary>
