@@ -21,6 +21,9 @@ Public Class WebMarkupTests
         Dim strHtml As String = m_oSite.Send("VisualLocation.aspx?FatherNo=" & strWH)
         Assert.Contains("<img src='../SysBase/Images/WareHouse/bg.jpg'  border='0' usemap='#Map' />", strHtml)
         Assert.Contains("<a href='VisualPallet.aspx?FatherNo=" & strWH & "&PalletID=77' onclick='omover(1)'>SC-L1</a>", strHtml)
+        ' CurrWareHouseAll: strHTML, an area per warehouse of the object, inside the map its img names (usemap='#Map')
+        TestDB.Service().DB_ExecUpdateSQL("Insert Into MTWareHouse (FatherNo,WareHouseNo,ClassNo) Values ('O" & strWH & "','" & strWH & "','1,2,3,4,5,6')", False)
+        Assert.Contains("<map name=""Map""> <area shape='poly' coords='1,2,3,4,5,6' href='VisualLocation.aspx?FatherNo=" & strWH & "'/></map>", m_oSite.Send("CurrWareHouseAll.aspx?FatherNo=O" & strWH))
     End Sub
 
     <Fact>
