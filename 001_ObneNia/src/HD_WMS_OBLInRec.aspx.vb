@@ -14,6 +14,17 @@ Partial Public Class HD_WMS_OBLInRec
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        lLoginType = GetLoginType(G_objService, strUID)
+        oOBL.SetService(G_objService)
+        If oOBL.LoadFromDB(m_lKeyID) Then
+            ShowFrObj()
+        Else
+            m_strErrorMsg = "Load Data Error!" + oOBL.ErrorMessage
+            Response.Write(oOBL.ErrorMessage)
+        End If
+    End Sub
+
 #Region " Web Form Designer Generated Code "
     Private Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Init
         m_bCheckLogin = False

@@ -29,6 +29,24 @@ Public Class LogisticsBookingRec
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oOMSLS.SetService(G_objService)
+        lMainKey = CInt(G_objService.SB_MyVal(Request("MainKey")))
+        lOldKey = CInt(G_objService.SB_MyVal(Request("OldKey")))
+        If Not IsPostBack Then
+            If lMainKey > 0 Or lOldKey > 0 Then
+                If oOMSLS.LoadFromDB(If(lMainKey > 0, lMainKey, lOldKey)) Then
+                    Call ShowFrObj()
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oOMSLS.ErrorMessage
+                End If
+            Else
+                Call ShowFrObj()
+            End If
+        End If
+        Call PrvCheck()
+    End Sub
+
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub

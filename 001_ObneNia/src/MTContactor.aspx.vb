@@ -19,6 +19,21 @@ Partial Public Class MTContactor
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oMT.SetService(G_objService)
+        Dim strKey As String = G_objService.SB_MyTrim(Request("MainKey"))
+        lMaintainType = CType(CInt(G_objService.SB_MyVal(Request("MTType"))), SysConst.MaintainTypeConstants)
+        If Not IsPostBack Then
+            If strKey.Length > 0 Then
+                If oMT.LoadFromDB(strKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oMT.ErrorMessage
+            Else
+                oMT.ValidFlag = 1
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
 #Region "Windows 窗体设计器生成的代码"
 
     Protected WithEvents Form1 As System.Web.UI.HtmlControls.HtmlForm

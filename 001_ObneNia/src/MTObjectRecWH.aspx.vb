@@ -37,6 +37,22 @@ Partial Public Class MTObjectRecWH
         AddHandler Me.Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oMT.SetService(G_objService)
+        oObj.SetService(G_objService)
+        Dim strKey As String = G_objService.SB_MyTrim(Request("MainKey"))
+        lMaintainType = CType(CInt(G_objService.SB_MyVal(Request("MTType"))), CalvoBex.SysConst.MaintainTypeConstants)
+        If Not IsPostBack Then
+            If strKey.Length > 0 Then
+                If oMT.LoadFromDB(strKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oMT.ErrorMessage
+            Else
+                oMT.ValidFlag = 1
+                ShowFrObj()
+            End If
+            PrvCheck()
+        End If
+    End Sub
+
     Private Sub InitializeComponent()
 
     End Sub

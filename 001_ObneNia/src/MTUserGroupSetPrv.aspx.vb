@@ -9,6 +9,16 @@ Public Class MTUserGroupSetPrv
         AddHandler Load, AddressOf Page_Load
     End Sub
 
+    Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        oMT.SetService(G_objService)
+        Dim strKey As String = G_objService.SB_MyTrim(Request("MainKey"))
+        If Not IsPostBack Then
+            If strKey.Length > 0 Then
+                If oMT.LoadFromDB(strKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oMT.ErrorMessage
+            End If
+        End If
+    End Sub
+
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub
