@@ -11,7 +11,7 @@ Partial Public Class MTMaintain
     ''' </summary>
     Public oMT As New AWSvcMain.MTMaintain
     ''' <summary>
-    ''' lMaintainType is stamped onto oMT only for new entries. It is returned as the MTType query
+    ''' lMaintainType is stamped onto oMT by Page_Load, so LoadFromDB reads its table. It is returned as the MTType query
     ''' value after a first save, and it is added to 1400 to form the privilege number.
     ''' </summary>
     Public lMaintainType As SysConst.MaintainTypeConstants
@@ -30,11 +30,12 @@ Partial Public Class MTMaintain
         oMT.SetService(G_objService)
         Dim strKey As String = G_objService.SB_MyTrim(Request("MainKey"))
         lMaintainType = CType(CInt(G_objService.SB_MyVal(Request("MTType"))), SysConst.MaintainTypeConstants)
+        '字典类型决定 LoadFromDB 读哪张表
+        oMT.MaintainType = lMaintainType
         If Not IsPostBack Then
             If strKey.Length > 0 Then
                 If oMT.LoadFromDB(strKey) Then ShowFrObj() Else m_strErrorMsg = "Load Data Error!" & oMT.ErrorMessage
             Else
-                oMT.MaintainType = lMaintainType
                 oMT.ValidFlag = 1
                 ShowFrObj()
             End If
