@@ -34,16 +34,16 @@ End Class
 Public Class SiteSession
     Private ReadOnly m_oCookies As New Net.CookieContainer
 
-    Public Function Send(ByVal strPage As String, Optional ByVal strPost As String = Nothing, Optional ByRef strLocation As String = "", Optional ByRef strType As String = "") As String
+    Public Function Send(ByVal strPage As String, Optional ByVal strPost As String = Nothing, Optional ByRef strLocation As String = "", Optional ByRef strType As String = "", Optional ByVal bBody() As Byte = Nothing, Optional ByVal strBodyType As String = "application/x-www-form-urlencoded") As String
         Dim strURL As String = Environment.GetEnvironmentVariable("WEB_URL")
         Assert.False(String.IsNullOrEmpty(strURL), "WEB_URL (the address run-web.sh prints, without the page) is not set")
         Dim oReq As Net.HttpWebRequest = Net.WebRequest.Create(strURL.TrimEnd("/"c) & "/SysForm/" & strPage)
         oReq.CookieContainer = m_oCookies
         oReq.AllowAutoRedirect = False
-        If strPost IsNot Nothing Then
+        If strPost IsNot Nothing Or bBody IsNot Nothing Then
             oReq.Method = "POST"
-            oReq.ContentType = "application/x-www-form-urlencoded"
-            Dim bData() As Byte = Text.Encoding.ASCII.GetBytes(strPost)
+            oReq.ContentType = strBodyType
+            Dim bData() As Byte = If(bBody, Text.Encoding.ASCII.GetBytes(strPost))
             oReq.GetRequestStream().Write(bData, 0, bData.Length)
         End If
         Using oResp As Net.HttpWebResponse = oReq.GetResponse()

@@ -45,8 +45,6 @@ Public Class SysAllOperate
                     End If
                     If oScript.Running(G_objService, oPara, oParaArr) Then
                         bHasGiveOuter = True
-                        Response.Write(oBaseAjax.MakeRetXML())
-                        Response.End()
                     Else
                         oBaseAjax.IsOK = False
                         oBaseAjax.ErrorMessage = "执行动态代码错误!"

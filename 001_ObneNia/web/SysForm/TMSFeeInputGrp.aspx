@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.TMSFeeInputGrp" %>
 <form id="Form1" runat="server">
-<cc1:CtlMT id="mtFeeGroupNo" runat="server" Width="300" />
+<cc1:CtlMT id="mtFeeGroupNo" runat="server" Width="300" MTType="12" />
 <cc1:CtlGridEdit id="CtlGridEdit1" runat="server" GridIdx="2107" />
 <cc1:CtlButton id="BtnSave1" runat="server" />
 <cc1:CtlButton id="BtnBack" runat="server" />
