@@ -33,7 +33,7 @@ Public Class WebButtonTests
     Public Sub AjaxButtonAnswersOnce()
         Dim lBtn As Integer = TestDB.Service().DB_GetInsertID("Insert Into SysFormListBtn (ServerBody,ValidFlag) Values ('Dim oRet As Fennoza.SysScript.SysBaseAjax = oRetPara(0)' + CHAR(13) + CHAR(10) + 'oRet.AddRetPara(""Sum"", CStr(CInt(oArrPara(0)) + 2))',1)")
         m_oSite.Login("admin")
-        For i As Integer = 1 To 5       ' under Mono the caught abort let the second answer through now and then
+        For i As Integer = 1 To 10      ' under Mono the caught abort let the second answer through now and then
             Dim oRet As New Xml.XmlDocument     ' a second answer would be a second root element
             oRet.LoadXml(m_oSite.Send("SysAllOperate.aspx", "<MethodPara><OPType>" & lBtn & "</OPType><Para1 Value=""40""/></MethodPara>"))
             Assert.Equal("42", oRet.SelectSingleNode("XMLMethodRet/Sum").InnerText)
