@@ -56,7 +56,7 @@ Public Class SysConst
         SB_OBJ_INSERT = 0 : SB_OBJ_STATUS_NEW = 0 : SB_OBJECT_LOADED_NEW = 0 : SB_OBJECT_NEW = 0 : SbjStatusNEW = 0 : sbNew = 0
         SBOSC_New = 0 : sbsInitial = 0 : sbsNew = 0 : SC_New = 0 : SC_OBJ_STATUS_NEW = 0 : SC_STATUS_NEW = 0
         SCNewStatus = 0 : SM_OBJSTATUS_NEW = 0 : smIsCreateNew = 0 : smIsNull = 0 : SNew = 0 : SNewStatus = 0
-        SO_NEW = 0 : SOC_NEW = 0 : soCreate = 0 : soNew = 0 : soNewChanged = 0 : sOS_COPY = 0
+        SO_NEW = 0 : SOC_NEW = 0 : soCreate = 0 : soNew = 0 : soNewChanged = 0 : sOS_COPY = 51
         SOS_Init = 0 : SOS_STATUS_INSERT = 0 : SOS_ToBeInsert = 0 : SOSC_Create = 0 : soscNew = 0 : sosNew = 0
         sosNothing = 0 : sosStatusNew = 0 : sound_NoDefine = 0 : sound_Objstatus_Add = 0 : SS_NEWOBJ = 0 : SS_OBJ_NEW = 0
         SS_OS_NEW = 0 : SS_STATUS_NEW = 0 : SSC_New = 0 : ssEmptyNew = 0 : ssStatusNew = 0 : ssStatusNewNoSave = 0
@@ -247,20 +247,20 @@ Public Class SysConst
         SYSDATA_DELETED_STATUS = 3 : SysDataDelete = 3 : SysDelete = 3 : sysDELETED = 3 : SysDeleteObjStatus = 3 : SYSOBJ_DELETE = 3
         sysOBJ_STATUS_DELETED = 3 : SysObj_ToDelete = 3 : SysObjDelete = 3 : SysObjDeleted = 3 : sysObjDeletedStatus = 3 : SysObjDestroyed = 3
         SysObjInDeleting_e = 3 : SysObjStatDelete = 3 : SysObjStatus_Del = 3 : SysObjStatus_Delete = 3 : SysObjStatus_Deleted = 3 : SysobjStatus_ExistDele = 3
-        SysObjStatus_ToBeDelete = 3 : SysObjStatus_UnDeleted = 3 : sysobjstatusconstants_DELETE = 3 : SysObjStatusConstants_Deleted = 3 : SysObjStatusDel = 3 : SysObjStatusDelete = 3
+        SysObjStatus_ToBeDelete = 3 : SysObjStatus_UnDeleted = 3 : sysobjstatusconstants_DELETE = 3 : SysObjStatusConstants_Deleted = 3 : SysObjStatusDel = 0 : SysObjStatusDelete = 3
         SysObjStatusDeleted = 3 : SysObjStatusDestroyed = 3 : SysObjStatusWasDeleted = 3 : SysOS_Del = 3 : SysStatusDelete = 3 : SysStatusDeleted = 3
         ToDBDel = 3 : vbsSysDeleted = 3 : vDelete = 3 : WS_STAT_DEL = 3
         AWOBJSTATUS_NONE = 4 : c_DATA_STATUS_NULL = 4 : C_OS_UnLoad = 4 : cObjNew = 4 : cstObjEmpty = 4
         daoObjNew = 4 : E_Uninit = 4 : enuClearCompleted = 4 : enuObjError = 4 : [Error] = 4 : G_Sys_ObjStatus_Blank = 4
-        K_OBJ_STATUS_EMPTY = 4 : lcSOC_ChangeNotInit = 4 : lOBJSTATUS_Null = 4 : lObjStatusNone = 4 : M_Empty = 4 : MO_statusEmpty = 4
-        MODE_NONE = 4 : NewObject = 4 : NoneStatus = 4 : NotExists = 4 : OBJ_Add = 4 : OBJ_NOEXIST = 4
+        K_OBJ_STATUS_EMPTY = 4 : lcSOC_ChangeNotInit = 4 : lOBJSTATUS_Null = 4 : lObjStatusNone = 4 : M_Empty = 4 : MO_statusEmpty = 0
+        MODE_NONE = 4 : NewObject = 0 : NoneStatus = 4 : NotExists = 4 : OBJ_Add = 4 : OBJ_NOEXIST = 4
         OBJ_NONE = 4 : Obj_NoSave = 4 : OBJ_STATE_NULL = 4 : OBJ_STATUS_NONE = 4 : OBJ_UNDEFINED = 4 : OBJ_VIRTUAL = 4
         obj_Void = 4 : ObjBeforeNoInit = 4 : OBJECT_NULL = 4 : ObjectNone = 4 : ObjectStatusEmpty = 4 : OBJEMPTY = 4
         ObjLost = 4 : ObjStat_NotLoad = 4 : Objstatus_Empty = 4 : ObjStatusNone = 4 : ObjStNull = 4 : OSC_NONE = 4
         oscNew = 4 : oscNoExist = 4 : OST_None = 4 : RS_VOID = 4 : S_OJ_NONE = 4 : SB_OBJ_ERROR = 4
-        SB_OSV_NONE = 4 : SbjStatusNull = 4 : SC_STATUS_EMPTY = 4 : SL_AddNew = 4 : SL_Unloaded = 4 : SOS_NEW = 4
+        SB_OSV_NONE = 4 : SbjStatusNull = 4 : SC_STATUS_EMPTY = 4 : SL_AddNew = 4 : SL_Unloaded = 4 : SOS_NEW = 0
         SOS_ToBeNew = 4 : sosNoLoad = 4 : SS_OBJSTATUS_NOTLOAD = 4 : sstError = 4 : Start = 4 : STATUS_NONE = 4
-        StatusNull = 4 : svcObjEmpty = 4 : syOSTEmpty = 4 : SYS_IS_NEW_Duplicate = 4 : SYS_OBJ_Error = 4 : SYS_OBJ_STATUS_CONSTANT_UNDEFINE = 4
+        StatusNull = 4 : svcObjEmpty = 4 : syOSTEmpty = 4 : SYS_IS_NEW_Duplicate = 4 : SYS_OBJ_Error = 4 : SYS_OBJ_STATUS_CONSTANT_UNDEFINE = 0
         SYS_OBJ_STATUS_DEFAULT = 4 : SYS_OBJ_STATUS_EMPTY = 4 : SYS_OBJSTATUS_NONE = 4 : Sys_ObjStatusEmpty = 4 : SYS_UNCHANGED = 4 : SysErrorStatus = 4
         SysObj_Error = 4 : SysObj_NewDefault = 4 : SysObjNullStatus = 4 : sysObjStatus_NoExist = 4 : SysObjStatus_None = 4 : SysObjStatus_Null = 4
         SysObjStatus_Null_3 = 4 : SysObjStatus_UnSync = 4 : SysObjStatusError = 4 : SysObjStatusNoInit = 4 : SysObjStatusNone = 4
@@ -274,14 +274,14 @@ Public Class SysConst
         SS_STATUS_LOCK = 5 : STATUS_MEMORY = 5 : [STOP] = 5 : svcObjCopyed = 5 : SvcObjWaiting = 5 : SYS_CARGO_STATUS_MIRROR = 5
         SYS_NO_DATA = 5 : SYS_OBJ_DEFAULT_VALUE = 5 : SYS_OBJ_NODEFINE = 5 : SYS_OBJ_STATUS_UNAVAILABLE = 5 : SYS_OBJSTATUS_LOCKED = 5 : SysCopy = 5
         SysObj_Locked = 5 : SYSOBJECT_STATUS_USED = 5 : SysObjKeyWaiting = 5 : sysObjNotDetected = 5 : sysObjSearching = 5 : SysObjStatus_Copied = 5
-        SysObjStatus_Idle = 5 : SysObjStatus_Locked = 5 : SysObjStatus_Make = 5 : SysObjStatus_Released = 5 : SysObjStatus_Status3 = 5 : SysObjStatusCheck = 5
+        SysObjStatus_Idle = 0 : SysObjStatus_Locked = 5 : SysObjStatus_Make = 5 : SysObjStatus_Released = 5 : SysObjStatus_Status3 = 5 : SysObjStatusCheck = 5
         SysObjStatusFrozen = 5 : SysObjStatusFuture = 5 : SysObjStatusNoData = 5 : sysObjStatusNorm = 5 : SysObjStatusObsolete_c = 5 : SysObjStatusQuiting = 5
-        SysObjStatusSystem = 5 : SysObjStatusUsed = 5 : sysosCopy = 5 : sysOSHandInput = 5 : sysOther = 5 : TObj = 5
+        SysObjStatusSystem = 5 : SysObjStatusUsed = 1 : sysosCopy = 5 : sysOSHandInput = 5 : sysOther = 5 : TObj = 5
         vOT_UNAVAILABLE = 5 : 以删除 = 5
         sysObjNull = 10
         Original = 11
         OBJ_LOADED = 12
-        INIT = 13
+        INIT = 0
         Status_Just_Load = 14
         SysObjStatusNull = 15
         Sys_Init = 16

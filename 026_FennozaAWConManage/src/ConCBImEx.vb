@@ -164,7 +164,7 @@ EndError:
             '
             If objCustomer.ObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusDel Then
                 ' Each part is saved under the SysTsMImEx share type against ConMImExID, so the
-                ' main record is saved before them. Parts marked Del are skipped.
+                ' main record is saved before them. Parts still new (SysObjStatusDel) are skipped.
                 objCustomer.SaveToDB(CalvoBex.SysConst.SvcTabShareTypeConstants.SysTsMImEx, objImEx.ConMImExID)
             End If
             '

@@ -171,7 +171,7 @@ EndError:
             objExport.SaveToDB()
             'Con status saveing
             If objImOP.Obj_ConOP.objStatus <> CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusDel Then
-                ' Operations marked Del are skipped. Import and export are always passed to their
+                ' Operations still new (SysObjStatusDel) are skipped. Import and export are always passed to their
                 ' own SaveToDB, which checks their status itself.
                 objImOP.SaveToDB()
             End If
