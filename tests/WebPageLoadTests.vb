@@ -39,4 +39,15 @@ Public Class WebPageLoadTests
         Assert.Contains("value=""" & strVessel & """", strHtml)
         Assert.Contains("value=""V01""", strHtml)
     End Sub
+
+    ' A new location's page keeps its new state (VS_ObjStatus) for the save: the location is stored and reopens by its number.
+    <Fact>
+    Public Sub MTLocationRecSavesNewLocation()
+        m_oSite.Login("admin")
+        Dim strNo As String = "L" & (Now.Ticks Mod 100000000).ToString
+        Dim strLocation As String = ""
+        m_oSite.PostBack("MTLocationRec.aspx?WareHouseNo=001", m_oSite.Send("MTLocationRec.aspx?WareHouseNo=001"), "BtnSave", "txtLocationNo%24ctlMain=" & strNo & "&txtLocationNameC%24ctlMain=Shelf", strLocation)
+        Assert.Contains("MainKey=" & strNo, strLocation)
+        Assert.Contains("value=""Shelf""", m_oSite.Send("MTLocationRec.aspx?MainKey=" & strNo))
+    End Sub
 End Class

@@ -38,6 +38,7 @@ Public Class MTLocationRec
             Else
                 '增加时显示
                 Me.ViewState("VS_strKey") = ""
+                Me.ViewState("VS_ObjStatus") = objStatus
                 ' Only the suggested number is set on the blank object. ShowFrObj later copies it
                 ' into txtLocationNo, along with every other field at its default value.
                 oMT.LocationNo = G_objService.SB_GetNextIndex(G_objService.MT_GetMaintainFieldName(SysConst.MaintainTypeConstants.sysMaint_tLocation, 0), G_objService.MT_GetMaintainFieldName(SysConst.MaintainTypeConstants.sysMaint_tLocation, 1), "", "001")
