@@ -14,6 +14,6 @@
 <asp:HyperLink id="HyperLink2" runat="server" />
 <asp:HyperLink id="HyperLink1" runat="server" />
 <cc1:CtlTabExt id="CtlTabExt1" runat="server" />
-<cc1:CtlListHTML id="Ctllistview1" runat="server" />
+<cc1:CtlListHTML id="Ctllistview1" runat="server" FormIndex="3404" />
 </form>
 <% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

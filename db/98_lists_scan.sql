@@ -1,0 +1,125 @@
+-- Form lists (CtlListHTML FormIndex 3401-3499) of the handheld list pages whose markup lost their FormIndex: SysFormList
+-- + SysDBField + SysListDetail, with the table of each page's filter, the columns its @COL(n)@ links read and a column at
+-- each ImageColAdd position (its cell shows the link; a width of 150 or less hides a column); captions by DBFieldIndex
+-- 3401: SvcOrderProcess, a driver's processes (ScanDriverOPList; ScanDriverOPRec by OrderProcessID @COL(0)@, OrderBillID @COL(1)@, link at 7);
+-- 3402: MsgToPerson, a person's received messages (ScanMsgRecvList; ScanMsgRecvRec by ToPersonID @COL(0)@, MessageID @COL(1)@, link at 2);
+-- 3403: SvcOrderProcess, a driver's processes to rate (ScanAttitudeList; ScanAttitudeRec by OrderProcessID @COL(0)@, OrderBillID @COL(1)@, link at 7);
+-- 3404: WMSInItem, the items of an inbound bill (ScanInMain, ScanInMain1; InItemID @COL(0)@, InMainID @COL(1)@, ConfirmFlag @COL(2)@, link at 10);
+-- 3405: MTLocation, a location and its pallet (ScanLCByPallet)
+INSERT INTO dbo.SysCaption (CaptionIndex,Caption0,Caption1) VALUES
+    (98053401,N'司机作业',N'Driver Processes'),
+    (98053402,N'收到的消息',N'Received Messages'),
+    (98053403,N'服务评价',N'Service Rating'),
+    (98053404,N'入库明细',N'Inbound Items'),
+    (98053405,N'库位托盘',N'Location Pallet'),
+    (9834001,N'作业ID','Process ID'),
+    (9834002,N'业务单ID','Order ID'),
+    (9834003,N'作业编号','Work Code'),
+    (9834004,N'联系人','Contact'),
+    (9834005,N'电话','Tel'),
+    (9834006,N'地址','Address'),
+    (9834007,N'计划日期','Schedule Date'),
+    (9834008,N'完成','Done'),
+    (9834009,N'完成日期','Done Date'),
+    (9834010,N'评分','Score'),
+    (9834011,N'评价说明','Rating Note'),
+    (9834021,N'收件ID','Recipient ID'),
+    (9834022,N'消息ID','Message ID'),
+    (9834023,N'已读','Read'),
+    (9834031,N'明细ID','Item ID'),
+    (9834032,N'入库单ID','Inbound ID'),
+    (9834033,N'入库完成','Confirmed'),
+    (9834034,N'货物编号','Cargo No'),
+    (9834035,N'货物名称','Cargo Name'),
+    (9834036,N'规格型号','Model'),
+    (9834037,N'件数','Qty'),
+    (9834038,N'包装数','Packages'),
+    (9834039,N'货位','Location'),
+    (9834040,N'批号','Lot No'),
+    (9834041,N'已生成条码','Bar Codes'),
+    (9834051,N'库位','Location'),
+    (9834052,N'库位名称','Location Name'),
+    (9834053,N'仓库','Warehouse'),
+    (9834054,N'托盘','Pallet'),
+    (9834055,N'库位状态','Location Status')
+GO
+SET IDENTITY_INSERT dbo.SysFormList ON
+INSERT INTO dbo.SysFormList (FormListIndex,FormName,FormCaptionIdx,FrameIndex,FormType,Description,AllTable,TableRelation,WhereString,OrderByString,GroupByString,TotalCols,DoNewUpdate,PvValIndex,PvBitIndex,PreviligeFlag,PrvStatusFlag,FormScript) VALUES
+    (3401,'ScanDriverOPList',98053401,0,0,N'司机作业 (ScanDriverOPList.aspx)','SvcOrderProcess','','','SvcOrderProcess.OrderProcessID','','',0,0,0,0,0,''),
+    (3402,'ScanMsgRecvList',98053402,0,0,N'收到的消息 (ScanMsgRecvList.aspx)','MsgToPerson','','','MsgToPerson.ToPersonID','','',0,0,0,0,0,''),
+    (3403,'ScanAttitudeList',98053403,0,0,N'服务评价 (ScanAttitudeList.aspx)','SvcOrderProcess','','','SvcOrderProcess.OrderProcessID','','',0,0,0,0,0,''),
+    (3404,'ScanInMainItem',98053404,0,0,N'入库明细 (ScanInMain.aspx, ScanInMain1.aspx)','WMSInItem','','','WMSInItem.InItemID','','',0,0,0,0,0,''),
+    (3405,'ScanLCByPallet',98053405,0,0,N'库位托盘 (ScanLCByPallet.aspx)','MTLocation','','','MTLocation.LocationNo','','',0,0,0,0,0,'')
+SET IDENTITY_INSERT dbo.SysFormList OFF
+GO
+SET IDENTITY_INSERT dbo.SysDBField ON
+INSERT INTO dbo.SysDBField (DBFieldIndex,TableName,FieldName,FieldType,DataType,MstTypeIndex,SubTypeIndex,FieldNameAS) VALUES
+    (9834001,'SvcOrderProcess','OrderProcessID',0,5,0,0,'OrderProcessID'),
+    (9834002,'SvcOrderProcess','OrderBillID',0,5,0,0,'OrderBillID'),
+    (9834003,'SvcOrderProcess','WorkCode',0,2,0,0,'WorkCode'),
+    (9834004,'SvcOrderProcess','PrcContact',0,2,0,0,'PrcContact'),
+    (9834005,'SvcOrderProcess','PrcTel',0,2,0,0,'PrcTel'),
+    (9834006,'SvcOrderProcess','PrcAddr',0,2,0,0,'PrcAddr'),
+    (9834007,'SvcOrderProcess','ScheduleDate',0,4,0,0,'ScheduleDate'),
+    (9834008,'SvcOrderProcess','OverFlag',0,3,0,0,'OverFlag'),
+    (9834009,'SvcOrderProcess','OverDate',0,4,0,0,'OverDate'),
+    (9834010,'SvcOrderProcess','SvcScoreFlag',0,3,0,0,'SvcScoreFlag'),
+    (9834011,'SvcOrderProcess','PrcNote',0,2,0,0,'PrcNote'),
+    (9834021,'MsgToPerson','ToPersonID',0,5,0,0,'ToPersonID'),
+    (9834022,'MsgToPerson','MessageID',0,5,0,0,'MessageID'),
+    (9834023,'MsgToPerson','ReadFlag',0,3,0,0,'ReadFlag'),
+    (9834031,'WMSInItem','InItemID',0,5,0,0,'InItemID'),
+    (9834032,'WMSInItem','InMainID',0,5,0,0,'InMainID'),
+    (9834033,'WMSInItem','ConfirmFlag',0,3,0,0,'ConfirmFlag'),
+    (9834034,'WMSInItem','InItemCargoNo',0,2,0,0,'InItemCargoNo'),
+    (9834035,'WMSInItem','InItemCargoName',0,2,0,0,'InItemCargoName'),
+    (9834036,'WMSInItem','InItemCargoModel',0,2,0,0,'InItemCargoModel'),
+    (9834037,'WMSInItem','InItemQty',0,3,0,0,'InItemQty'),
+    (9834038,'WMSInItem','InPackageQty',0,3,0,0,'InPackageQty'),
+    (9834039,'WMSInItem','InItemLocation',0,2,0,0,'InItemLocation'),
+    (9834040,'WMSInItem','InItemCode',0,2,0,0,'InItemCode'),
+    (9834041,'WMSInItem','InItemBarCodeQty',0,3,0,0,'InItemBarCodeQty'),
+    (9834051,'MTLocation','LocationNo',0,2,0,0,'LocationNo'),
+    (9834052,'MTLocation','LocationNameC',0,2,0,0,'LocationNameC'),
+    (9834053,'MTLocation','WareHouseNo',0,2,0,0,'WareHouseNo'),
+    (9834054,'MTLocation','PalletID',0,3,0,0,'PalletID'),
+    (9834055,'MTLocation','LCStatus',0,3,0,0,'LCStatus')
+SET IDENTITY_INSERT dbo.SysDBField OFF
+GO
+INSERT INTO dbo.SysListDetail (FormListIndex,DBFieldIndex,OrderIndex,Width,SQLOperator,DefaultSet,DeleteFlag,BracketLeft,BracketRight,ConditionType) VALUES
+    (3401,9834001,1,0,0,'',0,0,0,0),
+    (3401,9834002,2,0,0,'',0,0,0,0),
+    (3401,9834003,3,1500,0,'',0,0,0,0),
+    (3401,9834004,4,1200,0,'',0,0,0,0),
+    (3401,9834005,5,1500,0,'',0,0,0,0),
+    (3401,9834006,6,3000,0,'',0,0,0,0),
+    (3401,9834007,7,1500,0,'',0,0,0,0),
+    (3401,9834008,8,600,0,'',0,0,0,0),
+    (3402,9834021,1,0,0,'',0,0,0,0),
+    (3402,9834022,2,1200,0,'',0,0,0,0),
+    (3402,9834023,3,600,0,'',0,0,0,0),
+    (3403,9834001,1,0,0,'',0,0,0,0),
+    (3403,9834002,2,0,0,'',0,0,0,0),
+    (3403,9834003,3,1500,0,'',0,0,0,0),
+    (3403,9834004,4,1200,0,'',0,0,0,0),
+    (3403,9834006,5,3000,0,'',0,0,0,0),
+    (3403,9834009,6,1500,0,'',0,0,0,0),
+    (3403,9834010,7,900,0,'',0,0,0,0),
+    (3403,9834011,8,600,0,'',0,0,0,0),
+    (3404,9834031,1,0,0,'',0,0,0,0),
+    (3404,9834032,2,0,0,'',0,0,0,0),
+    (3404,9834033,3,0,0,'',0,0,0,0),
+    (3404,9834034,4,1500,0,'',0,0,0,0),
+    (3404,9834035,5,2000,0,'',0,0,0,0),
+    (3404,9834036,6,1500,0,'',0,0,0,0),
+    (3404,9834037,7,900,0,'',0,0,0,0),
+    (3404,9834038,8,900,0,'',0,0,0,0),
+    (3404,9834039,9,1200,0,'',0,0,0,0),
+    (3404,9834040,10,1200,0,'',0,0,0,0),
+    (3404,9834041,11,600,0,'',0,0,0,0),
+    (3405,9834051,1,0,0,'',0,0,0,0),
+    (3405,9834052,2,2000,0,'',0,0,0,0),
+    (3405,9834053,3,1200,0,'',0,0,0,0),
+    (3405,9834054,4,900,0,'',0,0,0,0),
+    (3405,9834055,5,900,0,'',0,0,0,0)
+GO
