@@ -248,6 +248,16 @@ Public Class CtlEditGrid
         Catch ex As Exception
             ' Errors only reach the debug log, and the page renders whatever rows exist.
             G_oSvc.Sys_WriteDebug("EditGrid_OnPreRender", ex.Message)
+        Finally
+            ' The cells are made here, before the children are pre-rendered, so that each cell's OnPreRender
+            ' puts its value into its input: Mono pre-renders no control added later, in Render.
+            Try
+                CreateGridCtl()
+                GridDataWrite()
+                CheckLock()
+            Catch ex As Exception
+                G_oSvc.Sys_WriteDebug("EditGrid_Render", ex.Message)
+            End Try
         End Try
     End Sub
 
@@ -258,9 +268,6 @@ Public Class CtlEditGrid
         Dim lLen As Integer
         Dim css As String
         Try
-            CreateGridCtl()
-            GridDataWrite()
-            CheckLock()
             'LS201408222create实例，rewrite获取按钮
             Call InitTableCol()
             Call InitSysFormListBtn()
