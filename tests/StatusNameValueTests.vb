@@ -7,6 +7,7 @@ Public Class StatusNameValueTests
     <Fact>
     Public Sub NamesUsedOnOtherClassesNewObjectsCarryTheirNewValue()
         Assert.Equal(SysObjStatusConstants.INIT, New Fennoza.AWWMSMain.WMSInPreItem().ObjStatus)               ' WMSInPreMainRecNew
+        Assert.Equal(SysObjStatusConstants.EditSaved, New Fennoza.AWWMSMain.WMSOutPreItem().ObjStatus)         ' WMSOutPreMainRecNew
         Assert.Equal(SysObjStatusConstants.SYS_OBJ_STATUS_CONSTANT_UNDEFINE, New Fennoza.AWWMSMain.WMSPallet().ObjStatus) ' WMSPalletRec
         Assert.Equal(SysObjStatusConstants.SysObjStatus_Idle, New AWSvcMain.SvcOrderPic().ObjStatus)           ' SvcOrderSubPic
         Assert.Equal(SysObjStatusConstants.NewObject, New AWSvcMain.MTFeeGroup().ObjStatus)                    ' MTFeeGroupTMS

@@ -170,7 +170,7 @@ Public Class SysConst
         cstObjChanged = 2 : cstObjModified = 2 : cstObjStatus_Updated = 2 : cSysObjStatusModify = 2 : CurrencyChanged = 2 : cvSysObjStatusIsModified = 2
         daoObjModified = 2 : DB_IsModified = 2 : DB_VALUE_UPDATE = 2 : DBDataIsChanged = 2 : def_Changed = 2 : DIRTY = 2
         DirtyState = 2 : E_RecordChanged = 2 : Edit = 2 : EditCancel = 2 : EDITDATA = 2 : Edited = 2
-        EditSaved = 2 : enmObjStatusIsEdit = 2 : enmSysObjChanged = 2 : enSLS_ModifyTobeSaved = 2 : EntityDirty = 2 : enuChangeCompleted = 2
+        EditSaved = 0 : enmObjStatusIsEdit = 2 : enmSysObjChanged = 2 : enSLS_ModifyTobeSaved = 2 : EntityDirty = 2 : enuChangeCompleted = 2
         enuChangedStatus = 2 : enuDataChanged = 2 : enuEdited = 2 : enuModified = 2 : enuObjChanged = 2 : enuObjStatusChanged = 2
         enuoldobj = 2 : enuSysObjChange = 2 : enuSysObjStatusModified = 2 : enuUpdate = 2 : eObjStatus_Change = 2 : ESTORING = 2
         EVE_ObjStatus_Modify = 2 : F_UPDATE = 2 : fe_obj_update = 2 : FLAG_MODITY = 2 : FromLoad = 2 : G_CST_OBJ_STATUS_UPDATE = 2
