@@ -113,7 +113,7 @@ Public Class SysAllUploadSvr
             If G_objService.SB_MyVal(Request("OutID3")) > 0 Then objImage.OutID3 = G_objService.SB_MyVal(Request("OutID3"))
             If G_objService.SB_MyVal(Request("OutID4")) > 0 Then objImage.OutID4 = G_objService.SB_MyVal(Request("OutID4"))
             If G_objService.SB_MyVal(Request("OutID5")) > 0 Then objImage.OutID5 = G_objService.SB_MyVal(Request("OutID5"))
-            If objImage.SaveToDB() = False Then
+            If objImage.SaveToDB() Then
                 objJson.IsOK = True
                 objJson.ErrorMessage = ""
             Else
