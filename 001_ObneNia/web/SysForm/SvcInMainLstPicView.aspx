@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="ObneNia.SvcInMainLstPicView" %>
 <form id="Form1" runat="server">
-<asp:DataList id="DataList1" runat="server" />
+<asp:DataList id="DataList1" runat="server"><ItemTemplate><img src='<%# GetPosition(Eval("PicPath", "{0}"), Convert.ToInt32(Eval("PicFromType"))) %>' /></ItemTemplate></asp:DataList>
 <cc1:CtlButton id="BtnBack" runat="server" />
 <cc1:CtlListView id="Ctllistview1" runat="server" />
 </form>
