@@ -123,7 +123,7 @@ Public Class CtlEditGrid
         Get
             Dim xmlWriter As String
             ' Reads the posted value of the hidden input <ID>_ctlXml that Render writes empty at
-            ' the top. The setter ignores its value.
+            ' the top and GetGridXMLScript fills on submit. The setter ignores its value.
             xmlWriter = G_oSvc.SB_MyTrim(Me.Page.Request(ID + "_ctlXml"))
             Return xmlWriter
         End Get
@@ -225,6 +225,8 @@ Public Class CtlEditGrid
     Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
         Dim I As Integer
 
+        ' The form fills <ID>_ctlXml from the grid's cells (GetGridXMLScript) before it posts.
+        Page.ClientScript.RegisterOnSubmitStatement(Me.GetType(), ID, ID & "_XML();")
         Try
             ' Loads from the database only while the table is still empty, so rows put in through
             ' FormData or MakingData earlier are kept.
@@ -365,6 +367,7 @@ Public Class CtlEditGrid
                 writer.Write("</script>" & vbCrLf)
             End If
             writer.Write(GetGridMoveScript())
+            writer.Write(GetGridXMLScript())
 
         Catch ex As Exception
             G_oSvc.Sys_WriteDebug("EditGrid_Render", ex.Message)
@@ -790,6 +793,17 @@ Public Class CtlEditGrid
             End Select
         Next I
     End Sub
+
+    ' <ID>_XML, run on submit: one <row> per row of tb_<ID> (named by its rowid input), holding
+    ' <c_N> with the value of cell N (its ctlMain input, or the hidden input of a type 0 column),
+    ' written into <ID>_ctlXml as <root><row><c_0>..</c_0>..</row>..</root> for FormXML.
+    Private Function GetGridXMLScript() As String
+        Return "<script>function " & ID & "_XML(){var d=document,t=d.getElementById('tb_" & ID & "'),x='',i,c,r,e;" &
+            "for(i=0;i<t.rows.length;i++){r='" & ID & "_'+t.rows[i].getElementsByTagName('input')[0].value+'_';x+='<row>';" &
+            "for(c=0;c<" & oForm.FieldCount & ";c++){e=d.getElementById(r+c+'_ctlMain')||d.getElementById(r+c);" &
+            "x+='<c_'+c+'>'+(e?e.value.replace(/&/g,'&amp;').replace(/</g,'&lt;'):'')+'</c_'+c+'>';}x+='</row>';}" &
+            "d.getElementById('" & ID & "_ctlXml').value='<root>'+x+'</root>';}</script>"
+    End Function
 
     Private Function GetGridMoveScript() As String
         Dim strScript As String = "<SCRIPT>"
