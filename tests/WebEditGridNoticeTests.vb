@@ -1,0 +1,29 @@
+Imports Xunit
+
+' WMSInPreMainRecNew's item grid: CtlEditGrid with GridIdx 2401, whose submit script posts its rows in CtlGridEdit1_ctlXml (issue 29).
+Public Class WebEditGridNoticeTests
+    Private ReadOnly m_oSite As New SiteSession
+
+    ' Two item lines (cargo no as the lookup shows it, quantity) posted as the grid's script writes them are stored under the new notice the save opens.
+    <Fact>
+    Public Sub NoticeStoresTwoGridLines()
+        Dim o = TestDB.Service()
+        Dim lOBL As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (DRCode) Values ('EGN')")
+        m_oSite.Login("admin")
+        Dim strPage As String = "WMSInPreMainRecNew.aspx?OrderBillID=" & lOBL
+        Dim strHtml As String = m_oSite.Send(strPage)
+        Assert.Contains("title='货物编号'", strHtml)
+        Assert.Contains("CtlGridEdit1_XML();", strHtml)
+        Dim strXml As String = "<root><row><c_0>-1</c_0><c_1>EGN1/Cargo one</c_1><c_4>5</c_4></row><row><c_0>-1</c_0><c_1>EGN2/Cargo two</c_1><c_4>7</c_4></row></root>"
+        Dim strLocation As String = ""
+        m_oSite.PostBack(strPage, strHtml, "BtnSave", "txtInPreMainCode%24ctlMain=EGN-N1&CtlGridEdit1_ctlXml=" & Uri.EscapeDataString(strXml), strLocation)
+        Dim lKey As Integer = CInt(Text.RegularExpressions.Regex.Match(strLocation, "WMSInPreMainRec\.aspx\?MainKey=(\d+)").Groups(1).Value)
+        Assert.Contains("EGN-N1", m_oSite.Send("WMSInPreMainRec.aspx?MainKey=" & lKey))
+        Dim dt As DataTable = o.DB_ExecSelectSQLTable("Select InPreItemCargoNo,InPreItemQty From WMSInPreItem Where InPreMainID=" & lKey & " Order By InPreItemID")
+        Assert.Equal(2, dt.Rows.Count)
+        Assert.Equal("EGN1", dt.Rows(0)("InPreItemCargoNo"))
+        Assert.Equal(5D, CDec(dt.Rows(0)("InPreItemQty")))
+        Assert.Equal("EGN2", dt.Rows(1)("InPreItemCargoNo"))
+        Assert.Equal(7D, CDec(dt.Rows(1)("InPreItemQty")))
+    End Sub
+End Class
