@@ -65,7 +65,7 @@
 <cc1:CtlConst id="ctWMSInnerType" runat="server" Width="300" />
 <cc1:CtlConst id="ctInFeePayType" runat="server" Width="300" />
 <asp:CustomValidator id="CustomValidator1" runat="server" />
-<cc1:CtlEditGrid id="CtlGridEdit1" runat="server" GridIdx="2402" />
+<cc1:CtlEditGrid id="CtlGridEdit1" runat="server" GridIdx="2402" Width="900" Height="300" />
 <input type="button" id="BtnSave" runat="server" />
 </form>
 <% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

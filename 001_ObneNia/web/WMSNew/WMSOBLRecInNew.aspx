@@ -52,7 +52,7 @@
 <cc1:CtlConst id="ctFreightPayType" runat="server" Width="300" />
 <cc1:CtlMT id="mtTo2" runat="server" Width="300" />
 <cc1:CtlNumber id="nmConQtyCount" runat="server" Width="300" />
-<cc1:CtlEditGrid id="CtlGridEdit1" runat="server" GridIdx="2404" />
+<cc1:CtlEditGrid id="CtlGridEdit1" runat="server" GridIdx="2404" Width="900" Height="300" />
 <input type="button" id="BtnSave" runat="server" />
 </form>
 <% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>
