@@ -14,6 +14,7 @@ Public Class WebEditGridNoticeTests
         Dim strHtml As String = m_oSite.Send(strPage)
         Assert.Contains("title='货物编号'", strHtml)
         Assert.Contains("CtlGridEdit1_XML();", strHtml)
+        Assert.Contains("function GridAddRow(", strHtml)                          ' the 添加行 button's function
         Dim strXml As String = "<root><row><c_0>-1</c_0><c_1>EGN1/Cargo one</c_1><c_4>5</c_4></row><row><c_0>-1</c_0><c_1>EGN2/Cargo two</c_1><c_4>7</c_4></row></root>"
         Dim strLocation As String = ""
         m_oSite.PostBack(strPage, strHtml, "BtnSave", "txtInPreMainCode%24ctlMain=EGN-N1&CtlGridEdit1_ctlXml=" & Uri.EscapeDataString(strXml), strLocation)

@@ -22,7 +22,7 @@
 <cc1:CtlDate id="dtATADate" runat="server" Width="300" />
 <cc1:CtlDate id="dtSuckerDate" runat="server" Width="300" />
 <cc1:CtlText id="txtInMainNote" runat="server" Width="300" />
-<cc1:CtlEditGrid id="CtlGridEdit1" runat="server" GridIdx="2453" />
+<cc1:CtlEditGrid id="CtlGridEdit1" runat="server" GridIdx="2453" Width="900" Height="300" />
 <input type="button" id="BtnSave" runat="server" />
 </form>
 <% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

@@ -33,7 +33,7 @@
 <cc1:CtlMT id="mtOutFeeGrpNo" runat="server" Width="300" />
 <cc1:CtlMT id="mtDeparmentNo" runat="server" Width="300" />
 <cc1:CtlText id="txtOutPreMainNote" runat="server" Width="300" />
-<cc1:CtlEditGrid id="CtlGridEdit1" runat="server" GridIdx="2451" />
+<cc1:CtlEditGrid id="CtlGridEdit1" runat="server" GridIdx="2451" Width="900" Height="300" />
 <cc1:CtlConst id="ctOutPreMainStatus" runat="server" Width="300" />
 <cc1:CtlText id="txtOutPreMainTime" runat="server" Width="300" />
 <cc1:CtlText id="txtOutPreContractCode" runat="server" Width="300" />

@@ -49,7 +49,7 @@
 <cc1:CtlText id="txtDocGetContactor" runat="server" Width="300" />
 <cc1:CtlNumber id="nmNewWtCount" runat="server" Width="300" />
 <cc1:CtlNumber id="nmFeeWeightCount" runat="server" Width="300" />
-<cc1:CtlEditGrid id="CtlGridEdit1" runat="server" GridIdx="2451" />
+<cc1:CtlEditGrid id="CtlGridEdit1" runat="server" GridIdx="2451" Width="900" Height="300" />
 <input type="button" id="BtnSave" runat="server" />
 </form>
 <% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>

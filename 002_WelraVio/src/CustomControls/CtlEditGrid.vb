@@ -797,12 +797,23 @@ Public Class CtlEditGrid
     ' <ID>_XML, run on submit: one <row> per row of tb_<ID> (named by its rowid input), holding
     ' <c_N> with the value of cell N (its ctlMain input, or the hidden input of a type 0 column),
     ' written into <ID>_ctlXml as <root><row><c_0>..</c_0>..</row>..</root> for FormXML.
+    ' The row buttons' functions: GridAddRow appends a copy of the last row under a new rowid with
+    ' its inputs emptied (GridCopyRow keeps their values but the key of column 0, so it is stored
+    ' as a new row), DoGridDelRow takes its row out of what is posted (the last row stays).
     Private Function GetGridXMLScript() As String
         Return "<script>function " & ID & "_XML(){var d=document,t=d.getElementById('tb_" & ID & "'),x='',i,c,r,e;" &
             "for(i=0;i<t.rows.length;i++){r='" & ID & "_'+t.rows[i].getElementsByTagName('input')[0].value+'_';x+='<row>';" &
             "for(c=0;c<" & oForm.FieldCount & ";c++){e=d.getElementById(r+c+'_ctlMain')||d.getElementById(r+c);" &
             "x+='<c_'+c+'>'+(e?e.value.replace(/&/g,'&amp;').replace(/</g,'&lt;'):'')+'</c_'+c+'>';}x+='</row>';}" &
-            "d.getElementById('" & ID & "_ctlXml').value='<root>'+x+'</root>';}</script>"
+            "d.getElementById('" & ID & "_ctlXml').value='<root>'+x+'</root>';}" &
+            "function GridAddRow(s,b){var d=document,t=d.getElementById(s),o=t.rows[t.rows.length-1],r=o.cloneNode(true)," &
+            "a=r.getElementsByTagName('*'),f='_'+o.getElementsByTagName('input')[0].value+'_',n=t.rows.length,i,e;" &
+            "while(d.getElementById(s.substring(3)+'_Ctl_'+n+'_00'))n++;" &
+            "for(i=0;i<a.length;i++){e=a[i];if(e.id)e.id=e.id.replace(f,'_Ctl_'+n+'_');" &
+            "if(e.tagName=='INPUT'&&e.name!='rowid'&&(!b||/_Ctl_\d+_0(_ctlMain)?$/.test(e.id)))e.value='';}" &
+            "r.getElementsByTagName('input')[0].value='Ctl_'+n;o.parentNode.appendChild(r);}" &
+            "function GridCopyRow(s){GridAddRow(s,1);}" &
+            "function DoGridDelRow(m){var r=m.parentNode.parentNode;if(r.parentNode.rows.length>1)r.parentNode.removeChild(r);}</script>"
     End Function
 
     Private Function GetGridMoveScript() As String
