@@ -1,10 +1,12 @@
 Imports Xunit
 
-' WMSInPreMainRecNew's item grid: CtlEditGrid with GridIdx 2401, whose submit script posts its rows in CtlGridEdit1_ctlXml (issue 29).
+' WMSInPreMainRecNew's item grid: CtlEditGrid with GridIdx 2401, whose submit script posts its rows in CtlGridEdit1_ctlXml, and the notice
+' record pages' items tabs (issue 29).
 Public Class WebEditGridNoticeTests
     Private ReadOnly m_oSite As New SiteSession
 
-    ' Two item lines (cargo no as the lookup shows it, quantity) posted as the grid's script writes them are stored under the new notice the save opens.
+    ' Two item lines (cargo no as the lookup shows it, quantity) posted as the grid's script writes them are stored under the new notice the save opens,
+    ' whose items tab lists both and no other notice's.
     <Fact>
     Public Sub NoticeStoresTwoGridLines()
         Dim o = TestDB.Service()
@@ -19,7 +21,9 @@ Public Class WebEditGridNoticeTests
         Dim strLocation As String = ""
         m_oSite.PostBack(strPage, strHtml, "BtnSave", "txtInPreMainCode%24ctlMain=EGN-N1&CtlGridEdit1_ctlXml=" & Uri.EscapeDataString(strXml), strLocation)
         Dim lKey As Integer = CInt(Text.RegularExpressions.Regex.Match(strLocation, "WMSInPreMainRec\.aspx\?MainKey=(\d+)").Groups(1).Value)
-        Assert.Contains("EGN-N1", m_oSite.Send("WMSInPreMainRec.aspx?MainKey=" & lKey))
+        Dim strRec As String = m_oSite.Send("WMSInPreMainRec.aspx?MainKey=" & lKey)
+        Assert.Contains("EGN-N1", strRec)
+        Assert.Matches("^<Recordset RowsCount=""2""><Row id=""\d+""><CL>\d+</CL><CL>EGN1</CL><CL>5\.0000</CL></Row><Row id=""\d+""><CL>\d+</CL><CL>EGN2</CL><CL>7\.0000</CL></Row></Recordset>", ItemsTab(strRec))
         Dim dt As DataTable = o.DB_ExecSelectSQLTable("Select InPreItemCargoNo,InPreItemQty From WMSInPreItem Where InPreMainID=" & lKey & " Order By InPreItemID")
         Assert.Equal(2, dt.Rows.Count)
         Assert.Equal("EGN1", dt.Rows(0)("InPreItemCargoNo"))
@@ -27,4 +31,23 @@ Public Class WebEditGridNoticeTests
         Assert.Equal("EGN2", dt.Rows(1)("InPreItemCargoNo"))
         Assert.Equal(7D, CDec(dt.Rows(1)("InPreItemQty")))
     End Sub
+
+    ' WMSOutPreMainRecNew likewise: the outbound notice it saves opens on WMSOutPreMainRec, whose items tab lists its two lines.
+    <Fact>
+    Public Sub OutboundNoticeTabListsTwoGridLines()
+        Dim lOBL As Integer = TestDB.Service().DB_GetInsertID("Insert Into SvcOrderBill (DRCode) Values ('EGO')")
+        m_oSite.Login("admin")
+        Dim strPage As String = "WMSOutPreMainRecNew.aspx?OrderBillID=" & lOBL
+        Dim strXml As String = "<root><row><c_0>-1</c_0><c_1>EGO1/Cargo one</c_1><c_4>5</c_4></row><row><c_0>-1</c_0><c_1>EGO2/Cargo two</c_1><c_4>7</c_4></row></root>"
+        Dim strLocation As String = ""
+        m_oSite.PostBack(strPage, m_oSite.Send(strPage), "BtnSave", "CtlGridEdit1_ctlXml=" & Uri.EscapeDataString(strXml), strLocation)
+        Dim strRec As String = m_oSite.Send(Text.RegularExpressions.Regex.Match(strLocation, "WMSOutPreMainRec\.aspx\?MainKey=\d+").Value)
+        Assert.Matches("^<Recordset RowsCount=""2""><Row id=""\d+""><CL>\d+</CL><CL>EGO1</CL><CL>5\.0000</CL></Row><Row id=""\d+""><CL>\d+</CL><CL>EGO2</CL><CL>7\.0000</CL></Row></Recordset>", ItemsTab(strRec))
+    End Sub
+
+    ' The rows of the list that the record page's items tab (its CtlTabExt iframe, db/98_tabs_notice.sql) opens.
+    Private Function ItemsTab(ByVal strRecHtml As String) As String
+        Dim strTab As String = m_oSite.Send(Text.RegularExpressions.Regex.Match(strRecHtml, "<iframe src=""([^""]+)""").Groups(1).Value)
+        Return Text.RegularExpressions.Regex.Match(strTab, "<Recordset.*?</Recordset>").Value
+    End Function
 End Class
