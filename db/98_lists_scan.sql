@@ -6,12 +6,14 @@
 -- 3403: SvcOrderProcess, a driver's processes to rate (ScanAttitudeList; ScanAttitudeRec by OrderProcessID @COL(0)@, OrderBillID @COL(1)@, link at 7);
 -- 3404: WMSInItem, the items of an inbound bill (ScanInMain, ScanInMain1; InItemID @COL(0)@, InMainID @COL(1)@, ConfirmFlag @COL(2)@, link at 10);
 -- 3405: MTLocation, a location and its pallet (ScanLCByPallet)
+-- 3406: WMSInItem, a bill's items by cargo, the nine columns of the table ScanInMainCombine hands to SetData (InMainID @COL(1)@, link at 8)
 INSERT INTO dbo.SysCaption (CaptionIndex,Caption0,Caption1) VALUES
     (98053401,N'司机作业',N'Driver Processes'),
     (98053402,N'收到的消息',N'Received Messages'),
     (98053403,N'服务评价',N'Service Rating'),
     (98053404,N'入库明细',N'Inbound Items'),
     (98053405,N'库位托盘',N'Location Pallet'),
+    (98053406,N'入库货物汇总',N'Inbound Cargo Summary'),
     (9834001,N'作业ID','Process ID'),
     (9834002,N'业务单ID','Order ID'),
     (9834003,N'作业编号','Work Code'),
@@ -41,7 +43,16 @@ INSERT INTO dbo.SysCaption (CaptionIndex,Caption0,Caption1) VALUES
     (9834052,N'库位名称','Location Name'),
     (9834053,N'仓库','Warehouse'),
     (9834054,N'托盘','Pallet'),
-    (9834055,N'库位状态','Location Status')
+    (9834055,N'库位状态','Location Status'),
+    (9834061,N'序号','No'),
+    (9834062,N'入库单ID','Inbound ID'),
+    (9834063,N'货物类型','Cargo Type'),
+    (9834064,N'货物名称','Cargo Name'),
+    (9834065,N'编码','Code No'),
+    (9834066,N'款号','Style No'),
+    (9834067,N'件数','Qty'),
+    (9834068,N'已扫描','Scanned'),
+    (9834069,N'扫描','Scan')
 GO
 SET IDENTITY_INSERT dbo.SysFormList ON
 INSERT INTO dbo.SysFormList (FormListIndex,FormName,FormCaptionIdx,FrameIndex,FormType,Description,AllTable,TableRelation,WhereString,OrderByString,GroupByString,TotalCols,DoNewUpdate,PvValIndex,PvBitIndex,PreviligeFlag,PrvStatusFlag,FormScript) VALUES
@@ -49,7 +60,8 @@ INSERT INTO dbo.SysFormList (FormListIndex,FormName,FormCaptionIdx,FrameIndex,Fo
     (3402,'ScanMsgRecvList',98053402,0,0,N'收到的消息 (ScanMsgRecvList.aspx)','MsgToPerson','','','MsgToPerson.ToPersonID','','',0,0,0,0,0,''),
     (3403,'ScanAttitudeList',98053403,0,0,N'服务评价 (ScanAttitudeList.aspx)','SvcOrderProcess','','','SvcOrderProcess.OrderProcessID','','',0,0,0,0,0,''),
     (3404,'ScanInMainItem',98053404,0,0,N'入库明细 (ScanInMain.aspx, ScanInMain1.aspx)','WMSInItem','','','WMSInItem.InItemID','','',0,0,0,0,0,''),
-    (3405,'ScanLCByPallet',98053405,0,0,N'库位托盘 (ScanLCByPallet.aspx)','MTLocation','','','MTLocation.LocationNo','','',0,0,0,0,0,'')
+    (3405,'ScanLCByPallet',98053405,0,0,N'库位托盘 (ScanLCByPallet.aspx)','MTLocation','','','MTLocation.LocationNo','','',0,0,0,0,0,''),
+    (3406,'ScanInMainCombine',98053406,0,0,N'入库货物汇总 (ScanInMainCombine.aspx)','WMSInItem','','','','','',0,0,0,0,0,'')
 SET IDENTITY_INSERT dbo.SysFormList OFF
 GO
 SET IDENTITY_INSERT dbo.SysDBField ON
@@ -83,7 +95,16 @@ INSERT INTO dbo.SysDBField (DBFieldIndex,TableName,FieldName,FieldType,DataType,
     (9834052,'MTLocation','LocationNameC',0,2,0,0,'LocationNameC'),
     (9834053,'MTLocation','WareHouseNo',0,2,0,0,'WareHouseNo'),
     (9834054,'MTLocation','PalletID',0,3,0,0,'PalletID'),
-    (9834055,'MTLocation','LCStatus',0,3,0,0,'LCStatus')
+    (9834055,'MTLocation','LCStatus',0,3,0,0,'LCStatus'),
+    (9834061,'WMSInItem','ID',0,5,0,0,'ID'),
+    (9834062,'WMSInItem','InMainID',0,5,0,0,'InMainID'),
+    (9834063,'WMSInItem','MaterialType',0,2,0,0,'MaterialType'),
+    (9834064,'WMSInItem','InItemCargoNo',0,2,0,0,'InItemCargoNo'),
+    (9834065,'WMSInItem','InItemCodeNo',0,2,0,0,'InItemCodeNo'),
+    (9834066,'WMSInItem','InItemStyleNo',0,2,0,0,'InItemStyleNo'),
+    (9834067,'WMSInItem','InItemQty',0,3,0,0,'InItemQty'),
+    (9834068,'WMSInItem','InItemDtlQty',0,3,0,0,'InItemDtlQty'),
+    (9834069,'WMSInItem','SaoMiao',0,2,0,0,'SaoMiao')
 SET IDENTITY_INSERT dbo.SysDBField OFF
 GO
 INSERT INTO dbo.SysListDetail (FormListIndex,DBFieldIndex,OrderIndex,Width,SQLOperator,DefaultSet,DeleteFlag,BracketLeft,BracketRight,ConditionType) VALUES
@@ -121,5 +142,14 @@ INSERT INTO dbo.SysListDetail (FormListIndex,DBFieldIndex,OrderIndex,Width,SQLOp
     (3405,9834052,2,2000,0,'',0,0,0,0),
     (3405,9834053,3,1200,0,'',0,0,0,0),
     (3405,9834054,4,900,0,'',0,0,0,0),
-    (3405,9834055,5,900,0,'',0,0,0,0)
+    (3405,9834055,5,900,0,'',0,0,0,0),
+    (3406,9834061,1,0,0,'',0,0,0,0),
+    (3406,9834062,2,0,0,'',0,0,0,0),
+    (3406,9834063,3,900,0,'',0,0,0,0),
+    (3406,9834064,4,2000,0,'',0,0,0,0),
+    (3406,9834065,5,1500,0,'',0,0,0,0),
+    (3406,9834066,6,1500,0,'',0,0,0,0),
+    (3406,9834067,7,900,0,'',0,0,0,0),
+    (3406,9834068,8,900,0,'',0,0,0,0),
+    (3406,9834069,9,600,0,'',0,0,0,0)
 GO

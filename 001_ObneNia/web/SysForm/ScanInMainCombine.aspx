@@ -13,6 +13,6 @@
 <cc1:CtlMT id="mtInCustomerNo" runat="server" Width="300" />
 <cc1:CtlMT id="mtCustomerContactor" runat="server" Width="300" />
 <cc1:CtlDate id="dtInMainDate" runat="server" Width="300" />
-<cc1:CtlListHTML id="Ctllistview1" runat="server" />
+<cc1:CtlListHTML id="Ctllistview1" runat="server" FormIndex="3406" />
 </form>
 <% if (!String.IsNullOrEmpty(m_strShowMsg)) { %><script type="text/javascript">alert("<%= HttpUtility.JavaScriptStringEncode(m_strShowMsg) %>");</script><% } %><%= HttpUtility.HtmlEncode(m_strErrorMsg) %>
