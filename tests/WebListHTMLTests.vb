@@ -1,6 +1,7 @@
 Imports Xunit
 
-' The handheld list pages' CtlListHTML by the FormIndex of their markup (db/98_lists_scan.sql), on the running site.
+' The handheld list pages' CtlListHTML by the FormIndex of their markup (db/98_lists_scan.sql), and the rating page their list
+' links, on the running site.
 Public Class WebListHTMLTests
     Private ReadOnly m_oSite As New SiteSession
 
@@ -38,5 +39,36 @@ Public Class WebListHTMLTests
         Assert.Contains(">M" & strMain(0) & "X<", strHtml)
         Assert.Matches("<InItemID Value=""\d+"" /><InMainID Value=""" & strMain(0) & """ /></MethodPara>';if\(0==0\)", strHtml)
         Assert.DoesNotContain("M" & strMain(1) & "X", strHtml)
+    End Sub
+
+    ' ScanInMainCombine lists its bill's items summed by cargo (name and quantity) in the form list's columns, with the
+    ' bar code link carrying the bill's InMainID; another bill's item is not listed.
+    <Fact>
+    Public Sub InboundCargoOfBillCombined()
+        Dim o = TestDB.Service()
+        Dim strTag As String = (Now.Ticks Mod 100000000).ToString
+        o.DB_ExecUpdateSQL("Insert Into MTMaterial (MaterialNo,MaterialNameC,SubLevel) Values ('A" & strTag & "','CargoA" & strTag & "',3),('B" & strTag & "','CargoB" & strTag & "',3)")
+        Dim lMain As Integer = o.DB_GetInsertID("Insert Into WMSInMain (InMainCode) Values ('C" & strTag & "')")
+        Dim lOther As Integer = o.DB_GetInsertID("Insert Into WMSInMain (InMainCode) Values ('D" & strTag & "')")
+        o.DB_ExecUpdateSQL("Insert Into WMSInItem (InMainID,InItemCargoNo,InItemQty) Values (" & lMain & ",'A" & strTag & "',4),(" & lMain & ",'A" & strTag & "',3),(" & lMain & ",'B" & strTag & "',6),(" & lOther & ",'B" & strTag & "',9)")
+        Dim strHtml As String = m_oSite.Send("ScanInMainCombine.aspx?MainKey=" & lMain)
+        Assert.Matches(">CargoA" & strTag & "<.*?>7\.0000<", strHtml)
+        Assert.Matches(">CargoB" & strTag & "<.*?>6\.0000<", strHtml)
+        Assert.Contains("<InMainID Value=""" & lMain & """ />", strHtml)
+        Assert.DoesNotContain(">9.0000<", strHtml)
+    End Sub
+
+    ' ScanAttitudeRec stores the picked attitude, quality and score of a process with its note; a post with nothing
+    ' picked stores 0 for each.
+    <Fact>
+    Public Sub ProcessRatingStored()
+        Dim lPrc As Integer = TestDB.Service().DB_GetInsertID("Insert Into SvcOrderProcess (OrderBillID,WorkCode) Values (1,'R" & Now.Ticks.ToString & "')")
+        Dim strPage As String = "../WMSHandle/ScanAttitudeRec.aspx?OrderProcessID=" & lPrc & "&OrderBillID=1&UID=D1"
+        Dim strForm As String = m_oSite.Send(strPage)
+        For Each strPost In {"RdbSvcAttitudeFlag=4&RdbSvcQualityFlag=2&RdbSvcScoreFlag=5&txtPrcNote%24ctlMain=Good", "txtPrcNote%24ctlMain=None"}
+            m_oSite.PostBack(strPage, strForm, "", strPost & "&ImageButton1.x=1&ImageButton1.y=1")
+            Dim oRow = TestDB.Service().DB_ExecSelectSQLTable("Select SvcAttitudeFlag,SvcQualityFlag,SvcScoreFlag,PrcNote From SvcOrderProcess Where OrderProcessID=" & lPrc, False).Rows(0)
+            Assert.Equal(If(strPost.StartsWith("Rdb"), "4 2 5 Good", "0 0 0 None"), String.Join(" ", oRow.ItemArray))
+        Next
     End Sub
 End Class
