@@ -45,12 +45,10 @@ INSERT INTO dbo.SysCaption (CaptionIndex,Caption0,Caption1) VALUES
     (9834054,N'托盘','Pallet'),
     (9834055,N'库位状态','Location Status'),
     (9834061,N'序号','No'),
-    (9834062,N'入库单ID','Inbound ID'),
     (9834063,N'货物类型','Cargo Type'),
     (9834064,N'货物名称','Cargo Name'),
     (9834065,N'编码','Code No'),
     (9834066,N'款号','Style No'),
-    (9834067,N'件数','Qty'),
     (9834068,N'已扫描','Scanned'),
     (9834069,N'扫描','Scan')
 GO
@@ -97,12 +95,10 @@ INSERT INTO dbo.SysDBField (DBFieldIndex,TableName,FieldName,FieldType,DataType,
     (9834054,'MTLocation','PalletID',0,3,0,0,'PalletID'),
     (9834055,'MTLocation','LCStatus',0,3,0,0,'LCStatus'),
     (9834061,'WMSInItem','ID',0,5,0,0,'ID'),
-    (9834062,'WMSInItem','InMainID',0,5,0,0,'InMainID'),
     (9834063,'WMSInItem','MaterialType',0,2,0,0,'MaterialType'),
     (9834064,'WMSInItem','InItemCargoNo',0,2,0,0,'InItemCargoNo'),
     (9834065,'WMSInItem','InItemCodeNo',0,2,0,0,'InItemCodeNo'),
     (9834066,'WMSInItem','InItemStyleNo',0,2,0,0,'InItemStyleNo'),
-    (9834067,'WMSInItem','InItemQty',0,3,0,0,'InItemQty'),
     (9834068,'WMSInItem','InItemDtlQty',0,3,0,0,'InItemDtlQty'),
     (9834069,'WMSInItem','SaoMiao',0,2,0,0,'SaoMiao')
 SET IDENTITY_INSERT dbo.SysDBField OFF
@@ -144,12 +140,12 @@ INSERT INTO dbo.SysListDetail (FormListIndex,DBFieldIndex,OrderIndex,Width,SQLOp
     (3405,9834054,4,900,0,'',0,0,0,0),
     (3405,9834055,5,900,0,'',0,0,0,0),
     (3406,9834061,1,0,0,'',0,0,0,0),
-    (3406,9834062,2,0,0,'',0,0,0,0),
+    (3406,9834032,2,0,0,'',0,0,0,0),
     (3406,9834063,3,900,0,'',0,0,0,0),
     (3406,9834064,4,2000,0,'',0,0,0,0),
     (3406,9834065,5,1500,0,'',0,0,0,0),
     (3406,9834066,6,1500,0,'',0,0,0,0),
-    (3406,9834067,7,900,0,'',0,0,0,0),
+    (3406,9834037,7,900,0,'',0,0,0,0),
     (3406,9834068,8,900,0,'',0,0,0,0),
     (3406,9834069,9,600,0,'',0,0,0,0)
 GO
