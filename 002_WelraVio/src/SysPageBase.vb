@@ -304,7 +304,7 @@ DBConnectErrorHandler:
             If strForWardURL.Length > 0 Then
                 Response.Redirect(strForWardURL)
             End If
-        Catch ex As Exception
+        Catch ex As Exception When Not TypeOf ex Is System.Threading.ThreadAbortException
             G_objService.Sys_WriteDebug("PageAfterSaveInit", ex.Message & "  " & strForWardURL)
         End Try
     End Sub
