@@ -27,6 +27,18 @@ Public Class WebSiteTests
         Assert.NotEqual("", strKey)
         Assert.Contains("value=""" & strCode & """", m_oSite.Send("BCOrderRec.aspx?MainKey=" & strKey))
     End Sub
+
+    ' A save ends with PageAfterSaveInit's redirect; the requests after it are answered (issue 38: a caught redirect abort made later ones fail with 500).
+    <Fact>
+    Public Sub RequestsAfterSavesAnswer()
+        m_oSite.Login("admin")
+        For i As Integer = 1 To 20
+            Dim strLocation As String = ""
+            m_oSite.PostBack("../CargoFMS/FMScustomHBL.aspx", m_oSite.Send("../CargoFMS/FMScustomHBL.aspx"), "BtnSave", "txtBLCode%24ctlMain=H" & Now.Ticks.ToString & "&nmPreQty%24ctlMain=" & i, strLocation)
+            Assert.Contains("MainKey=", strLocation)
+            m_oSite.Send("MTEmployee.aspx")
+        Next
+    End Sub
 End Class
 
 ' A browser's session on the running site (WEB_URL, the address run-web.sh prints, without the page): cookies kept,
