@@ -182,6 +182,7 @@ Public Class AnalysisWMS
         Dim strOutItemTolWt As Decimal = 0
         Dim strInInventoryQty As Decimal = 0
         Dim strInInventoryPkgQty As Decimal = 0
+        Dim nOutLeft As Decimal = 0
 
         ' The twelve columns are in the order that case 0 in Page_Load expects for its captions.
         dsData.Columns.Add("操作仓库", System.Type.GetType("System.String"))
@@ -292,15 +293,19 @@ Public Class AnalysisWMS
                 strOutInventoryQty = 0
                 strOutInventoryPkgQty = 0
             End If
-            ' Outbound quantity is subtracted only from the first kept row of a run of the same
-            ' key. Later rows of that key show their full inbound quantity. For example, inbound
-            ' rows of 100 and 50 with 30 out show 70 and 50. The remembered key only changes when
-            ' a row is kept. So with rows of 20 and 50 and 30 out, the first row gives -10 and is
-            ' skipped, and the second row shows 20.
+            ' Outbound quantity is subtracted from the first row of a run of the same key, and any
+            ' outbound left over is carried to the next rows of that key. For example, inbound
+            ' rows of 100 and 50 with 30 out show 70 and 50. With rows of 20 and 50 and 30 out,
+            ' the first row gives -10 and is skipped, and the second row shows 40.
             If strWareHouseNo = Me.G_objService.SB_MyTrim(rsData.Fields("WareHouseNo").Value) And strInCustomerNo = Me.G_objService.SB_MyTrim(rsData.Fields("InCustomerNo").Value) And strInItemCargoNo = Me.G_objService.SB_MyTrim(rsData.Fields("InItemCargoNo").Value) Then
-                strOutInventoryQty = 0
+                strOutInventoryQty = nOutLeft
                 strOutInventoryPkgQty = 0
             End If
+            nOutLeft = strOutInventoryQty - strInInventoryQty
+            If nOutLeft < 0 Then nOutLeft = 0
+            strWareHouseNo = Me.G_objService.SB_MyTrim(rsData.Fields("WareHouseNo").Value)
+            strInCustomerNo = Me.G_objService.SB_MyTrim(rsData.Fields("InCustomerNo").Value)
+            strInItemCargoNo = Me.G_objService.SB_MyTrim(rsData.Fields("InItemCargoNo").Value)
             ' Rows whose remaining quantity is zero or negative are omitted from the report.
             If (strInInventoryQty - strOutInventoryQty) > 0 Then
                 drAdd = dsData.NewRow
@@ -371,10 +376,12 @@ Public Class AnalysisWMS
                 If strDateTo >= CDate("2000-1-1") Then
                     drAdd("库存日期") = Me.G_objService.DB_MyDate(strDateTo)
                 End If
-                ' Days held is the difference between the two filter dates, so every row shows the
-                ' same number. For example, the 1st to the 10th gives 9, whatever each row's
-                ' inbound date is.
-                drAdd("在库天数") = DateDiff("d", Me.G_objService.DB_MyDate(strDateFrom), Me.G_objService.DB_MyDate(strDateTo))
+                ' Days held run from this group's inbound date to the end date. For example, an
+                ' inbound date of the 3rd and an end date of the 10th gives 7. Without an end date
+                ' the cell stays DBNull.
+                If strDateTo >= CDate("2000-1-1") Then
+                    drAdd("在库天数") = DateDiff("d", Me.G_objService.DB_MyDate(Me.G_objService.SB_MyTrim(rsData.Fields("InMainDate").Value)), Me.G_objService.DB_MyDate(strDateTo))
+                End If
                 strSKSrting = ""
                 ' This remembers the key of the row just kept, for the repeated-key check on the
                 ' next record.
@@ -497,17 +504,18 @@ Public Class AnalysisWMS
                     nDueDDate = DateAdd(DateInterval.Day, LT, Me.G_objService.DB_MyDate(strDateFrom))
                     nDueDateAdd1 = DateAdd(DateInterval.Day, LT + 1, Me.G_objService.DB_MyDate(strDateFrom))
 
-                    ' This inbound query is limited only by strAttSQL, the confirm flag and the
-                    ' day, not by the current row's warehouse, customer or item. Because it is
-                    ' grouped, only its first group is read below.
+                    ' This inbound query is limited by strAttSQL, the confirm flag, the day and
+                    ' the current row's warehouse, customer and item. It is grouped by that key
+                    ' only, so it returns at most one group.
                     strKCSQL = "Select Sum(InItemQty) As InInventoryQty,Sum(InPackageQty) As InInventoryPkgQty "
                     strKCSQL = strKCSQL & " from WMSInMain,WMSInItem,MTObject As WMSInMStkN,MTObject As InCustomerNo, MTMaterial As WMSItCNo "
                     strKCSQL = strKCSQL & " Where WMSInMain.InMainID=WMSInItem.InMainID and WMSInMain.confirmflag=1 And WMSInMain.WareHouseNo *= WMSInMStkN.ObjectNo And WMSInMain.InCustomerNo *= InCustomerNo.ObjectNo And WMSInItem.InItemCargoNo *= WMSItCNo.MaterialNo "
                     strKCSQL = Me.G_objService.SB_AddSQLString(strKCSQL, strAttSQL)
+                    strKCSQL = Me.G_objService.SB_AddSQLString(strKCSQL, " and WMSInMain.WareHouseNo='" & SQLValue(rsData.Fields("WareHouseNo").Value) & "' and WMSInMain.InCustomerNo='" & SQLValue(rsData.Fields("InCustomerNo").Value) & "' and WMSInItem.InItemCargoNo='" & SQLValue(rsData.Fields("InItemCargoNo").Value) & "'")
 
                     strKCSQL = Me.G_objService.SB_AddSQLString(strKCSQL, " and WMSInMain.InMainDate>='" & Me.G_objService.DB_MyDate(nDueDDate) & "' and WMSInMain.InMainDate<'" & Me.G_objService.DB_MyDate(nDueDateAdd1) & "'")
 
-                    strKCSQL = strKCSQL & " Group By WMSInMain.WareHouseNo,WMSInMStkN.objectnamec,WMSInMain.InCustomerNo,InCustomerNo.ObjectnameC,InItemCargoNo,WMSItCNo.MaterialNameC,WMSInMain.CustomerCode,WMSInMain.InMainDate "
+                    strKCSQL = strKCSQL & " Group By WMSInMain.WareHouseNo,WMSInMStkN.objectnamec,WMSInMain.InCustomerNo,InCustomerNo.ObjectnameC,InItemCargoNo,WMSItCNo.MaterialNameC "
                     strKCSQL = strKCSQL & " order by WMSInMain.WareHouseNo,InCustomerNo,InItemCargoNo  "
 
                     rsServerKC = Me.G_objService.DB_ExecSelectSQL(strKCSQL, False)
@@ -532,17 +540,21 @@ Public Class AnalysisWMS
                         nKCInventoryQty = 0
                     End If
 
-                    ' The balance comes from the outstanding quantity stored on inbound lines,
-                    ' InItemQty minus InItemOutQty, summed over confirmed inbound for this key
-                    ' dated before the next day. It does not use outbound documents or their
-                    ' dates.
-                    strKCSqlLast = "Select Sum(InItemQty-InItemOutQty) As KCInventoryQty from WMSInMain,WMSInItem Where WMSInMain.InMainID=WMSInItem.InMainID and WMSInMain.confirmflag=1 and  WareHouseNo='" & SQLValue(rsData.Fields("WareHouseNo").Value) & "' and InCustomerNo='" & SQLValue(rsData.Fields("InCustomerNo").Value) & "' and InItemCargoNo='" & SQLValue(rsData.Fields("InItemCargoNo").Value) & "'"
+                    ' The balance is confirmed inbound for this key dated before the next day,
+                    ' minus outbound for this key dated before the next day.
+                    strKCSqlLast = "Select Sum(InItemQty) As KCInventoryQty from WMSInMain,WMSInItem Where WMSInMain.InMainID=WMSInItem.InMainID and WMSInMain.confirmflag=1 and  WareHouseNo='" & SQLValue(rsData.Fields("WareHouseNo").Value) & "' and InCustomerNo='" & SQLValue(rsData.Fields("InCustomerNo").Value) & "' and InItemCargoNo='" & SQLValue(rsData.Fields("InItemCargoNo").Value) & "'"
                     strKCSqlLast = Me.G_objService.SB_AddSQLString(strKCSqlLast, " and WMSInMain.InMainDate<'" & Me.G_objService.DB_MyDate(nDueDateAdd1) & "'")
                     rsServer3 = Me.G_objService.DB_ExecSelectSQL(strKCSqlLast, False)
                     If rsServer3.EOF = False Then
                         nKCInventoryQty1 = Me.G_objService.SB_MyVal(rsServer3.Fields("KCInventoryQty").Value)
                     Else
                         nKCInventoryQty1 = 0
+                    End If
+                    strKCSqlLast = "Select Sum(OutItemQty) As KCInventoryQty from WMSOutMain,WMSOutItem Where WMSOutMain.OutMainID=WMSOutItem.OutMainID and  WareHouseNo='" & SQLValue(rsData.Fields("WareHouseNo").Value) & "' and OutCustomerNo='" & SQLValue(rsData.Fields("InCustomerNo").Value) & "' and OutItemCargoNo='" & SQLValue(rsData.Fields("InItemCargoNo").Value) & "'"
+                    strKCSqlLast = Me.G_objService.SB_AddSQLString(strKCSqlLast, " and WMSOutMain.OutMainDate<'" & Me.G_objService.DB_MyDate(nDueDateAdd1) & "'")
+                    rsServer3 = Me.G_objService.DB_ExecSelectSQL(strKCSqlLast, False)
+                    If rsServer3.EOF = False Then
+                        nKCInventoryQty1 = nKCInventoryQty1 - Me.G_objService.SB_MyVal(rsServer3.Fields("KCInventoryQty").Value)
                     End If
 
                     ' The cell text joins the three figures with slashes. For example, 10 in, 4
@@ -729,9 +741,10 @@ Public Class AnalysisWMS
 
 
             Do While rsData.EOF = False
-                ' Every record's item number is appended in quotes with a trailing comma, repeats
-                ' included. The string later becomes the NOT IN list for the second pass.
-                strSQL3 = strSQL3 & "'" & SQLValue(rsData.Fields("InItemCargoNo").Value) & "'" & ","
+                ' Every record's warehouse, customer and item numbers are joined with "|" and
+                ' appended in quotes with a trailing comma, repeats included. The string later
+                ' becomes the NOT IN list for the second pass.
+                strSQL3 = strSQL3 & "'" & SQLValue(Me.G_objService.SB_MyTrim(rsData.Fields("WareHouseNo").Value) & "|" & Me.G_objService.SB_MyTrim(rsData.Fields("InCustomerNo").Value) & "|" & Me.G_objService.SB_MyTrim(rsData.Fields("InItemCargoNo").Value)) & "'" & ","
                 ' All three remembered keys are blank only for the very first record, which starts
                 ' the first output row.
                 If strWareHouseNamec = "" And strCustomernameC = "" And strInItemCargoNo = "" Then
@@ -897,13 +910,13 @@ Public Class AnalysisWMS
                                 nInventoryQty = Me.G_objService.SB_MyVal(rsData.Fields("InInventoryQty").Value)
                                 nOutInventoryQty = nOutInventoryQty
                             Else
-                                ' In every other same-day case, all three cells are written from
-                                ' this record, replacing what the previous record put there.
-                                drAdd(Me.G_objService.SB_MyTrim(rsData.Fields("GYear").Value) & "-" & Me.G_objService.SB_MyTrim(rsData.Fields("GMonth").Value) & "-" & Me.G_objService.SB_MyTrim(rsData.Fields("GDay").Value) & "进") = Me.G_objService.SB_MyTrim(rsData.Fields("InInventoryQty").Value)
-                                drAdd(Me.G_objService.SB_MyTrim(rsData.Fields("GYear").Value) & "-" & Me.G_objService.SB_MyTrim(rsData.Fields("GMonth").Value) & "-" & Me.G_objService.SB_MyTrim(rsData.Fields("GDay").Value) & "出") = Me.G_objService.SB_MyTrim(rsData.Fields("OutInventoryQty").Value)
+                                ' In every other same-day case, this record's in and out are added
+                                ' to the previous record's, so both appear in the cells.
+                                drAdd(Me.G_objService.SB_MyTrim(rsData.Fields("GYear").Value) & "-" & Me.G_objService.SB_MyTrim(rsData.Fields("GMonth").Value) & "-" & Me.G_objService.SB_MyTrim(rsData.Fields("GDay").Value) & "进") = nInventoryQty + Me.G_objService.SB_MyVal(rsData.Fields("InInventoryQty").Value)
+                                drAdd(Me.G_objService.SB_MyTrim(rsData.Fields("GYear").Value) & "-" & Me.G_objService.SB_MyTrim(rsData.Fields("GMonth").Value) & "-" & Me.G_objService.SB_MyTrim(rsData.Fields("GDay").Value) & "出") = nOutInventoryQty + Me.G_objService.SB_MyVal(rsData.Fields("OutInventoryQty").Value)
                                 drAdd(Me.G_objService.SB_MyTrim(rsData.Fields("GYear").Value) & "-" & Me.G_objService.SB_MyTrim(rsData.Fields("GMonth").Value) & "-" & Me.G_objService.SB_MyTrim(rsData.Fields("GDay").Value) & "库存") = nKCInventoryQty
-                                nInventoryQty = Me.G_objService.SB_MyVal(rsData.Fields("InInventoryQty").Value)
-                                nOutInventoryQty = Me.G_objService.SB_MyVal(rsData.Fields("OutInventoryQty").Value)
+                                nInventoryQty = nInventoryQty + Me.G_objService.SB_MyVal(rsData.Fields("InInventoryQty").Value)
+                                nOutInventoryQty = nOutInventoryQty + Me.G_objService.SB_MyVal(rsData.Fields("OutInventoryQty").Value)
                             End If
                         Else
                             ' A record on a new day writes its own in, out and balance, and stores
@@ -959,6 +972,19 @@ Public Class AnalysisWMS
                 nRowIndex = nRowIndex + 1
                 rsData.MoveNext()
             Loop
+            ' A row that is still not in the table, because the final record started a new key
+            ' or was the only record, is filled through the range end and added here.
+            If drAdd.RowState = DataRowState.Detached Then
+                For I = 0 To Me.G_objService.DB_MyDate(strDateTo).Subtract(Me.G_objService.DB_MyDate(strDateFrom)).Days
+                    dDateFrom = DateAdd(DateInterval.Day, I, Me.G_objService.DB_MyDate(strDateFrom))
+                    If Me.G_objService.SB_MyTrim(drAdd(Year(dDateFrom) & "-" & Month(dDateFrom) & "-" & Day(dDateFrom) & "进")) = "" Then
+                        drAdd(Year(dDateFrom) & "-" & Month(dDateFrom) & "-" & Day(dDateFrom) & "进") = 0
+                        drAdd(Year(dDateFrom) & "-" & Month(dDateFrom) & "-" & Day(dDateFrom) & "出") = 0
+                        drAdd(Year(dDateFrom) & "-" & Month(dDateFrom) & "-" & Day(dDateFrom) & "库存") = nKCInventoryQty
+                    End If
+                Next
+                dsData.Rows.Add(drAdd)
+            End If
         Else
 
         End If
@@ -967,12 +993,12 @@ Public Class AnalysisWMS
         ' or outbound record inside the range.
         strWeekFront = "" : strWeekAfter = "" : nKCInventoryQty = 0
         strWeekFront = "Select WMSInMain.WareHouseNo,WMSInMStkN.objectnamec as WareHouseNamec,WMSInMain.InCustomerNo,InCustomerNo.ObjectnameC as CustomernameC,InItemCargoNo,WMSItCNo.MaterialNameC,Sum(InItemQty) As KCInventoryQty from WMSInMain,WMSInItem,MTObject As WMSInMStkN,MTObject As InCustomerNo, MTMaterial As WMSItCNo  Where WMSInMain.InMainID=WMSInItem.InMainID and WMSInMain.confirmflag=1 And WMSInMain.WareHouseNo *= WMSInMStkN.ObjectNo And WMSInMain.InCustomerNo *= InCustomerNo.ObjectNo And WMSInItem.InItemCargoNo = WMSItCNo.MaterialNo "
-        ' The trailing comma is removed before the list goes into NOT IN. Exclusion is by item
-        ' number alone, so an item that moved under any warehouse or customer is left out of this
-        ' pass for all of them.
+        ' The trailing comma is removed before the list goes into NOT IN. Exclusion is by the
+        ' warehouse, customer and item together, so only keys that moved in the range are left
+        ' out of this pass.
         If Len(strSQL3) > 0 Then
             strSQL3 = Left(strSQL3, Len(strSQL3) - 1)
-            strWeekFront = strWeekFront & " and InItemCargoNo not in (" & Me.G_objService.SB_MyTrim(strSQL3) & ")"
+            strWeekFront = strWeekFront & " and LTRIM(RTRIM(WMSInMain.WareHouseNo))+'|'+LTRIM(RTRIM(WMSInMain.InCustomerNo))+'|'+LTRIM(RTRIM(InItemCargoNo)) not in (" & Me.G_objService.SB_MyTrim(strSQL3) & ")"
         End If
 
         If Me.mtCustomerNo.Value <> "" Then
