@@ -87,15 +87,15 @@ Public Class AnalysisWeek : Inherits WelraVio.SysPageBase
         Else                                      '第二次'第一次带查询条件进入，转入时
             ' Built on every postback but passed on only in cases 100 and 101. Each picker adds an
             ' equality test only when its value is above zero, so zero means no filter. Example:
-            ' type 3 with department 0 gives " And SvcOrderCustom.ProblemType=3" and no department
-            ' test.
+            ' type 3 with department 0 gives a test that the bill's SvcOrderCustom row has
+            ' ProblemType 3, and no department test.
             Dim strAttSQL2 As String
 
             If Me.ctProblemType.Value > 0 Then
-                strAttSQL2 = strAttSQL2 + " And SvcOrderCustom.ProblemType=" + CStr(Me.ctProblemType.Value)
+                strAttSQL2 = strAttSQL2 + " And SvcOrderBill.OrderCustomID In (Select SvcOrderCustom.OrderCustomID From SvcOrderCustom Where SvcOrderCustom.ProblemType=" + CStr(Me.ctProblemType.Value) + ")"
             End If
             If Me.ctProblemDeptNo.Value > 0 Then
-                strAttSQL2 = strAttSQL2 + " And SvcOrderCustom.ProblemDeptNo=" + CStr(Me.ctProblemDeptNo.Value)
+                strAttSQL2 = strAttSQL2 + " And SvcOrderBill.OrderCustomID In (Select SvcOrderCustom.OrderCustomID From SvcOrderCustom Where SvcOrderCustom.ProblemDeptNo=" + CStr(Me.ctProblemDeptNo.Value) + ")"
             End If
 
             ' Each builder returns an XmlDocument whose InnerXml is the Recordset element from
@@ -320,6 +320,7 @@ Public Class AnalysisWeek : Inherits WelraVio.SysPageBase
 
             rsSource.MoveNext()
         Loop
+        rsSource.Close()
 
         ' Second pass. The same grouping without the name column gives one rate per year and week.
         ' These rates go into rows named "Total" that follow all the per-name rows.
@@ -335,7 +336,7 @@ Public Class AnalysisWeek : Inherits WelraVio.SysPageBase
         strDo = strDo & " where SvcOrderBill.OrderBillID = SvcTruckBill.OrderBillID"
         strDo = strDo & " and SvcOrderBill.TruckBillID = SvcTruckBill.TruckBillID"
         strDo = strDo & " and SvcOrderBill.OrderCustomerID = SvcOrderCustomer.OrderCustomerID"
-        strDo = strDo & " and SvcOrderCustom.SendCompanyNo *= SendCompany.ObjectNo"
+        strDo = strDo & " and SvcTruckBill.TruckCompanyNo *= SendCompany.ObjectNo"
         strDo = strDo & " group by Year(SvcOrderBill.ShippingDate),datepart(week,SvcOrderBill.ShippingDate)"
         strDo = strDo & " order by GYear,datepart(week,SvcOrderBill.ShippingDate)"
         strDo = G_objService.SB_AddSQLString(strDo, strAttSQL)
@@ -365,6 +366,7 @@ Public Class AnalysisWeek : Inherits WelraVio.SysPageBase
 
             rsSource.MoveNext()
         Loop
+        rsSource.Close()
 
         ' If both queries return nothing, the table is empty and MakeToXML adds no root to objXML.
         ' The caller then gets an empty InnerXml.
