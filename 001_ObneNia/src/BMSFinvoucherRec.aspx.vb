@@ -155,7 +155,7 @@ Partial Public Class BMSFinvoucherRec
         oVoucher.VBalanceType = ctBalanceType.Value
         oVoucher.VBankFeeCurrType = ctVBankFeeCurrType.Value
 
-        oVoucher.VOverCode = txtVoucherCode.Value
+        oVoucher.VOverCode = txtVOverCode.Value
     End Sub
 
     Private Sub PrvCheck()
