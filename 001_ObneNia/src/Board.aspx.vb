@@ -102,14 +102,12 @@ Partial Public Class Board
         ' A row whose CargoItemCodeNo is empty or null adds 0 here, because a null also fails the
         ' <> test. TotalWt and TransItemWT have no such filter.
         strSQL += vbCrLf & vbTab & "ISNULL(SUM(Case When  CargoItemCodeNo<>'' Then CargoItemWT else 0 End),0) As 'CargoItemWT'"
-        strSQL += vbCrLf & vbTab & ",ISNULL(sum(TotalWt),0) As 'TotalWt'"
-        strSQL += vbCrLf & vbTab & ",ISNULL(sum(TransItemWT),0) As 'TransItemWT'"
+        strSQL += vbCrLf & vbTab & ",ISNULL((Select sum(TotalWt) From SvcOrderBill Inner Join SvcConBill On SvcOrderBill.OrderBillID = SvcConBill.OrderBillID Where SvcOrderBill.OBLInnerType=182 And Exists (Select 1 From TrkCargoItem Where TrkCargoItem.OrderBillID = SvcOrderBill.OrderBillID)),0) As 'TotalWt'"
+        strSQL += vbCrLf & vbTab & ",ISNULL((Select sum(TransItemWT) From SvcOrderBill Inner Join TrkCargoItem On SvcOrderBill.OrderBillID = TrkCargoItem.OrderBillID Inner Join TrkTransItem On TrkCargoItem.TrkCargoItemID = TrkTransItem.TrkCargoItemID Where SvcOrderBill.OBLInnerType=182),0) As 'TransItemWT'"
         strSQL += vbCrLf & "From "
         strSQL += vbCrLf & vbTab & "SvcOrderBill Inner Join TrkCargoItem On SvcOrderBill.OrderBillID = TrkCargoItem.OrderBillID"
-        ' Both left joins keep cargo items that have no consignment bill or no trans item. The
-        ' sums run over the joined rows, so each row the joins produce is counted once.
-        strSQL += vbCrLf & vbTab & "Left Join SvcConBill On SvcOrderBill.OrderBillID = SvcConBill.OrderBillID"
-        strSQL += vbCrLf & vbTab & "Left Join TrkTransItem On TrkCargoItem.TrkCargoItemID = TrkTransItem.TrkCargoItemID"
+        ' TotalWt and TransItemWT are summed in their own subqueries, so consignment bills and
+        ' trans items do not repeat the cargo-item rows summed here.
         strSQL += vbCrLf & "Where "
         strSQL += vbCrLf & vbTab & "SvcOrderBill.OBLInnerType=182"
         ' Every query on this page passes False as the second argument. A Nothing result leaves
@@ -130,8 +128,8 @@ Partial Public Class Board
         
         strSQL = ""
         strSQL += vbCrLf & "Select "
-        ' Uses the same bill filter as MakeVisualizeData1 but without its left joins, so only the
-        ' bill and cargo-item rows are summed.
+        ' Uses the same bill filter and join as the CargoItemWT sum in MakeVisualizeData1, so only
+        ' the bill and cargo-item rows are summed.
         strSQL += vbCrLf & vbTab & "ISNULL(SUM(Case When SectionNo='015' Then CargoItemWT else 0 End),0) As 'CargoItemWT1'"
         strSQL += vbCrLf & vbTab & ",ISNULL(SUM(Case When  SectionNo='016' Then CargoItemWT else 0 End),0) As 'CargoItemWT2'	"
         strSQL += vbCrLf & "From "
