@@ -8,7 +8,12 @@ Public Class BusinessAnalysis
         Response.Write("<script>window.close();</script>") '阻止客户端自动打开窗口
         Dim overSql As String
         Dim path As New System.IO.FileStream(System.AppDomain.CurrentDomain.SetupInformation.ApplicationBase.ToString() & "SysExclTemple\DEMO.xls", IO.FileMode.Open, IO.FileAccess.Read)
-        Dim workbook As New NPOI.HSSF.UserModel.HSSFWorkbook(path)
+        Dim workbook As NPOI.HSSF.UserModel.HSSFWorkbook
+        Try
+            workbook = New NPOI.HSSF.UserModel.HSSFWorkbook(path)
+        Finally
+            path.Close()
+        End Try
         Dim fileName As String
         lSql = G_objService.SB_Base64Decode(Request("MatchSQL"))
         lTSQL = G_objService.SB_MyTrim(Request("StrSQL"))
@@ -23,6 +28,8 @@ Public Class BusinessAnalysis
                 Response.ContentEncoding = System.Text.Encoding.GetEncoding("GB2312")
                 Response.AddHeader("Content-Disposition", "attachment;filename=" + System.Web.HttpUtility.UrlEncode(fileName, System.Text.Encoding.UTF8))
                 workbook.Write(Response.OutputStream)
+                Response.Flush()
+                Response.SuppressContent = True
                 Response.Write("<script>parent.G_DialogClose();</script>")
             Catch ex As Exception
                 G_objService.Sys_WriteDebug("ex", ex.Message)
@@ -152,7 +159,7 @@ Public Class BusinessAnalysis
                     qqq = "select '',a.CurrencyType, " & sqlname
                     qqq &= "SUM(cut) from SvcHBill right join (select SvcHBill.HBillID ,SvcAccount.Costcenter,SvcAccount.CurrencyType, svcaccount.FeeTypeNo,SUM(case when SvcAccount.CreditDebitType=1 and (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee)>0 then (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee) else 0 end)cut "
                     qqq &= " ,SUM(case when SvcAccount.CreditDebitType=0 and (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee)>0 then (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee) else 0 end)cut1 from svchbill left join svcaccount on svcaccount.HBillID =svchbill.HBillID left join SysAccOverLog on SysAccOverLog.AccountID=SvcAccount.AccountID where   SvcAccount.ConfirmFlag=1 and SvcAccount.AccountType=4   and svcaccount.CurrencyType='" & list_Aotal.Rows(i).Item(0).ToString & "'"
-                    qqq &= "group by  SvcHBill.HBillID ,SvcAccount.CurrencyType, svcaccount.FeeTypeNo,SvcAccount.Costcenter)a on a.HBillID =SvcHBill.HBillID left join MTProfitCenter on a.Costcenter =MTProfitCenter.ProfitCenterNo and a.Costcenter is not null "
+                    qqq &= "group by  SvcHBill.HBillID ,SvcAccount.CurrencyType, svcaccount.FeeTypeNo,SvcAccount.Costcenter having SUM(case when SvcAccount.CreditDebitType=0 and (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee)>0 then (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee) else 0 end)<=0 and SUM(case when SvcAccount.CreditDebitType=1 and (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee)>0 then (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee) else 0 end)>0)a on a.HBillID =SvcHBill.HBillID left join MTProfitCenter on a.Costcenter =MTProfitCenter.ProfitCenterNo and a.Costcenter is not null "
                     qqq &= strAttSQL
                     qqq &= "  group by a.CurrencyType"
                     Dim list_aaa As DataTable
@@ -223,8 +230,8 @@ Public Class BusinessAnalysis
 
         sheet2.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(0, 0, 0, 6))
         cells = row.CreateCell(0)
-        row.CreateCell(0).SetCellValue("费用数据明细表")
-        row.CreateCell(0).CellStyle = HeadterStyle_
+        cells.SetCellValue("费用数据明细表")
+        cells.CellStyle = HeadterStyle_
         sheet2.SetColumnWidth(0, 4500)
         sheet2.SetColumnWidth(1, 4500)
         sheet2.SetColumnWidth(2, 4500)
