@@ -177,6 +177,7 @@ Public Class CRMAgreementRec : Inherits WelraVio.SysPageBase
         oCRMAgreement.AgreementIndexNew = txtAgreementIndexNew.Value
         oCRMAgreement.AgreementIndex = txtAgreementIndex.Value
         oCRMAgreement.CustomerPersonNo = mtCustomerPersonNo.Value
+        oCRMAgreement.DelayDate = dtDelayDate.Value
         oCRMAgreement.AgreementNameType = ctAgreementNameType.Value
         oCRMAgreement.CustomerContractNo = txtCustomerContractNo.Value
         oCRMAgreement.ContractStates = ctContractStates.Value
@@ -205,6 +206,7 @@ Public Class CRMAgreementRec : Inherits WelraVio.SysPageBase
             ' empty phone field therefore matches contacts whose Mobile is empty.
             strSq = "Select CRMContactNo From CRMContact Where CRMBaseNo='" & Replace(mtCRMBaseNo.Value, "'", "''") & "' And Mobile='" & Replace(txtTel.Value, "'", "''") & "'"
             dtBreakPoint = G_objService.DB_ExecSelectSQLTable(strSq, False)
+            If dtBreakPoint Is Nothing Then Exit Sub
             ' Only the first matching contact is updated, even if several rows share that customer
             ' and mobile.
             If dtBreakPoint.Rows.Count > 0 Then
