@@ -38,6 +38,7 @@ Partial Public Class CRMObjectRec
     End Sub
 
     Protected Overrides Sub OnInit(ByVal e As EventArgs)
+        MyBase.OnInit(e)
     End Sub
 
 #End Region
@@ -330,7 +331,9 @@ Partial Public Class CRMObjectRec
         Dim rsTemp As ADODB.Recordset
 
         rsTemp = G_objService.DB_ExecSelectSQL("Select ObjectNo From MTObject Where ObjectNameC='" & G_objService.SB_FormatSQLString(strMainName) & "'", False)
-        Return Not rsTemp.EOF
+        Dim bExist As Boolean = Not rsTemp.EOF
+        rsTemp.Close()
+        Return bExist
     End Function
 
     '2015.6 联系人及其电话保存到MTContact表: 每个联系人一条, 该客户已有同名联系人时不再新增
