@@ -93,6 +93,10 @@ Public Class CRMProObjectRec : Inherits WelraVio.SysPageBase
         ' Single quotes are doubled so that each value stays inside its SQL string literal. The
         ' update runs before the mail lookups, so the confirmation is stored even when no mail is
         ' sent.
+        If Not oCRMProObject.LoadFromDB(strCRMProObjectNo) Then
+            m_strErrorMsg = "Load Data Error!" & oCRMProObject.ErrorMessage
+            Exit Sub
+        End If
         G_objService.DB_ExecUpdateSQL("Update CRMProObject Set ConfirmFlag=1,ConfirmDate=GETDATE(),ConfirmPersonNo='" & Replace(G_objService.LG_GetParaStr(para.loginP), "'", "''") & "' where CRMProObject.CRMProObjectNo='" & Replace(oCRMProObject.CRMProObjectNo, "'", "''") & "'")
 
         Dim mailBase As SelveLio.CRMBaseBusiness = New SelveLio.CRMBaseBusiness
