@@ -72,6 +72,7 @@ Public Class CRMQuoteItemQuick
     Private Sub BtnSave_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         Dim mySvrItem As New CRMQuoteItem
         Dim flag As Boolean
+        Dim bFailed As Boolean = False
         mySvrItem.SetService(G_objService)
         '修改
         Dim iLoop As Integer = 0
@@ -94,9 +95,11 @@ Public Class CRMQuoteItemQuick
                     flag = mySvrItem.SaveToDB()
                     If flag = True Then
 
+                    Else
+                        bFailed = True
                     End If
                 Else
-
+                    bFailed = True
                 End If
             ElseIf G_objService.SB_MyTrim(CtlGridEdit1.CellData(iLoop, CtlGridEdit1.CvtColNameToIdx("QuoteItemName"))) <> "" Then
                 mySvrItem.ClearData(False)     '数据清空 数据必须在添加之前清空，因为是新增，所以表中没有数据
@@ -114,11 +117,17 @@ Public Class CRMQuoteItemQuick
                 flag = mySvrItem.SaveToDB()
                 If flag = True Then
 
+                Else
+                    bFailed = True
                 End If
             End If
 
         Next
-        Response.Write("<script>window.close();</script>")
+        If bFailed Then
+            Response.Write("<script>alert('保存失败');</script>")
+        Else
+            Response.Write("<script>window.close();</script>")
+        End If
     End Sub
 
 
