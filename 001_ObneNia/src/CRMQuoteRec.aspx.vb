@@ -68,7 +68,9 @@ Public Class CRMQuoteRec
             ' literal.
             sql = "Select CRMBaseNo From CRMProObject Where CRMProObjectNo='" & strCRMProObjectNo.Replace("'", "''") & "'"
             dt = G_objService.DB_ExecSelectSQLTable(sql, False)
-            oCRMQuote.CRMBaseNo = CStr(dt.Rows(0)("CRMBaseNo"))
+            If dt.Rows.Count > 0 AndAlso Not IsDBNull(dt.Rows(0)("CRMBaseNo")) Then
+                oCRMQuote.CRMBaseNo = CStr(dt.Rows(0)("CRMBaseNo"))
+            End If
         End If
 
 
