@@ -23,7 +23,10 @@ Partial Public Class CRMToRenewRec
             ' 首次装入页面
             If Not String.IsNullOrEmpty(strPrimaryKey) Then
                 ''查询原协议数据
-                oCRMAgreement.LoadFromDB(strPrimaryKey)
+                If Not oCRMAgreement.LoadFromDB(strPrimaryKey) Then
+                    m_strErrorMsg = "加载协议数据时发生意外"
+                    Exit Sub
+                End If
                 ' The dates loaded here become the baseline that MKAccLog compares against after a
                 ' save.
                 GetView()
@@ -103,10 +106,10 @@ Partial Public Class CRMToRenewRec
         ' Each date that differs from its ViewState original adds one log entry with the old and
         ' new values; changing only the end date writes a single entry.
         If oCRMAgreement.DeadlineDate <> G_objService.DB_MyDate(ViewState("DeadlineDate")) Then
-            CRMAgreement(G_objService, strPrimaryKey, "协议期限起从：" & G_objService.SB_MyTrim(ViewState("DeadlineDate")) & "修改为：" & CStr(oCRMAgreement.DeadlineDate))
+            CRMAgreement(G_objService, oCRMAgreement.CRMAgreementNo, "协议期限起从：" & G_objService.SB_MyTrim(ViewState("DeadlineDate")) & "修改为：" & CStr(oCRMAgreement.DeadlineDate))
         End If
         If oCRMAgreement.DeadlineEndDate <> G_objService.DB_MyDate(ViewState("DeadlineEndDate")) Then
-            CRMAgreement(G_objService, strPrimaryKey, "协议期限终从：" & G_objService.SB_MyTrim(ViewState("DeadlineEndDate")) & "修改为：" & CStr(oCRMAgreement.DeadlineEndDate))
+            CRMAgreement(G_objService, oCRMAgreement.CRMAgreementNo, "协议期限终从：" & G_objService.SB_MyTrim(ViewState("DeadlineEndDate")) & "修改为：" & CStr(oCRMAgreement.DeadlineEndDate))
         End If
     End Sub
     'CRM协议日志: 按协议编号记一条操作日志
