@@ -109,12 +109,12 @@ Partial Public Class FMSCustomDocRec
     End Sub
 
     ''' <summary>
-    ''' Does the reverse of ShowFrObj, reading each control back into oOCD. CustomDocCode is not
-    ''' written back, so edits made in txtCustomDocCode do not reach oOCD through this method.
+    ''' Does the reverse of ShowFrObj, reading each control back into oOCD.
     ''' </summary>
     Private Sub SaveToObj()
         oOCD.OrderBillID = txtOrderBillID.Value
         oOCD.HBillID = txtHBillID.Value
+        oOCD.CustomDocCode = txtCustomDocCode.Value
         oOCD.CustomDocNo = mtCustomDocNo.Value
         oOCD.LatestPersonNo = mtLatestPersonNo.Value
         oOCD.LatestDate = dtLatestDate.Value
