@@ -36,7 +36,7 @@ Public Class DBExecSQL
 
             '执行查询：
             Dim strConn As String = oSvc.Sys_ConnString(0)
-            Dim conn As New OleDbConnection(strConn)
+            Using conn As New OleDbConnection(strConn)
             conn.Open()
 
             Select Case iOPType
@@ -105,6 +105,7 @@ Public Class DBExecSQL
             End Select
 
             conn.Close()
+            End Using
         Catch ex As Exception
             oSvc.Sys_WriteDebug("DBExecSQL-Err", ex.Message)
         End Try

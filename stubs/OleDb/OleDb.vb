@@ -4,6 +4,7 @@ Imports System.Data.SqlClient
 Namespace Global.System.Data.OleDb
 
     Public Class OleDbConnection
+        Implements IDisposable
         Friend Db As SqlConnection
 
         Public Sub New(ByVal ConnectionString As String)
@@ -23,6 +24,10 @@ Namespace Global.System.Data.OleDb
 
         Public Sub Close()
             Db.Close()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Db.Dispose()
         End Sub
     End Class
 
