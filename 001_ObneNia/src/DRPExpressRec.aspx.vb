@@ -240,6 +240,7 @@ Public Class DRPExpressRec
         oB2CExpress.MakeingDate = dtMakeingDate.Value
         oB2CExpress.MakeingPerson = mtMakeingPerson.Value
         oB2CExpress.DepartmentNo = mtDepartmentNo.Value
+        oB2CExpress.B2CExpressNo = txtB2CExpressNo.Value
         oB2CExpress.B2CFromPhone = txtB2CFromPhone.Value
         oB2CExpress.B2CToPhone = txtB2CToPhone.Value
         oB2CExpress.B2CServiceNote = txtB2CServiceNote.Value
@@ -265,6 +266,7 @@ Public Class DRPExpressRec
         oB2CExpress.B2CToCityNo = mtB2CToCityNo.Value
         oB2CExpress.B2CToAreaNo = mtB2CToAreaNo.Value
         oB2CExpress.B2CToVillageNo = txtB2CToVillageNo.Value
+        oB2CExpress.BarCode = txtBarCode.Value
         oB2CExpress.B2CCustomerNo = mtCustomerNo.Value
         oB2CExpress.WareHouseNo = mtWareHouseNo.Value
         oB2CExpress.PlatformNo = mtPlatformNo.Value
