@@ -113,14 +113,17 @@ Public Class DRPExpressRetRec
             ' Any existing row with the same trace code ends the save with the message "this order
             ' number already exists", and nothing is written. Edits never reach this check.
             If Not rsTmp.EOF Then
+                rsTmp.Close()
                 m_strErrorMsg = "该订单编号已存在" & oB2CExpress.ErrorMessage
                 Return
             End If
+            rsTmp.Close()
 
-            ' On this postback the object was never loaded or given defaults. Everything it saves
-            ' comes from the posted controls, including the defaults that ShowFrObj displayed on
-            ' the first request.
+            ' On this postback the object was never loaded or given defaults. Apart from the site
+            ' taken from the session below, everything it saves comes from the posted controls,
+            ' including the defaults that ShowFrObj displayed on the first request.
             SaveToObj()
+            oB2CExpress.CurrOpSiteNo = G_objService.LG_GetParaStr(100)
             If oB2CExpress.SaveToDB() Then
                 ' The ExpressID the object holds after SaveToDB is passed to PageAfterSaveInit.
                 PageAfterSaveInit(oB2CExpress.ExpressID, "", 0)
@@ -242,6 +245,7 @@ Public Class DRPExpressRetRec
         oB2CExpress.MakeingDate = dtMakeingDate.Value
         oB2CExpress.MakeingPerson = mtMakeingPerson.Value
         oB2CExpress.DepartmentNo = mtDepartmentNo.Value
+        oB2CExpress.B2CExpressNo = txtB2CExpressNo.Value
         oB2CExpress.B2CFromPhone = txtB2CFromPhone.Value
         oB2CExpress.B2CToPhone = txtB2CToPhone.Value
         oB2CExpress.B2CServiceNote = txtB2CServiceNote.Value
@@ -269,6 +273,7 @@ Public Class DRPExpressRetRec
         oB2CExpress.B2CToAreaNo = mtB2CToAreaNo.Value
         oB2CExpress.B2CToVillageNo = txtB2CToVillageNo.Value
 
+        oB2CExpress.BarCode = txtBarCode.Value
         oB2CExpress.B2CCustomerNo = mtCustomerNo.Value
         oB2CExpress.WareHouseNo = mtWareHouseNo.Value
         oB2CExpress.PlatformNo = mtPlatformNo.Value
