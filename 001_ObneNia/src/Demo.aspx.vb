@@ -38,8 +38,8 @@ Public Class DEMO
                     Response.Write(oCRMVisit.ErrorMessage)
                 End If
             Else
-                ' A new record gets its making date and maker defaulted only on this first
-                ' request; SaveToObj does not touch these two properties.
+                ' A new record gets its making date and maker defaulted here for display;
+                ' SaveToObj does not touch these two properties.
                 oCRMVisit.MakingDate = Now
                 oCRMVisit.MakingPersonNo = G_objService.LG_GetParaStr(101)
                 Call ShowFrObj()
@@ -84,8 +84,10 @@ Public Class DEMO
                 m_strErrorMsg = "Save Data But Load Error!" & oCRMVisit.ErrorMessage & "Key=" & m_lKeyID
             End If
         Else
-            ' For a new record the object is empty, so only the form-backed properties are set
-            ' before saving.
+            ' For a new record the object is empty, so the making date, the maker and the
+            ' form-backed properties are set before saving.
+            oCRMVisit.MakingDate = Now
+            oCRMVisit.MakingPersonNo = G_objService.LG_GetParaStr(101)
             Call SaveToObj()
             lRet = oCRMVisit.SaveToDB()
             If lRet = True Then
