@@ -45,10 +45,11 @@ Partial Public Class FMSATDlDateRec
         If Not IsPostBack Then
             If Len(strMainKey) > 0 Then
                 If ltype = 1 Then '操作单票运单
-                    oOBL.LoadFromDB(strMainKey)
-                    ' Fills the date field with the bill's stored departure date, so the user
-                    ' edits from the current value.
-                    Me.dtATDDate.Value = oOBL.Obj_OrderBill.ATDDate
+                    If oOBL.LoadFromDB(G_objService.SB_MyVal(G_objService.SB_SeperateGetItem(strMainKey, 1, ","))) Then
+                        ' Fills the date field with the bill's stored departure date, so the user
+                        ' edits from the current value.
+                        Me.dtATDDate.Value = oOBL.Obj_OrderBill.ATDDate
+                    End If
                 Else  '操作分单
                     Dim oRs As ADODB.Recordset
                     Dim strSql As String, strError As String = ""
@@ -74,6 +75,7 @@ Partial Public Class FMSATDlDateRec
                             strError = strError & "ID=" & lngHBillID & "操作错误！" & oHBL.ErrorMessage & "<BR>"
                         End If
                     Next
+                    If Len(strError) > 0 Then m_strErrorMsg = strError
 
                 End If
 
@@ -110,14 +112,14 @@ Partial Public Class FMSATDlDateRec
                     If oOBL.SaveToDB() = False Then
                         m_strErrorMsg = m_strErrorMsg & " " & oOBL.ErrorMessage
                     End If
+                    If oOBL.DoShipping(iFBillID) = False Then '修改提单信息
+                        m_strErrorMsg = m_strErrorMsg & " " & oOBL.ErrorMessage
+                    End If
                 End If
             Next
         End If
-        ' Runs once after the loop, with the ID the loop parsed last; its error message replaces
-        ' any save errors gathered above.
-        If oOBL.DoShipping(iFBillID) = False Then '修改提单信息
-            m_strErrorMsg = oOBL.ErrorMessage
-        Else
+        ' Success is reported only when no save or shipping error was gathered above.
+        If Len(m_strErrorMsg) = 0 Then
             Response.Write("<script>alert('Save Successfully!'); parent.G_DialogClose();</script>")
         End If
     End Sub
