@@ -81,11 +81,19 @@ Partial Public Class FMSApplication
                 quSQl = "select * from svchbill where masterCode='" + Replace(txtMasterCode.Value, "'", "''") + "'"
                 Dim rsO As Recordset = G_objService.DB_ExecSelectSQL(quSQl, False)
                 ' The key is read from the first returned row.
+                If rsO.EOF Then
+                    Response.Write("<script>alert('未找到对应的单据！');</script>")
+                    Exit Sub
+                End If
                 lKey = rsO.Fields("HBillID").Value
             Else
                 ltype = 1
                 quSQl = "select * from svcorderbill where (ltrim(SvcOrderBill.AirCarrierCode)+LTRIM(SvcOrderBill.DRCode))='" + Replace(txtMasterCode.Value, "'", "''") + "'"
                 Dim rsO As Recordset = G_objService.DB_ExecSelectSQL(quSQl, False)
+                If rsO.EOF Then
+                    Response.Write("<script>alert('未找到对应的单据！');</script>")
+                    Exit Sub
+                End If
                 lKey = rsO.Fields("OrderbillID").Value
             End If
             apctionDate = Request("apctionDate")
