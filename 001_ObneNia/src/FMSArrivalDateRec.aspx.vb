@@ -55,9 +55,11 @@ Public Class FMSArrivalDateRec
                                 For k = 1 To G_objService.SB_SeperateGetCount(G_objService.SB_MyTrim(OHBLrs.Fields("HBillID").Value), ",")
                                     Dim HBLID As Integer = G_objService.SB_SeperateGetItem(G_objService.SB_MyTrim(OHBLrs.Fields("HBillID").Value), k, ",")
                                     Response.Write("<script>alert('ID=" & HBLID & "请先将分单进行抽单操作！" & oHBL.ErrorMessage & "'); parent.G_DialogClose();</script>")
+                                    OHBLrs.Close()
                                     Exit Sub
                                 Next
                             End If
+                            OHBLrs.Close()
 
                         Next
                     End If
@@ -84,7 +86,7 @@ Public Class FMSArrivalDateRec
         Dim nn As Integer
         oOBL.SetService(G_objService)
 
-        If strMainKey > 0 Then
+        If Strings.Len(strMainKey) > 0 Then
             For i = 1 To G_objService.SB_SeperateGetCount(strMainKey, ",")
                 ' Val turns the item into a number, and text that is not numeric gives 0.
                 lOBLID = Val(G_objService.SB_SeperateGetItem(strMainKey, i, ","))
@@ -108,7 +110,11 @@ Public Class FMSArrivalDateRec
         End If
 
 
-        ' This message is written after the loop on every click, whatever m_strErrorMsg holds.
-        Response.Write("<script>alert('Save Successfully!'); parent.G_DialogClose();</script>")
+        ' After the loop, the collected error is shown if there is one; otherwise the success message.
+        If Strings.Len(m_strErrorMsg) > 0 Then
+            Response.Write("<script>alert('" & Replace(m_strErrorMsg, "'", "\'") & "');</script>")
+        Else
+            Response.Write("<script>alert('Save Successfully!'); parent.G_DialogClose();</script>")
+        End If
     End Sub
 End Class
