@@ -32,20 +32,21 @@ Public Class FMSBalanceSheetDetail : Inherits SysPageBase
             Spstr = "select sum(DebitMN) as 借方, "
             Spstr = Spstr & "   sum(CreditMN) as 贷方, sum(BalanceMN) as 余额"
             Spstr = Spstr & " from SvcAccountFinance svcaccountf, Svcaccountbase svcaccountb "
-            Spstr = Spstr & " where   svcaccountf.accountbaseid = svcaccountb.accountbaseid and "
+            Spstr = Spstr & " where   svcaccountf.accountbaseid = svcaccountb.accountbaseid "
+            Spstr = Spstr & curSQL
 
             m_objRs = G_objService.DB_ExecSelectSQL(Spstr)
             ' The list is filled from this DataTable.
             tmpdatatable = G_objService.DB_ExecSelectSQLTable(Spstr)
 
-            ' When rows come back, a row of three empty strings is put after them and the table is
+            ' When rows come back, a row of three empty values is put after them and the table is
             ' bound.
             If (tmpdatatable.Rows.Count > 0) Then
 
                 rocd = tmpdatatable.NewRow
-                rocd(0) = ""
-                rocd(1) = ""
-                rocd(2) = ""
+                rocd(0) = DBNull.Value
+                rocd(1) = DBNull.Value
+                rocd(2) = DBNull.Value
                 tmpdatatable.Rows.Add(rocd)
 
                 CtlListViewMy1.SetData(tmpdatatable, True)
