@@ -40,7 +40,7 @@ Public Class FMSBusinessdepartment : Inherits SysPageBase
 "where   " + _
 "SvcHBill.SectionNo = MTSection.SectionNo " + _
 "and SvcHBill.OrderCustomerID=svcordercustomer.ordercustomerid " + _
-"and  SvcHBill.HBillID>0 and SvcHBill.DeleteFlag!=1 group by MTSection.SectionNameC   "
+"and  SvcHBill.HBillID>0 and SvcHBill.DeleteFlag!=1 " + curSQL + " group by MTSection.SectionNameC   "
 
             m_objRs = G_objService.DB_ExecSelectSQL(Spstr)
             tmpdatatable = G_objService.DB_ExecSelectSQLTable(Spstr)
