@@ -57,7 +57,7 @@ Partial Public Class FMSCWRecivable : Inherits SysPageBase
                     TotalFeeAMT(1) += Convert.ToDouble(QUERYHTD.Rows(I).Item(3))
                     TotalFeeAMT(2) += Convert.ToDouble(QUERYHTD.Rows(I).Item(4))
                     TotalFeeAMT(3) += Convert.ToDouble(QUERYHTD.Rows(I).Item(5))
-                    TotalFeeAMT(4) += Convert.ToDouble(QUERYHTD.Rows(I).Item(6))
+                    TotalFeeAMT(4) += Convert.ToDouble(QUERYHTD.Rows(I).Item(7))
                     TotalFeeAMT(5) += Convert.ToDouble(QUERYHTD.Rows(I).Item(9))
                     TotalFeeAMT(6) += Convert.ToDouble(QUERYHTD.Rows(I).Item(11))
                     TotalFeeAMT(7) += Convert.ToDouble(QUERYHTD.Rows(I).Item(13))
