@@ -22,17 +22,22 @@ Public Class FMSChangeCheckNoteExchRate
         Dim decTemp As Decimal = Me.nmExchRate.Value()
         Dim i As Integer
         Dim lcontractitemkey As Integer
+        Dim blnFailed As Boolean = False
         ' Positions run from 1; with a count of zero the loop is skipped and the dialog simply
         ' closes.
         For i = 1 To G_objService.SB_SeperateGetCount(strMainKeys, ",")
 
             lcontractitemkey = G_objService.SB_SeperateGetItem(strMainKeys, i, ",")
-            ' A False result is dropped, so later items are still changed and nothing is reported.
+            ' A False result is remembered; later items are still changed and the user is told afterwards.
             If oChk.ChangeDetailExchangeRate(lcontractitemkey, decTemp) = False Then
-
+                blnFailed = True
             End If
         Next
 
-        Me.Response.Write("<script>G_DialogClose();</script>")
+        If blnFailed Then
+            Me.Response.Write("<script>alert('The exchange rate could not be changed for some of the selected items.');</script>")
+        Else
+            Me.Response.Write("<script>G_DialogClose();</script>")
+        End If
     End Sub
 End Class
