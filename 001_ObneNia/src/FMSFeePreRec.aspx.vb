@@ -73,6 +73,7 @@ Public Class FMSFeePreRec
                 mtDepartmentNo.Locked = False
             End If
         End If
+        tempRs.Close()
 
         PrvCheck()
     End Sub
