@@ -155,6 +155,9 @@ Partial Public Class FMSHBLPakingRec
         oCon.SealCode = Me.txtSealCode.Value
         ' CDec turns the control's Double back into the record's numeric type; for example, a
         ' Double of 1250.75 becomes the value 1250.75.
+        oCon.TotalQty = CDec(Me.nmTotalQty.Value)
+        oCon.TotalWt = CDec(Me.nmTotalWt.Value)
+        oCon.TotalVol = CDec(Me.nmTotalVol.Value)
         oCon.NetWT = CDec(Me.nmNetWT.Value)
         oCon.ConWt = CDec(Me.nmConWt.Value)
         oCon.Package = Me.ctPackage.Value
