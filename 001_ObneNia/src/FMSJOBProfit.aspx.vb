@@ -109,6 +109,7 @@ Public Class FMSJOBProfit
                 G_objService.Sys_WriteDebug("ex", ex.Message)
             End Try
             workbook = Nothing
+            Response.End()
         End If
     End Sub
 End Class
