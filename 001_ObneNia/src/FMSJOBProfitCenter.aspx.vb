@@ -93,6 +93,8 @@ Public Class FMSJOBProfitCenter
                 r(14) = Math.Round(dt.AsEnumerable().Sum(Function(row) G_objService.SB_MyVal(row(14))), 2)
                 r(15) = dt.AsEnumerable().Sum(Function(row) G_objService.SB_MyVal(row(15)))
                 r(16) = dt.AsEnumerable().Sum(Function(row) G_objService.SB_MyVal(row(16)))
+                r(17) = dt.AsEnumerable().Sum(Function(row) G_objService.SB_MyVal(row(17)))
+                r(18) = dt.AsEnumerable().Sum(Function(row) G_objService.SB_MyVal(row(18)))
                 r(19) = Math.Round(dt.AsEnumerable().Sum(Function(row) G_objService.SB_MyVal(row(19))), 2)
                 r(20) = Math.Round(dt.AsEnumerable().Sum(Function(row) G_objService.SB_MyVal(row(20))), 2)
                 r(21) = ""
@@ -132,6 +134,7 @@ Public Class FMSJOBProfitCenter
         End Try
 
         hssfworkbook = Nothing
+        Response.End()
     End Sub
 
 End Class
