@@ -164,6 +164,7 @@ Partial Public Class FMSMBLSI
                 PageLockForm()
             End If
         End If
+        rsTemp.Close()
     End Sub
 
     Private Sub BtnSave_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
