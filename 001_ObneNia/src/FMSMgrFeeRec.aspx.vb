@@ -98,7 +98,7 @@ Public Class FMSMgrFeeRec
             Dim MainKey As Integer = lMainKey
             ' Reopens this page as a copy of the saved record. The copy path is taken in Page_Load
             ' because MainKey is absent from this URL.
-            Response.Redirect("../CargoFMS/FMSMgrFeeRec.aspx?OldID=" & CType(MainKey, String))
+            Response.Redirect("../CargoFMS/FMSMgrFeeRec.aspx?OldID=" & CType(MainKey, String) & "&CreditDebitType=" & CType(lCreditDebitType, String))
         Else
             Response.Write("<script>alert('请先点保存哦，喵~');</script>")
         End If
@@ -134,6 +134,9 @@ Public Class FMSMgrFeeRec
                 Else
                     PageAfterSaveInit(oFinFee.Obj_Fee.OrderFeeID, "", 0)
                 End If
+            Else
+                m_strErrorMsg = "Load Data Error!" & oFinFee.ErrorMessage
+                Response.Write("<script>alert('" & System.Web.HttpUtility.JavaScriptStringEncode(m_strErrorMsg) & "');</script>")
             End If
         Else
             '新增
