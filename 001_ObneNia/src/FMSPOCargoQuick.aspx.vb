@@ -25,12 +25,14 @@ Partial Public Class FMSPOCargoQuick
 
 
         Dim k As Integer = 0
-        ' Each load appends ten rows and sets CurrencyType to 1 in rows 0 to 9. This assumes the
+        ' The first load appends ten rows and sets CurrencyType to 1 in rows 0 to 9. This assumes the
         ' Kth AddRow call creates row K.
-        For k = 0 To 9
-            CtlGridEdit1.AddRow()
-            CtlGridEdit1.CellData(k, CtlGridEdit1.CvtColNameToIdx("CurrencyType")) = 1
-        Next
+        If Not IsPostBack Then
+            For k = 0 To 9
+                CtlGridEdit1.AddRow()
+                CtlGridEdit1.CellData(k, CtlGridEdit1.CvtColNameToIdx("CurrencyType")) = 1
+            Next
+        End If
 
         ' Unlike the other script strings, this one has no "event|" prefix. It is a quoted
         ' argument fragment with %ROW% left literal.
