@@ -32,6 +32,8 @@ Public Class FMSPayTaxesExl
 
                 MyBase.Response.AddHeader("Content-Disposition", String.Concat("attachment;filename=", HttpUtility.UrlEncode(strFileName, System.Text.Encoding.UTF8)))
                 oWork.Write(MyBase.Response.OutputStream)
+                MyBase.Response.Flush()
+                MyBase.Response.SuppressContent = True
             Catch ex As Exception
                 G_objService.Sys_WriteDebug("ex", ex.Message)
             End Try
@@ -175,7 +177,7 @@ Public Class FMSPayTaxesExl
                     strsql4 = strsql4 & " ,SUM(case when SvcAccount.CreditDebitType=0 and (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee)>0 then (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee) else 0 end)cut1"
                     strsql4 = strsql4 & " from svchbill left join svcaccount on svcaccount.HBillID =svchbill.HBillID left join SysAccOverLog on SysAccOverLog.AccountID=SvcAccount.AccountID"
                     strsql4 = strsql4 & " where   SvcAccount.ConfirmFlag=1 and SvcAccount.AccountType=4   and svcaccount.CurrencyType='" & dtBZ.Rows(ii).Item(0).ToString() & "'"
-                    strsql4 = strsql4 & "group by  SvcHBill.HBillID ,SvcAccount.CurrencyType, svcaccount.FeeTypeNo,SvcAccount.Costcenter)a "
+                    strsql4 = strsql4 & "group by  SvcHBill.HBillID ,SvcAccount.CurrencyType, svcaccount.FeeTypeNo,SvcAccount.Costcenter having SUM(case when SvcAccount.CreditDebitType=0 and (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee)>0 then (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee) else 0 end)<=0 and SUM(case when SvcAccount.CreditDebitType=1 and (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee)>0 then (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee) else 0 end)>0)a "
                     strsql4 = strsql4 & "on a.HBillID =SvcHBill.HBillID left join MTProfitCenter on a.Costcenter =MTProfitCenter.ProfitCenterNo and a.Costcenter is not null "
                     strsql4 = strsql4 & strAttSQL & "  group by a.CurrencyType"
                     Dim dt4 As DataTable = G_objService.DB_ExecSelectSQLTable(strsql4, False)
