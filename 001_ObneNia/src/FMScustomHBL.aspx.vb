@@ -145,8 +145,11 @@ Public Class FMScustomHBL
                 Else
                     CType(Me.oHBL.Obj_HBill, SvcHBill).ImExType = 4
                 End If
+            Else
+                Me.m_strErrorMsg = "Save Data Error!" & Me.oHBL.ErrorMessage
+                Return False
             End If
-            ' Runs even when LoadFromDB failed. ltype 3 stores AirSeaType -1; every other ltype
+            ' Runs only after LoadFromDB succeeded. ltype 3 stores AirSeaType -1; every other ltype
             ' stores 3, again overriding ctAirSeaType.
             If ltype = 3 Then
                 CType(Me.oHBL.Obj_HBill, SvcHBill).AirSeaType = -1
@@ -158,6 +161,7 @@ Public Class FMScustomHBL
                 ' The bill's own key is passed to ISBLRepeat so that its existing row is not
                 ' counted as a duplicate of itself.
                 Me.m_strErrorMsg = "Save Data Error!" & Me.oHBL.ErrorMessage
+                Return False
             End If
             '保存主单数据
             If Not Me.oHBL.SaveToDB Then
@@ -186,14 +190,14 @@ Public Class FMScustomHBL
                     ' A failed copy only raises a browser alert with the bill's error message. The
                     ' bill save already made stays in place, and the return value is still True.
                     If Not Me.oHBL.Obj_HBill.CopyMBL(CType(Me.oHBL.Obj_HBill, SvcHBill).HBillID, Me.txtDRcode.Value, Me.mtVessleNo.Value, Me.txtVessleName.Value, Me.dtATADate.Value, Me.dtATDDate.Value) Then
-                        Response.Write("<script>alert('" & Me.oHBL.Obj_HBill.ErrorMessage & "');</script>")
+                        Response.Write("<script>alert('" & HttpUtility.JavaScriptStringEncode(Me.oHBL.Obj_HBill.ErrorMessage) & "');</script>")
                     End If
                 End If
                 ' For ltype 3, CopyMBLGYL runs instead of CopyMBL and is called whether or not a
                 ' DR code was entered.
                 If ltype = 3 Then
                     If Not Me.oHBL.Obj_HBill.CopyMBLGYL(CType(Me.oHBL.Obj_HBill, SvcHBill).HBillID, Me.txtDRcode.Value, Me.mtVessleNo.Value, Me.txtVessleName.Value, Me.dtATADate.Value, Me.dtATDDate.Value) Then
-                        Response.Write("<script>alert('" & Me.oHBL.Obj_HBill.ErrorMessage & "');</script>")
+                        Response.Write("<script>alert('" & HttpUtility.JavaScriptStringEncode(Me.oHBL.Obj_HBill.ErrorMessage) & "');</script>")
                     End If
                 End If
                 ' Reinitialises the page for the saved HBillID so that later postbacks work
@@ -242,12 +246,15 @@ Public Class FMScustomHBL
                 Me.oHBL.Obj_HBill.ChkInItem(CType(Me.oHBL.Obj_HBill, SvcHBill).MasterCode, CType(Me.oHBL.Obj_HBill, SvcHBill).HBillID)
                 '生成提单
                 If Not Me.oHBL.Obj_HBill.CopyMBL(CType(Me.oHBL.Obj_HBill, SvcHBill).HBillID, Me.txtDRcode.Value, Me.mtVessleNo.Value, Me.txtVessleName.Value, Me.dtATADate.Value, Me.dtATDDate.Value) Then
-                    Response.Write("<script>alert('" & Me.oHBL.Obj_HBill.ErrorMessage & "');</script>")
+                    Response.Write("<script>alert('" & HttpUtility.JavaScriptStringEncode(Me.oHBL.Obj_HBill.ErrorMessage) & "');</script>")
                 End If
                 '写入件重量体积
                 strsql = "update SvcHBill set PreFlag=1, PreQty = '" & SqlNumber(Me.nmPreQty.Value) & "', PreWT ='" & SqlNumber(Me.nmPreWT.Value) & "', preVol ='" & SqlNumber(Me.nmPreVol.Value) & "',PreFeeWeightCount='" & SqlNumber(Me.nmPreFeeWeightCount.Value) & "' where HBillID=" & CType(Me.oHBL.Obj_HBill, SvcHBill).HBillID
-                ' The update result is not checked, so a failure here still returns True.
-                If Me.G_objService.DB_ExecUpdateSQL(strsql, False) Then
+                ' A failed update reports an error and returns False.
+                If Not Me.G_objService.DB_ExecUpdateSQL(strsql, False) Then
+                    Me.PageAfterSaveInit(CType(Me.oHBL.Obj_HBill, SvcHBill).HBillID, "", 0)
+                    Me.m_strErrorMsg = "Save Data Error!"
+                    Return False
                 End If
                 Me.PageAfterSaveInit(CType(Me.oHBL.Obj_HBill, SvcHBill).HBillID, "", 0)
                 fal = True
@@ -490,10 +497,12 @@ Public Class FMScustomHBL
         CType(Me.oHBL.Obj_HBill, SvcHBill).AirSeaTypes = Me.ctAirSeaTypes.Value
         CType(Me.oHBL.Obj_HBill, SvcHBill).ImExTypes = Me.ctImExTypes.Value
         CType(Me.oHBL.Obj_HBill, SvcHBill).SectionNo = Me.mtSectionNo.Value
-        ' The DR code is rebuilt from the object's own carrier code and DR code, not from
-        ' txtDRcode. The typed DR code reaches the database only as the argument DoSave passes to
-        ' CopyMBL or CopyMBLGYL.
-        CType(Me.oHBL.Obj_OrderBill, SvcOrderBill).DRCode = CType(Me.oHBL.Obj_OrderBill, SvcOrderBill).AirCarrierCode & CType(Me.oHBL.Obj_OrderBill, SvcOrderBill).DRCode
+        ' For a new bill the DR code is rebuilt from the object's own carrier code and DR code, not
+        ' from txtDRcode; an edited bill keeps its stored DR code. The typed DR code reaches the
+        ' database only as the argument DoSave passes to CopyMBL or CopyMBLGYL.
+        If Me.oHBL.ObjStatus = SysObjStatusConstants.SYS_OBJ_STATUS_ADD Then
+            CType(Me.oHBL.Obj_OrderBill, SvcOrderBill).DRCode = CType(Me.oHBL.Obj_OrderBill, SvcOrderBill).AirCarrierCode & CType(Me.oHBL.Obj_OrderBill, SvcOrderBill).DRCode
+        End If
         CType(Me.oHBL.Obj_HBill, SvcHBill).CODFlag = Me.ctCODFlag.Value
         CType(Me.oHBL.Obj_HBill, SvcHBill).CODDate = Me.dtCODDate.Value
         CType(Me.oHBL.Obj_HBill, SvcHBill).PreFeeWeightCount = Me.nmPreFeeWeightCount.Value
