@@ -46,7 +46,7 @@ Partial Public Class FinOtherVoucherRec
             Dim lCopyMainKey As Integer = -1
             If Not oVoucher.CopyFin(lMainKey, lCopyMainKey) Then
                 ' A failed copy shows the voucher's error message in a browser alert and stops.
-                Response.Write("<script>alert('" & oVoucher.ErrorMessage & "');</script>")
+                Response.Write("<script>alert('" & (oVoucher.ErrorMessage & "").Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n").Replace("</", "<\/") & "');</script>")
                 Exit Sub
             End If
             If lCopyMainKey > 0 Then
