@@ -74,7 +74,7 @@ Partial Public Class FormCargoInLC
 
         pre.Type = ChartType.Combo
         pre.Series.Type = SeriesType.Pie
-        pre.DefaultSeries.Type = SeriesType.Bar
+        pre.DefaultSeries.Type = SeriesType.Pie
 
         pre.Series.Name = "Average"
         ' GetBloodPressureDataPre opens its own connection and returns one series that holds up to
@@ -279,6 +279,7 @@ Partial Public Class FormCargoInLC
 
             adoRst.MoveNext()
         Loop
+        adoRst.Close()
 
         ' Positions with no matching row keep an empty name. This only matters if set_int goes
         ' past the number of ranked rows.
