@@ -92,6 +92,7 @@ Public Class FormCusInLC
         Dim oConn As OleDbConnection
         oConn = New OleDbConnection(oConnString)
         oConn.Open()
+        Try
 
         sBloodPessurePre.Name = strTitle
         sBloodPessurePre.DefaultElement.Color = Color.Red
@@ -118,9 +119,11 @@ Public Class FormCusInLC
 
         sBloodPessurePre.Elements.Add(oElement_Other)
         scMain.Add(sBloodPessurePre)
-        oConn.Close()
         'Return the populated collection back to the pie chart
         Return scMain
+        Finally
+            oConn.Close()
+        End Try
 
     End Function
 
@@ -155,7 +158,7 @@ Public Class FormCusInLC
         strSQL += "and WMSInMain.InMainID=WMSInItem.InMainID And WMSInItem.InItemID=WMSPalletDtl.InItemID "
         strSQL += "and WMSPalletDtl.PalletID=WMSPallet.PalletID and WMSPallet.PalletID=MTLocation.PalletID and MTLocation.FatherNo=MTWareHouse.WareHouseNo "
         strSQL += "and (WMSInItem.InItemQty-WMSInItem.InItemOutQty)>0 and (WMSPalletDtl.PalletInCount-WMSPalletDtl.OutPcsQty)>0 "
-        strSQL += "and (WMSInMain.InMainQty-WMSInMain.InMainOutQty)>0 "
+        strSQL += "and (WMSInMain.InMainQty-WMSInMain.InMainOutQty)>0 and MTLocation.WareHouseNo='" & G_objService.LG_GetParaStr(110) & "' "
         strSQL += "group by MTObject.ObjectNameC order by PalletCount desc "
 
         strSQL += "select case when sum(pcsqty) is null then 0 else sum(pcsqty) end,case when sum(pkgqty) is null then 0 else sum(pkgqty) end,"
