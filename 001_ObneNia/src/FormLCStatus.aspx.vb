@@ -75,6 +75,7 @@ Public Class FormLCStatus
         Dim oConn As OleDbConnection
         oConn = New OleDbConnection(oConnString)
         oConn.Open()
+        Try
         Dim dtLorBackPre As DataTable
         dtLorBackPre = New DataTable
         scMain = New SeriesCollection
@@ -89,7 +90,9 @@ Public Class FormLCStatus
             sBloodPessurePre.Elements.Add(oElement)
         Next
         scMain.Add(sBloodPessurePre)
-        oConn.Close()
+        Finally
+            oConn.Close()
+        End Try
 
         'Return the populated collection back to the pie chart
         Return scMain
@@ -135,6 +138,8 @@ Public Class FormLCStatus
                 i = 4
             ElseIf (status = 100) Then
                 i = 2
+            Else
+                Continue Do
             End If
             dr1(i) = dr1(i) + 1
         Loop
