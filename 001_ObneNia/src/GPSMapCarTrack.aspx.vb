@@ -9,7 +9,7 @@ Public Class GPSMapCarTrack
     Public lFromType As Int32 = 0 '1=Excel 报表2=Word 表格=3=打印
 
     Private Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Init
-        m_bCheckLogin = False
+        m_bCheckLogin = True
 
     End Sub
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -40,7 +40,7 @@ Public Class GPSMapCarTrack
                 dA = iPercent * i  '相减大于1是产生截取点
                 iTotal = Math.Round(dA, 0)
                 iNext = iTotal - iLast
-                If iNext >= 1 Then
+                If iNext >= 1 OrElse i = 0 Then
                     For k As Int32 = 0 To iNext - 1 '数据定位，中间间隔都不要
                         If (iTotal + k) < m_Rst.RecordCount Then m_Rst.MoveNext()
                     Next
@@ -53,6 +53,8 @@ Public Class GPSMapCarTrack
                 strArray = strArray & "['" & G_objService.SB_MyTrim(m_Rst.Fields("Longitude").Value) & "','" & G_objService.SB_MyTrim(m_Rst.Fields("Latitude").Value) & "','" & GetGPSImage(CInt(G_objService.SB_MyVal(m_Rst.Fields("Direction").Value))) & "','" & G_objService.SB_MyTrim(m_Rst.Fields("Speed").Value) & "','" & Format(m_Rst.Fields("GPSTime").Value, "yyyy-MM-dd HH:mm:ss") & "'],"
             End If
         End If
+
+        m_Rst.Close()
 
         If strArray.Length > 0 Then
             strArray = Microsoft.VisualBasic.Left(strArray, strArray.Length - 1) '去掉之后那个点
