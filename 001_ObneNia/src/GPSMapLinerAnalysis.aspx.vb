@@ -135,8 +135,8 @@ Public Class GPSMapLinerAnalysis
 
             strAllCarLoc = strAllCarLoc & "线路:" & oData.Rows(i).Item("LineName") & "<BR>"
 
-            strAllCarLoc = strAllCarLoc & oData.Rows(i).Item("CityNameFrom") & "-->" & oData.Rows(i).Item("CityNameTo") & ": " & drNewRow("FromCarCount") & "车  " & drNewRow("FromVolCount") & "立方米  " & drNewRow("FromWTCount") & "吨<BR>"
-            strAllCarLoc = strAllCarLoc & oData.Rows(i).Item("CityNameTo") & "-->" & oData.Rows(i).Item("CityNameFrom") & ": " & drNewRow("ToCarCount") & "车  " & drNewRow("ToVolCount") & "立方米    " & drNewRow("ToWTCount") & "吨</div>"";" & Chr(13) & Chr(10)
+            strAllCarLoc = strAllCarLoc & oData.Rows(i).Item("CityNameFrom") & "-->" & oData.Rows(i).Item("CityNameTo") & ": " & oData.Rows(i).Item("FromCarCount") & "车  " & oData.Rows(i).Item("FromVolCount") & "立方米  " & oData.Rows(i).Item("FromWTCount") & "吨<BR>"
+            strAllCarLoc = strAllCarLoc & oData.Rows(i).Item("CityNameTo") & "-->" & oData.Rows(i).Item("CityNameFrom") & ": " & oData.Rows(i).Item("ToCarCount") & "车  " & oData.Rows(i).Item("ToVolCount") & "立方米    " & oData.Rows(i).Item("ToWTCount") & "吨</div>"";" & Chr(13) & Chr(10)
             strAllCarLoc = strAllCarLoc & "myMark=new BMapLib.RichMarker(htm,myPoint" & CStr(i) & ",{'anchor': new BMap.Size(-5,-75), 'enableDragging':true});" & Chr(13) & Chr(10)
             strAllCarLoc = strAllCarLoc & "markers.push(myMark);;" & Chr(13) & Chr(10) & Chr(13) & Chr(10)
 
