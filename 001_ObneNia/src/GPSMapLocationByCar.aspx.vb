@@ -16,7 +16,7 @@ Partial Public Class GPSMapLocationByCar
     End Sub
 
     Private Sub SysGPSCarLoc_Init(sender As Object, e As System.EventArgs) Handles Me.Init
-        Me.m_bCheckLogin = False
+        Me.m_bCheckLogin = True
     End Sub
 
     Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -74,6 +74,7 @@ Partial Public Class GPSMapLocationByCar
             oData.Rows.Add(nNewDataRow)
             oRs.MoveNext()
         Loop
+        oRs.Close()
         SubPrcCarBillInfo()
         Dim ii As Integer
         Dim strImg As String = ""
@@ -142,7 +143,7 @@ Partial Public Class GPSMapLocationByCar
         Dim strSQL As String = ""
         For ii = 0 To oData.Rows.Count - 1
             Dim lCarBillID As Integer = G_objService.SB_MyVal(oData.Rows(ii)("CarBillID"))
-            If lCarBillID > 1 Then
+            If lCarBillID > 0 Then
                 strSQL = strSQL & " Or TrkCarBill.TrkCarBillID=" & lCarBillID
             End If
         Next
@@ -170,6 +171,7 @@ Partial Public Class GPSMapLocationByCar
             End If
             oRs.MoveNext()
         Loop
+        oRs.Close()
     End Sub
 
     Private Function JsHtml(ByVal oValue As Object) As String
@@ -207,6 +209,7 @@ Partial Public Class GPSMapLocationByCar
             End If
             oRs.MoveNext()
         Loop
+        oRs.Close()
         Return strOrder
     End Function
 
