@@ -13,7 +13,7 @@ Partial Public Class GPSMapLocationByCarBill
 	Public oData As New DataTable, strAllCarLoc As String = "", lFromType As Integer = 0
 	Public oMT As New AWSvcMain.MTVehicle
 	Private Sub SysGPSCarLoc_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
-		m_bCheckLogin = False
+		m_bCheckLogin = True
 	End Sub
 
 	Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
