@@ -14,7 +14,7 @@ Partial Public Class GetDataMTDtl
     Inherits WelraVio.SysPageBase
 
     Private Sub Page_Init(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Init
-        m_bCheckLogin = False
+        m_bCheckLogin = True
     End Sub
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
