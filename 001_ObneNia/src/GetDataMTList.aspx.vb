@@ -35,7 +35,7 @@ Public Class GetDataMTList
         strTotalJson = ""
         While Not rst.EOF
             strJson = "{"
-            strJson &= """ObjNo"":""" & G_objService.SB_MyTrim(rst.Fields("ObjectNo").Value) & ""","
+            strJson &= """ObjNo"":""" & ProcessData(rst.Fields("ObjectNo").Value) & ""","
             strJson &= """RemCode"":""" & ProcessData(rst.Fields("RemberCode").Value) & ""","
             strJson &= """NameC"":""" & ProcessData(rst.Fields("ObjectNameC").Value) & ""","
             strJson &= """NameE"":""" & ProcessData(rst.Fields("ObjectNameE").Value) & """"
@@ -55,6 +55,7 @@ Public Class GetDataMTList
     Private Function ProcessData(ByVal strValue As Object) As String
         strValue = G_objService.SB_MyTrim(strValue)
         strValue = strValue.Replace(vbCrLf, " ").Trim
+        strValue = strValue.Replace("\", "\\").Replace("""", "\""").Replace(vbCr, "\r").Replace(vbLf, "\n").Replace(vbTab, "\t")
         Return strValue
     End Function
 End Class
