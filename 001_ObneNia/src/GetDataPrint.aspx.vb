@@ -45,7 +45,7 @@ Public Class GetDataPrint
             objPrintXML.SetService(G_objService)
             strXML02 = objPrintXML.GetXMLPrint(iPrtType, iPrtTempletIdx, iPrtMainKey, strPrtAttSQL, iPrtOtherInt, strPrtOtherStr)
 
-            strXML = "<?xml version=""1.0"" encoding="""" ?>" + strXML02
+            strXML = "<?xml version=""1.0"" encoding=""" & Response.ContentEncoding.WebName & """ ?>" + strXML02
             Response.ContentType = "text/xml"
             Response.Expires = 0
             Response.Buffer = False
