@@ -187,6 +187,8 @@ Partial Public Class WMSOBLRecOut
             ' SaveToObj does not touch Voyage, so a new order leaves this page with Voyage empty.
             oOBL.Obj_OrderBill.Voyage = ""
             SaveToObj()
+            ' SaveToObj has replaced ImExType, so the flow attribute is worked out again from it.
+            oOBL.Obj_OrderBill.SysFlowAtt = GetImExHead(oOBL.Obj_OrderBill.AirSeaType, oOBL.Obj_OrderBill.ImExType)
             If oOBL.SaveToDB() Then
                 PageAfterSaveInit(oOBL.Obj_OrderBill.OrderBillID, "", 0)
             Else
