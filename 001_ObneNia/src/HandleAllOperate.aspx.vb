@@ -10,7 +10,7 @@ Imports AWSysClass.BaseClass
 Partial Class HandleAllOperate
     Inherits WelraVio.SysPageBase
     Private Sub HandleAllOperate_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
-        m_bCheckLogin = False
+        m_bCheckLogin = True
     End Sub
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim oXML As New XmlDocument
@@ -41,6 +41,8 @@ Partial Class HandleAllOperate
                         oMine.IsOK = False
                         oMine.ErrorMessage = "执行动态代码错误!"
                     End If
+                Catch ex As System.Threading.ThreadAbortException
+                    Throw
                 Catch ex As Exception
                     oMine.IsOK = False
                     oMine.ErrorMessage = "Catch Error! BtnID=" & lRet.ToString + "--" + ex.Message
