@@ -66,6 +66,11 @@ Partial Public Class HandleOperate
             End If
         Catch ex As Exception
             G_objService.Sys_WriteDebug("HandleOperate", Err.Description)
+            Dim oErrXML As New XmlDocument
+            Dim oErrRoot As XmlElement = oErrXML.CreateElement("XMLMethodRet")
+            GetXmlRetBase(oErrXML, oErrRoot, False, "Handle Process Error!")
+            oErrXML.AppendChild(oErrRoot)
+            strRet = oErrXML.OuterXml
         End Try
         If G_objService.SB_MyVal(G_objService.DB_GetSystemValue(21451)) > 0 Then G_objService.Sys_WriteDebug("Handle_Ret", strRet)
 
@@ -157,6 +162,7 @@ UILoadErr:
                     AddOneElem(oXMLRet, oRootRet, "UserName", G_objService.SB_MyTrim(rsTmpHelper.Fields("EmployeeNameC").Value))
                     AddOneElem(oXMLRet, oRootRet, "WarehouseName", G_objService.MT_GetFieldContent(MaintainType_WareHouse, G_objService.SB_MyTrim(rsTmpHelper.Fields("WareHouseNo").Value)))
 
+                    rsTmpHelper.Close()
                     Return True
                 Else
                     strErrorMsg = "密码错误!"
@@ -164,6 +170,7 @@ UILoadErr:
             Else
                 strErrorMsg = "用户名错误!"
             End If
+            rsTmpHelper.Close()
 
         Else
             strErrorMsg = "用户名不能为空!"
