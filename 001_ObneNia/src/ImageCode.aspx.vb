@@ -59,6 +59,8 @@ Public Class ImageCode
             End If
 
             g.DrawString(checkCode.Substring(i, 1), nfont, fcolor, 3 + (i * 13), or_y)
+            fcolor.Dispose()
+            nfont.Dispose()
 
         Next
 
@@ -76,7 +78,7 @@ Public Class ImageCode
 
 
     Private Function RndNum(ByVal VCodeNum As Short) As String
-        Dim sNum As String = "0,1,2,3,4,5,6,7,8,9,"
+        Dim sNum As String = "0,1,2,3,4,5,6,7,8,9"
         Dim ArrNum() As String = sNum.Split(","c)
 
         Dim anum As Integer = ArrNum.Length
