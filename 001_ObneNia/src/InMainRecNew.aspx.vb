@@ -308,6 +308,7 @@ Public Class WMSInMainRecNew
         oItem.SetService(G_objService)
         For i = 0 To CtlGridEdit1.Rows - 1
             oItem.ClearData(False)
+            lItemCargoType = 0
             oItem.InMainID = lInMainID
 
             If CtlGridEdit1.CvtColNameToIdx("InPreItemCargoModel") >= 0 Then
