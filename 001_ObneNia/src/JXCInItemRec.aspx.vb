@@ -67,9 +67,9 @@ Public Class JXCInItemRec
                 m_strErrorMsg = "Save Data But Load Error!" + oMMSInItem.ErrorMessage + "Key=" & m_lKeyID
             End If
         Else
-            ' The receipt ID must be greater than 1; with 0 or 1 nothing is saved and lOK
+            ' The receipt ID must be greater than 0; with 0 nothing is saved and lOK
             ' stays 0.
-            If m_lFatherID > 1 Then
+            If m_lFatherID > 0 Then
                 oMMSInItem.InMainID = m_lFatherID
             Else
                 m_strErrorMsg = "InMainID不能为空!"
@@ -127,18 +127,22 @@ Public Class JXCInItemRec
 
     '检查是否能编辑
     Private Sub PrvCheck()
-        ' A new line (key 0) is never locked. Otherwise the MMSInMain record loaded with
-        ' m_lKeyID locks the form only when its ConfirmFlag is exactly 1. If that load fails,
-        ' the form stays editable.
+        ' A new line (key 0) is never locked. Otherwise the MMSInMain record named by the
+        ' InMainID of the item loaded with m_lKeyID locks the form only when its ConfirmFlag
+        ' is exactly 1. If either load fails, the form stays editable.
         If m_lKeyID > 0 Then
 
 
             Dim oMMSInMain As New MMSInMain
             oMMSInMain.SetService(G_objService)
+            Dim oCheckItem As New MMSInItem
+            oCheckItem.SetService(G_objService)
 
-            If oMMSInMain.LoadFromDB(m_lKeyID) = True Then
-                If oMMSInMain.ConfirmFlag = 1 Then
-                    PageLockForm()
+            If oCheckItem.LoadFromDB(m_lKeyID) = True Then
+                If oMMSInMain.LoadFromDB(oCheckItem.InMainID) = True Then
+                    If oMMSInMain.ConfirmFlag = 1 Then
+                        PageLockForm()
+                    End If
                 End If
             End If
         End If
