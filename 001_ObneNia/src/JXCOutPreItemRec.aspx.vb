@@ -94,9 +94,9 @@ Public Class JXCOutPreItemRec
                 m_strErrorMsg = "Save Data But Load Error!" & oMMSOutPreItem.ErrorMessage & "Key=" & m_lKeyID
             End If
         Else
-            ' A new line needs a parent id above 1, so a father id of 0 or 1 sets the error and
+            ' A new line needs a parent id above 0, so a father id of 0 sets the error and
             ' returns before SaveToObj runs and before lOK is set.
-            bolReturn = (m_lFatherID > 1)
+            bolReturn = (m_lFatherID > 0)
             If bolReturn = True Then
                 oMMSOutPreItem.OutPreMainID = m_lFatherID
             Else
@@ -150,9 +150,11 @@ Public Class JXCOutPreItemRec
         If m_lKeyID > 0 Then
             Dim oMain As New MMSOutPreMain()
             oMain.SetService(G_objService)
-            Dim bolReturn = oMain.LoadFromDB(m_lKeyID)
+            ' On a postback the line is not loaded yet, so it is read here for its parent id.
+            If Page.IsPostBack Then oMMSOutPreItem.LoadFromDB(m_lKeyID)
+            Dim bolReturn = oMain.LoadFromDB(oMMSOutPreItem.OutPreMainID)
             If bolReturn = True Then
-                ' When the MMSOutPreMain loaded with m_lKeyID has PreConfirmFlag 1, the form is
+                ' When the parent MMSOutPreMain of the line has PreConfirmFlag 1, the form is
                 ' locked even if no goods were prepared.
                 If oMain.PreConfirmFlag = 1 Then Call PageLockForm()
 
