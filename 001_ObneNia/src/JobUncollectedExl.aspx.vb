@@ -31,6 +31,8 @@ Public Class JobUncollectedExl
             Response.ContentEncoding = System.Text.Encoding.GetEncoding("GB2312")
             Response.AddHeader("Content-Disposition", "attachment;filename=" & HttpUtility.UrlEncode(lstrExName, System.Text.Encoding.UTF8))
             hssfworkbook.Write(Response.OutputStream)
+            Response.Flush()
+            Response.SuppressContent = True
         Catch ex As Exception
             G_objService.Sys_WriteDebug("ex", ex.Message)
         End Try
@@ -153,8 +155,8 @@ Public Class JobUncollectedExl
 
                     tatsql = "select '',SvcAccount.CurrencyType," & pmTSQL
 
-                    tatsql = tatsql & "SUM(SvcAccount.TotalFeeAmount) from SvcHBill  left join SvcAccount on SvcAccount.HBillID=SvcHBill.HBillID left join MTSection on MTSection.SectionNo =svchbill.OPSessionNo  "
-                    tatsql = tatsql & " left join MTObject on SvcAccount.FeeObjectNo =MTObject.ObjectNo where SvcHBill.MBLCloseFlag=1 and SvcAccount.CreditDebitType=1 and SvcAccount.ConfirmFlag=1 and (SvcAccount.TotalFeeAmount-SvcAccount.OverFeeAmount)>0 and SvcAccount.InnerFeeType<>2 and SvcAccount.AccountType<>3 and (MTObject.ObjTypeIdx  & Power(2,13))=0   and svcaccount.CurrencyType='" & ds.Rows(i)(0).ToString() & "'"
+                    tatsql = tatsql & "SUM(SvcAccount.TotalFeeAmount-SvcAccount.OverFeeAmount) from SvcHBill  left join SvcAccount on SvcAccount.HBillID=SvcHBill.HBillID left join MTSection on MTSection.SectionNo =svchbill.OPSessionNo  "
+                    tatsql = tatsql & " left join MTObject on SvcAccount.FeeObjectNo =MTObject.ObjectNo where SvcHBill.MBLCloseFlag=1 and SvcAccount.CreditDebitType=1 and SvcAccount.ConfirmFlag=1 and SvcAccount.OverFlag<>1  and (SvcAccount.TotalFeeAmount-SvcAccount.OverFeeAmount)>0 and SvcAccount.InnerFeeType<>2 and SvcAccount.AccountType<>3 and (MTObject.ObjTypeIdx  & Power(2,13))=0   and svcaccount.CurrencyType='" & ds.Rows(i)(0).ToString() & "'"
                     tatsql = tatsql & strAttSQL
                     tatsql = tatsql & " group by SvcAccount.CurrencyType"
                     Dim tads As DataTable
@@ -230,8 +232,8 @@ Public Class JobUncollectedExl
         style.VerticalAlignment = VerticalAlignment.CENTER
         Sheet1.AddMergedRegion(New CellRangeAddress(0, 0, 0, 6))
         cell = row.CreateCell(0)
-        row.CreateCell(0).SetCellValue("费用数据明细表")
-        row.CreateCell(0).CellStyle = style
+        cell.SetCellValue("费用数据明细表")
+        cell.CellStyle = style
         Sheet1.SetColumnWidth(0, 4500)
         Sheet1.SetColumnWidth(1, 4500)
         Sheet1.SetColumnWidth(2, 4500)
