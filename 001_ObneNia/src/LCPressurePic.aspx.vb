@@ -93,6 +93,7 @@ Partial Public Class LCPressurePic
 
         oConn_pre = New OleDb.OleDbConnection(theConn_pre)
         oConn_pre.Open()
+        Try
 
         theData_pre = New DataTable
         theSers_pre = New SeriesCollection
@@ -140,7 +141,9 @@ Partial Public Class LCPressurePic
 
         theSers_pre.Add(mySer_pre)
 
-        oConn_pre.Close()
+        Finally
+            oConn_pre.Close()
+        End Try
         Return theSers_pre
     End Function
 
@@ -184,6 +187,7 @@ Partial Public Class LCPressurePic
         strSQL_pre = "Select LCStatus from MTLocation Where WareHouseNo='00028'" + addsql_pre + addsql_pre_date
         oCmd_pre = New System.Data.OleDb.OleDbCommand(strSQL_pre, oConn_pre)
         oReader_pre = oCmd_pre.ExecuteReader
+        Try
         oDR_pre = theDT_pre.NewRow
         ' New DataRow fields are DBNull, so each count is zeroed first for the increment below to
         ' work; a warehouse with no locations returns all zeros.
@@ -200,8 +204,8 @@ Partial Public Class LCPressurePic
         While oReader_pre.Read
             mycolumn_pre = oReader_pre.GetValue(0)
 
-            ' A status outside 0, 1, 3, 4 and 100 keeps the previous row's column, or column 0 for
-            ' the first row, so it is added to that count.
+            ' A status outside 0, 1, 3, 4 and 100 matches no column and is not counted.
+            indexcolumn_pre = -1
             If mycolumn_pre = 0 Then
                 indexcolumn_pre = 0
             ElseIf mycolumn_pre = 1 Then
@@ -213,10 +217,15 @@ Partial Public Class LCPressurePic
             ElseIf mycolumn_pre = 100 Then
                 indexcolumn_pre = 2
             End If
-            oDR_pre(indexcolumn_pre) = oDR_pre(indexcolumn_pre) + 1
+            If indexcolumn_pre >= 0 Then
+                oDR_pre(indexcolumn_pre) = oDR_pre(indexcolumn_pre) + 1
+            End If
         End While
         theDT_pre.Rows.Add(oDR_pre)
-        oReader_pre.Close()
+        Finally
+            oReader_pre.Close()
+            oCmd_pre.Dispose()
+        End Try
         Return theDT_pre
     End Function
     ''' <summary>

@@ -32,6 +32,7 @@ Namespace Global.System.Data.OleDb
     End Class
 
     Public Class OleDbCommand
+        Implements IDisposable
         Private ReadOnly m_oCmd As New SqlCommand()
 
         Public Property Connection As OleDbConnection
@@ -88,6 +89,10 @@ Namespace Global.System.Data.OleDb
         Public Function ExecuteNonQuery() As Integer
             Return SqlCmd().ExecuteNonQuery()
         End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            m_oCmd.Dispose()
+        End Sub
     End Class
 
     Public Class OleDbDataReader
