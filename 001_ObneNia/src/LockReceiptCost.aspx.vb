@@ -39,9 +39,10 @@ Public Class LockReceiptCost
             oWorkBook.Write(Response.OutputStream)
         Catch ex As Exception
             G_objService.Sys_WriteDebug("ex", ex.Message)
+            Response.Write("<script>parent.G_DialogClose();</script>")
         End Try
         oWorkBook = Nothing
-        Response.Write("<script>parent.G_DialogClose();</script>")
+        Response.End()
 
     End Sub
     Public Sub ImPortExcel(strAttSQL As String, ByRef oWork As HSSFWorkbook)
@@ -139,12 +140,12 @@ Public Class LockReceiptCost
                 oCell.CellStyle = oCellStyleText
                 oCell = Nothing
                 oCell = oRow.CreateCell(1)
-                oCell.SetCellValue(oDBData.Rows(i).Item(1).ToString())
+                If Not IsDBNull(oDBData.Rows(i).Item(1)) Then oCell.SetCellValue(Convert.ToDouble(oDBData.Rows(i).Item(1)))
                 oCell.CellStyle = oCellStyle00
 
                 oCell = Nothing
                 oCell = oRow.CreateCell(2)
-                oCell.SetCellValue(oDBData.Rows(i).Item(2).ToString())
+                If Not IsDBNull(oDBData.Rows(i).Item(2)) Then oCell.SetCellValue(Convert.ToDouble(oDBData.Rows(i).Item(2)))
                 oCell.CellStyle = oCellStyle00
             Next
 
