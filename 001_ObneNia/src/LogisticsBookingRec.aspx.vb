@@ -126,6 +126,7 @@ Public Class LogisticsBookingRec
         ' The order's ActShipperNo goes to two controls, this one and ActShipperNo further down,
         ' so both start with the same value.
         mtActShipperNo.Value = oOMSLS.ActShipperNo
+        ViewState("ActShipperNo") = oOMSLS.ActShipperNo
         ctArrCargoType.Value = oOMSLS.ArrCargoType
         mtLodportNo.Value = oOMSLS.LodportNo
         CtTransType.Value = oOMSLS.TransType
@@ -223,8 +224,8 @@ Public Class LogisticsBookingRec
         oOMSLS.ImExType = ctImExType.Value
         oOMSLS.CargoType = ctCargoType.Value
         oOMSLS.AsignType = ctAsignType.Value
-        ' This value is overwritten further down by the ActShipperNo control. An edit made only in
-        ' mtActShipperNo is therefore lost whenever the two controls differ.
+        ' This value is overwritten further down by the ActShipperNo control only when that control
+        ' no longer holds the value last shown.
         oOMSLS.ActShipperNo = mtActShipperNo.Value
         oOMSLS.ArrCargoType = ctArrCargoType.Value
         oOMSLS.LodportNo = mtLodportNo.Value
@@ -275,9 +276,11 @@ Public Class LogisticsBookingRec
         oOMSLS.Consignee = txtConsignee.Value
         oOMSLS.ActShipperAddress = txtActShipperAddress.Value
         oOMSLS.ShipperNo = mtShipperNo.Value
-        ' Assigned after mtActShipperNo, so this control decides the saved ActShipperNo. Swapping
-        ' the two lines would change which control wins.
-        oOMSLS.ActShipperNo = ActShipperNo.Value
+        ' Assigned after mtActShipperNo, so this control decides the saved ActShipperNo when it was
+        ' changed from the value last shown; otherwise the mtActShipperNo value is kept.
+        If CStr(ActShipperNo.Value) <> CStr(ViewState("ActShipperNo")) Then
+            oOMSLS.ActShipperNo = ActShipperNo.Value
+        End If
         oOMSLS.ConsigneeAddress = txtConsigneeAddress.Value
         oOMSLS.ActConsigneeAddress = txtActConsigneeAddress.Value
         oOMSLS.Notifier = mtNotifier.Value
