@@ -106,6 +106,7 @@ Partial Public Class MTContactor
             If oMT.LoadFromDB(sKey) = True Then
                 Call SaveToObj()
                 If oMT.SaveToDB = True Then
+                    Call UpdateMainObject()
                 Else
                     m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage
                 End If
@@ -113,15 +114,16 @@ Partial Public Class MTContactor
                 m_strErrorMsg = "Save Data But Load Error!" & oMT.ErrorMessage & "Key=" & Convert.ToString(sKey)
             End If
         Else
-            If oMT.ContactNo.Length() = 0 Then
-                oMT.ContactNo = G_objService.SB_GetNextIndex("MTContact", "ContactNo", "", "0001")
-            End If
             Object_No = G_objService.SB_MyTrim(Request("ObjNo"))
             lInnerContactType = CInt(G_objService.SB_MyVal(Request("InnerContactType")))
             oMT.InnerContactType = lInnerContactType
             oMT.ObjectNo = Object_No
             Call SaveToObj()
+            If oMT.ContactNo.Length() = 0 Then
+                oMT.ContactNo = G_objService.SB_GetNextIndex("MTContact", "ContactNo", "", "0001")
+            End If
             If oMT.SaveToDB = True Then
+                Call UpdateMainObject()
                 Call PageAfterSaveInit(oMT.ContactNo, "&MTType=" & lMaintainType.ToString(), 1)
             Else
                 m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage
@@ -208,8 +210,11 @@ Partial Public Class MTContactor
         oMT.BusinessType = ctBusinessType.Value
         oMT.RoleType = ctRoleType.Value
         oMT.InnerEmployeeNo = mtInnerEmployeeNo.Value
+    End Sub
+
+    Private Sub UpdateMainObject()
         If oMT.ContactType = 1 Then
-            Dim sKey As String = G_objService.SB_MyTrim(Request("MainKey"))
+            Dim sKey As String = oMT.ContactNo
 
             G_objService.DB_ExecUpdateSQL("Update MTObject set LinkMan1='" & Replace(txtContactNameC.Value, "'", "''") & "',Tel1='" & Replace(txtWorkTel1.Value, "'", "''") _
                                          & "',Fax1='" & Replace(txtFaxCode1.Value, "'", "''") & "',EMail1='" & Replace(txtEMail.Value, "'", "''") & "' From MTObject,MTContact where MTObject.ObjectNo=MTContact.ObjectNo And MTContact.ContactNo='" & Replace(sKey, "'", "''") & "'", False)
