@@ -110,7 +110,7 @@ Partial Public Class MTDriveRec
             If oMT.SaveToDB Then
                 ' Only a successful insert reaches this, passing the new DriverNo and the maintain
                 ' type on to the follow-up page setup.
-                PageAfterSaveInit(oMT.DriverNo, "&MTType=" & lMaintainType.ToString, 1)
+                PageAfterSaveInit(oMT.DriverNo, "&MTType=" & CInt(lMaintainType).ToString, 1)
             Else
                 m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage
             End If
