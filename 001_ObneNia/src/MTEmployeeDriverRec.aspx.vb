@@ -111,6 +111,7 @@ Public Class MTEmployeeDriverRec
         mtClassNo.Value = oMT.ClassNo
         txtIDCode.Value = oMT.IDCode
         mtMTCustomerNo.Value = oMT.MTCustomerNo
+        txtStandarCode.Value = oMT.StandarCode
         mtDepartmentNo.Value = oMT.DepartmentNo
     End Sub
 
