@@ -76,15 +76,17 @@ Partial Public Class MTFeeGroup
             ' The new number comes from SB_GetNextIndex, keyed by the two field names the service
             ' returns for FormFeeGroup (indexes 0 and 1), with "000001" passed as the last
             ' argument.
-            oMT.FeeGroupNo = G_objService.SB_GetNextIndex(G_objService.MT_GetMaintainFieldName(CalvoBex.SysConst.MaintainTypeConstants.FormFeeGroup, 0), G_objService.MT_GetMaintainFieldName(CalvoBex.SysConst.MaintainTypeConstants.FormFeeGroup, 1), "", CStr("000001"))
             oMT.CustomerNo = G_objService.SB_MyTrim(Request("CustomerNo"))
+            SaveToObj()
+            If G_objService.SB_MyTrim(txtMainNo.Value).Length = 0 Then
+                oMT.FeeGroupNo = G_objService.SB_GetNextIndex(G_objService.MT_GetMaintainFieldName(CalvoBex.SysConst.MaintainTypeConstants.FormFeeGroup, 0), G_objService.MT_GetMaintainFieldName(CalvoBex.SysConst.MaintainTypeConstants.FormFeeGroup, 1), "", CStr("000001"))
+            End If
             ' Department and maker come from login parameters 100 and 101, the making date is the
             ' server time, and the group starts as valid (1).
             oMT.DepartmentNo = G_objService.LG_GetParaStr(100)
             oMT.MakingPersonNo = G_objService.LG_GetParaStr(101)
             oMT.MakingDate = Now()
             oMT.ValidFlag = 1
-            SaveToObj()
 
 
             If oMT.SaveToDB Then
