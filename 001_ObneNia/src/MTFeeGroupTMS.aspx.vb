@@ -69,13 +69,15 @@ Public Class MTFeeGroupTMS
                 m_strErrorMsg = "Save Data But Load Error!" & oMT.ErrorMessage & "Key=" & System.Convert.ToString(strmainkey)
             End If
         Else
-            oMT.FeeGroupNo = G_objService.SB_GetNextIndex(G_objService.MT_GetMaintainFieldName(SysConst.MaintainTypeConstants.MTFeeGroupType, SysConst.MaintainTypeFieldConstants.MaintainFieldID), G_objService.MT_GetMaintainFieldName(SysConst.MaintainTypeConstants.MTFeeGroupType, SysConst.MaintainTypeFieldConstants.MaintainFieldName), "", "000001")
             oMT.CustomerNo = G_objService.SB_MyTrim(Request.Item("CustomerNo"))
+            '=== 更新数据
+            SaveToObj()
+            If G_objService.SB_MyTrim(txtMainNo.Value).Length = 0 Then
+                oMT.FeeGroupNo = G_objService.SB_GetNextIndex(G_objService.MT_GetMaintainFieldName(SysConst.MaintainTypeConstants.MTFeeGroupType, SysConst.MaintainTypeFieldConstants.MaintainFieldID), G_objService.MT_GetMaintainFieldName(SysConst.MaintainTypeConstants.MTFeeGroupType, SysConst.MaintainTypeFieldConstants.MaintainFieldName), "", "000001")
+            End If
             oMT.MakingPersonNo = G_objService.LG_GetParaStr(101)
             oMT.MakingDate = Now
             oMT.ValidFlag = SysConst.YNTypeConstants.ValidateRecord
-            '=== 更新数据
-            SaveToObj()
             blnReturn = oMT.SaveToDB()
             If blnReturn Then
                 Call PageAfterSaveInit(oMT.FeeGroupNo, "&MTType=" & SysConst.MaintainTypeConstants.MTFeeGroupType, 1)
