@@ -29,10 +29,11 @@ Partial Public Class MTMaterialRec
         If Me.IsPostBack = False Then
             If strKey.Length > 0 Then
                 ' The package is loaded by the WMSPackageID the goods record holds. ShowFrObj runs
-                ' only when both loads succeed. When only the package load fails, the controls
-                ' stay unfilled and m_strErrorMsg is not set.
+                ' when the goods load succeeds and the record has no package or its package loads.
+                ' When only the package load fails, the controls stay unfilled and m_strErrorMsg is
+                ' not set.
                 If oMTMaterial.LoadFromDB(strKey) Then
-                    If oWMSMTPackage.LoadFromDB(oMTMaterial.WMSPackageID) Then
+                    If oMTMaterial.WMSPackageID <= 0 OrElse oWMSMTPackage.LoadFromDB(oMTMaterial.WMSPackageID) Then
                         ShowFrObj()
                     End If
                 Else
@@ -93,14 +94,15 @@ Partial Public Class MTMaterialRec
         If strKey.Length > 0 Then '保存已存在的商品记录
             If oMTMaterial.LoadFromDB(strKey) Then
                 oWMSMTPackage.WMSPackageID = oMTMaterial.WMSPackageID
-                If oWMSMTPackage.LoadFromDB(oMTMaterial.WMSPackageID) Then
-                    ' When the package load fails, SaveToObj is skipped, yet both SaveToDB calls
-                    ' below still run on the reloaded objects.
+                If oMTMaterial.WMSPackageID <= 0 OrElse oWMSMTPackage.LoadFromDB(oMTMaterial.WMSPackageID) Then
+                    ' When a package id is set and its load fails, SaveToObj is skipped, yet both
+                    ' SaveToDB calls below still run on the reloaded objects.
                     SaveToObj()
                 End If
-                ' The non-short-circuit And makes both saves run even when the first one fails.
-                ' The error text reports only oMTMaterial's state.
-                If oMTMaterial.SaveToDB() And oWMSMTPackage.SaveToDB() Then  ' 保存如果成功，改变页面ObjectStatus
+                ' The non-short-circuit And makes both saves run even when the first one fails; a
+                ' record without a package saves no package. The error text reports only
+                ' oMTMaterial's state.
+                If oMTMaterial.SaveToDB() And (oMTMaterial.WMSPackageID <= 0 OrElse oWMSMTPackage.SaveToDB()) Then  ' 保存如果成功，改变页面ObjectStatus
                     Me.ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.SysObj_Modified
                 Else
                     m_strErrorMsg = "objStatus=" & Convert.ToString(oMTMaterial.ObjStatus) & "Save Data Error!" & oMTMaterial.ErrorMessage
@@ -308,9 +310,9 @@ Partial Public Class MTMaterialRec
         oWMSMTPackage.UnitPrice = nmUnitPrice.Value
         oWMSMTPackage.VOLCount = nmVOLCount.Value
         oWMSMTPackage.NetWTCount = nmNetWTCount.Value
-        ' This second assignment wins, so the package UnitPrice always ends equal to the goods
-        ' record's UnitPrice taken from nmUnitPrice.
-        oWMSMTPackage.UnitPrice = oMTMaterial.UnitPrice
+        ' This second assignment wins, so the package UnitPrice always ends equal to the value
+        ' in nmUnitPrice1, the control ShowFrObj fills from the package.
+        oWMSMTPackage.UnitPrice = nmUnitPrice1.Value
         oMTMaterial.CargoDesc = txtCargoDesc.Value
 
     End Sub
