@@ -49,6 +49,7 @@ Partial Public Class MTObjectRec
     End Sub
 
     Protected Overrides Sub OnInit(ByVal e As EventArgs)
+        MyBase.OnInit(e)
     End Sub
 
     ''' <summary>
