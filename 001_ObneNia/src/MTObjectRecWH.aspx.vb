@@ -58,6 +58,7 @@ Partial Public Class MTObjectRecWH
     End Sub
 
     Protected Overrides Sub OnInit(e As System.EventArgs)
+        MyBase.OnInit(e)
     End Sub
 
     ''' <summary>
@@ -102,8 +103,12 @@ Partial Public Class MTObjectRecWH
                     ' again also reapplies the form values to oMT, which has no effect.
                     If (oObj.LoadFromDB(objhumidityid) = True) Then
                         SaveToObj()
+                        If oObj.SaveToDB() = False Then
+                            m_strErrorMsg = "Save Data Error!"
+                        End If
+                    Else
+                        m_strErrorMsg = "Save Data But Load Error!" & "Key=" & Convert.ToString(objhumidityid)
                     End If
-                    oObj.SaveToDB()
 
                 End If
 
