@@ -102,6 +102,7 @@ Public Class MTPalletRec
         If strKey.Length > 0 Then
             blnRet = oMTPallet.LoadFromDB(strKey)
             If blnRet Then
+                PrvCheck()
                 SaveToObj()
                 blnRet = oMTPallet.SaveToDB
                 If blnRet Then
