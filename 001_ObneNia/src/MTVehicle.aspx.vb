@@ -168,8 +168,8 @@ Public Class MTVehicle
     Private Sub SaveToObj()
         oMT.VehicleNo = txtVehicleNo.Value
         oMT.ValidFlag = ctValidFlag.Value
-        oMT.VehicleNameC = txtRemberCode.Value
-        oMT.VehicleNameE = txtRemberCode.Value
+        oMT.VehicleNameC = txtVehicleNameC.Value
+        oMT.VehicleNameE = txtVehicleNameE.Value
         oMT.RemberCode = txtRemberCode.Value
         oMT.Note = txtNote.Value
         oMT.DepartmentNo = mtDeptartmentNo.Value
