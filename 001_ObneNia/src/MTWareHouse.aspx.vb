@@ -106,7 +106,7 @@ Public Class MTWareHouse
             If oMT.SaveToDB = True Then
                 ' The generated number and the MTType value are handed to PageAfterSaveInit only
                 ' after a successful save.
-                PageAfterSaveInit(oMT.WareHouseNo, "&MTType=" & lMaintainType.ToString(), 1)
+                PageAfterSaveInit(oMT.WareHouseNo, "&MTType=" & CInt(lMaintainType).ToString(), 1)
             Else
                 m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage
             End If
@@ -121,7 +121,7 @@ Public Class MTWareHouse
         txtWareHouseNameE.Value = oMT.WareHouseNameE
         txtRemberCode.Value = oMT.RemberCode
         ctValidFlag.Value = oMT.ValidFlag
-
+        mtFatherNo.Value = oMT.FatherNo
         txtStandarCode.Value = oMT.StandarCode
         mtMakingPersonNo.Value = oMT.MakingPersonNo
         dtMakingDate.Value = oMT.MakingDate
