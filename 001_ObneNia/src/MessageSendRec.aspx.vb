@@ -46,12 +46,16 @@ Public Class MessageSendRec
                 oMsgMessage.ValidToDate = DateAdd(DateInterval.Day, 7, Now())
                 ShowFrObj()
             End If
+        ElseIf (m_lKeyID > 0) Then
+            If (Not oMsgMessage.LoadFromDB(m_lKeyID)) Then
+                m_strErrorMsg = "Load Data Error!" & oMsgMessage.ErrorMessage
+            End If
         End If
 
         CtlListView1.DoNewUpdate = 257
         CtlListView2.DoNewUpdate = 257
-        ' The filter is built from oMsgMessage as it stands here, and the object is loaded only on
-        ' the first request.
+        ' The filter is built from oMsgMessage as it stands here, and the object is loaded for an
+        ' existing key on every request.
         CtlListView1.AttSQL = " And MsgMessage.MessageID=" & oMsgMessage.MessageID.ToString
         CtlListView2.IsMultiGrid = True
         ' The Remove and Add buttons appear only for a message that has been saved and still has
@@ -105,6 +109,7 @@ Public Class MessageSendRec
             If (oMsgMessage.SaveToDB()) Then
                 ' Marks the page object as updated, so later postbacks treat it as already stored.
                 ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.cstObjStatus_Updated
+                If (bSend) Then PageLockForm()
             Else
                 m_strErrorMsg = "objStatus=" & Convert.ToString(oMsgMessage.ObjStatus) & "Save Data Error!" & oMsgMessage.ErrorMessage
             End If
