@@ -87,7 +87,7 @@ Public Class OMSBokingRec
             ' page carrying any query and lMainKey = 12 opens the same path with only ?OldKey=12.
             ' Because the script is written with Response.Write during the click event, it is
             ' emitted ahead of the rendered page.
-            Response.Write("<script>window.open('" & Me.Request.Url.GetLeftPart(UriPartial.Path).ToString & "?OldKey=" & lMainKey & "',"","");</script>")
+            Response.Write("<script>window.open('" & System.Web.HttpUtility.JavaScriptStringEncode(Me.Request.Url.GetLeftPart(UriPartial.Path).ToString) & "?OldKey=" & lMainKey & "',"","");</script>")
         Else
             Response.Write("<script>alert('主键值不存在!');</script>")
         End If
@@ -176,6 +176,7 @@ Public Class OMSBokingRec
     Private Sub SaveToObj()
         oOMSLS.ShiprevotionNo = txtShiprevotionNo.Value
         oOMSLS.LSOrderCode = txtLSOrderCode.Value
+        oOMSLS.POSONo = txtPOSONo.Value
         oOMSLS.MakingPersonNo = mtMakingPersonNo.Value
         oOMSLS.MakingDate = dtMakingDate.Value
         oOMSLS.OPDep1No = mtOPDep1No.Value
