@@ -182,9 +182,9 @@ Public Class ReceivablesExl
             Dim suojignhji As Integer = 0
 
             For num = 0 To SumTable.Rows.Count - 1
-                If num > 0 Then
+                If num > 0 OrElse SumTable.Rows.Count = 1 Then
                     If num = SumTable.Rows.Count - 1 Then
-                        If SumTable.Rows(num)("CurrencyType").ToString <> SumTable.Rows(num - 1)("CurrencyType").ToString Then
+                        If num > 0 AndAlso SumTable.Rows(num)("CurrencyType").ToString <> SumTable.Rows(num - 1)("CurrencyType").ToString Then
 
                             oRow = oSheet1.CreateRow(num + 2 + suojignhji)  '汇总行，行号要在循环内，否则生成不了
                             oRow.Height = 800
@@ -420,9 +420,9 @@ Public Class ReceivablesExl
             Dim suojignhji As Integer = 0
 
             For num = 0 To SumTable.Rows.Count - 1
-                If num > 0 Then
+                If num > 0 OrElse SumTable.Rows.Count = 1 Then
                     If num = SumTable.Rows.Count - 1 Then
-                        If SumTable.Rows(num)("CurrencyType").ToString <> SumTable.Rows(num - 1)("CurrencyType").ToString Then
+                        If num > 0 AndAlso SumTable.Rows(num)("CurrencyType").ToString <> SumTable.Rows(num - 1)("CurrencyType").ToString Then
 
                             oRow = oSheet1.CreateRow(num + 2 + suojignhji)  '汇总行，行号要在循环内，否则生成不了
                             oRow.Height = 800
@@ -541,8 +541,8 @@ Public Class ReceivablesExl
 
         oCell = oRow.CreateCell(0)
 
-        oRow.CreateCell(0).SetCellValue("费用数据明细表")
-        oRow.CreateCell(0).CellStyle = oCellC
+        oCell.SetCellValue("费用数据明细表")
+        oCell.CellStyle = oCellC
 
         oSheet.SetColumnWidth(0, 4500)
         oSheet.SetColumnWidth(1, 4500)
