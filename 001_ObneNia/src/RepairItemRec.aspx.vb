@@ -99,10 +99,11 @@ Public Class MTRepairItemRec
             End If
         Else        '新加来的
             SaveToObj()
+            oRepairItem.DepartmentNo = G_objService.LG_GetParaStr(100)
             If oRepairItem.SaveToDB() Then
                 ' Only a new record reaches PageAfterSaveInit, with its generated number and
-                ' "&MTType=" plus lMaintainType as text.
-                PageAfterSaveInit(oRepairItem.RepairItemNo, "&MTType=" & lMaintainType.ToString(), 1)
+                ' "&MTType=" plus lMaintainType as a number.
+                PageAfterSaveInit(oRepairItem.RepairItemNo, "&MTType=" & CInt(lMaintainType).ToString(), 1)
             Else
                 m_strErrorMsg = "Save Data Error!" & oRepairItem.ErrorMessage
             End If
