@@ -86,7 +86,7 @@ Partial Public Class SVCAddinvoiceChoice
             If bOK = False Then
                 jToken = objRst.Item(SubMakeInKeyWord("message"))
                 If Not jToken Is Nothing Then
-                    ErrorMessage = G_objService.DB_MyDate(jToken.ToString)
+                    ErrorMessage = jToken.ToString
                     Return False
                 End If
                 ' Used when the reply reports failure but carries no message key.
