@@ -51,9 +51,9 @@ Partial Public Class ScanInMainCombine
             Call ShowFrObj()
 
             Dim strSQL As String
-            strSQL = "Select distinct InMainID as  InMainID,oInMain.Fun_MTMaterialType(MTMaterial.SubLevel)  as MaterialType ,WMSItCNo.MaterialNameC as InItemCargoNo,InItemCodeNo,InItemStyleNo,sum(InItemQty) as InItemQty,oInMain.Fun_WMSHandleTotalInItemDtl(WMSInItem.InMainID,InItemCargoNo,InItemCodeNo,InItemStyleNo) as InItemDtlQty from WMSInItem,MTMaterial,MTMaterial As WMSItCNo "
+            strSQL = "Select distinct InMainID as  InMainID,dbo.Fun_MTMaterialType(MTMaterial.SubLevel)  as MaterialType ,WMSItCNo.MaterialNameC as InItemCargoNo,InItemCodeNo,InItemStyleNo,sum(InItemQty) as InItemQty,dbo.Fun_WMSHandleTotalInItemDtl(WMSInItem.InMainID,InItemCargoNo,InItemCodeNo,InItemStyleNo) as InItemDtlQty from WMSInItem,MTMaterial,MTMaterial As WMSItCNo "
             strSQL = strSQL & " where WMSInItem.InItemCargoNo=MTMaterial.MaterialNo And WMSInItem.InItemCargoNo *= WMSItCNo.MaterialNo and InMainID=" & oInMain.InMainID & "  "
-            strSQL = strSQL & " group by InMainID,oInMain.Fun_MTMaterialType(MTMaterial.SubLevel),InItemCargoNo,InItemStyleNo,InItemCodeNo,WMSItCNo.MaterialNameC   "
+            strSQL = strSQL & " group by InMainID,dbo.Fun_MTMaterialType(MTMaterial.SubLevel),InItemCargoNo,InItemStyleNo,InItemCodeNo,WMSItCNo.MaterialNameC   "
 
             Dim oMyData As New DataTable
             Dim ors As ADODB.Recordset
@@ -90,6 +90,7 @@ Partial Public Class ScanInMainCombine
 
                 ors.MoveNext()
             Loop
+            ors.Close()
 
             Me.Ctllistview1.SetData(oMyData)
         Else
