@@ -50,7 +50,9 @@ Partial Public Class ScanMessageReplyRec
 
             If oMsgMessage.LoadFromDB(lMessageID) = True Then
                 '赋值
-                txtSubstract.Value = "Re:" & oMsgMessage.Substract
+                If Not IsPostBack Then
+                    txtSubstract.Value = "Re:" & oMsgMessage.Substract
+                End If
                 strToPersonNos = oMsgMessage.MakingPersonNo
                 lOBLID = oMsgMessage.MainID
             Else
