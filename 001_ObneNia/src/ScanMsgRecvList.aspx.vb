@@ -27,7 +27,7 @@ Partial Public Class ScanMsgRecvList
         Else
         End If
 
-        strRecordURL = "" & strURLBase & "/WMSHandle/ScanMsgRecvRec.aspx?ToPersonID=@COL(0)@&MessageID=@COL(1)@&UID=" & strUID & ""
+        strRecordURL = "" & strURLBase & "/WMSHandle/ScanMsgRecvRec.aspx?ToPersonID=@COL(0)@&MessageID=@COL(1)@&UID=" & HttpUtility.UrlEncode(strUID).Replace("'", "%27") & ""
         strImageAction = "javascript:CargoWebAgent.AndroidShowPage(53,""" & strRecordURL & ""","""")"
         Ctllistview1.ImageColAdd(2, "../SysBase/Images/WareHouse/yuedu.png", strImageAction, "添加条形码", "", "_blank")
 
