@@ -47,7 +47,11 @@ Public Class ScanViewPhoto
         sqlAdapter = New OleDb.OleDbDataAdapter
         sqlAdapter.SelectCommand = sqlCommand
         Dim dataS As DataSet = New DataSet
-        sqlAdapter.Fill(dataS, "PicPath")
+        Try
+            sqlAdapter.Fill(dataS, "PicPath")
+        Finally
+            oConnection.Dispose()
+        End Try
         DataList1.DataSource = dataS
         DataList1.DataBind()
 
