@@ -40,8 +40,8 @@ Public Class SearchLCByKeyWord
         lFromType = G_objService.SB_MyVal(Request("FromType"))
         strKeyWords = G_objService.SB_MyTrim(Request("CargoNo"))
         If lFromType = 10 Then
-            SetDataByCargo(strKeyWords)
             txtKeyWords.Text = strKeyWords
+            SetDataByCargo(strKeyWords)
             DataList1.Visible = True
             DataList2.Visible = False
         Else
@@ -81,9 +81,8 @@ Public Class SearchLCByKeyWord
         Dim objRight As System.Data.OleDb.OleDbCommand
         Dim strSQL As String = ""
         strSQL = "Select MTWareHouse.WareHouseNo,MTWareHouse.WareHouseNameC,WMSInItem.InItemCargoName,sum(WMSPalletDtl.PalletInCount-WMSPalletDtl.OutPcsQty) as PcsQty,"
-        ' PalletCount counts pallet detail rows, so a pallet holding two lines of the cargo counts
-        ' twice; the customer search counts distinct pallets instead.
-        strSQL = strSQL & "sum(WMSPalletDtl.PackageQty-WMSPalletDtl.OutPkgQty) as PkgQty,count(WMSPalletDtl.PalletDtlID) as PalletCount "
+        ' PalletCount counts distinct pallets, as the customer search does.
+        strSQL = strSQL & "sum(WMSPalletDtl.PackageQty-WMSPalletDtl.OutPkgQty) as PkgQty,count(DISTINCT WMSPallet.PalletID) as PalletCount "
         strSQL = strSQL & "from WMSInItem,WMSPalletDtl,WMSPallet,MTLocation,MTWareHouse where WMSInItem.InItemID=WMSPalletDtl.InItemID "
         strSQL = strSQL & "and WMSPalletDtl.PalletID=WMSPallet.PalletID and WMSPallet.PalletID=MTLocation.PalletID and MTLocation.FatherNo=MTWareHouse.WareHouseNo "
         strSQL = strSQL & "and (WMSInItem.InItemQty-WMSInItem.InItemOutQty)>0 and (WMSPalletDtl.PalletInCount-WMSPalletDtl.OutPcsQty)>0 and "
@@ -91,7 +90,7 @@ Public Class SearchLCByKeyWord
         strSQL = strSQL & "WMSInItem.InItemCargoNo='" & Replace(strKey, "'", "''") & "' "
         strSQL = strSQL & "group by MTWareHouse.WareHouseNo,MTWareHouse.WareHouseNameC,WMSInItem.InItemCargoName"
 
-        ' On the FromType 10 path this runs before Page_Load copies CargoNo into the textbox.
+        ' On the FromType 10 path Page_Load has already copied CargoNo into the textbox.
         strKeyWords = txtKeyWords.Text
         Dim mRs As ADODB.Recordset
         ' The recordset only counts rows into xuhao; the same query runs again below to fill the
@@ -123,7 +122,11 @@ Public Class SearchLCByKeyWord
         ResDtlAdapter.SelectCommand = objRight
         Dim ResDtlDs As New DataSet
         ' The DataList binds to the DataSet's first table, here named PicPath.
-        ResDtlAdapter.Fill(ResDtlDs, "PicPath")
+        Try
+            ResDtlAdapter.Fill(ResDtlDs, "PicPath")
+        Finally
+            myConnection.Close()
+        End Try
         DataList1.DataSource = ResDtlDs
         DataList1.DataBind()
     End Sub
@@ -167,7 +170,11 @@ Public Class SearchLCByKeyWord
         Dim ResDtlAdapter As New System.Data.OleDb.OleDbDataAdapter
         ResDtlAdapter.SelectCommand = objRight
         Dim ResDtlDs As New DataSet
-        ResDtlAdapter.Fill(ResDtlDs, "PicPath")
+        Try
+            ResDtlAdapter.Fill(ResDtlDs, "PicPath")
+        Finally
+            myConnection.Close()
+        End Try
         DataList2.DataSource = ResDtlDs
         DataList2.DataBind()
     End Sub
@@ -198,7 +205,11 @@ Public Class SearchLCByKeyWord
         Dim ResDtlAdapter As New System.Data.OleDb.OleDbDataAdapter
         ResDtlAdapter.SelectCommand = objRight
         Dim ResDtlDs As New DataSet
-        ResDtlAdapter.Fill(ResDtlDs, "PicPath")
+        Try
+            ResDtlAdapter.Fill(ResDtlDs, "PicPath")
+        Finally
+            myConnection.Close()
+        End Try
         DataList3.DataSource = ResDtlDs
         DataList3.DataBind()
     End Sub
