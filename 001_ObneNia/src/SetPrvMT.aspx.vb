@@ -89,7 +89,8 @@ Partial Public Class SetPrvMT
         ' An index below 1 is reported in a caption message and returns Nothing, because the
         ' result has not yet been assigned.
         If lFormIdx < 1 Then
-            MsgBox(G_objService.DB_GetFieldCaption(50262906) & lFormIdx)
+            ClientScript.RegisterStartupScript(Me.GetType(), "FormPrvShowIdx", "alert(" & _
+                System.Web.HttpUtility.JavaScriptStringEncode(G_objService.DB_GetFieldCaption(50262906) & lFormIdx, True) & ");", True)
             Exit Function
         End If
 
@@ -107,7 +108,8 @@ Partial Public Class SetPrvMT
         Else
             ' An unknown form index is reported in a message, and the empty string set above is
             ' returned.
-            MsgBox(G_objService.DB_GetFieldCaption(50262907) & lFormIdx)
+            ClientScript.RegisterStartupScript(Me.GetType(), "FormPrvShowList", "alert(" & _
+                System.Web.HttpUtility.JavaScriptStringEncode(G_objService.DB_GetFieldCaption(50262907) & lFormIdx, True) & ");", True)
         End If
 
     End Function
