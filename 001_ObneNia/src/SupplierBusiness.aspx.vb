@@ -97,39 +97,38 @@ Public Class SupplierBusiness
                 Dim SumPackQty(13) As Decimal
 
                 For i = 0 To dt.Rows.Count - 1
-                    SumPackQty(0) = SumPackQty(0) + dt.Rows(i)(2)
-                    SumPackQty(1) = SumPackQty(1) + dt.Rows(i)(3)
-                    SumPackQty(2) = SumPackQty(2) + dt.Rows(i)(4)
-                    SumPackQty(3) = SumPackQty(3) + dt.Rows(i)(5)
-                    SumPackQty(4) = SumPackQty(4) + dt.Rows(i)(6)
-                    SumPackQty(5) = SumPackQty(5) + dt.Rows(i)(7)
-                    SumPackQty(6) = SumPackQty(6) + dt.Rows(i)(8)
-                    SumPackQty(7) = SumPackQty(7) + dt.Rows(i)(9)
-                    SumPackQty(8) = SumPackQty(8) + dt.Rows(i)(10)
-                    SumPackQty(9) = SumPackQty(9) + dt.Rows(i)(11)
-                    SumPackQty(10) = SumPackQty(10) + dt.Rows(i)(12)
-                    SumPackQty(11) = SumPackQty(11) + dt.Rows(i)(13)
-                    SumPackQty(12) = SumPackQty(12) + dt.Rows(i)(14)
-                    SumPackQty(13) = SumPackQty(13) + dt.Rows(i)(15)
+                    SumPackQty(0) = SumPackQty(0) + dt.Rows(i)(1)
+                    SumPackQty(1) = SumPackQty(1) + dt.Rows(i)(2)
+                    SumPackQty(2) = SumPackQty(2) + dt.Rows(i)(3)
+                    SumPackQty(3) = SumPackQty(3) + dt.Rows(i)(4)
+                    SumPackQty(4) = SumPackQty(4) + dt.Rows(i)(5)
+                    SumPackQty(5) = SumPackQty(5) + dt.Rows(i)(6)
+                    SumPackQty(6) = SumPackQty(6) + dt.Rows(i)(7)
+                    SumPackQty(7) = SumPackQty(7) + dt.Rows(i)(8)
+                    SumPackQty(8) = SumPackQty(8) + dt.Rows(i)(9)
+                    SumPackQty(9) = SumPackQty(9) + dt.Rows(i)(10)
+                    SumPackQty(10) = SumPackQty(10) + dt.Rows(i)(11)
+                    SumPackQty(11) = SumPackQty(11) + dt.Rows(i)(12)
+                    SumPackQty(12) = SumPackQty(12) + dt.Rows(i)(13)
+                    SumPackQty(13) = SumPackQty(13) + dt.Rows(i)(14)
                 Next
 
                 dr = dt.NewRow
                 dr(0) = "合计"
-                dr(1) = "："
-                dr(2) = SumPackQty(0)
-                dr(3) = SumPackQty(1)
-                dr(4) = SumPackQty(2)
-                dr(5) = SumPackQty(3)
-                dr(6) = SumPackQty(4)
-                dr(7) = SumPackQty(5)
-                dr(8) = SumPackQty(6)
-                dr(9) = SumPackQty(7)
-                dr(10) = SumPackQty(8)
-                dr(11) = SumPackQty(9)
-                dr(12) = SumPackQty(10)
-                dr(13) = SumPackQty(11)
-                dr(14) = SumPackQty(12)
-                dr(15) = SumPackQty(13)
+                dr(1) = SumPackQty(0)
+                dr(2) = SumPackQty(1)
+                dr(3) = SumPackQty(2)
+                dr(4) = SumPackQty(3)
+                dr(5) = SumPackQty(4)
+                dr(6) = SumPackQty(5)
+                dr(7) = SumPackQty(6)
+                dr(8) = SumPackQty(7)
+                dr(9) = SumPackQty(8)
+                dr(10) = SumPackQty(9)
+                dr(11) = SumPackQty(10)
+                dr(12) = SumPackQty(11)
+                dr(13) = SumPackQty(12)
+                dr(14) = SumPackQty(13)
                 dt.Rows.Add(dr)
 
                 CtlListViewMy1.SetData(dt, False)
@@ -284,8 +283,8 @@ Public Class TMSFeeFinanceProfit
                     SumPackQty(3) = SumPackQty(3) + dt.Rows(i)(9)
                     SumPackQty(4) = SumPackQty(4) + dt.Rows(i)(10)
                     SumPackQty(5) = SumPackQty(5) + dt.Rows(i)(11)
-                    SumPackQty(6) = SumPackQty(6) + dt.Rows(i)(12)
                 Next
+                SumPackQty(6) = If(SumPackQty(3) = 0D, 0D, Math.Round(SumPackQty(5) / SumPackQty(3), 4))
 
                 dr = dt.NewRow
                 dr(0) = "合计："
