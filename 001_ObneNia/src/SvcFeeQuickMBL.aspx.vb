@@ -39,8 +39,11 @@ Public Class SvcFeeQuickMBL
         Dim strErr As String
         strErr = ""
         ' Fills oList before anything else. The note text and SaveFeeToDB both depend on it. Any
-        ' error text comes back in strErr, which is not checked here.
+        ' error text comes back in strErr and is kept as the page error message.
         Call oShared.OrderBillCostShared(lOrderBillID, oList, strErr)
+        If strErr <> "" Then
+            m_strErrorMsg = strErr
+        End If
 
         Dim sNote As String = ""
         ' Builds one line per house bill. Weight is rounded to 2 places, and volume and CW to 3.
@@ -124,6 +127,7 @@ Public Class SvcFeeQuickMBL
                 Call PageLockForm()
             End If
         End If
+        rs.Close()
 
     End Sub
 
@@ -236,6 +240,8 @@ Public Class SvcFeeQuickMBL
                 If objFee.Obj_Acc.ObjStatus <> SysConst.SysObjStatusConstants.STS_NEW Then
                     If objFee.SaveToDB = True Then
 
+                    Else
+                        m_strErrorMsg = objFee.ErrorMessage
                     End If
                 Else
                     ' New records are written only with a non-zero amount and both a fee object
