@@ -54,7 +54,11 @@ Public Class SvcIPDFPicView
         da = New OleDb.OleDbDataAdapter()
         da.SelectCommand = cmd
         Dim ds As New DataSet()
-        da.Fill(ds, "PicPath")
+        Try
+            da.Fill(ds, "PicPath")
+        Finally
+            conn.Dispose()
+        End Try
         DataList1.DataSource = ds
         DataList1.DataBind()
     End Sub
