@@ -34,6 +34,7 @@ Public Class SvcImportCustomDocEXl
             G_objService.Sys_WriteDebug("ex", ex.Message)
         End Try
         oWork = Nothing
+        Response.End()
     End Sub
 
 
