@@ -85,7 +85,7 @@ Public Class SvcInMainLstPicView
         ' Keeps only the rows whose PicFileName ends with one of the listed image extensions.
         Dim strsql As String = "Select * from SvcOrderPic where  " & strWhere & _
                        "   and (PicFileName like '%.gif' or PicFileName like '%.bmp' or PicFileName like '%.jpeg' or PicFileName like '%.psd'or PicFileName like '%.jpg' or PicFileName like '%.png')"
-        Dim myconn As New OleDbConnection(G_objService.Sys_ConnString(0))
+        Using myconn As New OleDbConnection(G_objService.Sys_ConnString(0))
         Try
             myconn.Open()
         Catch ex As Exception
@@ -109,6 +109,7 @@ Public Class SvcInMainLstPicView
         myda.Fill(MyDs, "PicFromType")
         DataList1.DataSource = MyDs
         DataList1.DataBind()
+        End Using
 
     End Sub
 
