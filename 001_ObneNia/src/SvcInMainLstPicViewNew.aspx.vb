@@ -55,14 +55,20 @@ Public Class SvcInMainLstPicViewNew
         cmd.CommandType = CommandType.Text
         cmd.CommandText = strQuery
         If sCriteriaList <> "" Then
-            cmd.Parameters.AddWithValue("@MainKey", If(strMainKey, ""))
+            Dim strKeyValue As String = CStr(Choose(lPicType, strCRMBaseNo, strQuotedPriceCode, strCRMAgreementNo, strVisitcode))
+            If strKeyValue = "" Then strKeyValue = strMainKey
+            cmd.Parameters.AddWithValue("@MainKey", If(strKeyValue, ""))
         End If
         Dim myAdapters As New OleDbDataAdapter
         myAdapters.SelectCommand = cmd
 
         Dim myData As New DataSet
-        myAdapters.Fill(myData, "PicPath")
-        myAdapters.Fill(myData, "PicFromType")
+        Try
+            myAdapters.Fill(myData, "PicPath")
+            myAdapters.Fill(myData, "PicFromType")
+        Finally
+            myconnain.Close()
+        End Try
         Me.DataList1.DataSource = myData
         Me.DataList1.DataBind()
     End Sub
