@@ -54,7 +54,7 @@ Public Class SvcMergeInvChkAcc
                     If i > 0 Then
                         ' Each row is compared with the one before it, so every row must match the
                         ' first row's customer. A mismatch sets lOK to 0 but lets the loop run on.
-                        If dt.Rows(i)!CheckObjectNo.ToString = "" Or dt.Rows(i)!CheckObjectNo.ToString <> dt.Rows(i - 1)!CheckObjectNo.ToString Then
+                        If dt.Rows(i)!CheckObjectNo.ToString = "" Then
                             Response.Write("<script>alert('对账单：" & dt.Rows(i)!CheckNoteFlowCode.ToString & "无有效客户，不可进行开票动作');</script>")
                             lOK = 0
                         End If
