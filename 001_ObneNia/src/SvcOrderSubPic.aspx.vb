@@ -124,7 +124,11 @@ Public Class SvcOrderSubPic
 
         oGroup = G_objService.DB_ExecSelectSQL(sSelectSQL, False)
 
-        txtPicSize.Value = G_objService.SB_MyTrim(oGroup.Fields("PicSize").Value)
+        If Not (oGroup.BOF And oGroup.EOF) Then
+            txtPicSize.Value = G_objService.SB_MyTrim(oGroup.Fields("PicSize").Value)
+        Else
+            txtPicSize.Value = ""
+        End If
         txtPicNote.Value = oPic.PicNote
         dtMakingDate.Value = oPic.MakingDate
         mtMakingPersonNo.Value = oPic.MakingPersonNo
