@@ -126,7 +126,7 @@ Partial Public Class SvcSysOperate
         oWMSOutPreItem.SetService(G_objService)
         Dim rtSel As ADODB.Recordset
 
-        rtSel = G_objService.DB_ExecSelectSQL("Select OutPreItemID From WMSOutPreItem Where OutMainID=" & OutPreMainID.ToString, False)
+        rtSel = G_objService.DB_ExecSelectSQL("Select OutPreItemID From WMSOutPreItem Where OutPreMainID=" & OutPreMainID.ToString, False)
         Do While rtSel.EOF = False
             Call oWMSOutPreItem.CheckTotal(rtSel.Fields("OutPreItemID").Value)
             rtSel.MoveNext()
@@ -333,8 +333,8 @@ Partial Public Class SvcSysOperate
         Loop
 
 
-        If SumCargoNameC.Length > 0 Then
-            If CargoName.Length > 0 Then
+        If SumCargoNameC.Trim().Length > 0 Then
+            If CargoName.Trim().Length > 0 Then
                 Call AddOneElem(oXMLRet, oRootRet, "SumCargoNameC", SumCargoNameC)
                 Call AddOneElem(oXMLRet, oRootRet, "SumCargoName", CargoName)
             Else
@@ -450,7 +450,7 @@ Partial Public Class SvcSysOperate
 
 
             Else
-                Call GetXmlRetBase(oXMLRet, oRootRet, True, G_objService.ErrorMessage)
+                Call GetXmlRetBase(oXMLRet, oRootRet, False, G_objService.ErrorMessage)
             End If
         End If
         Exit Function
