@@ -7,9 +7,9 @@ Partial Public Class SvcSysOperate
 
     ''' <summary>
     ''' Takes a comma-separated list of privilege control IDs as parameter 1 and runs one delete
-    ''' against SysPrvControl. An empty parameter skips all work and writes no return XML. Both
-    ''' branches of the result check write status 1 with the service's current error message, so the
-    ''' caller sees the same status whether or not the delete succeeded.
+    ''' against SysPrvControl. An empty parameter skips all work and writes no return XML. The
+    ''' result check writes status 1 on success and status 0 on failure, each with the service's
+    ''' current error message.
     ''' </summary>
     Private Function PrveUserGrpDelControl(ByRef oXMLPara As System.Xml.XmlDocument, ByRef oRootPara As System.Xml.XmlElement, ByRef oXMLRet As System.Xml.XmlDocument, ByRef oRootRet As System.Xml.XmlElement) As Boolean
         Dim strPrevlige As String
@@ -17,7 +17,7 @@ Partial Public Class SvcSysOperate
         Dim strSQL As String
         Dim strAppend As String
         Dim i As Int32
-        strPrevlige = G_objService.SB_MyVal(GetOtherPara(oXMLPara, oRootPara, 1))
+        strPrevlige = G_objService.SB_MyTrim(GetOtherPara(oXMLPara, oRootPara, 1))
         bln = True
         strSQL = ""
         strAppend = ""
@@ -26,7 +26,7 @@ Partial Public Class SvcSysOperate
             ' Each list item goes through SB_MyVal before it is joined into the SQL text, so only
             ' numeric values reach the WHERE clause.
             For i = 1 To G_objService.SB_SeperateGetCount(strPrevlige, ",")
-                strAppend = " OR PrvControlID=" & G_objService.SB_MyVal(G_objService.SB_SeperateGetItem(strPrevlige, i, ","))
+                strAppend = strAppend & " OR PrvControlID=" & G_objService.SB_MyVal(G_objService.SB_SeperateGetItem(strPrevlige, i, ","))
             Next
             ' Right with Length - 3 drops the leading " OR" from the fragment. For the input "5",
             ' the fragment is " OR PrvControlID=5", and the statement becomes "Delete from
@@ -38,7 +38,7 @@ Partial Public Class SvcSysOperate
             If bln Then
                 GetXmlRetBase(oXMLRet, oRootRet, 1, G_objService.ErrorMessage)
             Else
-                GetXmlRetBase(oXMLRet, oRootRet, 1, G_objService.ErrorMessage)
+                GetXmlRetBase(oXMLRet, oRootRet, 0, G_objService.ErrorMessage)
             End If
         End If
     End Function
@@ -134,8 +134,8 @@ Partial Public Class SvcSysOperate
     End Function
     ''' <summary>
     ''' Merges the not-yet-prepared lines of one outbound pre-order (ReadyItemQty = 0) so that lines
-    ''' sharing cargo number, name, price, code, style and package name become a single line.
-    ''' Quantities, amounts, package counts and per-package quantities are summed. It returns True
+    ''' sharing cargo number, name, price, code, style, package name and per-package quantity become
+    ''' a single line. Quantities, amounts and package counts are summed. It returns True
     ''' without writing anything into the return XML.
     ''' </summary>
     Private Function WMSB2CTotal(ByRef oXMLPara As System.Xml.XmlDocument, ByRef oRootPara As System.Xml.XmlElement, ByRef oXMLRet As System.Xml.XmlDocument, ByRef oRootRet As System.Xml.XmlElement) As Boolean
@@ -151,10 +151,10 @@ Partial Public Class SvcSysOperate
         lOutPreID = G_objService.SB_MyVal(GetOtherPara(oXMLPara, oRootPara, 1))
         ' The aggregate query is read before any line is deleted, so the sums come from the
         ' original lines. For example, two lines for the same cargo with quantities 3 and 5 become
-        ' one line with quantity 8. OutPreQtyPerPackage is summed too, not kept as it was.
-        strSQL = "select distinct(OutPreItemCargoNo),OutPreMainID,OutPreItemCargoName,OutPreItemPri,OutPreItemCodeNo,OutPreItemStyleNo,PackageName,sum(OutPrePackageQty) as OutPrePackageQty,sum(OutPreItemAmount) as OutPreItemAmount,sum(OutPreItemQty) as OutPreItemQty,sum(OutPreQtyPerPackage) as OutPreQtyPerPackage" & _
+        ' one line with quantity 8. OutPreQtyPerPackage is kept as it was.
+        strSQL = "select distinct(OutPreItemCargoNo),OutPreMainID,OutPreItemCargoName,OutPreItemPri,OutPreItemCodeNo,OutPreItemStyleNo,PackageName,sum(OutPrePackageQty) as OutPrePackageQty,sum(OutPreItemAmount) as OutPreItemAmount,sum(OutPreItemQty) as OutPreItemQty,OutPreQtyPerPackage" & _
             " from WMSOutPreItem where OutPreMainId =" & lOutPreID & " and ReadyItemQty =" & 0
-        strSQL = strSQL & " group by OutPreItemCargoNo,OutPreItemCargoName,OutPreItemPri,OutPreMainID,OutPreItemCodeNo,OutPreItemStyleNo,PackageName"
+        strSQL = strSQL & " group by OutPreItemCargoNo,OutPreItemCargoName,OutPreItemPri,OutPreMainID,OutPreItemCodeNo,OutPreItemStyleNo,PackageName,OutPreQtyPerPackage"
         rs = G_objService.DB_ExecSelectSQL(strSQL, False)
         strSQL = "select * from WMSOutPreItem where OutPreMainId=" & lOutPreID & " and ReadyItemQty =" & 0
         rsItem = G_objService.DB_ExecSelectSQL(strSQL, False)
@@ -195,9 +195,8 @@ Partial Public Class SvcSysOperate
         Dim lB2CID As Int32
         objB2CExpress = New Fennoza.AWB2C.B2CExpress
         objB2CExpress.SetService(G_objService)
-        ' The trimmed text is assigned straight to an Int32. Under Option Strict Off, that is an
-        ' implicit string-to-integer conversion.
-        lB2CID = G_objService.SB_MyTrim(GetOtherPara(oXMLPara, oRootPara, 1))
+        ' The parameter is read through SB_MyVal before it is assigned to the Int32.
+        lB2CID = G_objService.SB_MyVal(GetOtherPara(oXMLPara, oRootPara, 1))
         If objB2CExpress.LoadFromDB(lB2CID) Then
             objB2CExpress.B2CStatus = 7
             objB2CExpress.B2CSiteStatus = 7
@@ -340,7 +339,9 @@ Partial Public Class SvcSysOperate
         ' A non-positive or non-numeric ID skips both queries.
         If lID > 0 Then
             rs = G_objService.DB_ExecSelectSQL("Select * from SvcOrderBill Where OrderBillID=" & lID, False)
-            G_objService.DB_ExecUpdateSQL("Update SvcOrderSea Set StatusContainerType=1 where OrderSeaID=" & G_objService.SB_MyVal(rs.Fields("OrderSeaID").Value), False)
+            If Not rs.EOF Then
+                G_objService.DB_ExecUpdateSQL("Update SvcOrderSea Set StatusContainerType=1 where OrderSeaID=" & G_objService.SB_MyVal(rs.Fields("OrderSeaID").Value), False)
+            End If
         End If
     End Function
     ''' <summary>
@@ -407,9 +408,9 @@ Partial Public Class SvcSysOperate
             Next
         Next
         ' The subquery picks, within this privilege group, the lowest DeskTopUserID for each
-        ' DeskTopItemID. Any row whose ID is not in that set is deleted. An item placed twice in
+        ' DeskTopItemID. Any row of this group whose ID is not in that set is deleted. An item placed twice in
         ' the new layout therefore keeps only its first inserted placement.
-        G_objService.DB_ExecUpdateSQL("Delete SysDeskTopUser where SysDeskTopUser.DeskTopUserID not in (select min(SysDeskTopUser.DeskTopUserID) from SysDeskTopUser where SysDeskTopUser.PreviligeID=" & lPreviligeID & " group by DeskTopItemID)", False)
+        G_objService.DB_ExecUpdateSQL("Delete SysDeskTopUser where SysDeskTopUser.PreviligeID=" & lPreviligeID & " and SysDeskTopUser.DeskTopUserID not in (select min(SysDeskTopUser.DeskTopUserID) from SysDeskTopUser where SysDeskTopUser.PreviligeID=" & lPreviligeID & " group by DeskTopItemID)", False)
     End Function
     ''' <summary>
     ''' Copies a saved address (name, contact and phone from TsObjAddress) onto a truck bill.
@@ -424,9 +425,9 @@ Partial Public Class SvcSysOperate
         objAddress = New AWSvcMain.TsObjAddress
         Call objAddress.SetService(G_objService)
         lTruckID = G_objService.SB_MyVal(GetOtherPara(oXMLPara, oRootPara, 1))
-        ' The trimmed text goes into an Int32 through implicit conversion. The ID is then
+        ' The parameter is read through SB_MyVal into an Int32. The ID is then
         ' concatenated into the lookup SQL.
-        lAddressID = G_objService.SB_MyTrim(GetOtherPara(oXMLPara, oRootPara, 2))
+        lAddressID = G_objService.SB_MyVal(GetOtherPara(oXMLPara, oRootPara, 2))
         lKey = G_objService.SB_MyVal(GetOtherPara(oXMLPara, oRootPara, 3))
         rs = G_objService.DB_ExecSelectSQL("Select * from TsObjAddress where ObjAddressID=" & lAddressID, False)
         ' An unknown address ID, or a slot key outside 1 to 4, changes nothing. Success is still
