@@ -198,7 +198,7 @@ Partial Public Class SvcSysOperate
         If nID < 0 Or CDbl(strPalletNo) < 0 Or nItemID < 0 Then
 
             m_strErrorMsg = "数据错误"
-            Return Not PalletDtlAdd
+            Return False
         End If
 
         oOutPreItem.SetService(G_objService)
@@ -233,7 +233,7 @@ Partial Public Class SvcSysOperate
             oItem.CheckTotal(G_objService.SB_MyVal(recSel.Fields("OutPreItemID").Value))
             recSel.MoveNext()
         End While
-        CheckTotal = CheckTotal
+        CheckTotal = True
     End Function
     ''' <summary>
     ''' Auto-allocates stock to the single outbound plan line whose ID is parameter 1. An ID of 0 or
@@ -348,6 +348,7 @@ Partial Public Class SvcSysOperate
         sSQL1 = "SELECT * FROM WMSInItem WHERE InMainID=" & nID
         recSel1 = G_objService.DB_ExecSelectSQL(sSQL1, False)
         oOutPreItem = New Fennoza.AWWMSMain.WMSOutPreItem
+        oOutPreItem.SetService(G_objService)
         ''新建出库计划
         For lID = 0 To recSel1.RecordCount - 1
             oOutPreItem.ClearData(False)
@@ -361,8 +362,9 @@ Partial Public Class SvcSysOperate
                 Exit Function
 
             End If
-
+            recSel1.MoveNext()
         Next
+        If recSel1.RecordCount > 0 Then recSel1.MoveFirst()
         ' The flow number, code and contract code are copied from the inbound order. VenderNo
         ' becomes the buyer and InCustomerNo the customer. The warehouse, department and person
         ' numbers come from LG_GetParaStr, not from the inbound record.
@@ -447,10 +449,16 @@ Partial Public Class SvcSysOperate
         End If
         ''分配
 
-        InItemAutoAll(oOutPreMain.OutPreMainID)
+        If InItemAutoAll(oOutPreMain.OutPreMainID) = False Then
+            InMainOut = False
+            Exit Function
+        End If
 
         ' These checks run after InItemAutoAll, so they see each plan line as allocation left it.
-        OutPreMainToOutMain(oOutPreMain.OutPreMainID)
+        If OutPreMainToOutMain(oOutPreMain.OutPreMainID) = False Then
+            InMainOut = False
+            Exit Function
+        End If
 
         ' MakeToOutMain builds the outbound record from the plan and fills OutMainID, which is
         ' sent back to the caller.
@@ -583,6 +591,7 @@ Partial Public Class SvcSysOperate
             End If
             recSel.MoveNext()
         End While
+        OutPreMainToOutMain = True
     End Function
 
 End Class
