@@ -71,6 +71,7 @@ Partial Public Class SvcSysOperate
         ' Only rows with ClearFlag 0 are selected, so pallets already placed by an earlier call or
         ' by SelectChangeLCStatus are skipped. lInMainID is an Integer, so concatenating it cannot
         ' break the statement's quoting.
+        Dim bRet As Boolean = True
         Dim SQL As String = " Select * From WMSPallet  where InMainID=" & CStr(lInMainID) & " and ClearFlag=0"
         Dim objRst As Recordset
         objRst = G_objService.DB_ExecSelectSQL(SQL)
@@ -85,6 +86,7 @@ Partial Public Class SvcSysOperate
                     ' B's location is occupied, A ends up placed and cleared while B and C are
                     ' untouched.
                     m_strErrorMsg = "'" & objMTLC.LocationNo & "'此库位已被占用，请重新选择库位"
+                    bRet = False
 
                     Exit Do
                 Else
@@ -115,7 +117,7 @@ Partial Public Class SvcSysOperate
             objRst.MoveNext()
         Loop
 
-        Return False
+        Return bRet
     End Function
 
     ''' <summary>
@@ -263,6 +265,7 @@ Partial Public Class SvcSysOperate
         Dim strBarCodeIDs As String
         Dim lInItemDtlID As Integer
         Dim lCount As Integer
+        Dim lAttached As Integer = 0
         objWMSInItemDtl = New Fennoza.AWWMSMain.WMSInItemDtl
         objWMSPalletDtl = New Fennoza.AWWMSMain.WMSPalletDtl
         lPalletID = G_objService.SB_MyVal(GetOtherPara(oXMLPara, oRootPara, 1))
@@ -277,8 +280,7 @@ Partial Public Class SvcSysOperate
             If rstTemp1.EOF = False Then
                 '更新纪录表
                 lCount = G_objService.SB_SeperateGetCount(strBarCodeIDs, ",")
-                ' The count is evaluated again in the loop header; lCount holds the same number
-                ' for the quantity update below.
+                ' The count is evaluated again in the loop header; lCount holds the same number.
                 For lCurr = 1 To G_objService.SB_SeperateGetCount(strBarCodeIDs, ",")
                     objWMSInItemDtl.SetService(G_objService)
                     If (objWMSInItemDtl.LoadFromDB(G_objService.SB_MyVal(G_objService.SB_SeperateGetItem(strBarCodeIDs, lCurr, ",")))) = True Then
@@ -288,15 +290,16 @@ Partial Public Class SvcSysOperate
                         ' to lower.
                         objWMSInItemDtl.PalletDtlID = rstTemp1.Fields("PalletDtlID").Value
                         objWMSInItemDtl.SaveToDB()
+                        lAttached += 1
                     End If
                 Next lCurr
                 '更新托盘下的数量
                 objWMSPalletDtl.SetService(G_objService)
                 If objWMSPalletDtl.LoadFromDB(G_objService.SB_MyVal(rstTemp1("PalletDtlID").Value)) = True Then
-                    ' The increase is the number of listed IDs, not the number that loaded.
-                    ' Example: "101,102,103" raises PalletInCount by 3 even if item 103 does not
+                    ' The increase is the number of items that loaded.
+                    ' Example: "101,102,103" raises PalletInCount by 2 if item 103 does not
                     ' exist.
-                    objWMSPalletDtl.PalletInCount += lCount
+                    objWMSPalletDtl.PalletInCount += lAttached
                     objWMSPalletDtl.SaveToDB()
                 End If
             End If
@@ -307,8 +310,8 @@ Partial Public Class SvcSysOperate
     End Function
     ''' <summary>
     ''' Detaches the item detail records listed in parameter 1 from whatever pallet they are on,
-    ''' setting both PalletID and PalletDtlID to -1. It then lowers one pallet detail's
-    ''' PalletInCount by the number of listed IDs.
+    ''' setting both PalletID and PalletDtlID to -1. It lowers each detached item's own pallet
+    ''' detail PalletInCount by one.
     ''' </summary>
     Private Function PalletBarCodeRemove(ByRef oXMLPara As XmlDocument, ByRef oRootPara As XmlElement, ByRef oXMLRet As XmlDocument, ByRef oRootRet As XmlElement) As Boolean
         Dim lCurr As Integer
@@ -328,23 +331,22 @@ Partial Public Class SvcSysOperate
         For lCurr = 1 To G_objService.SB_SeperateGetCount(strBarCodeIDs, ",")
             objWMSInItemDtl.SetService(G_objService)
             If (objWMSInItemDtl.LoadFromDB(G_objService.SB_MyVal(G_objService.SB_SeperateGetItem(strBarCodeIDs, lCurr, ",")))) = True Then
-                ' lPalletDtlID is overwritten for every item that loads, so after the loop it
-                ' names the detail of the last such item. It stays -1 when no item loads, and the
-                ' detail load below is then attempted with -1.
+                ' lPalletDtlID takes the detail of each item that loads, and that detail is
+                ' lowered by one for the item.
                 lPalletDtlID = objWMSInItemDtl.PalletDtlID
                 objWMSInItemDtl.PalletID = -1
                 objWMSInItemDtl.PalletDtlID = -1
                 objWMSInItemDtl.SaveToDB()
+                '同时更新PalletDtl的库存数
+                objWMSPalletDtl.SetService(G_objService)
+                If objWMSPalletDtl.LoadFromDB(lPalletDtlID) = True Then
+                    ' Example: removing "101,102" from a detail holding 10 leaves PalletInCount at 8. No
+                    ' lower bound is applied to the result.
+                    objWMSPalletDtl.PalletInCount = objWMSPalletDtl.PalletInCount - 1
+                    objWMSPalletDtl.SaveToDB()
+                End If
             End If
         Next lCurr
-        '同时更新PalletDtl的库存数
-        objWMSPalletDtl.SetService(G_objService)
-        If objWMSPalletDtl.LoadFromDB(lPalletDtlID) = True Then
-            ' Example: removing "101,102" from a detail holding 10 leaves PalletInCount at 8. No
-            ' lower bound is applied to the result.
-            objWMSPalletDtl.PalletInCount = objWMSPalletDtl.PalletInCount - G_objService.SB_SeperateGetCount(strBarCodeIDs, ",")
-            objWMSPalletDtl.SaveToDB()
-        End If
         Return True
     End Function
     '冻结
@@ -428,12 +430,12 @@ Partial Public Class SvcSysOperate
                     objLCPallet.PltLockDate = CDate("1900-01-01")
                     objLCPallet.PltLockPersonNo = ""
 
-                    ' The location goes to LCStatus 0, the empty status, whatever it held before
-                    ' the freeze, since FreezePallet overwrote that earlier status with 5 without
-                    ' keeping it.
+                    ' The location goes to LCStatus 1 when the pallet is still placed there
+                    ' (ClearFlag set), otherwise to 0, the empty status, since FreezePallet
+                    ' overwrote the earlier status with 5 without keeping it.
                     If objLCPallet.SaveToDB = True Then
-                        '修改MTLocation的库位状态为0
-                        G_objService.DB_ExecSelectSQL("update MTLocation set LCStatus=0 Where LocationNo='" & Replace(objLCPallet.LocationNo, "'", "''") & "' ")
+                        '修改MTLocation的库位状态为0或1
+                        G_objService.DB_ExecSelectSQL("update MTLocation set LCStatus=" & If(objLCPallet.ClearFlag <> 0, "1", "0") & " Where LocationNo='" & Replace(objLCPallet.LocationNo, "'", "''") & "' ")
                         rst = G_objService.DB_ExecSelectSQL("Select PalletDtlID from WMSPalletDtl Where PalletID=" & objLCPallet.PalletID)
                         Do While rst.EOF = False
                             objWMSPalletDtl.SetService(G_objService)
@@ -504,10 +506,10 @@ Partial Public Class SvcSysOperate
         If Len(strLocationNos) > 0 Then
             '记录选择的库位编号
             Me.Session.Item("strLocationNos") = strLocationNos
+            bRet = True
         Else
             bRet = False
         End If
-        bRet = True
         Return bRet
     End Function
 
@@ -572,7 +574,7 @@ Partial Public Class SvcSysOperate
         strSQL1 = "Update MMSInPreMain Set PreCommitFlag=1,PreCommitPersonNo='" & Replace(G_objService.LG_GetParaStr(101), "'", "''") & "',PreCommitDate='" & G_objService.SB_GetTimeNow() & "' Where InPreMainID=" & lInPreMainID.ToString()
         G_objService.DB_ExecUpdateSQL(strSQL1)
 
-        If objInPreMain.PreCommitFlag > 0 Then
+        If objInPreMain.LoadFromDB(lInPreMainID) = True AndAlso objInPreMain.PreCommitFlag > 0 Then
             Return True
         Else
             Return False
@@ -599,7 +601,7 @@ Partial Public Class SvcSysOperate
         strSQL1 = "Update MMSInPreMain Set PreConfirmFlag=1,PreConfirmPersonNo='" & Replace(G_objService.LG_GetParaStr(101), "'", "''") & "',PreConfirmDate='" & G_objService.SB_GetTimeNow() & "' Where InPreMainID=" & lInPreMainID.ToString()
         G_objService.DB_ExecUpdateSQL(strSQL1)
 
-        If objInPreMain.PreConfirmFlag > 0 Then
+        If objInPreMain.LoadFromDB(lInPreMainID) = True AndAlso objInPreMain.PreConfirmFlag > 0 Then
             Return True
         Else
             Return False
@@ -626,7 +628,7 @@ Partial Public Class SvcSysOperate
         strSQL1 = "Update MMSOutPreMain Set PreCommitFlag=1,PreCommitPersonNo='" & Replace(G_objService.LG_GetParaStr(101), "'", "''") & "',PreCommitDate='" & G_objService.SB_GetTimeNow() & "' Where OutPreMainID=" & lOutPreMainID.ToString()
         G_objService.DB_ExecUpdateSQL(strSQL1)
 
-        If objOutPreMain.PreCommitFlag > 0 Then
+        If objOutPreMain.LoadFromDB(lOutPreMainID) = True AndAlso objOutPreMain.PreCommitFlag > 0 Then
             Return True
         Else
             Return False
@@ -655,7 +657,7 @@ Partial Public Class SvcSysOperate
         strSQL1 = "Update MMSOutPreMain Set PreConfirmFlag=1,PreConfirmPersonNo='" & Replace(G_objService.LG_GetParaStr(101), "'", "''") & "',PreConfirmDate='" & G_objService.SB_GetTimeNow() & "' Where OutPreMainID=" & lOutPreMainID.ToString()
         G_objService.DB_ExecUpdateSQL(strSQL1)
 
-        If objOutPreMain.PreConfirmFlag > 0 Then
+        If objOutPreMain.LoadFromDB(lOutPreMainID) = True AndAlso objOutPreMain.PreConfirmFlag > 0 Then
             Return True
         Else
             Return False
