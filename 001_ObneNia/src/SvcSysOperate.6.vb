@@ -107,6 +107,7 @@ Partial Public Class SvcSysOperate
 
                     sqlstring = "Update ConYOperate Set OPOverFlag=1,OPOverPersonNo='" & Replace(G_objService.LG_GetParaStr(101), "'", "''") & "',OPOverDate='" & G_objService.SB_GetTimeNow() & "'" & " Where ConYOperateID=" & lngOPID.ToString
                     G_objService.DB_ExecUpdateSQL(sqlstring, False)
+                    oOP.OPOverFlag = 1
 
                     ' Finds type-1 operations on the same in/out record; only the first row found
                     ' gets its slot set to the new position.
@@ -169,8 +170,8 @@ Partial Public Class SvcSysOperate
 
         ' Each result is formatted as "code/name"; for example, code A1 whose LocationNameC is
         ' North becomes "A1/North".
-        strFromLC = strFromLC & "/" & G_objService.SB_MyTrim(rs1.Fields("LocationNameC").Value)
-        strToLC = strToLC & "/" & G_objService.SB_MyTrim(rs2.Fields("LocationNameC").Value)
+        If rs1.EOF = False Then strFromLC = strFromLC & "/" & G_objService.SB_MyTrim(rs1.Fields("LocationNameC").Value) Else strFromLC = ""
+        If rs2.EOF = False Then strToLC = strToLC & "/" & G_objService.SB_MyTrim(rs2.Fields("LocationNameC").Value) Else strToLC = ""
         If strFromLC.Length > 0 And strToLC.Length > 0 Then
             b = True
             ' The success base is written first, then FromLC and ToLC are added to the same return
