@@ -614,7 +614,7 @@ L0:
                 strSQL = "Update WMSInMain Set OrderBillID=-1,HBillID=-1 Where InMainID=" & lngInMainID & vbCrLf
                 strSQL = strSQL & "Update SvcAccount Set OrderBillID=-1,HBillID=-1 Where AccountID in (Select AccountID From SvcOrderFee Where AccountID>0 And Out5ID=" & lngInMainID & ")" & vbCrLf
                 strSQL = strSQL & "Update SvcOrderFee Set OrderBillID=-1,HBillID=-1 Where Out5ID=" & lngInMainID & vbCrLf
-                strSQL = strSQL & "Update WMSInItem Set OrderBillID=-1,HBillID=-1 Where InMainID=" & lngInMainID
+                strSQL = strSQL & "Update WMSInItem Set OrderBillID=-1,HBillID=-1 Where InMainID=" & lngInMainID & vbCrLf
                 ' The old shipping bill's SvcOrderQuantity row, found through
                 ' SvcHBill.OrderSubQtyID, is zeroed before AW_CaculateSubQty is run for the old
                 ' pair.
