@@ -20,7 +20,7 @@ Public Class SysAction
     Private Sub Page_Init(sender As Object, e As EventArgs) Handles Me.Init
         InitializeComponent()
         '是否检查登录状态
-        m_bCheckLogin = False
+        m_bCheckLogin = (CInt(G_objService.SB_MyVal(Request("OPType"))) = 0)
     End Sub
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim lOpType As Integer
