@@ -30,9 +30,9 @@ Public Class SysAllApi
                 Response.Write(ediResult.MakeResult())
                 Response.End()
             Else
+                G_objService.Sys_WriteDebug("SysAllApi", ediResult.MakeResult())
                 Response.Write(ediResult.MakeResult())
                 Response.End()
-                G_objService.Sys_WriteDebug("SysAllApi", ediResult.MakeResult())
             End If
         Else
             Dim ediOp As New Fennoza.AWSysPrevlige.SysEDIOpMain()
