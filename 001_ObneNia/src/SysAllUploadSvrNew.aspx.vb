@@ -21,7 +21,7 @@ Public Class SysAllUploadSvrNew
     Private strCRMBasetNo As String
     Private lstrKey As Integer
     Private Sub Page_Init(sender As Object, e As System.EventArgs) Handles Me.Init
-        m_bCheckLogin = False  '不进行登录检查
+        m_bCheckLogin = True  '进行登录检查
     End Sub
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -147,11 +147,13 @@ Public Class SysAllUploadSvrNew
         Return strReturn
     End Function
 
+    Private Shared ReadOnly m_oRandom As New Random
     Private Function GetRandom() As String
-        Dim obj As New Random
         Dim nVal As Integer
 
-        nVal = obj.Next(0, 99)
+        SyncLock m_oRandom
+            nVal = m_oRandom.Next(0, 99)
+        End SyncLock
 
         Return "_" & Format(nVal, "00") & "_"
     End Function
