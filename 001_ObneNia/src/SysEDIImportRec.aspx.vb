@@ -104,6 +104,10 @@ Public Class SysEDIImportRec
                 Exit Sub
             End If
             SaveToObj()
+            If (oSysEDIImport.ImpDataID <= 0) Then
+                m_strErrorMsg = "Save Data Error!" & m_strErrorMsg
+                Exit Sub
+            End If
 
             ' By this point CvtInCSV or CvtOutCSV has set ImpDataID to the new pre-order's main
             ' ID, provided at least one row matched a material.
@@ -196,7 +200,11 @@ Public Class SysEDIImportRec
             ' Decodes with the system's default ANSI code page, not UTF-8, so names must be in
             ' that encoding to match MTMaterial.
             objStreamR = New System.IO.StreamReader(SelectFile.PostedFile.InputStream, System.Text.Encoding.Default)
-            strTemp = objStreamR.ReadToEnd
+            Try
+                strTemp = objStreamR.ReadToEnd
+            Finally
+                objStreamR.Close()
+            End Try
 
             oSysEDIImport.EDIData = strTemp
             oSysEDIImport.EDIFileName = strFileName
@@ -299,7 +307,7 @@ Public Class SysEDIImportRec
                         objWMSInPreItem.ClearData(False)
                         objWMSInPreItem.InPreMainID = objWMSInPreMain.InPreMainID
                         ' Only a matched row sets ImpDataID, so a file with no matches leaves it
-                        ' unchanged and the redirect carries that value.
+                        ' unchanged and the save stops with the row messages.
                         oSysEDIImport.ImpDataID = objWMSInPreMain.InPreMainID
                         objWMSInPreItem.InPreItemCargoNo = G_objService.SB_MyTrim(rsWMSIn.Fields("MaterialNo").Value)
                         objWMSInPreItem.InPreItemCargoName = G_objService.SB_MyTrim(rsWMSIn.Fields("MaterialNameC").Value)
@@ -312,7 +320,11 @@ Public Class SysEDIImportRec
 
                         ' The package count rounds up: 25 units in column 9 at 10 per package in
                         ' column 7 gives Ceiling(2.5) = 3.
-                        objWMSInPreItem.InPrePackageQty = Math.Ceiling(G_objService.SB_MyVal(G_objService.SB_SeperateGetItem(strNewRowCSV, 9, ",")) / G_objService.SB_MyVal(G_GetItem(G_objService, strNewRowCSV, 7, ",")))
+                        If G_objService.SB_MyVal(G_GetItem(G_objService, strNewRowCSV, 7, ",")) > 0 Then
+                            objWMSInPreItem.InPrePackageQty = Math.Ceiling(G_objService.SB_MyVal(G_objService.SB_SeperateGetItem(strNewRowCSV, 9, ",")) / G_objService.SB_MyVal(G_GetItem(G_objService, strNewRowCSV, 7, ",")))
+                        Else
+                            objWMSInPreItem.InPrePackageQty = 0
+                        End If
                         objWMSInPreItem.InPreItemQty = G_objService.SB_MyVal(G_objService.SB_SeperateGetItem(strNewRowCSV, 9, ","))
 
                         Dim strPkgSql As String
