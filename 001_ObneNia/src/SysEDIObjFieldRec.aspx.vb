@@ -63,7 +63,9 @@ Public Class SysEDIObjFieldRec
             ' Loading first keeps any stored fields that SaveToObj does not copy.
             If Me.oSysEDIObject.LoadFromDB(lKey) Then
                 SaveToObj()
-                Me.oSysEDIObject.SaveToDB()
+                If Not Me.oSysEDIObject.SaveToDB() Then
+                    m_strErrorMsg = "Save Data Error!" & Me.oSysEDIObject.ErrorMessage
+                End If
             Else
                 m_strErrorMsg = "objStatus=" & CInt(Me.oSysEDIObject.ObjStatus) & "Save Data Error!" & Me.oSysEDIObject.ErrorMessage
 
