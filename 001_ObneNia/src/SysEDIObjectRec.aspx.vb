@@ -57,7 +57,10 @@ Partial Public Class SysEDIObjectRec
             If blnRtn = True Then
                 SaveToObj()
 
-                oSysEDIObject.SaveToDB()
+                blnRtn = oSysEDIObject.SaveToDB()
+                If blnRtn = False Then
+                    m_strErrorMsg = "Save Data Error!" & oSysEDIObject.ErrorMessage
+                End If
 
 
             Else
