@@ -156,6 +156,7 @@ Public Class SysFormSetList
                     RowTemp("SQLOperator") = TblTemp.Rows(i).Item("SQLOperator")
                     RowTemp("DefaultSet") = TblTemp.Rows(i).Item("DefaultSet")
                     RowTemp("DBFieldIndex") = TblTemp.Rows(i).Item("DBFieldIndex")
+                    RowTemp("DeleteFlag") = TblTemp.Rows(i).Item("DeleteFlag")
                     oTable.Rows.Add(RowTemp)
                 End If
             Next
