@@ -33,6 +33,7 @@ Public Class SysPrint
 
                 lShowIdx = G_objService.SB_MyVal(RsTemp.Fields("TempletValue").Value)
             End If
+            RsTemp.Close()
         Else
             lTempletIndex = lFormIndex
             lShowIdx = lFormIndex
