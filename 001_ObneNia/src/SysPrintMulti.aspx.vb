@@ -38,6 +38,7 @@ Public Class SysPrintMulti
 
             lShowIdx = G_objService.SB_MyVal(RsTemp.Fields("TempletValue").Value)
         End If
+        RsTemp.Close()
     End Sub
     Public lTempletIndex As Integer = 0
     Public lShowIdx As Integer = 0
