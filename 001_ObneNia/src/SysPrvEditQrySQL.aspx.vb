@@ -14,17 +14,18 @@ Public Class SysPrvEditQrySQL
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         oSysPreviligeQrySQL.SetService(G_objService)
 
-        ' Turns True only when a filter row was found and loaded; otherwise the error message
-        ' below is set.
+        ' Turns True only when a filter row was found and loaded; otherwise an error message
+        ' is set.
         Dim blnorgLoad As Boolean = False
+        Dim blnLoadErr As Boolean = False
         Dim NPrvID As Integer = G_objService.SB_MyVal(Request("PrvID"))
         Dim NFormIdx As Integer = G_objService.SB_MyVal(Request("FormIdx"))
         ' Both query values must be positive; a missing or zero PrvID or FormIdx skips the lookup
         ' and ends in the error message.
         If NPrvID > 0 And NFormIdx > 0 Then
             Dim SQLString As String
-            ' There is no IsPostBack test, so this lookup and ShowFrObj run on every request,
-            ' before any click handler; if several rows match, only the first is read.
+            ' This lookup runs on every request, before any click handler, but ShowFrObj runs
+            ' only on the first request; if several rows match, only the first is read.
             SQLString = "Select PrvPrvQrySQLID From SysPreviligeQrySQL Where FormListIndex=" & NFormIdx & " And PreviligeID=" & NPrvID
             Dim oRst As ADODB.Recordset = G_objService.DB_ExecSelectSQL(SQLString, False)
             If Not oRst.EOF Then
@@ -32,10 +33,16 @@ Public Class SysPrvEditQrySQL
                 OKLoad = oSysPreviligeQrySQL.LoadFromDB(oRst.Fields("PrvPrvQrySQLID").Value)
                 ' On success the text boxes show the stored filter; on failure the error is kept
                 ' and written straight into the response.
-                If OKLoad = True Then ShowFrObj() : blnorgLoad = True Else m_strErrorMsg = "Load Data Error!" & oSysPreviligeQrySQL.ErrorMessage : Response.Write(oSysPreviligeQrySQL.ErrorMessage)
+                If OKLoad = True Then
+                    If Not IsPostBack Then ShowFrObj()
+                    blnorgLoad = True
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oSysPreviligeQrySQL.ErrorMessage : Response.Write(oSysPreviligeQrySQL.ErrorMessage)
+                    blnLoadErr = True
+                End If
             End If
         End If
-        If Not blnorgLoad Then
+        If Not blnorgLoad And Not blnLoadErr Then
             m_strErrorMsg = "未设置对应的检索权限!"
         End If
         ' The placeholder help is rebuilt on every request and is never read back into the record.
