@@ -101,7 +101,7 @@ Partial Public Class SysPrvMenuFolder
                     Call InitFolder(14)
                 Case 13
                     Dim xoRS As ADODB.Recordset
-                    xoRS = G_objService.DB_ExecSelectSQL("Select * from SysMenuFolder Where ValidFlag=1 And FolderIndex>=1200 And FolderIndex<1400 or (FolderIndex=71 or FolderIndex=100) Order By OrderIndex", False)
+                    xoRS = G_objService.DB_ExecSelectSQL("Select * from SysMenuFolder Where ValidFlag=1 And ((FolderIndex>=1200 And FolderIndex<1400) or FolderIndex=71 or FolderIndex=100) Order By OrderIndex", False)
                     Do Until xoRS.EOF
                         Call InitFolder(xoRS.Fields("FolderIndex").Value)
                         xoRS.MoveNext()
@@ -187,7 +187,7 @@ Partial Public Class SysPrvMenuFolder
                     Loop
                 Case 300
                     Dim xoRS As ADODB.Recordset
-                    xoRS = G_objService.DB_ExecSelectSQL("Select * from SysMenuFolder Where ValidFlag=1 and  FolderIndex=9 or FolderIndex=14  Order By OrderIndex", False)
+                    xoRS = G_objService.DB_ExecSelectSQL("Select * from SysMenuFolder Where ValidFlag=1 and  FolderIndex=9  Order By OrderIndex", False)
                     Do Until xoRS.EOF
                         Call InitFolder(xoRS.Fields("FolderIndex").Value)
                         xoRS.MoveNext()
