@@ -52,13 +52,15 @@ Partial Public Class SysPrvRegHWCodeNew
     Private Sub BtnSave_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         Dim oPrvHW As New SysPrvHardWare
         Dim HWCode As String = txtHWCode.Value
-        Dim strPerson As String = G_objService.LG_GetParaStr(101)
+        Dim strPerson As String = mtEmployeeNo.Value
         If HWCode.Length > 0 Then
             Dim prs As ADODB.Recordset = G_objService.DB_ExecSelectSQL("Select HardWareID From SysPrvHardWare Where HWPersonNo = '" & Replace(strPerson, "'", "''") & "' And HardWareCode = '" & Replace(HWCode, "'", "''") & "'", False)
             If prs.EOF = False Then
+                prs.Close()
                 strMsg = G_objService.DB_GetFieldCaption(50262202)
                 Return
             End If
+            prs.Close()
             oPrvHW.SetService(G_objService)
             oPrvHW.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_New
             oPrvHW.HWPersonNo = mtEmployeeNo.Value
