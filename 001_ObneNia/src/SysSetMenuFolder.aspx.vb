@@ -84,7 +84,7 @@ Public Class SysSetMenuFolder
                     InitFolder(13)
                     InitFolder(14)
                 Case 13
-                    Dim cmdTmp As ADODB.Recordset = G_objService.DB_ExecSelectSQL("Select * from SysMenuFolder Where ValidFlag=1 And FolderIndex>=1200 And FolderIndex<1400 or (FolderIndex=71 or FolderIndex=100) Order By OrderIndex", False)
+                    Dim cmdTmp As ADODB.Recordset = G_objService.DB_ExecSelectSQL("Select * from SysMenuFolder Where ValidFlag=1 And ((FolderIndex>=1200 And FolderIndex<1400) or FolderIndex=71 or FolderIndex=100) Order By OrderIndex", False)
                     While Not (cmdTmp.EOF)
                         InitFolder(cmdTmp("FolderIndex").Value)
                         cmdTmp.MoveNext()
@@ -153,7 +153,7 @@ Public Class SysSetMenuFolder
                     End While
                     InitFolder(14)
                 Case 200 'van
-                    Dim cmdTmp As ADODB.Recordset = G_objService.DB_ExecSelectSQL("Select * from SysMenuFolder Where ValidFlag=1 and ( FolderIndex>=6000 And FolderIndex<=6005  ) or FolderIndex=10002 Order By OrderIndex", False)
+                    Dim cmdTmp As ADODB.Recordset = G_objService.DB_ExecSelectSQL("Select * from SysMenuFolder Where ValidFlag=1 and ( ( FolderIndex>=6000 And FolderIndex<=6005  ) or FolderIndex=10002 ) Order By OrderIndex", False)
                     While Not (cmdTmp.EOF)
                         InitFolder(cmdTmp("FolderIndex").Value)
                         cmdTmp.MoveNext()
@@ -205,6 +205,7 @@ Public Class SysSetMenuFolder
         End If
         ' Appends a CSS class rule whose background is the folder's ExtFolderIMG file, centred and
         ' not repeated.
+        strImgFile = System.IO.Path.GetFileNameWithoutExtension(G_objService.SB_MyTrim(cmdTmp("ExtFolderIMG").Value))
         strAllFolderImgs += "." + strImgFile + " {background: url(../SysBase/JScript/CtlXPBar/images/ico/" + G_objService.SB_MyTrim(cmdTmp("ExtFolderIMG").Value) + ") no-repeat center center;}" + vbCrLf
 
         'Folder记录, 编号,	类型,	主菜单,	权限值,	权限位 
