@@ -47,6 +47,7 @@ Public Class SysUserGroupOtherSetRec
                 If lPrvAllItemID > 0 Then
                     Me.ViewState("PreviligeID") = lPreviligeID
                 End If
+                objRst.Close()
 
             Else
 
@@ -107,6 +108,7 @@ Public Class SysUserGroupOtherSetRec
                 stronets = stronets & G_objService.SB_MyTrim(objRst.Fields("FormListIndex").Value) & "," & G_objService.SB_MyTrim(objRst.Fields("ItemType").Value) & ","
                 objRst.MoveNext()
             End While
+            objRst.Close()
             If stronets.Length > 0 Then
                 ' Drops the trailing comma; when no rows are found the rebuild is skipped
                 ' entirely.
