@@ -9,15 +9,15 @@ Imports Fennoza.SysInterface
 ''' Edit page for one truck waybill. Page_Load runs on every request before any button handler. It
 ''' fills controls only on the first request, from the stored record or from new-bill defaults and
 ''' selected stock. It recomputes the title, picker filters, locks and tab settings on every
-''' request. The button handlers reload the record from the database themselves, because oTrkCarBill
-''' is loaded in Page_Load only when the page is not a postback.
+''' request. The button handlers reload the record from the database themselves before acting on
+''' it.
 ''' </summary>
 Public Class TMSCarBillRec : Inherits WelraVio.SysPageBase
 
     ''' <summary>
     ''' Waybill business object. It must be bound to G_objService before any LoadFromDB or SaveToDB.
-    ''' A new page instance is created for each request, so on postbacks it is empty until a handler
-    ''' loads it.
+    ''' A new page instance is created for each request, so on postbacks Page_Load reloads it for an
+    ''' existing waybill.
     ''' </summary>
     Public oTrkCarBill As New Fennoza.AWTruckMain.TrkCarBill
     ''' <summary>
@@ -93,10 +93,10 @@ Public Class TMSCarBillRec : Inherits WelraVio.SysPageBase
                     If Dbt.Rows.Count > 0 Then
                         oOBLNode.LoadFromDB(Dbt.Rows(0).Item("OrderNodeID"))
                     End If
-                    txtDriverNo.AttSQL = "And MTEmployee.MTCustomerNo ='" & SqlText(mtTruckCarrierNo.Value) & "'"
                     ' The stored type wins over the query string, so the title follows the record.
                     Cartype = oTrkCarBill.CarBillType
                     ShowFrObj()
+                    txtDriverNo.AttSQL = "And MTEmployee.MTCustomerNo ='" & SqlText(mtTruckCarrierNo.Value) & "'"
                 Else
                     ' On a failed load the message is stored for the page and also written raw
                     ' into the response. The controls stay unfilled.
@@ -205,6 +205,7 @@ Public Class TMSCarBillRec : Inherits WelraVio.SysPageBase
 
             End If
         Else
+            If m_lKeyID > 0 Then oTrkCarBill.LoadFromDB(m_lKeyID)
         End If
 
         If Cartype = 0 Then
@@ -254,7 +255,7 @@ Public Class TMSCarBillRec : Inherits WelraVio.SysPageBase
         End If
 
         ' 1 is the value BtnGetCBL rejects as already pushed. oTrkCarBill is loaded in Page_Load
-        ' only on the first request, so on postbacks this reads whatever the fresh object holds.
+        ' on every request for an existing waybill, so this reads the stored value.
         ' After locking, the withdraw button and the tab control are reopened.
         If oTrkCarBill.CarAirSeaType = 1 Then
             PageLockForm()
@@ -270,8 +271,8 @@ Public Class TMSCarBillRec : Inherits WelraVio.SysPageBase
 
         m_lInputChkIdx = 40005 'Tms 审核用
         CtlTabExt1.FormPageIndex = 30010
-        ' Tab parameters are the waybill key, its status and a fixed 1. The status has the same
-        ' first-request-only caveat as above.
+        ' Tab parameters are the waybill key, its status and a fixed 1. The status is the stored
+        ' one for an existing waybill.
         CtlTabExt1.TabPara(0) = m_lKeyID
         CtlTabExt1.TabInvisible = strTabInvisible
         CtlTabExt1.TabPara(1) = oTrkCarBill.CarBillStatus
