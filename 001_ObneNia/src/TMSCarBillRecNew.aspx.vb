@@ -54,7 +54,7 @@ Partial Public Class TMSCarBillRecNew
     Private Sub BtnSave_ServerClick(sender As Object, e As EventArgs) Handles BtnSave.ServerClick
 
         ' Nothing is saved when m_lKeyID is zero or negative, or when LoadFromDB returns False;
-        ' neither case sets m_strErrorMsg.
+        ' only the latter case sets m_strErrorMsg.
         If m_lKeyID > 0 Then
             ' Loading first means any stored properties that SaveToObj does not assign keep their
             ' database values through the save.
@@ -71,6 +71,8 @@ Partial Public Class TMSCarBillRecNew
 
                 End If
 
+            Else
+                m_strErrorMsg = "Load Data Error!" & oTrkCarBill.ErrorMessage
             End If
         End If
 
