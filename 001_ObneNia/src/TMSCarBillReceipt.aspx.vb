@@ -11,6 +11,11 @@ Public Class TMSCarBillReceipt
     Private oTrkCarBill As New Fennoza.AWTruckMain.TrkCarBill
 
     ''' <summary>
+    ''' Set by SubCarBillStatus when the status update succeeds.
+    ''' </summary>
+    Private m_bCarBillStatusOK As Boolean = False
+
+    ''' <summary>
     ''' SetService must run before any LoadFromDB or SaveToDB call on oTrkCarBill.
     ''' </summary>
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -60,7 +65,9 @@ Public Class TMSCarBillReceipt
                     '修改服务单 包含转仓单状态
                     SubCarBillStatus(m_lKeyID)
                     ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.Load
-                    Response.Write("<script>alert('回单登记成功！');window.close();</script>")
+                    If m_bCarBillStatusOK = True Then
+                        Response.Write("<script>alert('回单登记成功！');window.close();</script>")
+                    End If
                 Else
                     m_strErrorMsg = "objStatus=" & Convert.ToString(CInt(oTrkCarBill.ObjStatus)) & "Save Data Error!" & oTrkCarBill.ErrorMessage
                 End If
@@ -114,6 +121,10 @@ Public Class TMSCarBillReceipt
             ' TrkTransBill to bill 42 are updated.
             strUpdate = strUpdate & vbCrLf & vbTab & "And TrkCarBill.TrkCarBillID=" & lMyTrkCarBillID
             If G_objService.DB_ExecUpdateSQL(strUpdate, False) = True Then
+                m_bCarBillStatusOK = True
+            Else
+                m_bCarBillStatusOK = False
+                m_strErrorMsg = "Update Status Error!" & "Key=" & lMyTrkCarBillID
             End If
         End If
     End Sub
