@@ -147,10 +147,10 @@ Partial Public Class TMSCarFeeRec
                             If TotalfeeAmount <> EndWeight Then
                                 SplitfeeAmount = SplitfeeAmount + (TotalfeeAmount - EndWeight)
                             End If
-                            ' ToatlU holds the units given to earlier rows. If it differs from
-                            ' this row's units, the last row gets the unit total minus ToatlU. In
-                            ' the example, the third row gets 30 − 20 = 10.
-                            If ToatlU <> wtU Then
+                            ' ToatlU holds the units given to earlier rows. If it plus this row's
+                            ' units differs from the unit total, the last row gets the unit total
+                            ' minus ToatlU. In the example, the third row gets 30 − 20 = 10.
+                            If ToatlU + wtU <> CDec(nmUnit.Value) Then
                                 wtU = nmUnit.Value - ToatlU
                             End If
 
@@ -187,10 +187,12 @@ Partial Public Class TMSCarFeeRec
                         ' own share.
                         Me.oFinFee.Obj_Fee.InitAmount = FormatNumber(TotalfeeAmount, 2) '原始金额
 
-                        ' On a failed save the loop stops and no alert is written. Records saved
+                        ' On a failed save the loop stops and an alert is written. Records saved
                         ' for earlier orders are not undone here.
                         If Not Me.oFinFee.SaveToDBNew Then
                             sInputOrder = "费用分摊保存失败"
+                            Me.m_strErrorMsg = sInputOrder & Me.oFinFee.ErrorMessage
+                            Response.Write("<script>alert('" & sInputOrder & "');</script>")
                             Exit Sub
                         End If
                     Next
