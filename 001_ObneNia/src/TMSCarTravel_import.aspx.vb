@@ -203,19 +203,22 @@ Partial Public Class TMSCarTravel_import
             dt.Columns.Add(st, Type.GetType("System.String"))
         Next
 
-        ' Row 0 is the header, so data starts at row 1. A table row is added for every sheet row,
-        ' even one with all cells empty. SaveToDB later rejects such a row with the
+        ' Row 0 is the header, so data starts at row 1. A table row is added for every sheet row
+        ' present, even one with all cells empty. SaveToDB later rejects such a row with the
         ' missing-waybill message.
-        For rowCount As Integer = 1 To oSheet.PhysicalNumberOfRows - 1
+        For rowCount As Integer = 1 To oSheet.LastRowNum
             ' The header row is fetched again for every data row; it is the same row each time.
             Dim dtFieldDesc As NPOI.XSSF.UserModel.XSSFRow = oSheet.GetRow(0)
             Dim dataFieldDesc As NPOI.XSSF.UserModel.XSSFRow = oSheet.GetRow(rowCount)
+            If dataFieldDesc Is Nothing Then
+                Continue For
+            End If
             Dim cn = dt.NewRow()
             dt.Rows.Add(cn)
 
             ' The bound is inclusive, so the last index has no cell. GetCell gives Nothing there
             ' and for gaps, and the null check skips it. Cells that are never set stay DBNull.
-            For i As Integer = 0 To dataFieldDesc.PhysicalNumberOfCells
+            For i As Integer = 0 To dataFieldDesc.LastCellNum
                 Dim CellDesc As NPOI.XSSF.UserModel.XSSFCell = dtFieldDesc.GetCell(i)
                 Dim cell As NPOI.XSSF.UserModel.XSSFCell = dataFieldDesc.GetCell(i)
 
@@ -258,8 +261,11 @@ Partial Public Class TMSCarTravel_import
             Case NPOI.SS.UserModel.CellType.String
                 Return G_objService.SB_MyTrim(cell.StringCellValue)
 
-            ' A formula cell is read through its cached string value; it is not evaluated here.
+            ' A formula cell is read through its cached value; it is not evaluated here.
             Case NPOI.SS.UserModel.CellType.Formula
+                If cell.CachedFormulaResultType = NPOI.SS.UserModel.CellType.Numeric Then
+                    Return G_objService.SB_MyTrim(cell.NumericCellValue)
+                End If
                 Return G_objService.SB_MyTrim(cell.StringCellValue)
 
             ' Blank cells and unknown types give an empty string, which SaveToDB treats as "not
@@ -382,17 +388,20 @@ Partial Public Class TMSCarTravel_import
             dt.Columns.Add(st, Type.GetType("System.String"))
         Next
 
-        ' Data starts at row 1 after the header. Every sheet row produces a table row, empty ones
-        ' included.
-        For rowCount As Integer = 1 To oSheet.PhysicalNumberOfRows - 1
+        ' Data starts at row 1 after the header. Every sheet row present produces a table row, empty
+        ' ones included.
+        For rowCount As Integer = 1 To oSheet.LastRowNum
             Dim dtFieldDesc As NPOI.HSSF.UserModel.HSSFRow = oSheet.GetRow(0)
             Dim dataFieldDesc As NPOI.HSSF.UserModel.HSSFRow = oSheet.GetRow(rowCount)
+            If dataFieldDesc Is Nothing Then
+                Continue For
+            End If
             Dim cn = dt.NewRow()
             dt.Rows.Add(cn)
 
             ' Missing cells and the extra index at the end are skipped by the null check below,
             ' and their fields stay DBNull.
-            For i As Integer = 0 To dataFieldDesc.PhysicalNumberOfCells
+            For i As Integer = 0 To dataFieldDesc.LastCellNum
                 Dim CellDesc As NPOI.HSSF.UserModel.HSSFCell = dtFieldDesc.GetCell(i)
                 Dim cell As NPOI.HSSF.UserModel.HSSFCell = dataFieldDesc.GetCell(i)
 
