@@ -174,9 +174,10 @@ Public Class TMSCarVerifyRec
                 Return -1
             End If
         Catch ex As Exception
-            ' After logging, the function returns Integer's default 0, which callers treat the
-            ' same as no record.
+            ' After logging, the exception is passed on so a failed lookup is not taken as no
+            ' record.
             G_objService.Sys_WriteDebug("记录安检结果获取记录ID异常", ex.Message)
+            Throw
         Finally
             ' The Finally block closes the recordset even when the Try block returns.
             If rs IsNot Nothing Then rs.Close()
