@@ -119,15 +119,16 @@ Partial Public Class TMSCargoItem
             dtTable.Columns.Add(strTemp, Type.GetType("System.String"))
         Next
         ' Starting at 1 skips the header row. For example, a header plus three data rows gives
-        ' PhysicalNumberOfRows = 4, so i runs from 1 to 3.
-        For i As Integer = 1 To oXSSFSheet.PhysicalNumberOfRows - 1 '行
+        ' LastRowNum = 3, so i runs from 1 to 3.
+        For i As Integer = 1 To oXSSFSheet.LastRowNum '行
             Dim hssfRowTitle As XSSFRow = oXSSFSheet.GetRow(0)
             Dim hssfRowValue As XSSFRow = oXSSFSheet.GetRow(i)
+            If hssfRowValue Is Nothing Then Continue For
             Dim drNew As DataRow = dtTable.NewRow
             ' The row is added before any cell is read, so a row with no matching cells still
             ' reaches SaveToDB and comes back as "未指定物料唯一码".
             dtTable.Rows.Add(drNew)
-            For iCol As Integer = 0 To hssfRowValue.PhysicalNumberOfCells '列
+            For iCol As Integer = 0 To hssfRowValue.LastCellNum '列
                 Dim hssfCellTitle As XSSFCell = hssfRowTitle.GetCell(iCol)
                 Dim hssfCell As XSSFCell = hssfRowValue.GetCell(iCol)
                 ' A missing header cell or value cell leaves that DataTable field as DBNull.
@@ -175,9 +176,10 @@ Partial Public Class TMSCargoItem
         For Each strTemp As String In strMemoField
             dtTable.Columns.Add(strTemp, Type.GetType("System.String"))
         Next
-        For i As Integer = 1 To oXSSFSheet.PhysicalNumberOfRows - 1 '行
+        For i As Integer = 1 To oXSSFSheet.LastRowNum '行
             Dim hssfRowTitle As HSSFRow = oXSSFSheet.GetRow(0)
             Dim hssfRowValue As HSSFRow = oXSSFSheet.GetRow(i)
+            If hssfRowValue Is Nothing Then Continue For
             Dim drNew As DataRow = dtTable.NewRow
             dtTable.Rows.Add(drNew)
             For iCol As Integer = 0 To hssfRowTitle.PhysicalNumberOfCells '列
@@ -299,7 +301,14 @@ Partial Public Class TMSCargoItem
                             drNew("errMsg") = "物料信息保存失败！" & oMTMaterial.ErrorMessage
                             Continue For
                         End If
-
+                    Else
+                        Dim drNew As DataRow = dt.NewRow
+                        dt.Rows.Add(drNew)
+                        For Each dcColumn As DataColumn In dataSource.Columns
+                            drNew.Item(dcColumn.ColumnName) = drRow.Item(dcColumn.ColumnName)
+                        Next
+                        drNew("errMsg") = "包装信息保存失败！"
+                        Continue For
                     End If
                 End If
                 ' ClearData runs before each row so that values from the previous row's item do
@@ -358,6 +367,7 @@ Partial Public Class TMSCargoItem
             Case CellType.Unknown '无值 
                 Return G_objService.SB_MyTrim(cell.StringCellValue)
             Case CellType.Formula '公式
+                If cell.CachedFormulaResultType = CellType.Numeric Then Return G_objService.SB_MyTrim(cell.NumericCellValue)
                 Return G_objService.SB_MyTrim(cell.StringCellValue)
             ' Blank cells, and any cell type not listed, give an empty string. In SaveToDB an
             ' empty code or name fails its check.
@@ -366,6 +376,7 @@ Partial Public Class TMSCargoItem
             Case CellType.Boolean '布尔值 
                 Return G_objService.SB_MyTrim(cell.BooleanCellValue)
             Case CellType.Error '错误 
+                If TypeOf cell Is HSSFCell Then Return G_objService.SB_MyTrim(NPOI.SS.UserModel.FormulaError.ForInt(CByte(cell.ErrorCellValue)).String)
                 Return G_objService.SB_MyTrim(cell.ErrorCellString)
             Case Else
                 Return ""
