@@ -126,7 +126,7 @@ Public Class TMSFeeProfit
             rowSum.Item(8) = Values(3)
             rowSum.Item(9) = Values(4)
             rowSum.Item(10) = Values(5)
-            rowSum.Item(11) = Values(6)
+            rowSum.Item(11) = If(Values(3) = 0, 0D, Math.Round(Values(5) / Values(3), 4))
 
             dsT.Rows.Add(rowSum)
             CtlListViewMy1.SetData(dsT, False)
