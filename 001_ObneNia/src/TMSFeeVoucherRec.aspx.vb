@@ -62,9 +62,9 @@ Public Class TMSFeeVoucherRec
         CtlTabExt1.FormPageIndex = 80126
         CtlTabExt1.TabPara(0) = CStr(lKey)
         ' The object number has its single quotes doubled so it stays a single SQL string literal.
-        ' On postback nothing loads oVoucher before this line, so the filter uses the freshly
-        ' created object's value.
-        CtlTabExt1.TabPara(1) = " And SvcAccount.FeeObjectNo='" & Replace(oVoucher.VoucherObjNo, "'", "''") & "'"
+        ' The value is read from the control, which holds the object number both on first load
+        ' and on postback.
+        CtlTabExt1.TabPara(1) = " And SvcAccount.FeeObjectNo='" & Replace(mtVoucherObjNo.Value, "'", "''") & "'"
         BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
         Me.BtnSave.Attributes.Item("title") = G_objService.DB_GetFieldCaption(7004009)
     End Sub
