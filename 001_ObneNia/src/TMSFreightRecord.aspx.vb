@@ -4,7 +4,7 @@ Partial Public Class TMSFreightRecord
 
     Private oWMSRailway As New DorneZo.WMSRailway
     ''' <summary>
-    ''' Set to 1 once the save loop has finished, whether or not any record failed, so it marks that
+    ''' Set to 1 once the save click has been handled, whether or not any record failed, so it marks that
     ''' a save pass ran rather than that it succeeded.
     ''' </summary>
     Public lok As Integer = 0
@@ -25,6 +25,11 @@ Partial Public Class TMSFreightRecord
 
     Private Sub BtnSave_ServerClick(sender As Object, e As System.EventArgs) Handles BtnSave.ServerClick
         Dim nCnt As Integer = 1
+        If Not IsNumeric(txtGoodsTrafficRecordUnit.Value) Then
+            strMsg &= " 数据保存失败！单位必须为数字。"
+            lok = 1
+            Exit Sub
+        End If
         ' The loop index starts at 1, so item positions are read as 1-based.
         For nCnt = nCnt To G_objService.SB_SeperateGetCount(strRailwayID, ",")
             Dim streamrowid As Integer = CInt(G_objService.SB_SeperateGetItem(strRailwayID, nCnt, ","))
@@ -33,7 +38,7 @@ Partial Public Class TMSFreightRecord
             If oWMSRailway.LoadFromDB(streamrowid) Then
 
                 oWMSRailway.GoodsTrafficRecordCode = txtGoodsTrafficRecordCode.Value
-                ' CDec throws on non-numeric text, which ends the loop before lok is set.
+                ' The unit text is checked as numeric before the loop, so CDec does not throw here.
                 oWMSRailway.GoodsTrafficRecordUnit = CDec(txtGoodsTrafficRecordUnit.Value)
                 oWMSRailway.GoodsTrafficRecordPersonNo = mtGoodsTrafficRecordPersonNo.Value
                 oWMSRailway.GoodsTrafficRecordDate = dtGoodsTrafficRecordDate.Value
