@@ -17,8 +17,8 @@ Partial Public Class TMSHBLFeeQuickGroup
     Public strFeeGroupNo As String
     Public strCustomerNo As String
     ''' <summary>
-    ''' Becomes 1 only after SaveFeeToDB has run through every row of a save request, and stays 0 on
-    ''' other requests.
+    ''' Becomes 1 only after SaveFeeToDB has run through every row of a save request and every row
+    ''' saved, and stays 0 on other requests.
     ''' </summary>
     Public lOK As Integer = 0
     Public Otype As Integer
@@ -44,6 +44,10 @@ Partial Public Class TMSHBLFeeQuickGroup
     ''' the cell's own value is not read.
     ''' </summary>
     Private lCreditDebitType As Int32
+    ''' <summary>
+    ''' Set by SaveFeeToDB when any row's save fails.
+    ''' </summary>
+    Private bSaveFailed As Boolean
 
     ''' <summary>
     ''' Wires the page Load event by hand, because the Page_Load name alone does not attach it.
@@ -100,19 +104,21 @@ Partial Public Class TMSHBLFeeQuickGroup
     End Sub
 
     ''' <summary>
-    ''' SaveFeeToDB runs before lOK is set, so lOK is 1 only once the whole grid has been processed.
+    ''' SaveFeeToDB runs before lOK is set, so lOK is 1 only once the whole grid has been processed
+    ''' and no row failed to save.
     ''' </summary>
     Private Sub BtnSave_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         Call SaveFeeToDB()
-        lOK = 1
+        If Not bSaveFailed Then lOK = 1
     End Sub
 
     ''' <summary>
     ''' Turns each grid row into one FinFee, which holds a paired account record (Obj_Acc) and fee
     ''' record (Obj_Fee). Most fields get the same grid value on both records. A failed save is
-    ''' logged and the loop goes on, so the closing script runs even when some rows did not save.
+    ''' logged and the loop goes on; the dialog then stays open with a failure alert.
     ''' </summary>
     Private Sub SaveFeeToDB()
+        bSaveFailed = False
         ' One FinFee is reused for all rows; LoadFromDB or ClearData at the top of each pass
         ' resets it, so no values carry over from the previous row.
         Dim oFinFee As New FinFee
@@ -212,6 +218,7 @@ Partial Public Class TMSHBLFeeQuickGroup
                 If oFinFee.SaveToDBNew() Then
                 Else
                     G_objService.Sys_WriteDebug("", oFinFee.ErrorMessage)
+                    bSaveFailed = True
                 End If
             Else
                 oFinFee.Obj_Acc.InnerType = 100
@@ -235,15 +242,21 @@ Partial Public Class TMSHBLFeeQuickGroup
                     Else
 
                         G_objService.Sys_WriteDebug("", oFinFee.ErrorMessage)
+                        bSaveFailed = True
                     End If
                 End If
 
             End If
 
         Next
-        ' Shows an alert and calls the parent page's G_DialogClose with 1 to close the dialog.
-        Response.Write("<script>alert('Save Successfully!'); parent.G_DialogClose(1);</script>")
-        CtlGridEdit1.ClearGridCtl(0)
+        ' On success, shows an alert and calls the parent page's G_DialogClose with 1 to close the
+        ' dialog. If any row failed, shows a failure alert and keeps the dialog and grid.
+        If bSaveFailed Then
+            Response.Write("<script>alert('Save failed!');</script>")
+        Else
+            Response.Write("<script>alert('Save Successfully!'); parent.G_DialogClose(1);</script>")
+            CtlGridEdit1.ClearGridCtl(0)
+        End If
     End Sub
 
     ''' <summary>
