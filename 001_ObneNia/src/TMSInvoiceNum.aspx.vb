@@ -53,11 +53,11 @@ Partial Public Class TMSInvoiceNum
         n3 = CInt(nmInvoiceFrom2.Value)
         T3 = CInt(numInvoiceTo2.Value)
         strAccountCode = txtAccountCode.Value
-        Dim I1 As Integer = 0
-        Dim i2 As Integer = 0
-        Dim I3 As Integer = 0
+        Dim I1 As Integer = -1
+        Dim i2 As Integer = -1
+        Dim I3 As Integer = -1
         ' A range counts only when both ends are above zero. I1 is the count minus one, and if To
-        ' is not above From, I1 stays 0 and the range is skipped.
+        ' is below From, or the range does not count, the range is skipped.
         If ni > 0 And n2 > 0 Then
             I1 = n2 - ni
         End If
@@ -67,7 +67,7 @@ Partial Public Class TMSInvoiceNum
         If n3 > 0 And T3 > 0 Then
             I3 = T3 - n3
         End If
-        If I1 > 0 Then
+        If I1 >= 0 Then
             ' The loop is inclusive: From 5 and To 7 give I1 = 2 and append 5, 6 and 7. After code
             ' A1 this makes A1/5/6/7; with no code it makes 5/6/7.
             For ii As Integer = 0 To I1
@@ -85,7 +85,7 @@ Partial Public Class TMSInvoiceNum
         End If
 
         ' Appends in the same way as the first range, after whatever the first range produced.
-        If i2 > 0 Then
+        If i2 >= 0 Then
             For ii As Integer = 0 To i2
                 If strAccountCode.Length > 0 Then
                     strAccountCode = strAccountCode & "/" & T1
@@ -100,18 +100,19 @@ Partial Public Class TMSInvoiceNum
             Next
         End If
 
-        ' This range is prepended instead. With A1 and range 3 to 5, passes give A1, then 4/A1,
-        ' then 5/4/A1. With empty text they give 3/, 4/3/, 5/4/3/.
-        If I3 > 0 Then
+        ' This range is prepended instead when text exists. With A1 and range 3 to 5, passes give 3/A1,
+        ' then 4/3/A1, then 5/4/3/A1. With empty text they give 3, 3/4, 3/4/5.
+        If I3 >= 0 Then
+            Dim bNoCode As Boolean = (strAccountCode.Length <= 0)
             For ii As Integer = 0 To I3
-                If strAccountCode.Length <= 0 Then
-                    strAccountCode = n3 & "/" & strAccountCode
-                Else
+                If bNoCode Then
                     If ii = 0 Then
-                        strAccountCode = strAccountCode
+                        strAccountCode = CStr(n3)
                     Else
-                        strAccountCode = n3 & "/" & strAccountCode
+                        strAccountCode = strAccountCode & "/" & n3
                     End If
+                Else
+                    strAccountCode = n3 & "/" & strAccountCode
                 End If
                 n3 = n3 + 1
             Next
