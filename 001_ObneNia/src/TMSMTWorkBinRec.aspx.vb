@@ -201,8 +201,11 @@ Partial Public Class TMSMTWorkBinRec
         ' A row is saved only when its ContainerTypeNo cell is non-empty. A fresh row is then
         ' added so the next save reads a new last row.
         If CtlGridEdit1.CellData(gridRowIdx, CtlGridEdit1.CvtColNameToIdx("ContainerTypeNo")).ToString.Length > 0 Then
-            oTsMatContainer.SaveToDB()
-            CtlGridEdit1.AddRow()
+            If oTsMatContainer.SaveToDB() Then
+                CtlGridEdit1.AddRow()
+            Else
+                m_strErrorMsg = "Save Grid Data Error!"
+            End If
         End If
     End Sub
 
