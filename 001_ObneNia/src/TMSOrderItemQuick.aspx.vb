@@ -117,6 +117,7 @@ Partial Public Class TMSOrderItemQuick
         ' or ClearData to drop the previous row's values.
         Dim oFin As New Fennoza.AWFinMain.FinFee
         Dim i As Int32
+        Dim bFailed As Boolean = False
         oFin.SetService(G_objService)
         ' With zero rows the loop body never runs, yet the success script and the grid clear below
         ' still happen.
@@ -196,11 +197,12 @@ Partial Public Class TMSOrderItemQuick
                 oFin.Obj_Fee.FeeNote = CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("FeeNote"))
             End If
             ' Records whose account part is not in New status are saved with no amount or field
-            ' check, and column 0 is not rewritten. A failed save is only logged, and the loop
+            ' check, and column 0 is not rewritten. A failed save is logged and noted, and the loop
             ' moves on to the next row.
             If Not oFin.Obj_Acc.ObjStatus = SysObjStatusConstants.New Then
                 If oFin.SaveToDBNew() Then
                 Else
+                    bFailed = True
                     G_objService.Sys_WriteDebug("", oFin.ErrorMessage)
                 End If
 
@@ -221,18 +223,23 @@ Partial Public Class TMSOrderItemQuick
                         CtlGridEdit1.CellData(i, 0) = oFin.Obj_Fee.OrderFeeID
 
                     Else
+                        bFailed = True
                         G_objService.Sys_WriteDebug("", oFin.ErrorMessage)
                     End If
                 End If
             End If
 
         Next
-        ' Written whatever the per-row outcomes were, since failures go only to the debug log; the
-        ' parent's G_DialogClose receives 1.
-        Response.Write("<script>alert('Save Successfully!'); parent.G_DialogClose(1);</script>")
+        ' Written only when no row failed to save; the parent's G_DialogClose receives 1. A failed
+        ' row keeps the dialog open and the grid as it is.
+        If Not bFailed Then
+            Response.Write("<script>alert('Save Successfully!'); parent.G_DialogClose(1);</script>")
 
-        ' Clears the grid only after every row has been processed and the script has been queued.
-        CtlGridEdit1.ClearGridCtl(0)
+            ' Clears the grid only after every row has been processed and the script has been queued.
+            CtlGridEdit1.ClearGridCtl(0)
+        Else
+            Response.Write("<script>alert('Save Failed!');</script>")
+        End If
 
 
     End Sub
