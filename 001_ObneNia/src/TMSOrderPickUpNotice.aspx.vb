@@ -101,7 +101,9 @@ Public Class TMSOrderPickUpNotice
             End If
         End If
 
-        oPDF.ExportResponse()
+        If oPDF IsNot Nothing Then
+            oPDF.ExportResponse()
+        End If
         Response.End()
     End Sub
     Private Sub oPDF_GridNewPage(ByVal lPage As Integer) Handles oPDF.GridNewPage
@@ -127,6 +129,7 @@ Public Class TMSOrderPickUpNotice
         '加图片
         Dim objBn1 As New System.IO.FileStream("C:\AWService\RptFile\Picture\SGL模板抬头.jpg", IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
         oPDF.AddPicture(0, 5, 1, objBn1)
+        objBn1.Dispose()
     End Sub
 
     Public Function SendMailByWebMailNew(ByVal Subject As String, ByVal HtmlBody As String, ByVal SendFrom As String, ByVal PassWord As String, ByVal SendTo As String, strTime As String) As Boolean
@@ -148,6 +151,7 @@ Public Class TMSOrderPickUpNotice
             ma = New System.Web.Mail.MailAttachment("E:\ExampleCo\TMS\文件下载\" & strTime & ".pdf")
             mail.Attachments.Add(ma)    '附件 
             System.Web.Mail.SmtpMail.Send(mail)
+            Return True
         Catch ex As Exception
             Console.WriteLine(ex.ToString())
             Me.Response.Write("<script>alert('发送邮件失败！" + ex.Message + "');window.close();</script>")
