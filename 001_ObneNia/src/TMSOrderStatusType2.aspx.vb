@@ -3,8 +3,8 @@ Imports AWSvcMain
 Partial Public Class TMSOrderStatusType2
     Inherits WelraVio.SysPageBase
     ''' <summary>
-    ''' oNode is loaded from the database only on the first request; on a postback nothing reloads
-    ''' it, so the lock checks below see an object that was never loaded.
+    ''' oNode is loaded from the database on every request so the lock checks below see its flags;
+    ''' the controls are filled from it only on the first request.
     ''' </summary>
     Public oNode As New SvcOrderNode
     Public lMainKey As Integer = 0
@@ -14,17 +14,15 @@ Partial Public Class TMSOrderStatusType2
         ' lookup and leaves the form empty.
         Me.lMainKey = CInt(G_objService.SB_MyVal(Request.Item("MainKey")))
         Me.oNode.SetService(G_objService)
-        If Not IsPostBack Then
             If Me.lMainKey > 0 Then
                 ' The key is an Integer passed through CStr, so only digits reach the SQL. Only
                 ' the first matching node row is used, and no row leaves the controls unfilled.
                 Dim sSql As String = "select OrderNodeID from SvcOrderNode where OrderBillID=" + CStr(Me.lMainKey)
                 Dim tb As System.Data.DataTable = G_objService.DB_ExecSelectSQLTable(sSql, False)
                 If tb.Rows.Count > 0 Then
-                    If Me.oNode.LoadFromDB(CInt(tb.Rows(0)("OrderNodeID"))) Then ShowFrObj()
+                    If Me.oNode.LoadFromDB(CInt(tb.Rows(0)("OrderNodeID"))) AndAlso Not IsPostBack Then ShowFrObj()
                 End If
             End If
-        End If
 
         ' Any milestone whose flag is still 0 gets a locked control. This runs on every request,
         ' so only milestones already set stay editable.
