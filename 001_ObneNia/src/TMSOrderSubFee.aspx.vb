@@ -232,6 +232,7 @@ Partial Public Class TMSOrderSubFee : Inherits SysPageBase
             ' Only the first returned row is used. An empty result leaves FeeObjectNo unchanged,
             ' and the value is trimmed with SB_MyTrim.
             If rsTemp.EOF = False Then oFee.FeeObjectNo = G_objService.SB_MyTrim(rsTemp.Fields("FeeObjNo").Value)
+            rsTemp.Close()
         End If
 
     End Sub
