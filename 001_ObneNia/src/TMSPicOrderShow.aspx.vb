@@ -59,7 +59,7 @@ Public Class TMSPicOrderShow
         sqlstr = "Select * from SvcOrderPic where  " & strWhere & "   and (PicFileName like '%.gif' or PicFileName like '%.bmp' or PicFileName like '%.jpeg' or PicFileName like '%.psd'or PicFileName like '%.jpg' or PicFileName like '%.png')"
 
 
-        Dim PicConn As New OleDbConnection(G_objService.Sys_ConnString(0))
+        Using PicConn As New OleDbConnection(G_objService.Sys_ConnString(0))
         Try
             PicConn.Open()
         Catch ex As Exception
@@ -78,6 +78,7 @@ Public Class TMSPicOrderShow
         ad_pic.Fill(ds_pic, "PicPath")
         DataList1.DataSource = ds_pic
         DataList1.DataBind()
+        End Using
     End Sub
     Public Function GetPosition(ByVal path As String) As String
         path = Replace(path, "\", "/")
