@@ -83,7 +83,6 @@ Partial Public Class TMSTransCompany
                     G_objService.DB_ExecUpdateSQL("Update TrkTransBill set TrkCarBillID=" & lNewCarBillID & " Where TrkCarBillID=" & lMyCarBillID, False)
                     ' This overwrites the sent status just given to the new bill with 5.
                     G_objService.DB_ExecUpdateSQL("Update TrkCarBill set CarBillStatus=5 Where TrkCarBillID=" & lNewCarBillID, False)
-                End If
                 If oDT.Rows.Count > 0 Then
                     ' Each moved order gets a new TrkTransBill row and a log entry naming both
                     ' bills' flow numbers.
@@ -98,9 +97,10 @@ Partial Public Class TMSTransCompany
                         oTrkCarBill.MakeG_MakeLogTMSOrderBill(G_objService, "订单从运单(" & oCarBill.CarBillFlowNo & ") 移动到下一个运单（" & oTrkCarBill.CarBillFlowNo & "）", G_objService.SB_MyVal(oDT.Rows(i)("OrderBillID")), lNewCarBillID, -1, -1)
                     Next
                 End If
-                ' Once the old bill has loaded, it is set to 200 whether or not any orders were
-                ' found.
+                ' Once the old bill has loaded and the new bill is saved, it is set to 200 whether
+                ' or not any orders were found.
                 G_objService.DB_ExecUpdateSQL("Update TrkCarBill Set CarBillStatus = 200 where TrkCarBillID=" & lMyCarBillID, False)
+                End If
             End If
         Else
             Dim lStowageid As Integer = -1
@@ -139,7 +139,7 @@ Partial Public Class TMSTransCompany
                         oCarBill.MakeStatusStowage(lNewCarBillID)
                         iStatus = iStatus + 1
                     Else
-                        _err = _err & "  " & lStowageid & oCarBill.ErrorMessage
+                        _err = _err & "  " & lStockID & oCarBill.ErrorMessage
                     End If
                 Next
             End If
