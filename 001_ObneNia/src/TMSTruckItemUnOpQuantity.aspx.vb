@@ -135,8 +135,8 @@ Partial Public Class TMSTruckItemUnOpQuantity
         Dim strDjsData As String = "onkeyup|OnGridTotalQty(%ROW%," & CtlGridEdit1.CvtColNameToIdx("TransArriQty") & "," & CtlGridEdit1.CvtColNameToIdx("TransItemSmallQty") & "," & CtlGridEdit1.CvtColNameToIdx("CargoItemPerWT") & ")"
         CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("Qty")) = strDjsData
         CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("TransItemSmallQty")) = strDjsData
-        ' CargoItemPerWT is assigned three times; only the last assignment, the volume handler,
-        ' stays on that column.
+        ' CargoItemPerWT is assigned three times; the last assignment binds the quantity, weight
+        ' and volume handlers together on that column.
         CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("CargoItemPerWT")) = strDjsData
 
         Dim strTmp As String = "onkeyup|OnGridTotalWT(%ROW%," & CtlGridEdit1.CvtColNameToIdx("TransArriWT") & "," & CtlGridEdit1.CvtColNameToIdx("TransItemSmallWT") & "," & CtlGridEdit1.CvtColNameToIdx("CargoItemPerWT") & ")"
@@ -147,7 +147,7 @@ Partial Public Class TMSTruckItemUnOpQuantity
         Dim strTmpVol As String = "onkeyup|OnGridTotalVol(%ROW%," & CtlGridEdit1.CvtColNameToIdx("TransArriVol") & "," & CtlGridEdit1.CvtColNameToIdx("TransItemSmallVol") & "," & CtlGridEdit1.CvtColNameToIdx("CargoItemPerWT") & ")"
         CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("Vol")) = strTmpVol
         CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("TransItemSmallVol")) = strTmpVol
-        CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("CargoItemPerWT")) = strTmpVol
+        CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("CargoItemPerWT")) = strDjsData & "," & strTmp.Replace("onkeyup|", "") & "," & strTmpVol.Replace("onkeyup|", "")
 
         ' Button text and tooltip are looked up by caption ID, so they follow the configured
         ' caption texts rather than fixed strings.
@@ -230,9 +230,9 @@ Partial Public Class TMSTruckItemUnOpQuantity
 
 
                     ' MakeUnpacking reports success as a Boolean. On False its ErrorMessage is
-                    ' appended to the message, but later successful rows can replace that message.
+                    ' appended to the message, and later successful rows leave that message in place.
                     If Not oTrkTransItem.MakeUnpacking(lTrkTransItemID, decTransItemSmallQty, decTransItemSmallWT, decTransItemSmallVol) Then
-                        m_strErrorMsg = "Save Data Successfully! " & oTrkTransItem.ErrorMessage
+                        m_strErrorMsg = "Save Data Error! " & oTrkTransItem.ErrorMessage
                     Else
                         '添加客户库存事件
                         Call MakeTrkAccident(lMyTrkCarBillID, row)
@@ -242,9 +242,11 @@ Partial Public Class TMSTruckItemUnOpQuantity
                         Dim Str As String = "退包件数:" & decTransItemSmallQty & "退包重量:" & decTransItemSmallWT & "退包体积:" & decTransItemSmallVol
                         Call log(G_objService, Str, lMyTrkCarBillID, G_objService.SB_MyVal(CtlGridEdit1.CellData(row, CtlGridEdit1.CvtColNameToIdx("OrderBillID"))))
 
-                        ' The success message and lok reflect the most recent successful row, not
-                        ' every row.
-                        m_strErrorMsg = "Save Successfully"
+                        ' lok reflects the most recent successful row; the success message is set
+                        ' only while no earlier row has failed.
+                        If m_strErrorMsg.Length = 0 OrElse m_strErrorMsg = "Save Successfully" Then
+                            m_strErrorMsg = "Save Successfully"
+                        End If
                         lok = 1
 
                     End If
@@ -343,14 +345,13 @@ Partial Public Class TMSTruckItemUnOpQuantity
             oTrkAccident.MakingDate = Now()
             oTrkAccident.MakingPersonNo = G_objService.LG_GetParaStr(101)
             oTrkAccident.AcdDescription = "运输"
-            ' Each later non-empty code assignment replaces the analysis text rather than adding
-            ' to it, so the last code present becomes the prefix.
+            ' Each later non-empty code is added to the analysis text after the cargo name.
             oTrkAccident.AcdAnalysis = "货物 (" & oCargoItem.TrkCargoName & ") 退包 "
             If Not oCargoItem.UnNo.Length <= 0 Then
-                oTrkAccident.AcdAnalysis = "厂商 (" & oCargoItem.UnNo & ") "
+                oTrkAccident.AcdAnalysis &= "厂商 (" & oCargoItem.UnNo & ") "
             End If
             If Not oCargoItem.CargoItemCodeNo.Length <= 0 Then
-                oTrkAccident.AcdAnalysis = "车皮号 (" & oCargoItem.CargoItemCodeNo & ") "
+                oTrkAccident.AcdAnalysis &= "车皮号 (" & oCargoItem.CargoItemCodeNo & ") "
             End If
             ' With a positive return quantity, the description becomes 运输退包登记 and all three
             ' amounts are appended. Otherwise it is 运输登记 with no amounts.
