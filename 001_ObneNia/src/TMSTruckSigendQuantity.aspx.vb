@@ -124,7 +124,7 @@ Public Class TMSTruckSigendQuantity
         Dim strAttScript1 As String = "onkeyup|OnGridTotalSmallQty(%ROW%," & CtlGridEdit1.CvtColNameToIdx("TransItemSmallQty") & "," & CtlGridEdit1.CvtColNameToIdx("TransItemSmallWT") & "," & CtlGridEdit1.CvtColNameToIdx("CargoItemPerWT") & ")"
         CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("TransItemSmallQty")) = strAttScript1
         CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("TransItemSmallWT")) = strAttScript1
-        CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("CargoItemPerWT")) = strAttScript1
+        CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("CargoItemPerWT")) = strAttScript & "," & strAttScript1.Replace("onkeyup|", "")
 
         BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
         BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
