@@ -107,16 +107,16 @@ Partial Public Class TMSTsMatWarnRule_Import
             dtSql.Columns.Add(item, Type.GetType("System.String"))
         Next
 
-        ' Row 0 is treated as the header, and data is read from row 1 up to PhysicalNumberOfRows -
-        ' 1.
-        For i = 1 To sheet.PhysicalNumberOfRows - 1 '循环行
+        ' Row 0 is treated as the header, and data is read from row 1 up to LastRowNum.
+        For i = 1 To sheet.LastRowNum '循环行
             rowTitle = sheet.GetRow(0) '取得标题行数
             row = sheet.GetRow(i)
+            If row Is Nothing Then Continue For
             Dim drAdd As DataRow = dtSql.NewRow
             ' The row is added before any cell is read. A sheet row with no recognised cells still
             ' becomes an all-DBNull row.
             dtSql.Rows.Add(drAdd)
-            For j = 0 To row.PhysicalNumberOfCells '循环列数
+            For j = 0 To row.LastCellNum - 1 '循环列数
                 cellTile = rowTitle.GetCell(j)
                 cell = row.GetCell(j)
                 ' If either the header cell or the data cell is missing, that column is skipped
@@ -138,7 +138,8 @@ Partial Public Class TMSTsMatWarnRule_Import
     ''' <summary>
     ''' The parameter is declared as Object, so the properties are late-bound and the same function
     ''' serves both HSSFCell and XSSFCell. Each cell type is read through its matching accessor and
-    ''' trimmed by SB_MyTrim. Formula and Unknown cells are read through StringCellValue. Blank
+    ''' trimmed by SB_MyTrim. Formula cells with a numeric result are read through NumericCellValue;
+    ''' other Formula and Unknown cells are read through StringCellValue. Blank
     ''' cells and any other type return "".
     ''' </summary>
     Private Function getCellValue(ByVal cell As Object) As String
@@ -150,6 +151,9 @@ Partial Public Class TMSTsMatWarnRule_Import
         ElseIf iType = NPOI.SS.UserModel.CellType.String Then
             Return G_objService.SB_MyTrim(cell.StringCellValue)
         ElseIf iType = NPOI.SS.UserModel.CellType.Formula Then
+            If cell.CachedFormulaResultType = NPOI.SS.UserModel.CellType.Numeric Then
+                Return G_objService.SB_MyTrim(cell.NumericCellValue)
+            End If
             Return G_objService.SB_MyTrim(cell.StringCellValue)
         ElseIf iType = NPOI.SS.UserModel.CellType.Blank Then
             Return ""
@@ -202,13 +206,14 @@ Partial Public Class TMSTsMatWarnRule_Import
             dtSql.Columns.Add(item, Type.GetType("System.String"))
         Next
 
-        For i = 1 To sheet.PhysicalNumberOfRows - 1 '循环行
+        For i = 1 To sheet.LastRowNum '循环行
             rowTitle = sheet.GetRow(0) '取得标题行数
             row = sheet.GetRow(i)
+            If row Is Nothing Then Continue For
             Dim drAdd As DataRow = dtSql.NewRow
             dtSql.Rows.Add(drAdd)
             ' Here the column loop is bounded by the header row's cell count, whereas the .xlsx
-            ' reader uses the data row's cell count.
+            ' reader uses the data row's last cell number.
             For j = 0 To rowTitle.PhysicalNumberOfCells '循环列数
                 cellTile = rowTitle.GetCell(j)
                 cell = row.GetCell(j)
