@@ -169,8 +169,8 @@ Public Class TMSUnusualFeedback
 
                     '以下是所需要添加的用户验证的字段填写，必填
                     objMsg.Fields.Add("http://schemas.microsoft.com/cdo/configuration/smtpauthenticate", "1")
-                    objMsg.Fields.Add("http://schemas.microsoft.com/cdo/configuration/sendusername", "notice@mailer.example")
-                    objMsg.Fields.Add("http://schemas.microsoft.com/cdo/configuration/sendpassword", "<SMTP_PASSWORD>")
+                    objMsg.Fields.Add("http://schemas.microsoft.com/cdo/configuration/sendusername", System.Web.Configuration.WebConfigurationManager.AppSettings("SmtpUserName"))
+                    objMsg.Fields.Add("http://schemas.microsoft.com/cdo/configuration/sendpassword", System.Web.Configuration.WebConfigurationManager.AppSettings("SmtpPassword"))
                     objMsg.Fields.Add("http://schemas.microsoft.com/cdo/configuration/smtpserverport", 465)
                     objMsg.Fields.Add("http://schemas.microsoft.com/cdo/configuration/smtpusessl", "true")
 
