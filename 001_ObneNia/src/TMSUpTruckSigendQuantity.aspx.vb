@@ -95,7 +95,7 @@ Public Class TMSUpTruckSigendQuantity
         For i As Integer = 0 To CtlGridEdit1.Rows - 1
             If objTrkCargoItem.LoadFromDB(CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("TrkCargoItemID"))) = True Then
                 If objTrkCargoItem.CargoItemSignWT + CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("TransItemSignWT")) - objTrkCargoItem.CargoItemBadWT - objTrkCargoItem.CargoItemSmallWT > objTrkCargoItem.CargoItemWT Then
-                    m_strErrorMsg = m_strErrorMsg & vbCrLf & " 第 " & i & "行，签收吨数已超出，请核实数据。"
+                    m_strErrorMsg = m_strErrorMsg & vbCrLf & " 第 " & (i + 1) & "行，签收吨数已超出，请核实数据。"
                 End If
             End If
         Next i
@@ -143,10 +143,14 @@ Public Class TMSUpTruckSigendQuantity
                             If bSignDate = False OrElse G_objService.DB_ExecUpdateSQL("Update TrkCargoItem Set CargoItemSignDate='" & dSignDate.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "' Where TrkCargoItemID=" & lTrkCargoItemID, False) = False Then
                                 m_strErrorMsg = "运单签收数量登记错误!"
                             End If
+                        Else
+                            m_strErrorMsg = "运单签收数量登记错误!"
                         End If
                     End If
                 Next i
-                m_strErrorMsg = "运单签收成功!"
+                If m_strErrorMsg.Length = 0 Then
+                    m_strErrorMsg = "运单签收成功!"
+                End If
             End If
         End If
     End Sub
