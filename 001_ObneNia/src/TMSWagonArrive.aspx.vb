@@ -49,6 +49,7 @@ Public Class TMSWagonArrive
         Dim aryStrItemBadInVol() As String = Nothing
         Dim i As Integer
         Dim oTrkStockItem As TrkStockItem
+        Dim blnFailed As Boolean = False
 
         strWHLoadIds = G_objService.SB_MyTrim(Request("lkey"))
 
@@ -86,9 +87,11 @@ Public Class TMSWagonArrive
             Dim ldblItemStkQty As Decimal = CDec(IIf(aryStrItemBadInVol(i) = "", 0, G_objService.SB_MyVal(aryStrItemBadInVol(i))))
             Dim ldblItemStkVol As Decimal = CDec(IIf(arystrBadIn(i) = "", 0, G_objService.SB_MyVal(arystrBadIn(i))))
 
-            ' Only the message is set here; the loop still goes on to LoadFromDB with this id.
+            ' The message is set here and the entry is skipped without loading this id.
             If Not (strWHStockItemId > 0) Then
                 m_strErrorMsg = "ID获取失败。"
+                blnFailed = True
+                Continue For
             End If
 
 
@@ -100,15 +103,18 @@ Public Class TMSWagonArrive
                     ' Single quotes in the date text are doubled before it is embedded in the SQL
                     ' literal.
                     G_objService.DB_ExecUpdateSQL("Update TrkCargoItem Set RailWayStationDate='" & Replace(CStr(dtOrderNode3Date.Value), "'", "''") & "' Where TrkCargoItemID=" & CStr(oTrkStockItem.TrkCargoItemID), False)
-                    m_strErrorMsg = "操作成功！"
-                    ' m_strErrorMsg is overwritten by every item, so after the loop it reports
-                    ' only the last item's outcome.
+                    If Not blnFailed Then
+                        m_strErrorMsg = "操作成功！"
+                    End If
+                    ' A success does not replace the message of an earlier failed item.
                     Continue For
                 Else
                     m_strErrorMsg = oTrkStockItem.ErrorMessage
+                    blnFailed = True
                 End If
             Else
                 m_strErrorMsg = "ID加载数据失败。"
+                blnFailed = True
             End If
         Next
         ' lok becomes 1 whenever the handler reaches here, whatever the per-item results.
