@@ -85,6 +85,7 @@ Public Class TrkTraceCarBillRec
             ' The stored record is reloaded before the form values are copied over it, so fields
             ' the form does not hold keep their saved values.
             If oTrkTrace.LoadFromDB(CInt(strKey)) Then
+                oTrkCarBill.LoadFromDB(oTrkTrace.TrkCarBillID)
                 SaveToObj()
                 If oTrkTrace.SaveToDB() Then
                     m_strErrorMsg = "修改成功"
@@ -99,7 +100,7 @@ Public Class TrkTraceCarBillRec
             SaveToObj()
             ' The bill is loaded again on postback because oTrkCarBill is filled only on the first
             ' request.
-            If oTrkCarBill.LoadFromDB(CInt(lCarID)) Then
+            If lCarID.Length > 0 AndAlso oTrkCarBill.LoadFromDB(CInt(lCarID)) Then
                 oTrkTrace.TrkCarBillID = oTrkCarBill.TrkCarBillID
             End If
             If oTrkTrace.SaveToDB() Then
@@ -113,12 +114,12 @@ Public Class TrkTraceCarBillRec
         Dim dtSelTrans As DataTable = Nothing
         Dim dtSelTrace As DataTable = Nothing
         ' The sync query uses oTrkCarBill.TrkCarBillID as set earlier in this request, and it runs
-        ' after either save path.
+        ' after either save path; a record without a bill syncs no orders.
         strSQL = "Select TrkTransBill.OrderBillID " & _
                 " From TrkTransBill" & _
                 " Where TrkTransBill.TrkCarBillID =" & CStr(oTrkCarBill.TrkCarBillID)
         dtSelTrans = G_objService.DB_ExecSelectSQLTable(strSQL, False)
-        If dtSelTrans.Rows.Count > 0 Then
+        If oTrkCarBill.TrkCarBillID > 0 AndAlso dtSelTrans.Rows.Count > 0 Then
             For i As Integer = 0 To dtSelTrans.Rows.Count - 1
                 ' Each pass resets oTrkTrace, refills it from the form and moves the status into
                 ' CurrOBLStatus, leaving CurrCBLStatus at 0. For a bill with three orders,
