@@ -26,9 +26,9 @@ Public Class TsMatCustomerRec
                     Response.Write(oTsMatCustomer.ErrorMessage)
                 End If
             Else
-                ShowFrObj()
                 oTsMatCustomer.LatestDate = Now()
                 oTsMatCustomer.MakingPersonNo = G_objService.LG_GetParaStr(101)
+                ShowFrObj()
 
                 mtCustomerNo.Value = strCustomerNo
                 mtMaterialNo.Value = lID
@@ -39,7 +39,9 @@ Public Class TsMatCustomerRec
         If lKey > 0 Then
             If oTsMatCustomer.LoadFromDB(lKey) = True Then
                 SaveToObj()
-                oTsMatCustomer.SaveToDB()
+                If oTsMatCustomer.SaveToDB() = False Then
+                    m_strErrorMsg = "Save Data Error!" & oTsMatCustomer.ErrorMessage
+                End If
             Else
                 m_strErrorMsg = "objStatus=" & Convert.ToString(oTsMatCustomer.ObjStatus) & "Save Data Error!" & oTsMatCustomer.ErrorMessage
             End If
