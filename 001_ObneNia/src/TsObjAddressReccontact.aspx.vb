@@ -81,6 +81,8 @@ Partial Class TsObjAddressReccontact
                 Else
                     m_strErrorMsg = "Save Data Error!" & oTsObjAddressContact.ErrorMessage
                 End If
+            Else
+                m_strErrorMsg = "Load Data Error!" & oTsObjAddressContact.ErrorMessage
             End If
         Else
             Call SaveToObj()
