@@ -116,10 +116,13 @@ Public Class DRPExpressRec
             ' the save.
             r = G_objService.DB_ExecSelectSQL(strSQL, False)
             If Not r.EOF Then
+                r.Close()
                 m_strErrorMsg = "该订单编号已存在" & oB2CExpress.ErrorMessage
                 Exit Sub
             Else
+                r.Close()
                 SaveToObj()
+                oB2CExpress.CurrOpSiteNo = G_objService.LG_GetParaStr(100)
 
                 If oB2CExpress.SaveToDB() Then
                     ' After a successful insert, ExpressID is handed to the base page's post-save
