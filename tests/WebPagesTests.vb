@@ -45,4 +45,16 @@ Public Class WebPagesTests
         Assert.Equal(1, CInt(dt.Rows(0)("ValidFlag")))
         Assert.Equal("admin", dt.Rows(0)("LastPersonNo").ToString.ToLower)     ' the logged-in user, set by the button's handler
     End Sub
+
+    ' FMSCuHBLStatusType's save stores its ChFlag box in the house bill's ChFlag, leaving PlanFlag as it was.
+    <Fact>
+    Public Sub CuHBLStatusTypeSavesChFlag()
+        Dim o = TestDB.Service()
+        Dim lHBL As Integer = o.DB_GetInsertID("Insert Into SvcHBill (BLCode,ChFlag,PlanFlag,DeleteFlag) Values ('WST',0,0,0)")
+        LoginAdmin()
+        Dim strPage As String = "FMSCuHBLStatusType.aspx?MainKey=" & lHBL
+        m_oSite.PostBack(strPage, m_oSite.Send(strPage), "BtnSave", "ctChFlag%24ctlMain=1")
+        Dim dt As DataTable = o.DB_ExecSelectSQLTable("Select ChFlag,PlanFlag From SvcHBill Where HBillID=" & lHBL)
+        Assert.Equal({1, 0}, {CInt(dt.Rows(0)("ChFlag")), CInt(dt.Rows(0)("PlanFlag"))})
+    End Sub
 End Class
