@@ -16,4 +16,17 @@ Public Class WebListViewTests
         Assert.Contains("<CL>" & strCode & "</CL>", strList)
         Assert.DoesNotContain(strCode, oSite.Send("FMSTransportSeaList.aspx?HBillID=" & (lHBillID + 1)))   ' another house bill: not listed
     End Sub
+
+    ' FMSBalanceSheetDetail's postback sums the debit, credit and balance of the account finance rows into its list.
+    <Fact>
+    Public Sub BalanceSheetDetailSumsAccounts()
+        Dim o = TestDB.Service()
+        Dim lBase As Integer = 900000000 + CInt(Now.Ticks Mod 90000000)
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into Svcaccountbase (accountbaseid) Values (" & lBase & ")"))
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into SvcAccountFinance (accountbaseid,DebitMN,CreditMN,BalanceMN) Values (" & lBase & ",12,2,10)"))
+        Dim oSite As New SiteSession
+        oSite.Login("admin")
+        Dim strHtml As String = oSite.PostBack("FMSBalanceSheetDetail.aspx", oSite.Send("FMSBalanceSheetDetail.aspx"), "", "")
+        Assert.Matches("<Row0><C0>[\d.]+</C0><C1>[\d.]+</C1><C2>[\d.]+</C2></Row0>", strHtml)
+    End Sub
 End Class
