@@ -37,12 +37,12 @@ Public Class SeacustomExl
                 Response.ContentEncoding = System.Text.Encoding.GetEncoding("GB2312")
                 Response.AddHeader("Content-Disposition", "attachment;filename=" + System.Web.HttpUtility.UrlEncode(lFileName, System.Text.Encoding.UTF8))
                 work.Write(Response.OutputStream)
-                Return
             Catch ex As Exception
                 G_objService.Sys_WriteDebug("ex", ex.Message)
             End Try
 
             work = Nothing
+            Response.End()
         End If
     End Sub
     Public Sub ImPortACCExl(ByVal strAttSQL As String, ByRef oWork As HSSFWorkbook)
