@@ -28,6 +28,7 @@ Public Class SvcImportJOBEXl
             G_objService.Sys_WriteDebug("ex", ex.Message)
         End Try
         oWork = Nothing
+        Response.End()
     End Sub
 
 
