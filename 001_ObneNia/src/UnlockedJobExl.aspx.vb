@@ -47,6 +47,7 @@ Public Class UnlockedJobExl
 
 
             oWork = Nothing
+            Response.End()
         End If
 
     End Sub
