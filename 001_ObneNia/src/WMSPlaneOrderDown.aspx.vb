@@ -29,5 +29,6 @@ Partial Public Class WMSPlaneOrderDown
         Response.AddHeader("Content-Disposition", String.Format("attachment; filename={0}", System.Web.HttpUtility.UrlEncode(ErrorM)))
         book.Write(Response.OutputStream)
         book = Nothing
+        Response.End()
     End Sub
 End Class
