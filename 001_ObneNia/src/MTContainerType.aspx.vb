@@ -66,7 +66,7 @@ Partial Public Class MTContainerType
             ' For a new record, ContainerTypeNo comes from the form, and on success it is handed
             ' to PageAfterSaveInit with the maintenance mode and ShowMB2.
             If oMT.SaveToDB Then '创建时保存
-                PageAfterSaveInit(oMT.ContainerTypeNo, "&MTType=" & lMaintainType.ToString, SysConst.MustUseMB2Constants.ShowMB2)
+                PageAfterSaveInit(oMT.ContainerTypeNo, "&MTType=" & CInt(lMaintainType).ToString, SysConst.MustUseMB2Constants.ShowMB2)
             Else
                 m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage
             End If
