@@ -94,9 +94,9 @@ Partial Public Class MTDepartment
             End If
             SaveToObj()
             If oMT.SaveToDB = True Then
-                ' Passes the new DepartmentNo, plus "&MTType=" followed by the name of
+                ' Passes the new DepartmentNo, plus "&MTType=" followed by the number of
                 ' lMaintainType, as an extra query-string fragment.
-                PageAfterSaveInit(oMT.DepartmentNo, "&MTType=" & lMaintainType.ToString, 1)
+                PageAfterSaveInit(oMT.DepartmentNo, "&MTType=" & CInt(lMaintainType).ToString, 1)
                 ViewState("VS_ObjStatus") = SysObjStatusConstants.SOS_SAVE
             Else
                 m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage
