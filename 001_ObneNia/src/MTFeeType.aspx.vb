@@ -67,7 +67,7 @@ Partial Public Class MTFeeType
                 SaveToObj()
                 If oMT.SaveToDB Then
                     ' The new record's number is used to reinitialise the page.
-                    PageAfterSaveInit(oMT.FeeTypeNo, "&MTType=" & lMaintainType.ToString, 1)
+                    PageAfterSaveInit(oMT.FeeTypeNo, "&MTType=" & CInt(lMaintainType).ToString, 1)
                 Else
                     m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage
                 End If
