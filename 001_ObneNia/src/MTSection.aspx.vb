@@ -77,7 +77,7 @@ Public Class MTSection
             If oMT.SaveToDB() Then
                 ' Only new records reach PageAfterSaveInit, with the new SectionNo and the MTType
                 ' fragment built from lMaintainType.
-                PageAfterSaveInit(oMT.SectionNo, "&MTType=" & lMaintainType.ToString(), 1)
+                PageAfterSaveInit(oMT.SectionNo, "&MTType=" & CInt(lMaintainType).ToString(), 1)
             Else
                 m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage
             End If
