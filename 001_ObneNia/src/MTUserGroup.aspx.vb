@@ -59,7 +59,7 @@ Public Class MTUserGroup
             SaveToObj()
             If oMT.SaveToDB = True Then
                 oMT.SetPrvToAllUser(oMT.UserGroupNo)
-                Call PageAfterSaveInit(oMT.UserGroupNo, "&MTType=" & lMaintainType.ToString, 1)
+                Call PageAfterSaveInit(oMT.UserGroupNo, "&MTType=" & CInt(lMaintainType).ToString, 1)
             Else
                 m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage
             End If
