@@ -76,7 +76,7 @@ Partial Public Class MTLinerRec
             blnLoadFromDB = oMT.SaveToDB()
 
             If blnLoadFromDB Then
-                PageAfterSaveInit(oMT.LinerNo, "&MTType=" + lMaintainType.ToString, 1)
+                PageAfterSaveInit(oMT.LinerNo, "&MTType=" + CInt(lMaintainType).ToString, 1)
 
             Else
                 m_strErrorMsg = "Save Data Error!" + oMT.ErrorMessage
