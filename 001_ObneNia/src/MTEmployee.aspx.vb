@@ -65,7 +65,7 @@ Public Class MTEmployee
             If oMT.SaveToDB() Then
                 ' Only a newly created record reaches this call, with the saved EmployeeNo and the
                 ' current maintain type passed as a query-string fragment.
-                PageAfterSaveInit(oMT.EmployeeNo, "&MTType=" & CStr(lMaintainType.ToString), 1)
+                PageAfterSaveInit(oMT.EmployeeNo, "&MTType=" & CStr(CInt(lMaintainType)), 1)
             Else
                 m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage
             End If
