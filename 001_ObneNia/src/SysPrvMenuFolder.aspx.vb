@@ -180,7 +180,7 @@ Partial Public Class SysPrvMenuFolder
                     Call InitFolder(14)
                 Case 200
                     Dim xoRS As ADODB.Recordset
-                    xoRS = G_objService.DB_ExecSelectSQL("Select * from SysMenuFolder Where ValidFlag=1 and ( FolderIndex>=6000 And FolderIndex<=6005  ) or FolderIndex=10002 Order By OrderIndex", False)
+                    xoRS = G_objService.DB_ExecSelectSQL("Select * from SysMenuFolder Where ValidFlag=1 and ( ( FolderIndex>=6000 And FolderIndex<=6005  ) or FolderIndex=10002 ) Order By OrderIndex", False)
                     Do Until xoRS.EOF
                         Call InitFolder(xoRS.Fields("FolderIndex").Value)
                         xoRS.MoveNext()
