@@ -239,6 +239,7 @@ Partial Public Class SysPrvMenuFolder
 
         ' Adds one rule per folder, each ending in CRLF, pointing at the folder's ExtFolderIMG
         ' file under the CtlXPBar icon folder.
+        strCodeCtlName = System.IO.Path.GetFileNameWithoutExtension(G_objService.SB_MyTrim(xoRS.Fields("ExtFolderIMG").Value))
         strAllFolderImgs &= "." & strCodeCtlName & " {background: url(../SysBase/JScript/CtlXPBar/images/ico/" & G_objService.SB_MyTrim(xoRS.Fields("ExtFolderIMG").Value) & ") no-repeat center center;}" & vbCrLf
 
         Dim RW As System.Data.DataRow
