@@ -43,7 +43,7 @@ Public Class SysAllUploadSvr
     Private strFolderBase As String = ""
     Public lOK As Integer = 0
     Private Sub Page_Init(sender As Object, e As EventArgs) Handles Me.Init
-        Me.m_bCheckLogin = False
+        Me.m_bCheckLogin = True
     End Sub
     Private Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim objImage As New AWSvcMain.SvcOrderPic
