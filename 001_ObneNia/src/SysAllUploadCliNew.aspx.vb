@@ -134,10 +134,12 @@ Public Class SysAllUploadSvr
         lOK = 1
         Return strPath
     End Function
+    Private Shared ReadOnly m_oRandom As New Random
     Private Function GetRandom() As String
-        Dim r As New Random
         Dim lRandom As Integer
-        lRandom = r.Next(0, 99)
+        SyncLock m_oRandom
+            lRandom = m_oRandom.Next(0, 99)
+        End SyncLock
         Return "_" & Format(lRandom, "00") & "_"
     End Function
 End Class
