@@ -1,7 +1,8 @@
 Imports Xunit
 
-' Two record pages through ASP.NET's page cycle on the running site (WEB_URL, as WebSiteTests): MTLinerRec's Me.Load shows
-' a liner stored through its entity class; CRMBaseRec's BtnSave.ServerClick saves a new customer into CRMBase.
+' Record pages through ASP.NET's page cycle on the running site (WEB_URL, as WebSiteTests): MTLinerRec's Me.Load shows
+' a liner stored through its entity class; CRMBaseRec's BtnSave.ServerClick saves a new customer into CRMBase;
+' SysPrvEditQrySQL's BtnSave stores the filter text as edited.
 Public Class WebPagesTests
     Private ReadOnly m_oSite As New SiteSession
 
@@ -56,5 +57,15 @@ Public Class WebPagesTests
         m_oSite.PostBack(strPage, m_oSite.Send(strPage), "BtnSave", "ctChFlag%24ctlMain=1")
         Dim dt As DataTable = o.DB_ExecSelectSQLTable("Select ChFlag,PlanFlag From SvcHBill Where HBillID=" & lHBL)
         Assert.Equal({1, 0}, {CInt(dt.Rows(0)("ChFlag")), CInt(dt.Rows(0)("PlanFlag"))})
+    End Sub
+
+    <Fact>
+    Public Sub SysPrvEditQrySQLSavesEditedFilter()
+        Dim lForm As Integer = 900000 + New Random().Next(99999)
+        Dim lID As Integer = TestDB.Service().DB_GetInsertID("Insert Into SysPreviligeQrySQL (FormListIndex,PreviligeID,SQLString,SQLDesc) Values (" & lForm & ",1,'Old','Old')")
+        LoginAdmin()
+        Dim strPage As String = "SysPrvEditQrySQL.aspx?PrvID=1&FormIdx=" & lForm & "&MainKey=" & lID
+        m_oSite.PostBack(strPage, m_oSite.Send(strPage), "BtnSave", "txtSQLString%24ctlMain=New&txtSQLDesc%24ctlMain=New")
+        Assert.Equal("New", TestDB.Service().DB_ExecSelectSQLTable("Select SQLString From SysPreviligeQrySQL Where PrvPrvQrySQLID=" & lID).Rows(0)(0))
     End Sub
 End Class
