@@ -34,4 +34,20 @@ Public Class WebDataJobsTests
             Assert.Contains(strNo, oDoc.GetPage(1).Text)
         End Using
     End Sub
+
+    ' SvcSysOperate's PalletBarCodeRemove (OPType 66): items taken off two pallet details lower each detail's count by one.
+    <Fact>
+    Public Sub PalletBarCodeRemoveLowersEachItemsDetail()
+        Dim o = TestDB.Service()
+        Dim lDtl(1), lItem(1) As Integer
+        For i As Integer = 0 To 1
+            lDtl(i) = o.DB_GetInsertID("Insert Into WMSPalletDtl (PalletID,PalletInCount) Values (-66,10)")
+            lItem(i) = o.DB_GetInsertID("Insert Into WMSInItemDtl (PalletID,PalletDtlID) Values (-66," & lDtl(i) & ")")
+        Next
+        m_oSite.Login("admin")
+        Assert.Contains("<Result>1</Result>", m_oSite.Send("SvcSysOperate.aspx", "<MethodPara><OPType>66</OPType><Para1 Value='" & lItem(0) & "," & lItem(1) & "'/></MethodPara>"))
+        For i As Integer = 0 To 1
+            Assert.Equal(9D, CDec(o.DB_ExecSelectSQLTable("Select PalletInCount From WMSPalletDtl Where PalletDtlID=" & lDtl(i)).Rows(0)(0)))
+        Next
+    End Sub
 End Class
