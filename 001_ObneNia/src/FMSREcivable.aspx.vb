@@ -40,7 +40,7 @@ Public Class FMSREcivable
                 "left join SvcOrderCustomer on  SvcHBill.OrderCustomerID =SvcOrderCustomer.OrderCustomerID  " & _
                 "  inner join (SELECT SVCHBILL.HBILLID,(case when SVCACCOUNT.RECEIVABLE<=30 then 1 else 0 end) A1,(case when SVCACCOUNT.RECEIVABLE<=60 and SVCACCOUNT.RECEIVABLE>30  then 1 else 0 end) A2,"
             strSqlText &= "(case when SVCACCOUNT.RECEIVABLE<=90 and SVCACCOUNT.RECEIVABLE>60then 1 else 0 end) A3,(case when SVCACCOUNT.RECEIVABLE<=120 and SVCACCOUNT.RECEIVABLE>90 then 1 else 0 end) A4,(case when SVCACCOUNT.RECEIVABLE>120 then 1 else 0 end) A5,(isnull(svcaccount.TotalFeeAmount,0)-isnull(svcaccount.OverFeeAmount,0)) A6 FROM SVCHBILL left join SVCACCOUNT on  SVCHBILL.HBILLID =SVCACCOUNT.HBILLID   where SVCACCOUNT.CREDITDEBITTYPE = " & CStr(Type) & " And SVCACCOUNT.OVERFLAG <> 1 AND SVCACCOUNT.INNERFEETYPE <>2 AND SVCACCOUNT.ACCOUNTTYPE<>4 and SvcHBill.DeleteFlag <>1   " & strAttSQL & " "
-            strSqlText &= " GROUP BY SVCHBILL.HBILLID,RECEIVABLE,SVCACCOUNT.OverFeeAmount,SVCACCOUNT.TotalFeeAmount)ZL on zl.HBillID =SvcHBill.HBillID "
+            strSqlText &= " )ZL on zl.HBillID =SvcHBill.HBillID "
             strSqlText &= " left join MTObject on MTObject.ObjectNo =SvcOrderCustomer.CustomerNo   "
             strSqlText &= "  where SvcHBill.HBillID>0 and SvcHBill.DeleteFlag <>1  and MTObject.ValidFlag=1  "
             strSqlText &= " group by SvcHBill.hbillID,SvcOrderCustomer.CustomerNo) " & _
