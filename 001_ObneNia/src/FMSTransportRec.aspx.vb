@@ -133,7 +133,7 @@ Partial Public Class FMSTransportRec
     ''' <summary>
     ''' SaveToObj does the reverse of ShowFrObj. It reads each control's current value and writes it
     ''' over the same property on oTruck, so it must run after posted values are loaded and before
-    ''' oTruck is saved. ActDepDate and BadQty are filled by ShowFrObj but are not copied back here.
+    ''' oTruck is saved. BadQty is filled by ShowFrObj but is not copied back here.
     ''' </summary>
     Private Sub SaveToObj()
 
@@ -166,6 +166,7 @@ Partial Public Class FMSTransportRec
         oTruck.WMSNote = txtWMSNote.Value
         oTruck.TrkResultDoc = txtTrkResultDoc.Value
         oTruck.TruckNote = txtTruckNote.Value
+        oTruck.ActDepDate = dtActDepDate.Value
         ' The two addresses are written in the reverse order from ShowFrObj. Each is a separate
         ' property, so the order has no effect.
         oTruck.SendingAddress = txtSendingAddress.Value
