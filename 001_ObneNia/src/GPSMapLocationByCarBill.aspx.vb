@@ -66,6 +66,7 @@ Partial Public Class GPSMapLocationByCarBill
 			oData.Rows.Add(oMyData)
 			objRsT.MoveNext()
 		Loop
+		objRsT.Close()
 		SubPrcCarInfo()
 		Dim I As Integer = 0
 		For I = oData.Rows.Count - 1 To 0 Step -1
@@ -169,6 +170,7 @@ Partial Public Class GPSMapLocationByCarBill
 			End If
 			objRs.MoveNext()
 		Loop
+		objRs.Close()
 	End Sub
 	Private Function SubGetRowIdx(ByVal strMyCarCode As String) As Integer
 		Dim I As Integer, Code As String
@@ -198,6 +200,7 @@ Partial Public Class GPSMapLocationByCarBill
 			End If
 			objRs.MoveNext()
 		Loop
+		objRs.Close()
 		Return strCode
 	End Function
 
