@@ -39,6 +39,42 @@ Public Class WebSiteTests
             m_oSite.Send("MTEmployee.aspx")
         Next
     End Sub
+
+    ' Editing a house bill to the BL code of another stored bill is refused, not saved.
+    <Fact>
+    Public Sub HouseBillEditKeepsItsCodeWhenTheCodeIsTaken()
+        m_oSite.Login("admin")
+        Dim strTaken As String = "H" & Now.Ticks.ToString, strOwn As String = strTaken & "B", strLocation As String = ""
+        m_oSite.PostBack("../CargoFMS/FMScustomHBL.aspx", m_oSite.Send("../CargoFMS/FMScustomHBL.aspx"), "BtnSave", "txtBLCode%24ctlMain=" & strTaken, strLocation)
+        m_oSite.PostBack("../CargoFMS/FMScustomHBL.aspx", m_oSite.Send("../CargoFMS/FMScustomHBL.aspx"), "BtnSave", "txtBLCode%24ctlMain=" & strOwn, strLocation)
+        Dim strPage As String = "../CargoFMS/FMScustomHBL.aspx?MainKey=" & Text.RegularExpressions.Regex.Match(strLocation, "MainKey=(\d+)").Groups(1).Value
+        m_oSite.PostBack(strPage, m_oSite.Send(strPage), "BtnSave", "txtBLCode%24ctlMain=" & strTaken)
+        Assert.Equal(1, TestDB.Service().DB_ExecSelectSQLTable("Select HBillID From SvcHBill Where BLCode='" & strOwn & "'", False).Rows.Count)
+    End Sub
+
+    ' Pages that hand out master data, vehicle positions or run stored server scripts ask for a login first.
+    <Fact>
+    Public Sub DataAndScriptPagesAskForLogin()
+        For Each strPage As String In {"GetDataMTDtl.aspx?MTType=1&KeyNo=X", "GPSMapCarTrack.aspx?Driver=D", "GPSMapLocationByCar.aspx", "GPSMapLocationByCarBill.aspx", "HandleAllOperate.aspx"}
+            Dim strLocation As String = ""
+            m_oSite.Send(strPage, Nothing, strLocation)
+            Assert.Contains("SysLogin.aspx", strLocation)
+        Next
+    End Sub
+
+    ' An export's download is the workbook alone: no script or page markup after its bytes.
+    <Fact>
+    Public Sub ExportsHoldOnlyTheWorkbook()
+        m_oSite.Login("admin")
+        Dim lBill As Integer = TestDB.Service().DB_GetInsertID("Insert Into SvcHBill (MasterCode,MBLCloseFlag,DeleteFlag,MakingDate) Values ('J" & Now.Ticks.ToString & "',1,0,'2026-03-05')")
+        Dim lAcc As Integer = TestDB.Service().DB_GetInsertID("Insert Into SvcAccount (HBillID,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,AccountType,CurrencyType) Values (" & lBill & ",1,1,100,0,4,1)")
+        TestDB.Service().DB_ExecUpdateSQL("Insert Into SysAccOverLog (AccountID,OverFee) Values (" & lAcc & ",0)", False)
+        For Each strPage As String In {"JobUncollectedExl.aspx", "FMSPayTaxesExl.aspx"}
+            Dim bFile() As Byte = m_oSite.SendBytes(strPage)
+            Assert.Equal(&HD0, CInt(bFile(0)))
+            Assert.DoesNotContain("</form>", Text.Encoding.ASCII.GetString(bFile))
+        Next
+    End Sub
 End Class
 
 ' A browser's session on the running site (WEB_URL, the address run-web.sh prints, without the page): cookies kept,
