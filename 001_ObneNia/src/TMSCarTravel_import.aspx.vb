@@ -277,6 +277,9 @@ Partial Public Class TMSCarTravel_import
                 Return G_objService.SB_MyTrim(cell.BooleanCellValue)
 
             Case NPOI.SS.UserModel.CellType.Error
+                If TypeOf cell Is NPOI.HSSF.UserModel.HSSFCell Then
+                    Return G_objService.SB_MyTrim(NPOI.SS.UserModel.FormulaError.ForInt(CByte(cell.ErrorCellValue)).String)
+                End If
                 Return G_objService.SB_MyTrim(cell.ErrorCellString)
 
             Case Else
