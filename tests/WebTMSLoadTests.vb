@@ -24,4 +24,72 @@ Public Class WebTMSLoadTests
         oSite.PostBack("../TMS/TMSOrderRec.aspx?MainKey=987654", oSite.Send("../TMS/TMSOrderRec.aspx?MainKey=987654"), "BtnSave", "txtSubOderBillCode%24ctlMain=X" & strCode)
         Assert.Equal(0, TestDB.Service().DB_ExecSelectSQLTable("Select OrderBillID From SvcOrderBill Where SubOrderBillCode='X" & strCode & "'").Rows.Count)
     End Sub
+
+    ' TMSInvoiceNum: a range of one number (7 to 7) is stored after the typed account code.
+    <Fact>
+    Public Sub InvoiceRangeOfOneNumberStored()
+        Dim o = TestDB.Service()
+        Dim lInvoice As Integer = o.DB_GetInsertID("Insert Into SvcInvoice (AccountCode) Values ('A1')")
+        Dim oSite As New SiteSession
+        oSite.Login("admin")
+        Dim strPage As String = "TMSInvoiceNum.aspx?MainKey=" & lInvoice
+        oSite.PostBack(strPage, oSite.Send(strPage), "BtnSave", "txtAccountCode%24ctlMain=A1&nmInvoiceFrom%24ctlMain=7&numInvoiceTo%24ctlMain=7")
+        Assert.Equal("A1/7", CStr(o.DB_ExecSelectSQLTable("Select AccountCode From SvcInvoice Where InvoiceID=" & lInvoice).Rows(0)(0)))
+    End Sub
+
+    ' TMSCarFeeRec: a trip fee split over two orders of 5 each with a unit total of 12 stores units that add up to 12.
+    <Fact>
+    Public Sub CarFeeSplitUnitsAddUpToTotal()
+        Dim o = TestDB.Service()
+        Dim lCar As Integer = o.DB_GetInsertID("Insert Into TrkCarBill (CarBillNote) Values ('FS')")
+        Dim strOrders As String = ""
+        For i As Integer = 1 To 2
+            Dim lOrder As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (DRCode) Values ('FS')")
+            o.DB_ExecUpdateSQL("Insert Into TrkTransBill (TrkCarBillID,OrderBillID,TransBillWT,TansBillBadWT) Values (" & lCar & "," & lOrder & ",5,0)")
+            strOrders &= IIf(strOrders = "", "", ",") & lOrder
+        Next
+        Dim oSite As New SiteSession
+        oSite.Login("admin")
+        Dim strPage As String = "TMSCarFeeRec.aspx?TrkCarBillID=" & lCar & "&CreditDebitType=0&AccountType=0"
+        Assert.Contains("Save data successfully!", oSite.PostBack(strPage, oSite.Send(strPage), "BtnSave", "nmUnit%24ctlMain=12&nmTotalFeeAmount%24ctlMain=100&nmUnitPrice%24ctlMain=1&mtFeeTypeNo%24ctlNo=F1&mtFeeObjectNo%24ctlNo=C1"))
+        Assert.Equal(12D, CDec(o.DB_ExecSelectSQLTable("Select Sum(Unit) From SvcAccount Where InnerType=100 And OrderBillID In (" & strOrders & ")").Rows(0)(0)))
+    End Sub
+
+    ' TMSCargoItem: an .xlsx upload whose two rows are parted by a blank row stores both as cargo lines of the order.
+    <Fact>
+    Public Sub CargoUploadReadsRowsPastBlankRow()
+        Dim o = TestDB.Service()
+        Dim strCode As String = "K" & Now.Ticks.ToString
+        Dim lOrder As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (DRCode) Values ('CGI')")
+        o.DB_ExecUpdateSQL("Insert Into MTMaterial (MaterialNo,MaterialBarCode) Values ('" & strCode & "','" & strCode & "')")
+        Dim oBook As New NPOI.XSSF.UserModel.XSSFWorkbook()
+        Dim oSheet = oBook.CreateSheet("S1")
+        Dim oRow = oSheet.CreateRow(0)
+        oRow.CreateCell(0).SetCellValue("物料唯一码")
+        oRow.CreateCell(1).SetCellValue("物料品名")
+        oRow.CreateCell(2).SetCellValue("重量(kg)")
+        For Each lRow As Integer In {1, 3}          ' row 2 left blank
+            oRow = oSheet.CreateRow(lRow)
+            oRow.CreateCell(0).SetCellValue(strCode)
+            oRow.CreateCell(1).SetCellValue("N" & lRow)
+            oRow.CreateCell(2).SetCellValue(lRow)
+        Next
+        Dim oFile As New IO.MemoryStream()
+        oBook.Write(oFile)
+        Dim oSite As New SiteSession
+        oSite.Login("admin")
+        Dim strPage As String = "TMSCargoItem.aspx?OrderBillID=" & lOrder
+        Dim strVS As String = Text.RegularExpressions.Regex.Match(oSite.Send(strPage), "id=""__VIEWSTATE"" value=""([^""]*)""").Groups(1).Value
+        Dim oBody As New IO.MemoryStream()
+        Dim bText() As Byte = Text.Encoding.ASCII.GetBytes("--B41" & vbCrLf & "Content-Disposition: form-data; name=""__VIEWSTATE""" & vbCrLf & vbCrLf & strVS & vbCrLf &
+            "--B41" & vbCrLf & "Content-Disposition: form-data; name=""__EVENTTARGET""" & vbCrLf & vbCrLf & "BtnSave" & vbCrLf &
+            "--B41" & vbCrLf & "Content-Disposition: form-data; name=""SelectFile""; filename=""c.xlsx""" & vbCrLf & "Content-Type: application/octet-stream" & vbCrLf & vbCrLf)
+        oBody.Write(bText, 0, bText.Length)
+        Dim bFile() As Byte = oFile.ToArray()          ' the workbook closes its stream
+        oBody.Write(bFile, 0, bFile.Length)
+        bText = Text.Encoding.ASCII.GetBytes(vbCrLf & "--B41--" & vbCrLf)
+        oBody.Write(bText, 0, bText.Length)
+        oSite.Send(strPage, Nothing, "", "", oBody.ToArray(), "multipart/form-data; boundary=B41")
+        Assert.Equal(2, o.DB_ExecSelectSQLTable("Select TrkCargoItemID From TrkCargoItem Where OrderBillID=" & lOrder).Rows.Count)
+    End Sub
 End Class
