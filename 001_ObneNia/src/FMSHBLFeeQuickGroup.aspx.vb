@@ -21,6 +21,10 @@ Partial Public Class FMSHBLFeeQuickGroup
     Protected oHBL As New SvcCBPartBill
 
     Public oFinFee As New FinFee
+    ''' <summary>
+    ''' Set by SaveFeeToDB when any row's save fails.
+    ''' </summary>
+    Private bSaveFailed As Boolean
 
     Public Sub New()
         AddHandler Me.Load, AddressOf Page_Load
@@ -71,7 +75,7 @@ Partial Public Class FMSHBLFeeQuickGroup
 
         SaveFeeToDB()
 
-        lOK = 1
+        If Not bSaveFailed Then lOK = 1
 
 
     End Sub
@@ -181,6 +185,8 @@ Partial Public Class FMSHBLFeeQuickGroup
             If oFin.Obj_Acc.ObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.SysObjNew Then '更新记录
                 If oFin.SaveToDB Then
 
+                Else
+                    bSaveFailed = True
                 End If
 
             Else
@@ -191,6 +197,8 @@ Partial Public Class FMSHBLFeeQuickGroup
                     G_objService.Sys_WriteDebug("ggg", oFin.Obj_Acc.ExternalAuthority)
                     If oFin.SaveToDB Then
                         CtlGridEdit1.CellData(iNo, 0) = oFin.Obj_Fee.OrderFeeID
+                    Else
+                        bSaveFailed = True
                     End If
                 End If
 
@@ -199,10 +207,14 @@ Partial Public Class FMSHBLFeeQuickGroup
 
         Next
 
-        Response.Write("<script>alert('Save Successfully!'); parent.G_DialogClose(1);</script>")
+        If bSaveFailed Then
+            Response.Write("<script>alert('Save failed!');</script>")
+        Else
+            Response.Write("<script>alert('Save Successfully!'); parent.G_DialogClose(1);</script>")
 
 
-        CtlGridEdit1.ClearGridCtl(0)
+            CtlGridEdit1.ClearGridCtl(0)
+        End If
 
     End Sub
 
