@@ -124,7 +124,7 @@ Partial Public Class MTContactor
             End If
             If oMT.SaveToDB = True Then
                 Call UpdateMainObject()
-                Call PageAfterSaveInit(oMT.ContactNo, "&MTType=" & lMaintainType.ToString(), 1)
+                Call PageAfterSaveInit(oMT.ContactNo, "&MTType=" & CInt(lMaintainType).ToString(), 1)
             Else
                 m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage
             End If
