@@ -147,7 +147,7 @@ Partial Public Class MTObjectRec
 
                 ' After the first save, the page is reinitialised with the newly assigned
                 ' ObjectNo, so later saves pass a MainKey and take the edit path.
-                PageAfterSaveInit(oMT.ObjectNo, "&MTType=" & lMaintainType.ToString, 1)
+                PageAfterSaveInit(oMT.ObjectNo, "&MTType=" & CInt(lMaintainType).ToString, 1)
             Else
                 m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage
             End If
