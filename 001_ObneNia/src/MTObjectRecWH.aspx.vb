@@ -25,8 +25,7 @@ Partial Public Class MTObjectRecWH
     ''' </summary>
     Public oObj As New ObjHumidity
     ''' <summary>
-    ''' Passed on as the MTType query value after a new record is saved; Enum.ToString yields the
-    ''' member name rather than its number when the value is a defined member.
+    ''' Passed on as the MTType query value, by its number, after a new record is saved.
     ''' </summary>
     Public lMaintainType As CalvoBex.SysConst.MaintainTypeConstants
 
@@ -142,7 +141,7 @@ Partial Public Class MTObjectRecWH
 
                 ' Runs only after a successful insert, passing the saved ObjectNo and the maintain
                 ' type so the page can reopen on the new record.
-                Call PageAfterSaveInit(oMT.ObjectNo, "&MTType=" & lMaintainType.ToString(), 1)
+                Call PageAfterSaveInit(oMT.ObjectNo, "&MTType=" & CInt(lMaintainType).ToString(), 1)
             Else
                 m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage
             End If
