@@ -89,7 +89,7 @@ Public Class MTEmployeeDriverRec
                 Response.Write("<script >alert('保存成功！');</script>")
                 ' The new employee number is passed as the record key so the page reloads that
                 ' record in its frame.
-                PageAfterSaveInit(oMT.EmployeeNo, "&MTType=" & lMaintainType.ToString, CalvoBex.SysConst.PageLinkCallBackType.LoadDataToFrame)
+                PageAfterSaveInit(oMT.EmployeeNo, "&MTType=" & CInt(lMaintainType).ToString, CalvoBex.SysConst.PageLinkCallBackType.LoadDataToFrame)
             Else
                 m_strErrorMsg = "Save Data Error!" & oMT.ErrorMessage
                 Response.Write("<script >alert('" & System.Web.HttpUtility.JavaScriptStringEncode(m_strErrorMsg) & "');</script>")
