@@ -8,6 +8,7 @@ Partial Public Class SysCaptionRec
     Inherits WelraVio.SysPageBase
 
     Protected Overrides Sub OnInit(ByVal e As System.EventArgs)
+        MyBase.OnInit(e)
     End Sub
     Dim captionIndex As Integer
     Dim strSQL As String
