@@ -20,6 +20,7 @@ Partial Public Class SysTaskToPerson
     ''' </summary>
     Private lTaskID As Integer
     Protected Overrides Sub OnInit(ByVal e As System.EventArgs)
+        MyBase.OnInit(e)
 
         '在此处放置用户代码以初始化页面
 
