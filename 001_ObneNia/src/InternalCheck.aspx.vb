@@ -53,8 +53,8 @@ Public Class InternalCheck
 
         oSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(0, 0, 0, 6))
         oCell = oRow.CreateCell(0)
-        oRow.CreateCell(0).SetCellValue("内部来往核对")
-        oRow.CreateCell(0).CellStyle = oCellStyle
+        oCell.SetCellValue("内部来往核对")
+        oCell.CellStyle = oCellStyle
 
         oSheet.SetColumnWidth(0, 15 * 300)
         oSheet.SetColumnWidth(1, 15 * 300)
