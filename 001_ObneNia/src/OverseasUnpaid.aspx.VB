@@ -334,8 +334,8 @@ Public Class OverseasUnpaid
         oSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(0, 0, 0, 6))
         oCell = oRow.CreateCell(0)
 
-        oRow.CreateCell(0).SetCellValue("费用数据明细表")
-        oRow.CreateCell(0).CellStyle = oStyleT
+        oCell.SetCellValue("费用数据明细表")
+        oCell.CellStyle = oStyleT
 
         oSheet.SetColumnWidth(0, 4500)
         oSheet.SetColumnWidth(1, 4500)
