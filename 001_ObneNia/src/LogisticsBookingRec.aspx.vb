@@ -76,7 +76,7 @@ Public Class LogisticsBookingRec
     ''' </summary>
     Private Sub BtnCopy_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnCopy.ServerClick
         If lMainKey > 0 Then
-            Response.Write("<script>window.open('" & Request.Url.GetLeftPart(UriPartial.Path).ToString & "?OldKey=" & lMainKey & "',"","");</script>")
+            Response.Write("<script>window.open('" & System.Web.HttpUtility.JavaScriptStringEncode(Request.Url.GetLeftPart(UriPartial.Path).ToString) & "?OldKey=" & lMainKey & "',"","");</script>")
         Else
             ' With no positive key the browser only shows an alert that the primary key value does
             ' not exist, and nothing is opened.
