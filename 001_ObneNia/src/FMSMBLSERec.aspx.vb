@@ -196,7 +196,7 @@ Partial Public Class FMSMBLSERec
             ' GetLeftPart(UriPartial.Path) drops the current query string. The new window
             ' therefore gets only OldKey, with no MainKey, and opens as a new bill filled from
             ' this one.
-            Me.Response.Write("<script>window.open('" & Me.Request.Url.GetLeftPart(UriPartial.Path).ToString() & "?OldKey=" & lMainKey & "',"","");</script>")
+            Me.Response.Write("<script>window.open('" & System.Web.HttpUtility.JavaScriptStringEncode(Me.Request.Url.GetLeftPart(UriPartial.Path).ToString()) & "?OldKey=" & lMainKey & "',"","");</script>")
         Else
             ' Without a saved bill there is nothing to copy, so only an alert is written.
             Me.Response.Write("<script>alert('主键值不存在!');</script>")
