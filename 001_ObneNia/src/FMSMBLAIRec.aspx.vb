@@ -162,7 +162,7 @@ Partial Class FMSMBLAIRec
     ''' </summary>
     Private Sub BtnCopy_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnCopy.ServerClick
         If lMainKey > 0 Then
-            Response.Write("<script>window.open('" & Request.Url.GetLeftPart(UriPartial.Path) & "?OldKey=" & lMainKey & "',"","");</script>")
+            Response.Write("<script>window.open('" & System.Web.HttpUtility.JavaScriptStringEncode(Request.Url.GetLeftPart(UriPartial.Path)) & "?OldKey=" & lMainKey & "',"","");</script>")
         Else
             Response.Write("<script>alert('主键值不存在!');</script>")
         End If
