@@ -198,7 +198,7 @@ Public Class FMSMBLAERec
         If lMainKey > 0 Then
             ' Opens this same page path in a new window with only OldKey set, so the copy starts
             ' as an unsaved new bill.
-            Response.Write("<script>window.open('" + Request.Url.GetLeftPart(System.UriPartial.Path).ToString + "?" + "OldKey=" & lMainKey & "',"","");</script>")
+            Response.Write("<script>window.open('" + System.Web.HttpUtility.JavaScriptStringEncode(Request.Url.GetLeftPart(System.UriPartial.Path).ToString) + "?" + "OldKey=" & lMainKey & "',"","");</script>")
         Else
             Response.Write("<script>alert('主键值不存在!');</script>")
         End If
