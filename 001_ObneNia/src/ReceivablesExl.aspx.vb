@@ -41,6 +41,7 @@ Public Class ReceivablesExl
             G_objService.Sys_WriteDebug("ex", ex.Message)
         End Try
         wb = Nothing
+        Response.End()
     End Sub
 
     Private Sub ImPortExcel(ByVal strAttSQL As String, ByRef oWork As HSSFWorkbook)
