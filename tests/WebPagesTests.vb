@@ -2,7 +2,8 @@ Imports Xunit
 
 ' Record pages through ASP.NET's page cycle on the running site (WEB_URL, as WebSiteTests): MTLinerRec's Me.Load shows
 ' a liner stored through its entity class; CRMBaseRec's BtnSave.ServerClick saves a new customer into CRMBase;
-' SysPrvEditQrySQL's BtnSave stores the filter text as edited.
+' SysPrvEditQrySQL's BtnSave stores the filter text as edited; MTVehicle saves the names typed; MTMaterialRec shows and
+' saves a goods record that has no package.
 Public Class WebPagesTests
     Private ReadOnly m_oSite As New SiteSession
 
@@ -67,5 +68,27 @@ Public Class WebPagesTests
         Dim strPage As String = "SysPrvEditQrySQL.aspx?PrvID=1&FormIdx=" & lForm & "&MainKey=" & lID
         m_oSite.PostBack(strPage, m_oSite.Send(strPage), "BtnSave", "txtSQLString%24ctlMain=New&txtSQLDesc%24ctlMain=New")
         Assert.Equal("New", TestDB.Service().DB_ExecSelectSQLTable("Select SQLString From SysPreviligeQrySQL Where PrvPrvQrySQLID=" & lID).Rows(0)(0))
+    End Sub
+
+    <Fact>
+    Public Sub MTVehicleSaveStoresTypedNames()
+        LoginAdmin()
+        Dim strNo As String = "WV" & (Now.Ticks Mod 100000000).ToString
+        m_oSite.PostBack("MTVehicle.aspx", m_oSite.Send("MTVehicle.aspx"), "BtnSave", "txtVehicleNo%24ctlMain=" & strNo & "&txtVehicleNameC%24ctlMain=C" & strNo & "&txtVehicleNameE%24ctlMain=E" & strNo & "&txtRemberCode%24ctlMain=R" & strNo)
+        Dim dt As DataTable = TestDB.Service().DB_ExecSelectSQLTable("Select VehicleNameC,VehicleNameE From MTVehicle Where VehicleNo='" & strNo & "'")
+        Assert.Equal("C" & strNo, dt.Rows(0)("VehicleNameC"))
+        Assert.Equal("E" & strNo, dt.Rows(0)("VehicleNameE"))
+    End Sub
+
+    <Fact>
+    Public Sub MTMaterialRecShowsAndSavesGoodsWithoutPackage()
+        Dim strNo As String = "WM" & (Now.Ticks Mod 100000000).ToString
+        TestDB.Service().DB_ExecUpdateSQL("Insert Into MTMaterial (MaterialNo,MaterialNameC,WMSPackageID,ValidFlag) Values ('" & strNo & "','first',-1,1)", False)
+        LoginAdmin()
+        Dim strPage As String = "MTMaterialRec.aspx?MainKey=" & strNo
+        Dim strHtml As String = m_oSite.Send(strPage)
+        Assert.Contains("value=""first"" name=""txtMaterialNameC$ctlMain""", strHtml)
+        m_oSite.PostBack(strPage, strHtml, "BtnSave", "txtMaterialNo%24ctlMain=" & strNo & "&txtMaterialNameC%24ctlMain=second")
+        Assert.Equal("second", TestDB.Service().DB_ExecSelectSQLTable("Select MaterialNameC From MTMaterial Where MaterialNo='" & strNo & "'").Rows(0)(0))
     End Sub
 End Class

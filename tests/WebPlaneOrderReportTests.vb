@@ -45,4 +45,11 @@ Public Class WebPlaneOrderReportTests
         Assert.Equal({"C31|MM31|10|L-B2|M31|40|MC31|2", "C31|MM31|30|L-A1|M31|30|MC31|2"}, ItemRows(lSale))
         Assert.Empty(ItemRows(NewOutSale()))     ' an order with nothing allocated: no item rows
     End Sub
+
+    ' LockReceiptCost's spreadsheet download is the workbook alone: no script or page markup follows it.
+    <Fact>
+    Public Sub LockReceiptCostDownloadIsTheWorkbookAlone()
+        m_oSite.Login("admin")
+        Assert.DoesNotContain("<script", Text.Encoding.ASCII.GetString(m_oSite.SendBytes("LockReceiptCost.aspx")))
+    End Sub
 End Class
