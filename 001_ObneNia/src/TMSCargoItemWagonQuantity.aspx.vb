@@ -83,7 +83,7 @@ Public Class TMSCargoItemWagonQuantity
             Dim strOuterEvent2 As String = "onkeyup|OnGridTotalSmallQty(%ROW%," & CtlGridEdit1.CvtColNameToIdx("CargoItemSmallQty") & "," & CtlGridEdit1.CvtColNameToIdx("CargoItemSmallWT") & "," & CtlGridEdit1.CvtColNameToIdx("CargoItemPerWT") & ")"
             CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("CargoItemSmallQty")) = strOuterEvent2
             CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("CargoItemSmallWT")) = strOuterEvent2
-            CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("CargoItemPerWT")) = strOuterEvent2
+            CtlGridEdit1.ColAttScript(CtlGridEdit1.CvtColNameToIdx("CargoItemPerWT")) = strOuterEvent1 & "," & strOuterEvent2.Replace("onkeyup|", "")
         End If
     End Sub
 
