@@ -92,4 +92,25 @@ Public Class WebTMSLoadTests
         oSite.Send(strPage, Nothing, "", "", oBody.ToArray(), "multipart/form-data; boundary=B41")
         Assert.Equal(2, o.DB_ExecSelectSQLTable("Select TrkCargoItemID From TrkCargoItem Where OrderBillID=" & lOrder).Rows.Count)
     End Sub
+
+    ' TrkTraceCarBillRec: a new record opened without a bill is saved; a saved record of a bill, changed by MainKey,
+    ' writes the change for the bill's order too.
+    <Fact>
+    Public Sub TraceSavedWithoutBillAndChangeReachesOrders()
+        Dim o = TestDB.Service()
+        Dim strAddr As String = "T" & Now.Ticks.ToString
+        Dim lCar As Integer = o.DB_GetInsertID("Insert Into TrkCarBill (CarBillFlowNo) Values ('" & strAddr & "')")
+        Dim lOBL As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (OBLInnerType) Values (182)")
+        o.DB_GetInsertID("Insert Into TrkTransBill (TrkCarBillID,OrderBillID) Values (" & lCar & "," & lOBL & ")")
+        Dim oSite As New SiteSession
+        oSite.Login("admin")
+        Dim strFields As String = "ctCurrCBLStatus%24ctlMain=1&dtMakingDate%24ctlMain=2026-12-01&dtShowDate%24ctlMain=2026-12-01&txtTraceAddress%24ctlMain="
+        oSite.PostBack("TrkTraceCarBillRec.aspx", oSite.Send("TrkTraceCarBillRec.aspx"), "BtnSave", strFields & "A" & strAddr)
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select TrkTraceID From TrkTrace Where TraceAddress='A" & strAddr & "'").Rows.Count)
+        Dim strPage As String = "TrkTraceCarBillRec.aspx?CarBillID=" & lCar
+        oSite.PostBack(strPage, oSite.Send(strPage), "BtnSave", strFields & "B" & strAddr)
+        strPage = "TrkTraceCarBillRec.aspx?MainKey=" & o.DB_ExecSelectSQLTable("Select TrkTraceID From TrkTrace Where TrkCarBillID=" & lCar).Rows(0)(0).ToString
+        oSite.PostBack(strPage, oSite.Send(strPage), "BtnSave", strFields & "C" & strAddr)
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select TrkTraceID From TrkTrace Where OrderBillID=" & lOBL & " And TraceAddress='C" & strAddr & "'").Rows.Count)
+    End Sub
 End Class
