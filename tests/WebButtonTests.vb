@@ -79,4 +79,34 @@ Public Class WebButtonTests
         Assert.Contains("初始数据检查错误!", strHtml)
         Assert.DoesNotContain("id=""BtnSave""", strHtml)     ' nothing to save
     End Sub
+
+    ' TMSTsMatWarnRule_Import reads an .xlsx whose data rows have an empty row between them, and a price computed by a
+    ' formula: every data row is listed.
+    <Fact>
+    Public Sub WarnRuleImportReadsRowsPastAnEmptyRow()
+        Dim oBook As New NPOI.XSSF.UserModel.XSSFWorkbook()
+        Dim oSheet = oBook.CreateSheet("S1")
+        oSheet.CreateRow(0).CreateCell(0).SetCellValue("费用模板名称")
+        oSheet.GetRow(0).CreateCell(14).SetCellValue("单价(主)")
+        oSheet.CreateRow(1).CreateCell(0).SetCellValue("R1x")
+        oSheet.CreateRow(3).CreateCell(0).SetCellValue("R3x")
+        oSheet.GetRow(3).CreateCell(14).SetCellFormula("2*3")
+        Dim oFile As New IO.MemoryStream()
+        oBook.Write(oFile)
+        m_oSite.Login("admin")
+        Dim strPage As String = "TMSTsMatWarnRule_Import.aspx"
+        Dim strVS As String = Text.RegularExpressions.Regex.Match(m_oSite.Send(strPage), "id=""__VIEWSTATE"" value=""([^""]*)""").Groups(1).Value
+        Dim oBody As New IO.MemoryStream()
+        Dim bText() As Byte = Text.Encoding.ASCII.GetBytes("--B41" & vbCrLf & "Content-Disposition: form-data; name=""__VIEWSTATE""" & vbCrLf & vbCrLf & strVS & vbCrLf &
+            "--B41" & vbCrLf & "Content-Disposition: form-data; name=""__EVENTTARGET""" & vbCrLf & vbCrLf & "BtnSave" & vbCrLf &
+            "--B41" & vbCrLf & "Content-Disposition: form-data; name=""SelectFile""; filename=""r.xlsx""" & vbCrLf & "Content-Type: application/octet-stream" & vbCrLf & vbCrLf)
+        oBody.Write(bText, 0, bText.Length)
+        Dim bFile() As Byte = oFile.ToArray()
+        oBody.Write(bFile, 0, bFile.Length)
+        bText = Text.Encoding.ASCII.GetBytes(vbCrLf & "--B41--" & vbCrLf)
+        oBody.Write(bText, 0, bText.Length)
+        Dim strHtml As String = m_oSite.Send(strPage, Nothing, "", "", oBody.ToArray(), "multipart/form-data; boundary=B41")
+        Assert.Contains("R1x", strHtml)
+        Assert.Contains("R3x", strHtml)
+    End Sub
 End Class
