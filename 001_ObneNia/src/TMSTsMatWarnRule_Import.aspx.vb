@@ -160,6 +160,7 @@ Partial Public Class TMSTsMatWarnRule_Import
         ElseIf iType = NPOI.SS.UserModel.CellType.Boolean Then
             Return G_objService.SB_MyTrim(cell.BooleanCellValue)
         ElseIf iType = NPOI.SS.UserModel.CellType.Error Then
+            If TypeOf cell Is HSSFCell Then Return G_objService.SB_MyTrim(NPOI.SS.UserModel.FormulaError.ForInt(CByte(cell.ErrorCellValue)).String)
             Return G_objService.SB_MyTrim(cell.ErrorCellString)
         Else
             Return ""
