@@ -32,6 +32,7 @@ Public Class OverseasUnpaid
 
 
         oWork = Nothing
+        Response.End()
     End Sub
     Private Sub ImPortExcel(ByVal strAttSQL As String, ByRef oWork As HSSFWorkbook)
 
