@@ -38,6 +38,7 @@ Public Class TsManagementExl
             End Try
         End If
         oWork = Nothing
+        Response.End()
     End Sub
 
     Private Sub ImPortExcel(ByVal strAttSQL As String, ByRef oWork As HSSFWorkbook)
