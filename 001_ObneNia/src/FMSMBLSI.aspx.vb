@@ -178,7 +178,7 @@ Partial Public Class FMSMBLSI
             ' GetLeftPart(UriPartial.Path) drops the current query. For example, a page at
             ' FMSMBLSI.aspx?MainKey=42 opens FMSMBLSI.aspx?OldKey=42 in a new window, which
             ' Page_Load then fills as a copy.
-            Response.Write("<script>" & "window.open('" & Request.Url.GetLeftPart(UriPartial.Path).ToString() & "?OldKey=" & lMainKey & "',"","");</script>")
+            Response.Write("<script>" & "window.open('" & System.Web.HttpUtility.JavaScriptStringEncode(Request.Url.GetLeftPart(UriPartial.Path).ToString()) & "?OldKey=" & lMainKey & "',"","");</script>")
         Else
             Response.Write("<script>alert('主键值不存在!');</script>")
         End If
