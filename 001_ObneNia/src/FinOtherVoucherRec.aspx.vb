@@ -52,7 +52,7 @@ Partial Public Class FinOtherVoucherRec
             If lCopyMainKey > 0 Then
                 ' GetLeftPart(Path) drops the current query string. For example, when key 5 is
                 ' copied to key 9, the new window opens this same page with ?MainKey=9.
-                Response.Write("<script>window.open('" & Request.Url.GetLeftPart(UriPartial.[Path]).ToString() & _
+                Response.Write("<script>window.open('" & System.Web.HttpUtility.JavaScriptStringEncode(Request.Url.GetLeftPart(UriPartial.[Path]).ToString()) & _
                                 "?MainKey=" & lCopyMainKey & "','');</script>")
             End If
         Else
