@@ -174,7 +174,7 @@ Public Class CRMBaseRec : Inherits WelraVio.SysPageBase
         strSql = "Select CRMBaseNo From CRMBase Where ValidFlag=1 And CRMBaseNameC='" & Replace(txtCRMBaseNameC.Value, "'", "''") & "'"
         oResultTable = G_objService.DB_ExecSelectSQLTable(strSql, False)
         If oResultTable.Rows.Count > 0 Then
-            Response.Write("<script>window.location.href='" & Request.Url.GetLeftPart(System.UriPartial.Path).ToString & "?MatchIndex=-1&MainKey=" & G_objService.SB_MyTrim(oResultTable.Rows(0).Item("CRMBaseNo")) & "';</script>")
+            Response.Write("<script>window.location.href='" & System.Web.HttpUtility.JavaScriptStringEncode(Request.Url.GetLeftPart(System.UriPartial.Path).ToString) & "?MatchIndex=-1&MainKey=" & G_objService.SB_MyTrim(oResultTable.Rows(0).Item("CRMBaseNo")) & "';</script>")
             Exit Sub
         End If
 
