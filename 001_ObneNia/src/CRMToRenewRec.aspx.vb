@@ -81,7 +81,7 @@ Partial Public Class CRMToRenewRec
             MKAccLog()
             ' After logging, a script alert reloads the page with MainKey set to the agreement
             ' number, so the next load runs in edit mode and refreshes the ViewState baseline.
-            Response.Write("<script>alert('Save Successfully!');window.location.href='" & Request.Url.GetLeftPart(UriPartial.Path).ToString() & "?MainKey=" & oCRMAgreement.CRMAgreementNo & "';</script>")
+            Response.Write("<script>alert('Save Successfully!');window.location.href='" & System.Web.HttpUtility.JavaScriptStringEncode(Request.Url.GetLeftPart(UriPartial.Path).ToString()) & "?MainKey=" & oCRMAgreement.CRMAgreementNo & "';</script>")
         End If
     End Sub
 
