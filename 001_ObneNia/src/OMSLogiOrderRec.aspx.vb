@@ -71,7 +71,7 @@ Public Class OMSLogiOrderRec
                     ' Sets the view-state object status after a successful update; the redirect in
                     ' the written script then reloads the page.
                     ViewState("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.stAdd
-                    Me.Response.Write("<script>alert('Save Successfully!');window.location.href='" + Request.Url.GetLeftPart(UriPartial.Path).ToString() + "?MainKey=" + CType(oSvcReport.ReportID, String) + "';</script>")
+                    Me.Response.Write("<script>alert('Save Successfully!');window.location.href='" + System.Web.HttpUtility.JavaScriptStringEncode(Request.Url.GetLeftPart(UriPartial.Path).ToString()) + "?MainKey=" + CType(oSvcReport.ReportID, String) + "';</script>")
 
                 Else
                     ' Errors go to m_strErrorMsg rather than an alert. The object status is added
@@ -93,7 +93,7 @@ Public Class OMSLogiOrderRec
         oSvcReport.ImExType = 0
         b = oSvcReport.SaveToDB()
         If b Then
-            Me.Response.Write("<script>alert('Save Successfully!');window.location.href='" + Request.Url.GetLeftPart(UriPartial.Path).ToString() + "?MainKey=" + CType(oSvcReport.ReportID, String) + "';</script>")
+            Me.Response.Write("<script>alert('Save Successfully!');window.location.href='" + System.Web.HttpUtility.JavaScriptStringEncode(Request.Url.GetLeftPart(UriPartial.Path).ToString()) + "?MainKey=" + CType(oSvcReport.ReportID, String) + "';</script>")
         Else
             m_strErrorMsg = "Save Data Error!" & oSvcReport.ErrorMessage
         End If
