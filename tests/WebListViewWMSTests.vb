@@ -22,4 +22,23 @@ Public Class WebListViewWMSTests
         Assert.DoesNotContain("B" & strTag, strHtml)
         Assert.DoesNotContain("xmlDataListViewMy3101", oSite.Send("WMSOutLocationLst.aspx?OutPreItemID=0"))   ' no such line: the list is not run
     End Sub
+
+    ' AnalysisWMS: 20 then 50 in, 30 out leaves 40 (mode 500); the last key of the ledger keeps its row (mode 502).
+    <Fact>
+    Public Sub StockReportCarriesOutboundAndKeepsLastLedgerRow()
+        Dim o = TestDB.Service()
+        Dim strTag As String = "A" & Now.Ticks.ToString
+        o.DB_ExecUpdateSQL("Insert Into MTMaterial (MaterialNo) Values ('GA" & strTag & "'),('GB" & strTag & "')")
+        For Each a In {({"2025-03-01", "GA", "20"}), ({"2025-03-02", "GA", "50"}), ({"2025-03-01", "GB", "7"})}
+            Dim lIn = o.DB_GetInsertID("Insert Into WMSInMain (WareHouseNo,InCustomerNo,InMainDate,ConfirmFlag) Values ('W" & strTag & "','C" & strTag & "','" & a(0) & "',1)")
+            o.DB_ExecUpdateSQL("Insert Into WMSInItem (InMainID,InItemCargoNo,InItemQty) Values (" & lIn & ",'" & a(1) & strTag & "'," & a(2) & ")")
+        Next
+        Dim lOut = o.DB_GetInsertID("Insert Into WMSOutMain (WareHouseNo,OutCustomerNo,OutMainDate) Values ('W" & strTag & "','C" & strTag & "','2025-03-03')")
+        o.DB_ExecUpdateSQL("Insert Into WMSOutItem (OutMainID,OutItemCargoNo,OutItemQty) Values (" & lOut & ",'GA" & strTag & "',30)")
+        Dim oSite As New SiteSession
+        oSite.Login("admin")
+        Dim strFields As String = "mtWareHouseNo%24ctlNo=W" & strTag & "&dtDateFrom%24ctlMain=2025-03-01&dtDateTo%24ctlMain=2025-03-05"
+        Assert.Contains("<C8>40</C8>", oSite.PostBack("AnalysisWMS.aspx?WeekIndex=500", oSite.Send("AnalysisWMS.aspx?WeekIndex=500"), "", strFields))
+        Assert.Contains("<C2>GB" & strTag & "</C2>", oSite.PostBack("AnalysisWMS.aspx?WeekIndex=502", oSite.Send("AnalysisWMS.aspx?WeekIndex=502"), "", strFields))
+    End Sub
 End Class
