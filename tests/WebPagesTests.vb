@@ -91,4 +91,15 @@ Public Class WebPagesTests
         m_oSite.PostBack(strPage, strHtml, "BtnSave", "txtMaterialNo%24ctlMain=" & strNo & "&txtMaterialNameC%24ctlMain=second")
         Assert.Equal("second", TestDB.Service().DB_ExecSelectSQLTable("Select MaterialNameC From MTMaterial Where MaterialNo='" & strNo & "'").Rows(0)(0))
     End Sub
+
+    ' BMSFinvoucherRec's save stores the over code typed into its own field, not the voucher code.
+    <Fact>
+    Public Sub FinVoucherSaveKeepsOverCode()
+        Dim strCode As String = "V" & Now.Ticks.ToString
+        LoginAdmin()
+        Dim strLocation As String = ""
+        m_oSite.PostBack("BMSFinvoucherRec.aspx", m_oSite.Send("BMSFinvoucherRec.aspx"), "BtnSave", "txtVoucherCode%24ctlMain=" & strCode & "&txtVOverCode%24ctlMain=O" & strCode & "&txtVInitFeeAmount%24ctlMain=10&nmVBankFeeAmount%24ctlMain=0&nmVPayFeeAmount%24ctlMain=0&nmUSDExchangRate%24ctlMain=1", strLocation)
+        Assert.Contains("MainKey=", strLocation)
+        Assert.Equal("O" & strCode, TestDB.Service().DB_ExecSelectSQLTable("Select VOverCode From FinVoucher Where VoucherCode='" & strCode & "'", False).Rows(0)(0))
+    End Sub
 End Class
