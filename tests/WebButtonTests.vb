@@ -94,18 +94,7 @@ Public Class WebButtonTests
         Dim oFile As New IO.MemoryStream()
         oBook.Write(oFile)
         m_oSite.Login("admin")
-        Dim strPage As String = "TMSTsMatWarnRule_Import.aspx"
-        Dim strVS As String = Text.RegularExpressions.Regex.Match(m_oSite.Send(strPage), "id=""__VIEWSTATE"" value=""([^""]*)""").Groups(1).Value
-        Dim oBody As New IO.MemoryStream()
-        Dim bText() As Byte = Text.Encoding.ASCII.GetBytes("--B41" & vbCrLf & "Content-Disposition: form-data; name=""__VIEWSTATE""" & vbCrLf & vbCrLf & strVS & vbCrLf &
-            "--B41" & vbCrLf & "Content-Disposition: form-data; name=""__EVENTTARGET""" & vbCrLf & vbCrLf & "BtnSave" & vbCrLf &
-            "--B41" & vbCrLf & "Content-Disposition: form-data; name=""SelectFile""; filename=""r.xlsx""" & vbCrLf & "Content-Type: application/octet-stream" & vbCrLf & vbCrLf)
-        oBody.Write(bText, 0, bText.Length)
-        Dim bFile() As Byte = oFile.ToArray()
-        oBody.Write(bFile, 0, bFile.Length)
-        bText = Text.Encoding.ASCII.GetBytes(vbCrLf & "--B41--" & vbCrLf)
-        oBody.Write(bText, 0, bText.Length)
-        Dim strHtml As String = m_oSite.Send(strPage, Nothing, "", "", oBody.ToArray(), "multipart/form-data; boundary=B41")
+        Dim strHtml As String = m_oSite.PostFile("TMSTsMatWarnRule_Import.aspx", "BtnSave", "r.xlsx", oFile.ToArray())
         Assert.Contains("R1x", strHtml)
         Assert.Contains("R3x", strHtml)
     End Sub

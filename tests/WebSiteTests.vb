@@ -111,6 +111,20 @@ Public Class SiteSession
         Return Send(strPage, "__VIEWSTATE=" & Uri.EscapeDataString(strVS) & "&__EVENTTARGET=" & strButton & "&__EVENTARGUMENT=&" & strFields, strLocation)
     End Function
 
+    ' Posts the page's form back with a file in its SelectFile box, as its upload button does.
+    Public Function PostFile(ByVal strPage As String, ByVal strButton As String, ByVal strFileName As String, ByVal bFile() As Byte) As String
+        Dim strVS As String = Text.RegularExpressions.Regex.Match(Send(strPage), "id=""__VIEWSTATE"" value=""([^""]*)""").Groups(1).Value
+        Dim oBody As New IO.MemoryStream()
+        Dim bText() As Byte = Text.Encoding.ASCII.GetBytes("--B41" & vbCrLf & "Content-Disposition: form-data; name=""__VIEWSTATE""" & vbCrLf & vbCrLf & strVS & vbCrLf &
+            "--B41" & vbCrLf & "Content-Disposition: form-data; name=""__EVENTTARGET""" & vbCrLf & vbCrLf & strButton & vbCrLf &
+            "--B41" & vbCrLf & "Content-Disposition: form-data; name=""SelectFile""; filename=""" & strFileName & """" & vbCrLf & "Content-Type: application/octet-stream" & vbCrLf & vbCrLf)
+        oBody.Write(bText, 0, bText.Length)
+        oBody.Write(bFile, 0, bFile.Length)
+        bText = Text.Encoding.ASCII.GetBytes(vbCrLf & "--B41--" & vbCrLf)
+        oBody.Write(bText, 0, bText.Length)
+        Return Send(strPage, Nothing, "", "", oBody.ToArray(), "multipart/form-data; boundary=B41")
+    End Function
+
     ' The answer's bytes (a PDF, a picture).
     Public Function SendBytes(ByVal strPage As String) As Byte()
         Dim oWeb As New Net.WebClient

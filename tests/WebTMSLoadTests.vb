@@ -78,18 +78,7 @@ Public Class WebTMSLoadTests
         oBook.Write(oFile)
         Dim oSite As New SiteSession
         oSite.Login("admin")
-        Dim strPage As String = "TMSCargoItem.aspx?OrderBillID=" & lOrder
-        Dim strVS As String = Text.RegularExpressions.Regex.Match(oSite.Send(strPage), "id=""__VIEWSTATE"" value=""([^""]*)""").Groups(1).Value
-        Dim oBody As New IO.MemoryStream()
-        Dim bText() As Byte = Text.Encoding.ASCII.GetBytes("--B41" & vbCrLf & "Content-Disposition: form-data; name=""__VIEWSTATE""" & vbCrLf & vbCrLf & strVS & vbCrLf &
-            "--B41" & vbCrLf & "Content-Disposition: form-data; name=""__EVENTTARGET""" & vbCrLf & vbCrLf & "BtnSave" & vbCrLf &
-            "--B41" & vbCrLf & "Content-Disposition: form-data; name=""SelectFile""; filename=""c.xlsx""" & vbCrLf & "Content-Type: application/octet-stream" & vbCrLf & vbCrLf)
-        oBody.Write(bText, 0, bText.Length)
-        Dim bFile() As Byte = oFile.ToArray()          ' the workbook closes its stream
-        oBody.Write(bFile, 0, bFile.Length)
-        bText = Text.Encoding.ASCII.GetBytes(vbCrLf & "--B41--" & vbCrLf)
-        oBody.Write(bText, 0, bText.Length)
-        oSite.Send(strPage, Nothing, "", "", oBody.ToArray(), "multipart/form-data; boundary=B41")
+        oSite.PostFile("TMSCargoItem.aspx?OrderBillID=" & lOrder, "BtnSave", "c.xlsx", oFile.ToArray())          ' the workbook closes its stream
         Assert.Equal(2, o.DB_ExecSelectSQLTable("Select TrkCargoItemID From TrkCargoItem Where OrderBillID=" & lOrder).Rows.Count)
     End Sub
 
