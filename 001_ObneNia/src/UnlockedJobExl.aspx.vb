@@ -67,7 +67,9 @@ Public Class UnlockedJobExl
         Dim dtCostcenter As DataTable = G_objService.DB_ExecSelectSQLTable(strSql, False)
         If dtCostcenter.Rows.Count > 0 Then
             For i As Integer = 0 To dtCostcenter.Rows.Count - 1
-                Dim oSheet As NPOI.SS.UserModel.ISheet = oWork.CreateSheet(dtCostcenter.Rows(i)(1).ToString)
+                Dim strSheetName As String = dtCostcenter.Rows(i)(1).ToString
+                If strSheetName = "" OrElse oWork.GetSheetIndex(strSheetName) >= 0 Then strSheetName = strSheetName & "(" & dtCostcenter.Rows(i)(0).ToString & ")"
+                Dim oSheet As NPOI.SS.UserModel.ISheet = oWork.CreateSheet(strSheetName)
                 Dim oRow As NPOI.SS.UserModel.IRow = oSheet.CreateRow(0)
                 Dim oCell As NPOI.SS.UserModel.ICell
                 oRow.Height = 16 * 60
@@ -155,7 +157,7 @@ Public Class UnlockedJobExl
                 strAD = "select REPLACE( RIGHT( CONVERT(varchar(7),SvcAccount.MakingDate,120),5),'-','')," & strPaymentDate
                 strAD &= "SUM(SvcAccount.TotalFeeAmount*(case when SvcAccount.ExchangeRate>0 then SvcAccount.ExchangeRate else 1 end)) from SvcHBill  "
                 strAD &= "  left join SvcAccount on SvcAccount.HBillID=SvcHBill.HBillID where SvcHBill.MBLCloseFlag=0 and SvcAccount.CreditDebitType=0 and SvcAccount.ConfirmFlag=1 and (SvcAccount.TotalFeeAmount-SvcAccount.OverFeeAmount)<=0 and SvcAccount.InnerFeeType<>2 and SvcAccount.AccountType<>3  and svcaccount.Costcenter='" & dtCostcenter.Rows(i)(0).ToString.Replace("'", "''") & "'" & strAttSQL
-                strAD &= "  group by svcaccount.Costcenter,SvcAccount.MakingDate"
+                strAD &= "  group by svcaccount.Costcenter,CONVERT(varchar(7),SvcAccount.MakingDate,120)"
 
                 Dim oStyleAS As NPOI.SS.UserModel.ICellStyle
                 Dim oFo As NPOI.SS.UserModel.IFont
@@ -432,10 +434,10 @@ Public Class UnlockedJobExl
         Dim lstrSql As String
         lstrSql = "select MasterCode,Convert(varchar(100),(case when svchbill.ImExType =0 then svchbill.ETDDate when svchbill.airseatype=3 then svchbill.MakingDate else svchbill. ETADate end),23),left(convert(varchar,(case when svchbill.ImExType =0 then svchbill.ETDDate when svchbill.airseatype=3 then svchbill.MakingDate else svchbill. ETADate end),21),7),obj.ObjectNameC, SvcAccount.CurrencyType, "
         lstrSql &= " (SvcAccount.OverFeeAmount), (SvcAccount.TotalFeeAmount - SvcAccount.OverFeeAmount), depno.DepartmentNameC, opdepno.DepartmentNameC,cosse.SectionNameC, MTSection.SectionNameC,ses.SectionNameC, SvcAccount.InvoiceCode, SvcAccount.FinOverDate, SvcAccount.PrintDate, SvcAccount.OverDate,dbo.Fun_FMSFinvoercode(SvcAccount.AccountID) , MTFeeType.FeeTypeNameC, "
-        lstrSql &= "(case when SvcAccount.CreditDebitType=1 then SvcAccount.TotalFeeAmount else 0 end),(case when SvcAccount.CreditDebitType=0 then SvcAccount.TotalFeeAmount else 0 end),(case when SvcAccount.CreditDebitType=1 then SvcAccount.TotalFeeAmount*(case when SvcAccount.ExchangeRate>0 then SvcAccount.ExchangeRate else 0 end) else 0 end),(case when SvcAccount.CreditDebitType=0 then SvcAccount.TotalFeeAmount*(case when SvcAccount.ExchangeRate>0 then SvcAccount.ExchangeRate else 0 end) else 0 end),"
+        lstrSql &= "(case when SvcAccount.CreditDebitType=1 then SvcAccount.TotalFeeAmount else 0 end),(case when SvcAccount.CreditDebitType=0 then SvcAccount.TotalFeeAmount else 0 end),(case when SvcAccount.CreditDebitType=1 then SvcAccount.TotalFeeAmount*(case when SvcAccount.ExchangeRate>0 then SvcAccount.ExchangeRate else 1 end) else 0 end),(case when SvcAccount.CreditDebitType=0 then SvcAccount.TotalFeeAmount*(case when SvcAccount.ExchangeRate>0 then SvcAccount.ExchangeRate else 1 end) else 0 end),"
         lstrSql &= " SvcHBill.MBLClosedate,SvcOrderFee.OrderFeeNote from  SvcHBill inner join SvcOrderCustomer on SvcOrderCustomer.OrderCustomerID =SvcHBill.OrderCustomerID inner join SvcAccount on SvcAccount.HBillID =SvcHBill.HBillID left join SvcOrderFee on SvcOrderFee.AccountID =SvcAccount.AccountID left join MTObject obj on obj.ObjectNo=svcaccount.FeeObjectNo "
         lstrSql &= "left join MTDepartment depno  on depno.DepartmentNo=SvcHBill.DepartmentNo left join MTDepartment opdepno on opdepno.DepartmentNo =SvcHBill.OPDepNo left join MTSection on MTSection.SectionNo =SvcHBill.OPSessionNo left join MTFeeType on MTFeeType.FeeTypeNo =SvcAccount.FeeTypeNo  left join MTSection ses on ses.SectionNo =SvcHBill.SectionNo left join MTSection cosse on cosse.SectionNo=svcaccount.Costcenter"
-        lstrSql &= " where  SvcHBill.DeleteFlag<>1 and SvcHBill.HBillID>0 and SvcAccount.CreditDebitType=0 and SvcAccount.ConfirmFlag=1 and (SvcAccount.TotalFeeAmount-SvcAccount.OverFeeAmount)<=0 and SvcAccount.InnerFeeType<>2 "
+        lstrSql &= " where  SvcHBill.DeleteFlag<>1 and SvcHBill.HBillID>0 and SvcHBill.MBLCloseFlag=0 and SvcAccount.CreditDebitType=0 and SvcAccount.ConfirmFlag=1 and (SvcAccount.TotalFeeAmount-SvcAccount.OverFeeAmount)<=0 and SvcAccount.InnerFeeType<>2 and SvcAccount.AccountType<>3 "
         lstrSql &= strAttSQL
 
         Dim dtDiagram As DataTable = G_objService.DB_ExecSelectSQLTable(lstrSql, False)
