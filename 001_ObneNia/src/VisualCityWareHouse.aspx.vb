@@ -47,7 +47,11 @@ Public Class VisualCityWareHouse
         Dim da As New OleDbDataAdapter()
         da.SelectCommand = com
         Dim ds As New DataSet
-        da.Fill(ds, "PicPath")
+        Try
+            da.Fill(ds, "PicPath")
+        Finally
+            conn.Dispose()
+        End Try
         DataList1.DataSource = ds
         DataList1.DataBind()
     End Sub
