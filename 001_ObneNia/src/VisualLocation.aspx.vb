@@ -109,7 +109,7 @@ Public Class VisualLocation
             strsql = "Select MTObject.ObjectNameC,MTMaterial.MaterialNameC,WMSInMain.InMainDate,WMSPalletDtl.PalletInCount,WMSPalletDtl.PackageQty,WMSPalletDtl.OutPcsQty,"
             strsql = strsql & "WMSPalletDtl.OutPkgQty from WMSPallet,WMSPalletDtl,WMSInItem,WMSInMain,MTMaterial,MTObject where WMSInItem.InItemID=WMSPalletDtl.InItemID "
             strsql = strsql & "and WMSPalletDtl.PalletID=WMSPallet.PalletID And WMSInItem.InMainID=WMSInMain.InMainID And WMSInMain.InCustomerNo=MTObject.ObjectNo "
-            strsql = strsql & "And WMSInItem.InItemCargoNo = MTMaterial.MaterialNo And WMSPallet.PalletID=" & G_objService.SB_MyTrim(rsLocList.Fields("PalletID").Value)
+            strsql = strsql & "And WMSInItem.InItemCargoNo = MTMaterial.MaterialNo And WMSPallet.PalletID=" & G_objService.SB_MyVal(rsLocList.Fields("PalletID").Value).ToString
             Dim rs As ADODB.Recordset
             rs = G_objService.DB_ExecSelectSQL(strsql, False)
             If rs.EOF = False And rs.RecordCount = 1 Then
