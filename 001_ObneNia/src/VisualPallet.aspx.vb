@@ -71,7 +71,11 @@ Public Class VisualPallet
         da.SelectCommand = sqlComm
 
         Dim ds As DataSet = New DataSet
-        da.Fill(ds, "PicPath")
+        Try
+            da.Fill(ds, "PicPath")
+        Finally
+            connection.Close()
+        End Try
 
         DataList1.DataSource = ds
         DataList1.DataBind()
