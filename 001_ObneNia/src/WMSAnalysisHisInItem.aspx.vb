@@ -51,8 +51,8 @@ Public Class WMSAnalysisHisInItem
                 CtlListviewGrid1.CaptionString = strCaptionString
 
                 '形成符合条件的语句
-                Dim strInQuery As String = GetQrySQLWMSIn(mtCustomerNo.Value, mtWareHouseNo.Value, mtItemCargoNo.Value, txtItemStyleNo.Value, txtItemStyleNo.Value, txtMaterialNameC.Value, txtItemCodeNo.Value, txtInItemMatch1No.Value)
-                Dim strOutQuery As String = GetQrySQLWMSOut(mtCustomerNo.Value, mtWareHouseNo.Value, mtItemCargoNo.Value, txtItemStyleNo.Value, txtItemStyleNo.Value, txtMaterialNameC.Value, txtItemCodeNo.Value, txtInItemMatch1No.Value)
+                Dim strInQuery As String = GetQrySQLWMSIn(mtCustomerNo.Value, mtWareHouseNo.Value, mtItemCargoNo.Value, "", txtItemStyleNo.Value, txtMaterialNameC.Value, txtItemCodeNo.Value, txtInItemMatch1No.Value)
+                Dim strOutQuery As String = GetQrySQLWMSOut(mtCustomerNo.Value, mtWareHouseNo.Value, mtItemCargoNo.Value, "", txtItemStyleNo.Value, txtMaterialNameC.Value, txtItemCodeNo.Value, txtInItemMatch1No.Value)
 
                 Dim nLogTask As Integer = 15010
                 Select Case nQtyType
