@@ -80,6 +80,7 @@ Partial Public Class WMSFeeVoucherRec
                     Me.ViewState.Item("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.SB_OSV_LOADED
                     Me.ViewState.Item("VS_IDKey") = oVoucher.VoucherID
                     PageAfterSaveInit(oVoucher.VoucherID, "", 0)
+                    DoSave = True
                 Else
                     ' ViewState is left unchanged here, so another click tries the insert again.
                     m_strErrorMsg = "Save Data Error!" + oVoucher.ErrorMessage
@@ -94,6 +95,7 @@ Partial Public Class WMSFeeVoucherRec
                     SaveToObj()
                     If oVoucher.SaveToDB() Then
                         Me.ViewState.Item("VS_ObjStatus") = CalvoBex.SysConst.SysObjStatusConstants.SB_OSV_LOADED
+                        DoSave = True
                     Else
                         m_strErrorMsg = "objStatus=" + Convert.ToString(oVoucher.ObjStatus) + "Save Data Error!" + oVoucher.ErrorMessage
                     End If
