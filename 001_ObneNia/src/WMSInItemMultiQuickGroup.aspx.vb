@@ -123,7 +123,7 @@ Public Class WMSInItemMultiQuickGroup
 
         Dim strSQL As String = "Select oInMain.Fun_CanAddToPalletItem(WMSInItem.InItemID) as Qty,WMSInItem.* From WMSInItem Where WMSInItem.InItemID  in (" & strInItemIDs & ") "
         Dim oRs As Recordset = G_objService.DB_ExecSelectSQL(strSQL, False)
-        If Not oRs Is Nothing Then
+        If Not oRs Is Nothing AndAlso Not oRs.EOF Then
             ' Clearing avoids duplicate rows, since the posted-back rows are still in the grid at
             ' this point.
             CtlGridEdit1.ClearGridCtl(0)
