@@ -144,10 +144,10 @@ Public Class WMSInItemQuickGroup
 
                 If Not rs.EOF Then
 
-                    ' Caps row 0's quantity at the remainder. For example, if 50 is entered and
+                    ' Caps this row's quantity at the remainder. For example, if 50 is entered and
                     ' Qty is 30, then 30 is stored and palletized.
-                    If CtlGridEdit1.CellData(0, CtlGridEdit1.CvtColNameToIdx("InItemQty")) > G_objService.SB_MyVal(rs.Fields("Qty").Value) Then
-                        CtlGridEdit1.CellData(0, CtlGridEdit1.CvtColNameToIdx("InItemQty")) = G_objService.SB_MyVal(rs.Fields("Qty").Value)
+                    If CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InItemQty")) > G_objService.SB_MyVal(rs.Fields("Qty").Value) Then
+                        CtlGridEdit1.CellData(i, CtlGridEdit1.CvtColNameToIdx("InItemQty")) = G_objService.SB_MyVal(rs.Fields("Qty").Value)
                     End If
 
                 End If
