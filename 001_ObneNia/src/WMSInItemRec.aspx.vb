@@ -111,8 +111,9 @@ Partial Public Class WMSInItemRec
         PrvCheck()
     End Sub
     Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
-        DoSave()
-        lOK = 1
+        If DoSave() Then
+            lOK = 1
+        End If
     End Sub
     Private Sub BtnNew_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnNew.ServerClick
         DoNew()
@@ -134,6 +135,7 @@ Partial Public Class WMSInItemRec
                     G_objService.DB_ExecSelectSQL("exec AW_WMSInMain 1," & oWMSInItem.InMainID, False)
                     Me.ViewState("VS_ObjStatus") = SysObjStatusConstants.vbObjStable
                     Me.ViewState("VS_IDKey") = oWMSInItem.InItemID
+                    DoSave = True
                 Else
                     m_strErrorMsg = "Save Data Error!" & oWMSInItem.ErrorMessage
                 End If
@@ -146,6 +148,7 @@ Partial Public Class WMSInItemRec
                     If oWMSInItem.SaveToDB Then
                         Me.ViewState("VS_ObjStatus") = SysObjStatusConstants.vbObjStable
                         G_objService.DB_ExecSelectSQL("exec AW_WMSInMain 1," & oWMSInItem.InMainID, False)
+                        DoSave = True
                     Else
                         m_strErrorMsg = "objStatus=" & System.Convert.ToString(CType(oWMSInItem.ObjStatus, Integer)) & "Save Data Error!(" & oWMSInItem.ErrorMessage & ")"
                     End If
