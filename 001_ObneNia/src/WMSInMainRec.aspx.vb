@@ -8,8 +8,8 @@ Imports Fennoza.AWWMSMain
 ''' Shows and edits one inbound receipt held in a WMSInMain object. On the first request,
 ''' Page_Load either loads the stored receipt whose key m_lKeyID is above zero or fills a new
 ''' object with defaults, and ShowFrObj then copies the object into the form controls. On
-''' postbacks the controls carry their own posted values, and the object is not loaded during
-''' Load. Clicking BtnSave runs DoSave, which reloads the stored receipt when one exists, lets
+''' postbacks the controls carry their own posted values, and a stored receipt is loaded into the
+''' object during Load without being shown. Clicking BtnSave runs DoSave, which reloads the stored receipt when one exists, lets
 ''' SaveToObj copy every control back into the object, and writes it with SaveToDB. Every
 ''' request ends Page_Load by configuring pickers and detail tabs and running PrvCheck, which
 ''' applies the rights checks and locks the form once the receipt's ConfirmFlag is 1.
@@ -101,7 +101,7 @@ Public Class WMSInMainRec
 
     ''' <summary>
     ''' Receipt object for the current request; it is a new instance on each request and is
-    ''' filled from the database only on the first load of a stored receipt or inside DoSave.
+    ''' filled from the database in Page_Load for a stored receipt and again inside DoSave.
     ''' </summary>
     Public oInMain As New AWWMSMain.WMSInMain '单件
     ''' <summary>
@@ -154,6 +154,9 @@ Public Class WMSInMainRec
                 ShowFrObj()
             End If
         Else
+            If m_lKeyID > 0 Then
+                oInMain.LoadFromDB(m_lKeyID)
+            End If
         End If
         ' Caption and tooltip are set on every request, postbacks included, so they never
         ' depend on view state.
@@ -167,9 +170,8 @@ Public Class WMSInMainRec
         mtBuyAgentNo.SelPara = "BuyAgentNo"
         m_lInputChkIdx = 45020
         CtlTabExt1.FormPageIndex = 10020
-        ' On a postback oInMain has not been loaded at this point, because the button handler
-        ' runs after Load, so TabPara(1) and TabPara(2) come from the unloaded object rather
-        ' than from the stored receipt.
+        ' On a postback of a stored receipt oInMain has already been loaded above, so
+        ' TabPara(1) and TabPara(2) come from the stored receipt.
         CtlTabExt1.TabPara(0) = CStr(m_lKeyID)
         CtlTabExt1.TabPara(1) = CStr(oInMain.OrderBillID)
         CtlTabExt1.TabPara(2) = CStr(oInMain.WMSInnerType)
