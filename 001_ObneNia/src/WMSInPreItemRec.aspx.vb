@@ -193,9 +193,9 @@ Class WMSInPreItemRec
         ' Single quotes are doubled before the number is placed in the SQL string, so a number
         ' such as A'1 is sent as A''1.
         Dim Mt As ADODB.Recordset = G_objService.DB_ExecSelectSQL("SELECT * FROM MTMaterial where MaterialNo='" & Replace(mtInPreItemCargoNo.Value, "'", "''") & "' ", False)
-        ' The goods name is always taken from the material row's MaterialNameC and never typed on
-        ' the form.
-        oWMSInPreItem.InPreItemCargoName = G_objService.SB_MyTrim ( Mt.Fields("MaterialNameC").Value )
+        ' The goods name is taken from the material row's MaterialNameC when a row exists and is
+        ' never typed on the form.
+        If Not Mt.EOF Then oWMSInPreItem.InPreItemCargoName = G_objService.SB_MyTrim ( Mt.Fields("MaterialNameC").Value )
         oWMSInPreItem.InPreItemColor = txtInPreItemColor.Value
         oWMSInPreItem.InPreItemCode = txtInPreItemCode.Value
         oWMSInPreItem.InPreItemCargoModel = txtInPreItemCargoModel.Value
