@@ -47,7 +47,10 @@ Partial Public Class WMSInPreMainRecNew
                     If oItem.ObjStatus = SysConst.SysObjStatusConstants.INIT Then
                         oItem.InPreMainID = oInPreMain.InPreMainID
                     End If
-                    oItem.SaveToDB()
+                    If Not oItem.SaveToDB() Then
+                        m_strErrorMsg = "Save Data Error!" & oItem.ErrorMessage
+                        Exit Sub
+                    End If
                 Next
                 PageAfterSaveInit("", "WMSInPreMainRec.aspx?MainKey=" & oInPreMain.InPreMainID, 2)
             Else
