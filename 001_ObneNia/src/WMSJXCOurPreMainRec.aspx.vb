@@ -48,6 +48,9 @@ Public Class WMSJXCOurPreMainRec
                 ShowFrObj()
             End If
         Else
+            If m_lKeyID > 0 Then
+                oOutPreMain.LoadFromDB(m_lKeyID)
+            End If
         End If
 
         ' These settings run on postbacks too, so the button caption, tooltip and selector
@@ -59,8 +62,8 @@ Public Class WMSJXCOurPreMainRec
         mtCustomerContactor.SelPara = "CustomerContactor"
         mtPreBuyerNo.SelPara = "PreBuyerNo"
 
-        ' On a postback Page_Load runs before BtnSave_ServerClick, so the object checked here has
-        ' not yet been loaded in this request.
+        ' On a postback Page_Load runs before BtnSave_ServerClick, so the object checked here holds
+        ' the stored record, not the form values.
         PrvCheck()
 
         Me.CtlTabExt1.FormPageIndex = 10810
