@@ -106,7 +106,7 @@ Partial Public Class WMSOBLBizRec
                             m_strErrorMsg = "Save Data Error!" + oHBL.ErrorMessage
                         End If
                     Else
-                        m_strErrorMsg = "Save Data But Load Error!" & oHBL.ErrorMessage & "Key=" & lMainKey
+                        m_strErrorMsg = "Save Data But Load Error!" & oOBL.ErrorMessage & "Key=" & lMainKey
                     End If
                 Else
                     m_strErrorMsg = "Load Data Error!" & oHBL.ErrorMessage
@@ -165,6 +165,8 @@ Partial Public Class WMSOBLBizRec
                 Else
                     m_strErrorMsg = "Save Data Error!" + oHBL.ErrorMessage
                 End If
+            Else
+                m_strErrorMsg = "Save Data Error!" + oOBL.ErrorMessage
             End If
         End If
     End Function
