@@ -126,6 +126,7 @@ Public Class WMSOBLRecInNew
             ' After a full save the page is sent to its own URL with MainKey set to the new
             ' order's ID.
             PageAfterSaveInit("", "WMSOBLRecIn.aspx?MainKey=" & oOBL.Obj_OrderBill.OrderBillID.ToString, 2)
+            Return True
         End If
 
     End Function
@@ -361,6 +362,7 @@ Public Class WMSOBLRecInNew
                     oItem.InPreItemCargoName = G_objService.SB_MyTrim(oRecord.Fields.Item("MaterialNameC").Value)
                     lCatoNameType = G_objService.SB_MyVal(oRecord.Fields.Item("CustomType").Value)
                 End If
+                oRecord.Close()
             End If
 
             lColIdx = CtlGridEdit1.CvtColNameToIdx("UnInQty")
