@@ -105,6 +105,9 @@ Partial Public Class WMSOBLRecIn
             SaveToObj()
             If oOBL.SaveToDB() = True Then
                 PageAfterSaveInit(CStr(oOBL.Obj_OrderBill.OrderBillID), "", 0)
+            Else
+                m_strErrorMsg = "Save Data Error!" & oOBL.ErrorMessage
+                Return False
             End If
         End If
     End Function
