@@ -114,6 +114,8 @@ Public Class WMSOBLRecPrc : Inherits WelraVio.SysPageBase
             SaveToObj()
             If oOBL.SaveToDB = True Then
                 PageAfterSaveInit(oOBL.Obj_OrderBill.OrderBillID, "", 0)
+            Else
+                m_strErrorMsg = "Save Data Error!" & oOBL.ErrorMessage
             End If
         End If
     End Function
