@@ -181,12 +181,12 @@ Partial Public Class WMSOBLRecTrans
             lMainKey = -1
             Me.ViewState("CopyFlag") = 0
         End If
-        ' This value picks the branch: MainKey=25 loads bill 25 and updates it, while 0 or a
-        ' missing key creates a new bill.
-        lMainKey = G_objService.SB_MyVal(Request("MainKey"))
+        ' Unless a copy is pending, this value picks the branch: MainKey=25 loads bill 25 and
+        ' updates it, while 0 or a missing key creates a new bill.
+        If lTempCopyFlag <= 0 Then lMainKey = G_objService.SB_MyVal(Request("MainKey"))
         If lMainKey > 0 Then
-            ' If the bill or its port fails to load, neither branch below runs, so nothing is
-            ' saved and no error message is set.
+            ' If the bill or its port fails to load, nothing is saved and a load error message
+            ' is set.
             If oOBL.LoadFromDB(lMainKey) Then
                 ' The port is loaded by the ID stored on the bill just loaded, so edits go to the
                 ' port row already linked to this bill.
@@ -214,7 +214,11 @@ Partial Public Class WMSOBLRecTrans
                         Response.Write(oOBL.ErrorMessage)
 
                     End If
+                Else
+                    m_strErrorMsg = "Load Data Error!" & oPort.ErrorMessage
                 End If
+            Else
+                m_strErrorMsg = "Load Data Error!" & oOBL.ErrorMessage
             End If
         Else
 
@@ -483,6 +487,9 @@ Partial Public Class WMSOBLRecTrans
         oOBL.Obj_Truck.TrkWeightCount = nmWeightCount.Value
         oOBL.Obj_Truck.TrkVolumnCount = nmVolumnCount.Value
         oOBL.Obj_Truck.TrkQtyCount = nmQuantityCount.Value
+        oOBL.Obj_Quantity.WeightCount = nmWeightCount.Value
+        oOBL.Obj_Quantity.VolumnCount = nmVolumnCount.Value
+        oOBL.Obj_Quantity.QuantityCount = nmQuantityCount.Value
         oOBL.Obj_Truck.FeeWeightCount = nmFeeWeightCount.Value
         oOBL.Obj_Stock.StockCompanyNo = mtStockCompanyNo.Value
     End Sub
