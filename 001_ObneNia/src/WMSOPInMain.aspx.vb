@@ -188,7 +188,11 @@ Partial Public Class WMSOPInMain
         OleDbComm.CommandText = strSQL
         OleDbData = New OleDbDataAdapter
         OleDbData.SelectCommand = OleDbComm
-        OleDbData.Fill(ds, "PicPath")
+        Try
+            OleDbData.Fill(ds, "PicPath")
+        Finally
+            OleConn.Close()
+        End Try
 
         DataList1.DataSource = ds
         DataList1.DataBind()
