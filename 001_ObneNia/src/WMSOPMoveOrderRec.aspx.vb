@@ -46,15 +46,15 @@ Public Class WMSOPMoveOrderRec
         BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
         BtnSave.Attributes("title") = G_objService.DB_GetFieldCaption(7004009)
 
-        ' Page_Load runs before the click handler, so on a postback this check and the tab
-        ' parameters below see oInventory before anything is loaded into it.
+        ' Page_Load runs before the click handler, so on a postback this check sees oInventory
+        ' before anything is loaded into it; the tab parameters are read from the form controls.
         PrvCheck()
         ctlTab1.FormPageIndex = 10201
         ' The tab receives the record key, -1, and the record's customer and warehouse.
         ctlTab1.TabPara(0) = m_lKeyID
         ctlTab1.TabPara(1) = -1
-        ctlTab1.TabPara(2) = oInventory.CustomerNo
-        ctlTab1.TabPara(3) = oInventory.WareHouseNo
+        ctlTab1.TabPara(2) = Me.mtCustomerNo.Value
+        ctlTab1.TabPara(3) = Me.mtWareHouseNo.Value
     End Sub
 
     Private Sub BtnSave_ServerClick(sender As Object, e As EventArgs) Handles BtnSave.ServerClick
