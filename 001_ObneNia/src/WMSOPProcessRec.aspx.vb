@@ -80,6 +80,7 @@ Partial Public Class WMSOPProcessRec
 				Me.m_strErrorMsg = "Save Data Error!" & oOutSale.ErrorMessage
 			End If
 		End If
+		Return bRet
 	End Function
 	''' <summary>
 	''' Mirror of SaveToObj. When a field is added or removed, change both lists in the same way so
