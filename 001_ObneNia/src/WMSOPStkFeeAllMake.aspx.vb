@@ -12,20 +12,21 @@ Partial Public Class WMSOPStkFeeAllMake
     ''' </summary>
     Public bOK As Boolean = False
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        If Not IsPostBack Then
         ' The default warehouse comes from a parameter that the service looks up.
         mtWarehouseNo.Value = G_objService.LG_GetParaStr(110)
         Dim dtTmp As Date
-        ' Steps back one month from today. For a today that is the 15th, this gives the 15th of
-        ' the previous month.
-        dtTmp = DateAdd(DateInterval.Month, -1, Today)
-        ' Then goes back Today.Day - 1 days. In the example, that is 14 days back from the 15th,
-        ' which is the 1st of the previous month.
-        dtTmp = DateAdd(DateInterval.Day, -1 * Today.Day + 1, dtTmp)
+        ' Goes back Today.Day - 1 days. For a today that is the 15th, that is 14 days back,
+        ' which is the 1st of the current month.
+        dtTmp = DateAdd(DateInterval.Day, -1 * Today.Day + 1, Today)
+        ' Then steps back one month, which gives the 1st of the previous month.
+        dtTmp = DateAdd(DateInterval.Month, -1, dtTmp)
 
         dtFeeFromDate.Value = dtTmp
         ' One month after the start date, less one day. Starting from the 1st of a month, this
         ' lands on the last day of that month, so the range covers the whole month.
         dtFeeToDate.Value = DateAdd(DateInterval.Day, -1, DateAdd(DateInterval.Month, 1, dtTmp))
+        End If
 
         '操作按钮的赋值
         BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)  '生成全部仓租费
