@@ -79,7 +79,7 @@ Partial Public Class WMSOPStkFeeRec
     Private Function DoSave() As Boolean
 
         ' The stored record is reloaded first so SaveToObj overwrites only form-backed fields; if
-        ' the reload fails, nothing is saved and no message is set.
+        ' the reload fails, nothing is saved and the load error is reported.
         If m_lKeyID > 0 Then
             If oStkFee.LoadFromDB(m_lKeyID) = True Then
                 SaveToObj()
@@ -89,6 +89,8 @@ Partial Public Class WMSOPStkFeeRec
                 Else
                     m_strErrorMsg = "objStatus=" & Convert.ToString(oStkFee.ObjStatus) & "Save Data Error!" & oStkFee.ErrorMessage
                 End If
+            Else
+                m_strErrorMsg = "Load Data Error!" + oStkFee.ErrorMessage
             End If
         Else
             SaveToObj()
