@@ -33,6 +33,7 @@ Public Class WMSOpInBarCodeList
         Catch ex As Exception
 
         End Try
+        Try
         Dim sqlComm As OleDbCommand = New OleDbCommand
         sqlComm.Connection = connection
         sqlComm.CommandType = CommandType.Text
@@ -43,6 +44,9 @@ Public Class WMSOpInBarCodeList
         da.Fill(ds, "PicPath")
         grdMessage.DataSource = ds
         grdMessage.DataBind()
+        Finally
+            connection.Close()
+        End Try
     End Sub
 
 End Class
