@@ -78,8 +78,11 @@ Public Class WMSOpMoveWareHouseRec
             ViewState("VS_ObjStatus") = SysObjStatusConstants.NotSave
             SaveToObj()
             oWMSOPOutSale.OPType = 4
-            oWMSOPOutSale.SaveToDB()
-            PageAfterSaveInit(CStr(oWMSOPOutSale.OutSaleID), "", 0)
+            If oWMSOPOutSale.SaveToDB() Then
+                PageAfterSaveInit(CStr(oWMSOPOutSale.OutSaleID), "", 0)
+            Else
+                m_strErrorMsg = "Save Data Error!" + oWMSOPOutSale.ErrorMessage
+            End If
         End If
     End Function
 
