@@ -13,7 +13,7 @@ Public Class WMSOpOutBarCodeList
         '不要使用代码编辑器修改它。
         InitializeComponent()
 
-        m_bCheckLogin = False
+        m_bCheckLogin = True
     End Sub
 
 
@@ -41,7 +41,11 @@ Public Class WMSOpOutBarCodeList
         Dim da = New OleDb.OleDbDataAdapter
         da.SelectCommand = mycmd
         Dim xDataSet = New DataSet
-        da.Fill(xDataSet, "PicPath")
+        Try
+            da.Fill(xDataSet, "PicPath")
+        Finally
+            MyConnection.Close()
+        End Try
 
         grdMessage.DataSource = xDataSet
         grdMessage.DataBind()
