@@ -17,7 +17,7 @@ Public Class WMSOpOutBarCodeRec
         '不要使用代码编辑器修改它。
         InitializeComponent()
 
-        m_bCheckLogin = False
+        m_bCheckLogin = True
     End Sub
 
 
@@ -73,6 +73,7 @@ Public Class WMSOpOutBarCodeRec
                 Dim str条形码已经出过的 As String = " "
                 Dim str条形码正常配出 As String = " "
                 Dim str错误信息 As String = " "
+                Dim str保存失败的 As String = " "
                 Dim strTempBarcode As String = Replace(txtDtlBarCode.Value, vbCrLf, ",")
                 For i = 1 To G_objService.SB_SeperateGetCount(G_objService.SB_MyTrim(strTempBarcode), ",") '一定要循环的
 
@@ -90,7 +91,9 @@ Public Class WMSOpOutBarCodeRec
                                     oWMSInItemDtl.OutPreItemID = lOutPreItemID
                                     oWMSInItemDtl.OutPreMainID = oOutPreItem.OutPreMainID
                                     oWMSInItemDtl.DtlOutPreDate = Now()
-                                    oWMSInItemDtl.SaveToDB()
+                                    If Not oWMSInItemDtl.SaveToDB() Then
+                                        str保存失败的 = str保存失败的 & vbCrLf & strTempItem
+                                    End If
                                 End If
                             Else
                                 str条形码已经出过的 = str条形码已经出过的 & vbCrLf & strTempItem
@@ -105,6 +108,8 @@ Public Class WMSOpOutBarCodeRec
                 If str条形码上没有的 <> " " Then str错误信息 = "不存在的条形码:" & str条形码上没有的
 
                 If str条形码已经出过的 <> " " Then str错误信息 = str错误信息 & vbCrLf & "已出条形码:" & str条形码已经出过的
+
+                If str保存失败的 <> " " Then str错误信息 = str错误信息 & vbCrLf & "保存失败条形码:" & str保存失败的
 
                 If str错误信息 <> " " Then
                     txtDtlBarCode.Value = str错误信息
