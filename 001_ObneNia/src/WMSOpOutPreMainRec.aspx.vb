@@ -70,6 +70,7 @@ Public Class WMSOpOutPreMainRec
 
         End Try
 
+        Try
         Dim oCmd As New OleDbCommand()
         oCmd.Connection = oConn
         oCmd.CommandType = CommandType.Text
@@ -80,6 +81,9 @@ Public Class WMSOpOutPreMainRec
         Adapter.Fill(ds, "PicPath")
         grdMessage.DataSource = ds
         grdMessage.DataBind()
+        Finally
+            oConn.Dispose()
+        End Try
 
     End Sub
     Private Sub ShowFrObj()
