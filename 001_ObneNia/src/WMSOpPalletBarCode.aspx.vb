@@ -15,7 +15,7 @@ Public Class WMSOpPalletBarCode
     Private Sub Page_Init(sender As Object, e As EventArgs) Handles Me.Init
         '在此处放置初始化页所使用的代码
         InitializeComponent()
-        m_bCheckLogin = False
+        m_bCheckLogin = True
     End Sub
 
     Protected Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
