@@ -45,7 +45,7 @@ Partial Public Class WMSOutLocationLst
             '获取客户号
             szTempCustomer = G_objService.DB_GetSystemValue(SysMessage.SystemItemCtlData.ICD_CustomerNo)
             '库位带出须进行仓库区间的判断
-            szSQL = szTempCustomer & " And WMSInMain.WareHouseNo Like '" & SqlText(oWMSOutPreMain.WareHouseNo) & "%'" _
+            szSQL = " And WMSInMain.WareHouseNo Like '" & SqlText(oWMSOutPreMain.WareHouseNo) & "%'" _
                                 & " And WMSInMain.InCustomerNo='" & SqlText(oWMSOutPreMain.PreOutCustomerNo) & "' "
 
 
