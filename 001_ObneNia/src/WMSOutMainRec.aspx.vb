@@ -318,6 +318,9 @@ Public Class WMSOutMainRec
         oOutMain.OutCustomerNo = mtPreOutCustomerNo.Value
         oOutMain.WareHouseNo = mtOutWareHouseNo.Value
         oOutMain.OutMainType = ctOutMainType.Value
+        oOutMain.OutMainPkgQty = nmOutMainPkgQty.Value
+        oOutMain.OutMainWT = nmOutMainWT.Value
+        oOutMain.OutMainVol = nmOutMainVol.Value
         oOutMain.MakingPersonNo = mtMakingPersonNo.Value
         oOutMain.MakingDate = dtMakingDate.Value
 
