@@ -29,13 +29,13 @@ Public Class WMSOutPreItemDtlViewLst
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MainID = G_objService.SB_MyVal(Request("MainID"))
-        ' Only Ctllistview1 is switched off when MainID is missing; Ctllistview2 then runs without
-        ' the line filter.
+        ' Both lists are switched off when MainID is missing.
         If MainID > 0 Then
             Ctllistview1.AttSQL = " And WMSOutPreItemDtl.OutPreItemID=" & MainID
             Ctllistview2.AttSQL = " And WMSInItemDtl.OutPreItemID=" & MainID
         Else
             Ctllistview1.Running = False
+            Ctllistview2.Running = False
         End If
         Ctllistview2.IsMultiGrid = True
         Ctllistview1.DoNewUpdate = &H10 Or &H100 Or &H200
