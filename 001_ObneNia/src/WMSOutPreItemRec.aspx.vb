@@ -84,6 +84,8 @@ Public Class WMSOutPreItemRec
                 ' object.
                 ShowFrObj()
             End If
+        ElseIf lKey > 0 Then
+            oWMSOutPreItem.LoadFromDB(lKey)
         End If
 
         BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
@@ -115,6 +117,8 @@ Public Class WMSOutPreItemRec
     ''' </summary>
     Private Sub BtnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.ServerClick
         Dim bRes As Boolean
+        ' A form that PrvCheck or the first load has locked is not saved.
+        If BtnSave.Disabled Then Exit Sub
         If lKey > 0 Then
             If oWMSOutPreItem.LoadFromDB(lKey) Then
                 Call SaveToObj()
