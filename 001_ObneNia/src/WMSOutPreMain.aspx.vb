@@ -62,6 +62,9 @@ Public Class WMSOutPreMainConRec : Inherits WelraVio.SysPageBase
                 ShowFrObj()
             End If
         Else
+            If m_lKeyID > 0 Then
+                oOutPreMain.LoadFromDB(m_lKeyID)
+            End If
         End If
         ' These run on every request, postbacks included, so the button text and tooltip are
         ' always reset from the caption table.
@@ -278,8 +281,8 @@ Public Class WMSOutPreMainConRec : Inherits WelraVio.SysPageBase
     End Sub
     ''' <summary>
     ''' Locks the whole form when the object carries a positive OutMainID, meaning an outbound
-    ''' record is already linked. On a postback the object here is still the fresh instance, since
-    ''' Page_Load loads data only on the first request.
+    ''' record is already linked. On a postback Page_Load reloads the object from the stored record
+    ''' when m_lKeyID is positive.
     ''' </summary>
     Private Sub PrvCheck()
         If oOutPreMain.OutMainID > 0 Then
