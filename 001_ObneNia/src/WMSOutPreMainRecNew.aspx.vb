@@ -117,7 +117,7 @@ Partial Public Class WMSOutPreMainRecNew
         oOutPreMain.OutPreMainDriverTel = txtOutPreMainDriverTel.Value
         oOutPreMain.PickingFlag = ctPickingFlag.Value
         oOutPreMain.PickingDate = dtPickingDate.Value
-        mtPickingPerson.Value = oOutPreMain.PickingPerson
+        oOutPreMain.PickingPerson = mtPickingPerson.Value
 
         oOutPreMain.OutFeePayType = ctOutFeePayType.Value
         oOutPreMain.OutFeeGrpNo = mtOutFeeGrpNo.Value
