@@ -95,8 +95,9 @@ Public Class WMSOutSaleRec
         ' key is not numeric.
         sKey = G_objService.SB_MyTrim(Me.Request("MainKey"))
         If sKey.Length > 0 Then
-            ' When the record cannot be loaded nothing is saved and no message is set.
+            ' When the record cannot be loaded nothing is saved and an error message is set.
             If Me.oWMSOPOutSale.LoadFromDB(CInt(sKey)) = False Then
+                m_strErrorMsg = "Save Data Error!" & Me.oWMSOPOutSale.ErrorMessage
 
 
             Else
@@ -118,10 +119,13 @@ Public Class WMSOutSaleRec
             ' -- Add New Obj record 
             Me.ViewState("VS_ObjStatus") = SysObjStatusConstants.New_Create
             SaveToObj()
-            ' Operation type 5 is set only for new records; the SaveToDB result is not checked
-            ' here.
+            ' Operation type 5 is set only for new records; a failed SaveToDB sets the error
+            ' message.
             oWMSOPOutSale.OPType = 5
-            oWMSOPOutSale.SaveToDB()
+            If oWMSOPOutSale.SaveToDB() = False Then
+                m_strErrorMsg = "Save Data Error!" & Me.oWMSOPOutSale.ErrorMessage
+                Return False
+            End If
             ' Reinitialises the page with the newly assigned OutSaleID so later saves go down the
             ' edit path.
             PageAfterSaveInit(CStr(oWMSOPOutSale.OutSaleID), "", 0)
