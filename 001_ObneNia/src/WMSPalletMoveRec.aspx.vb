@@ -191,6 +191,13 @@ Public Class WMSPalletMoveRec
             End If
         End If
 
+        If oPalletDtl.LoadFromDB(lPalletDtlID) = True Then
+            If nmPalletPCS.Value > oPalletDtl.PalletInCount Then
+                m_strErrorMsg = "PCS大于托盘明细数量！"
+                Exit Function
+            End If
+        End If
+
         ' strBoolean is True here, so the barcode rows are re-pointed to their new pallet records.
         bSaveOK = MoveLocation(lPalletDtlID, mtToLocationNo.Value, lLocationStatus, nmPalletPCS.Value, DtlBarCodes, True)
         If bSaveOK = False Then
@@ -260,8 +267,8 @@ Public Class WMSPalletMoveRec
                         oNewPallet.InMainID = oOtPallet.InMainID
                         oNewPallet.UseCount = 1
                         oNewPallet.AddType = 0
-                        oNewPallet.PalletCargoNos = oNewPallet.PalletCargoNos
-                        oNewPallet.PalletCargoNames = oNewPallet.PalletCargoNames
+                        oNewPallet.PalletCargoNos = oOtPallet.PalletCargoNos
+                        oNewPallet.PalletCargoNames = oOtPallet.PalletCargoNames
                         oNewPallet.LocationNo = strToLocation
                         oNewPallet.ClearFlag = 1
                         oNewPallet.ClearDate = Now()
@@ -281,12 +288,15 @@ Public Class WMSPalletMoveRec
                             ' The new detail is created only after the new pallet is saved,
                             ' because it needs that pallet's PalletID.
                             If oNewPallet.SaveToDB() Then
+                                G_objService.DB_ExecUpdateSQL("update MTLocation set PrePalletID=PalletID " & " where LocationNo='" & Replace(strToLocation, "'", "''") & "'")
+                                G_objService.DB_ExecUpdateSQL("update MTLocation set LCStatus=(select LCStatus from MTLocation where LocationNo='" & Replace(FromLocation, "'", "''") & "'),PalletID='" & oNewPallet.PalletID & "' where LocationNo='" & Replace(strToLocation, "'", "''") & "'")
                                 oNewPalletDtl.SetService(G_objService)
                                 oNewPalletDtl.ClearData(False)
                                 oNewPalletDtl.InItemID = lInItemID
                                 oNewPalletDtl.PalletID = oNewPallet.PalletID
                                 oNewPalletDtl.PalletInCount = lQty
                                 If oNewPalletDtl.SaveToDB() Then
+                                    MoveLocation = True
                                     If strBoolean = True Then
 
                                         Dim BarCode As String = ""
@@ -314,6 +324,7 @@ Public Class WMSPalletMoveRec
                                     oPalletDtl.PalletID = oNewPallet.PalletID
                                     oPalletDtl.PalletInCount = lQty
                                     If oPalletDtl.SaveToDB() Then
+                                        MoveLocation = True
                                         If strBoolean = True Then
                                             Dim BarCode As String = ""
 
@@ -327,18 +338,17 @@ Public Class WMSPalletMoveRec
                                         End If
                                     End If
 
+                                    ' PrePalletID must be copied before the next statement
+                                    ' overwrites PalletID. The target takes the new pallet and the
+                                    ' origin's LCStatus.
+                                    G_objService.DB_ExecUpdateSQL("update MTLocation set PrePalletID=PalletID " & " where LocationNo='" & Replace(strToLocation, "'", "''") & "'")
+                                    G_objService.DB_ExecUpdateSQL("update MTLocation set LCStatus=(select LCStatus from MTLocation where LocationNo='" & Replace(FromLocation, "'", "''") & "'),PalletID='" & oNewPallet.PalletID & "' where LocationNo='" & Replace(strToLocation, "'", "''") & "'")
                                     ' The source pallet is reloaded after CheckTotal, so
                                     ' PalletPcsQty is read back from the database once the detail
                                     ' has left it.
                                     oOtPallet.CheckTotal(oOtPallet.PalletID)
                                     If oOtPallet.LoadFromDB(oOtPallet.PalletID) = True Then
                                         If oOtPallet.PalletPcsQty = 0 Then
-                                            ' The location rows change only when the source pallet
-                                            ' is now empty. PrePalletID must be copied before the
-                                            ' next statement overwrites PalletID. The target takes
-                                            ' the new pallet and the origin's LCStatus.
-                                            G_objService.DB_ExecUpdateSQL("update MTLocation set PrePalletID=PalletID " & " where LocationNo='" & Replace(strToLocation, "'", "''") & "'")
-                                            G_objService.DB_ExecUpdateSQL("update MTLocation set LCStatus=(select LCStatus from MTLocation where LocationNo='" & Replace(FromLocation, "'", "''") & "'),PalletID='" & oNewPallet.PalletID & "' where LocationNo='" & Replace(strToLocation, "'", "''") & "'")
                                             ' The origin location keeps its previous pallet in
                                             ' PrePalletID, then is marked free with LCStatus 0 and
                                             ' PalletID -1.
@@ -377,7 +387,7 @@ Public Class WMSPalletMoveRec
                                 oNewPalletDtl.InItemID = lInItemID
                                 oNewPalletDtl.PalletID = oNewPallet.PalletID
                                 oNewPalletDtl.PalletInCount = lQty
-                                oNewPalletDtl.SaveToDB()
+                                MoveLocation = oNewPalletDtl.SaveToDB()
                                 If strBoolean = True Then
                                     Dim BarCode As String = ""
                                     For i As Integer = 1 To G_objService.SB_SeperateGetCount(G_objService.SB_MyTrim(strBarCodes), ",")
@@ -401,6 +411,7 @@ Public Class WMSPalletMoveRec
                                     oPalletDtl.PalletID = oNewPallet.PalletID
                                     oPalletDtl.PalletInCount = lQty
                                     If oPalletDtl.SaveToDB = True Then
+                                        MoveLocation = True
 
                                         If strBoolean = True Then
                                             Dim BarCode As String = ""
@@ -499,13 +510,13 @@ Public Class WMSPalletMoveRec
                 ' *1000/1000 cancels out), formatted to four decimals; for example, 100×50×40
                 ' gives 0.2000.
                 oNewInItem.InItemVolumn = Format(oInItem.InItemLength * oInItem.InItemWidth * oInItem.InItemHeight / 1000000 * 1000 / 1000, "0.0000")
-                oNewInItem.InItemTolVol = System.Math.Round(oInItem.InItemQty * oNewInItem.InItemVolumn * 100) / 100
+                oNewInItem.InItemTolVol = System.Math.Round(lQty * oNewInItem.InItemVolumn * 100) / 100
                 oNewInItem.InItemWeight = oInItem.InItemWeight
-                oNewInItem.InItemTolWt = System.Math.Round(oInItem.InItemQty * oInItem.InItemWeight * 100) / 100
+                oNewInItem.InItemTolWt = System.Math.Round(lQty * oInItem.InItemWeight * 100) / 100
 
 
                 oNewInItem.InItemPri = oInItem.InItemPri
-                oNewInItem.InItemAmount = System.Math.Round(oInItem.InItemPri * oInItem.InItemQty * 100) / 100
+                oNewInItem.InItemAmount = System.Math.Round(oInItem.InItemPri * lQty * 100) / 100
 
                 oNewInItem.InItemStatus = InItemStatus.PICKAllocated
                 ' FromInItemID links the split-off line back to the line it came from.
@@ -572,13 +583,13 @@ Public Class WMSPalletMoveRec
                 oNewInItem.InPackageQty = Math.Ceiling(lQty / oInItem.InQtyPerPackage)
 
                 oNewInItem.InItemVolumn = Format(oInItem.InItemLength * oInItem.InItemWidth * oInItem.InItemHeight / 1000000 * 1000 / 1000, "0.0000")
-                oNewInItem.InItemTolVol = System.Math.Round(oInItem.InItemQty * oNewInItem.InItemVolumn * 100) / 100
+                oNewInItem.InItemTolVol = System.Math.Round(lQty * oNewInItem.InItemVolumn * 100) / 100
                 oNewInItem.InItemWeight = oInItem.InItemWeight
-                oNewInItem.InItemTolWt = System.Math.Round(oInItem.InItemQty * oInItem.InItemWeight * 100) / 100
+                oNewInItem.InItemTolWt = System.Math.Round(lQty * oInItem.InItemWeight * 100) / 100
 
 
                 oNewInItem.InItemPri = oInItem.InItemPri
-                oNewInItem.InItemAmount = System.Math.Round(oInItem.InItemPri * oInItem.InItemQty * 100) / 100
+                oNewInItem.InItemAmount = System.Math.Round(oInItem.InItemPri * lQty * 100) / 100
 
                 oNewInItem.InItemStatus = InItemStatus.Empty
                 oNewInItem.FromInItemID = oInItem.InItemID
