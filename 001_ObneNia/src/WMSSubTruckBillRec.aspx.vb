@@ -141,6 +141,7 @@ Partial Public Class WMSSubTruckBillRec
             decWeightCount = G_objService.SB_MyVal(rsTmp(1).Value)
             decVolumnCount = G_objService.SB_MyVal(rsTmp(2).Value)
         End If
+        rsTmp.Close()
 
         ' The test reads the bill object, not the control, because the control was already set
         ' from the object above. For example, a stored 0 with an order quantity of 12 shows
