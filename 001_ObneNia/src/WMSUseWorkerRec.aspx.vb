@@ -47,7 +47,10 @@ Public Class WMSUseWorkerRec
             End If
         Else
             'b. 增加一条业务对象
-            oOBL.SaveToDB()
+            If oOBL.SaveToDB() = False Then
+                m_strErrorMsg = "Save Bill Error!"
+                Exit Sub
+            End If
 
             'd. 处理整个表单的值
             oWMSUseWorker.OrderBillID = oOBL.Obj_OrderBill.OrderBillID
