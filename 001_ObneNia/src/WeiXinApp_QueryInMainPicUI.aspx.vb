@@ -12,7 +12,7 @@ Partial Public Class WeiXinApp_QueryInMainPicUI
         Dim ck As HttpCookie = Request.Cookies("SyriTec")
 
         If ck Is Nothing Then
-            Response.Redirect("UserBind.aspx?OpenID=" & strOpenID & "&RedirUrl=QueryPriceUI.aspx")
+            Response.Redirect("UserBind.aspx?OpenID=" & strOpenID & "&RedirUrl=QueryInMainPicUI.aspx")
         Else
         End If
 
