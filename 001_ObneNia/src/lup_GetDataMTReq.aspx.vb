@@ -86,7 +86,7 @@ Public Class SysBase_SysData_GetDataMTReq
             G_objService.Sys_WriteDebug("Sql_Count", strSQLCount)
             Dim rs As ADODB.Recordset = G_objService.DB_ExecSelectSQL(strSQLCount, False)
             Dim icount As Integer
-            If Not rs Is Nothing And rs.RecordCount > 0 Then
+            If Not rs Is Nothing AndAlso rs.RecordCount > 0 Then
                 rs.MoveFirst()
                 Integer.TryParse(rs.Fields(0).Value, icount)
             End If
@@ -156,7 +156,7 @@ Public Class SysBase_SysData_GetDataMTReq
             For iIdx = 0 To rs.Fields.Count - 1
                 sbr.Append("""C" & CType(iIdx, String) & """:")
 
-                strValue = System.Text.RegularExpressions.Regex.Replace(G_objService.SB_MyTrim(rs.Fields(iIdx).Value), """", "\""", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                strValue = System.Text.RegularExpressions.Regex.Replace(CStr(G_objService.SB_MyTrim(rs.Fields(iIdx).Value)).Replace("\", "\\"), """", "\""", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 strValue = System.Text.RegularExpressions.Regex.Replace(strValue, vbLf, " ", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 strValue = System.Text.RegularExpressions.Regex.Replace(strValue, vbCr, "", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 strValue = System.Text.RegularExpressions.Regex.Replace(strValue, vbTab, " ", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
