@@ -40,7 +40,8 @@ Module modSYRemote
             DBDBRMT_GetInsertID = -1
             If oXML.InnerXml.Length > 0 Then
                 oRoot = oXML.SelectSingleNode("DBResult")
-                oNode = oRoot.SelectSingleNode("InsertID")
+                oNode = Nothing
+                If oRoot Is Nothing = False Then oNode = oRoot.SelectSingleNode("InsertID")
                 If oNode Is Nothing = False Then
                     DBDBRMT_GetInsertID = Val(oNode.InnerText)
                 End If
@@ -65,7 +66,8 @@ Module modSYRemote
             DBRMT_ExecUpdateSQL = -1
             If oXML.InnerXml.Length > 0 Then
                 oRoot = oXML.SelectSingleNode("DBResult")
-                oNode = oRoot.SelectSingleNode("Result")
+                oNode = Nothing
+                If oRoot Is Nothing = False Then oNode = oRoot.SelectSingleNode("Result")
                 If oNode Is Nothing = False Then
                     If Val(oNode.InnerText) > 0 Then
                         DBRMT_ExecUpdateSQL = True
@@ -172,10 +174,10 @@ Module modSYRemote
                         ds.ReadXml(oReader)
                         oRetData = ds
                     Catch ex As Exception
-                        ' A DataSet read failure is logged, and the DataSet as filled so far is
-                        ' returned instead of Nothing.
+                        ' A DataSet read failure is logged, and Nothing is returned once the
+                        ' reader and response are closed.
                         G_objService.Sys_WriteDebug("DBRMT_ExecSelectSQL", ex.Message)
-                        Return ds
+                        oRetData = Nothing
                     End Try
             End Select
 
@@ -184,6 +186,8 @@ Module modSYRemote
             Return oRetData
         Catch ex As Exception
             G_objService.Sys_WriteDebug("DBRMT_ExecRemote", ex.Message)
+            If oReader Is Nothing = False Then oReader.Close()
+            If oWebResponse Is Nothing = False Then oWebResponse.Close()
 
             Return Nothing
         End Try
@@ -228,10 +232,12 @@ Module modSYRemote
             Dim oReader As StreamReader = New StreamReader(oWebResponse.GetResponseStream(), Encoding.Default)
             ' The reply is decoded with the machine's default ANSI code page, unlike the GB2312
             ' used for SQL replies.
-            oXMLRet.Load(oReader)
-
-            oReader.Close()
-            oWebResponse.Close()
+            Try
+                oXMLRet.Load(oReader)
+            Finally
+                oReader.Close()
+                oWebResponse.Close()
+            End Try
             Return True
         Catch ex As Exception
             G_objService.Sys_WriteDebug("DBRMT_ExecOperate", ex.Message)
