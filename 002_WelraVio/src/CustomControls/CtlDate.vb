@@ -378,7 +378,7 @@ Public Class CtlDate
         If m_bLocked = False And Len(m_strAttEvents) > 0 Then       '说明通过调用自身设定attEvent，但是由于更新、修改的需要，需在EditGrid时增加EditGridMove
             Dim i, lCount As Integer
             Dim strResult As String
-            lCount = G_oSvc.SB_SeperateGetCount(m_strAttEvents, ",")
+            lCount = G_oSvc.SB_SeperateGetCount(m_strAttEvents, ";")
             For i = 1 To lCount
                 strResult = G_oSvc.SB_SeperateGetItem(m_strAttEvents, i, ";")
                 If m_bEditGrid And G_oSvc.SB_SeperateGetItem(strResult, 1, "|") = "onkeyup" Then
