@@ -420,7 +420,7 @@ Public Class CtlEditGrid
                 Case SysFieldTypeConstants.SF_TYPE_CURRENCY
                     If Len(oForm.Fields(I).DefaultVal) > 0 Then
 
-                        oRow.Item(I) = Convert.ToInt32(oForm.Fields(I).DefaultVal)
+                        oRow.Item(I) = Convert.ToDecimal(oForm.Fields(I).DefaultVal)
                     Else
                         oRow.Item(I) = 0
                     End If
@@ -562,7 +562,7 @@ Public Class CtlEditGrid
                     oNumCtl.IsEditGrid = True
                     oNumCtl.EditGridMove = m_strGDMoveScript & "(" & lRow & "," & I & ",3)"
                     If Len(oForm.Fields(I).DefaultVal) > 0 Then
-                        oNumCtl.Value = Convert.ToInt32(oForm.Fields(I).DefaultVal)
+                        oNumCtl.Value = Convert.ToDouble(oForm.Fields(I).DefaultVal)
                     End If
                     If oForm.Fields(I).SQLOperator > SysSQLOPConstants.SQL_OP_NONE Then
                         oNumCtl.Locked = True
