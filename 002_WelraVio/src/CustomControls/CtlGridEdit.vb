@@ -252,6 +252,7 @@ Namespace CustomControls
         End Sub
         '<Page_Load  system will call OnPreRender>
         Protected Overrides Sub OnPreRender(ByVal e As System.EventArgs)
+            MyBase.OnPreRender(e)
             If Len(m_strAttSQL) > 0 Then
                 ShowDBData(m_strAttSQL)
             Else
@@ -359,7 +360,7 @@ Namespace CustomControls
                         End If
                     Case SysConst.SysFieldTypeConstants.SysMoney
                         If Len(oForm.Fields(i).DefaultVal) > 0 Then
-                            newRow(ConvertCol(i)) = Convert.ToInt32(oForm.Fields(i).DefaultVal)
+                            newRow(ConvertCol(i)) = Convert.ToDecimal(oForm.Fields(i).DefaultVal)
                         Else
                             newRow(ConvertCol(i)) = 0
                         End If
@@ -485,11 +486,17 @@ Namespace CustomControls
                         ctlNum.EditGridMove = m_strGDMoveScript & "(" & lRow & "," & i & ")"
 
                         If Len(oForm.Fields(i).DefaultVal) > 0 Then
-                            ctlNum.Value = Convert.ToInt32(oForm.Fields(i).DefaultVal)
+                            ctlNum.Value = Convert.ToDecimal(oForm.Fields(i).DefaultVal)
                         End If
                         If oForm.Fields(i).SQLOperator > 0 Then ctlNum.Locked = True
                         ctlNum.Value = oData.Rows(lRow)(ConvertCol(i))
                         objCtl = ctlNum
+                    Case Else
+                        Dim ctlOther As New CtlText
+                        ctlOther.CaptionIndex = -2
+                        ctlOther.IsEditGrid = True
+                        ctlOther.Value = oData.Rows(lRow)(ConvertCol(i))
+                        objCtl = ctlOther
                 End Select
                 objCtl.ID = GetCtlName(lRow, i)
                 If oForm.Fields(i).DataType <> SysConst.SysFieldTypeConstants.SysImage Then
