@@ -41,6 +41,7 @@ Public Class CtlListViewGrid
     Private Const conBtnEasyUIClass = "easyui-linkbutton"
     Private Const conBtnMnuEasyUIClass = "easyui-splitbutton"
     Protected Overrides Sub OnInit(ByVal e As System.EventArgs)
+        MyBase.OnInit(e)
         G_GetPageSvc(Page, G_oSvc)
     End Sub
     '下面是设置是否多选
@@ -191,6 +192,7 @@ Public Class CtlListViewGrid
         End If
         If lWidth = 0 Then lWidth = 0
         m_strAddBtn &= GetOneAddBtn(0, strBtnName, strBtnCap, "", "", strClickFun, bNoDataEnable, False, lWidth)
+        AddBtn = True
     End Function
     Public Sub SetData(ByRef oData As DataTable, ByVal bWithTotalRow As Boolean)
         m_oDataTable = oData
@@ -216,10 +218,10 @@ Public Class CtlListViewGrid
     Protected Overrides Sub Render(ByVal writer As System.Web.UI.HtmlTextWriter)
         Dim strTotalData As String = ""  '记录总计行字符串组合
         Dim strFootScript As String = ""
+        If m_bRunning Then strTotalData = GetTotalRowString(m_bLastTotal, m_oDataTable) ' 删除最后的总计行，单独列
         writer.Write(GetGridHTMLScriptFun())
         writer.Write("<table width='100%' class='MyCtlLv' height='100%' cellSpacing='0' cellPadding='0' border='0'>") '开始主表格 
         If m_bRunning Then
-            strTotalData = GetTotalRowString(m_bLastTotal, m_oDataTable) ' 删除最后的总计行，单独列
             writer.Write("<TR><TD>")
             writer.Write(MakeToXML(m_oDataTable, False, -1, -1))
             writer.Write("</TD></TR>")
@@ -432,13 +434,13 @@ Public Class CtlListViewGrid
                         strScript &= "reloadOnExpand:false,selectOnExpand:true}," & vbCrLf
                     End If
                 End If
-            End If
             strScript &= "});"
             strScript &= "jQuery('#'+subgrid_table_id).jqGrid('navGrid','#'+subgrid_footer_id,{edit:false,add:false,del:false,search:false,refresh:false});"
             strScript &= "jQuery('#'+subgrid_table_id).navButtonAdd('#'+subgrid_footer_id,{caption:'Excel&nbsp;&nbsp;',buttonicon:'ui-icon-excel',onClickButton: function(){alert('导出excel');},position:'last'});"
 
             ' Two
             strScript &= "}," & vbCrLf
+            End If
             strScript &= "subGridOptions:{" & vbCrLf
             strScript &= "openicon:'ui-icon-arrowreturn-1-e'," & vbCrLf
             strScript &= "reloadOnExpand:false,selectOnExpand:true}," & vbCrLf
@@ -552,6 +554,7 @@ Public Class CtlListViewGrid
                 End Select
             Else
                 strColNames &= "'" & strAll & "',"
+                strColModel &= "{name:'GCOL" & i.ToString & "',index:'GCOL" & i.ToString & "'}," & vbCrLf
                 lColCount = lColCount + 1
                 G_oSvc.Sys_WriteDebug("XXXX=", strColNames)
             End If
@@ -611,7 +614,7 @@ Public Class CtlListViewGrid
                                 If oData.Columns(j).DataType Is GetType(System.DateTime) = False Then
                                     writer.WriteValue(G_oSvc.SB_MyTrim(oData.Rows(i)(j)))
                                 Else
-                                    If DateDiff("d", CDate("1900-01-01"), CDate(oData.Rows(i)(j))) > 1 Then  '有小于1900-01-01的编码的所以这儿
+                                    If Not IsDBNull(oData.Rows(i)(j)) AndAlso DateDiff("d", CDate("1900-01-01"), CDate(oData.Rows(i)(j))) > 1 Then  '有小于1900-01-01的编码的所以这儿
                                         writer.WriteValue(Format(oData.Rows(i)(j), "yyyy-MM-dd"))
                                     End If
                                 End If
@@ -629,6 +632,7 @@ Public Class CtlListViewGrid
                 End Using
             Catch ex As Exception
                 G_oSvc.Sys_WriteDebug("MakeToXML", ErrorToString() + "**" + Convert.ToString(i) + "**" + Convert.ToString(j))
+                Return "<xml id='xmlDataListViewMy'></xml>"
             End Try
 
             Return "<xml id='xmlDataListViewMy'>" & sbData.ToString & "</xml>" & vbCrLf
