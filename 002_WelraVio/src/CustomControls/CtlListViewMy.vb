@@ -303,6 +303,7 @@ Public Class CtlListViewMy
 
         strBtn = GetOneAddBtn(0, strBtnName, strBtnCap, "", "", strClickFun, bNoDataEnable, bPrvLocked, lWidth)
         m_strAddBtn = m_strAddBtn + strBtn
+        AddBtn = True
     End Function ' of AddBtn
 
     Public Function AddBtnMenu(ByVal strBtnName As String, ByVal strBtnCap As String, ByVal strClickFun As String, ByVal strSubItems As String, ByVal bNoDataEnable As Boolean, Optional ByVal bPrvLocked As Boolean = True) As Boolean
@@ -679,7 +680,7 @@ Public Class CtlListViewMy
             oHSE.Append("var xml = document.getElementById('xmlDataListViewMy');" + vbCrLf)
             oHSE.Append("data.setXML(xml);")
             oHSE.Append(m_strGridObjeName + ".setCellModel(data);" + vbCrLf)
-            If (m_lNewUpdate And 4) <> 0 Or m_lNewUpdate Then
+            If (m_lNewUpdate And 4) <> 0 Or (m_lNewUpdate And 8) <> 0 Then
                 oHSE.Append(m_strGridObjeName + ".onRowDoubleClicked = function(event, rowidx){DoOpEdit(" + m_strGridObjeName + ")};" + vbCrLf)
                 oHSE.Append(m_strGridObjeName + ".onKeyEnter = function(event){DoOpEdit(" + m_strGridObjeName + ")};" + vbCrLf)
             End If
@@ -711,6 +712,7 @@ Public Class CtlListViewMy
             oHSE.Append(m_strColorFunText)
         End If
         oHSE.Append(m_strColURLFun)
+        oHSE.Append(m_strImageColFun)
 
         If m_bMultiLine Then
             oHSE.Append(m_strGridObjeName & ".getRowTemplate().setClass('text', 'wrap');")
@@ -911,7 +913,7 @@ Public Class CtlListViewMy
         GetOneAddBtnMenuAttach = GetOneAddBtnMenuAttach + "<UL>"
         Cnt = G_oSvc.SB_SeperateGetCount(strSubItems, ",") / 2
         For i = 1 To Cnt
-            GetOneAddBtnMenuAttach = GetOneAddBtnMenuAttach + "<LI value=" + G_oSvc.SB_SeperateGetItem(strSubItems, i * 2 + 1, ",") + " locked=0>" + G_oSvc.SB_SeperateGetItem(strSubItems, i * 2 + 2, ",") + "</LI>"
+            GetOneAddBtnMenuAttach = GetOneAddBtnMenuAttach + "<LI value=" + G_oSvc.SB_SeperateGetItem(strSubItems, i * 2 - 1, ",") + " locked=0>" + G_oSvc.SB_SeperateGetItem(strSubItems, i * 2, ",") + "</LI>"
         Next
         GetOneAddBtnMenuAttach = GetOneAddBtnMenuAttach + "</UL>"
         GetOneAddBtnMenuAttach = GetOneAddBtnMenuAttach + "</DIV>"
@@ -927,6 +929,7 @@ Public Class CtlListViewMy
         Dim strAlign As String = ""
         m_strHeaderCaption = ""
         m_strHeaderAlign = ""
+        m_strHeaderFormat = ""
         PricessHeaderString = ""
         m_lCols = G_oSvc.SB_SeperateGetCount(strHeader, ",")
 
@@ -1479,6 +1482,7 @@ Public Class CtlListViewMy
                 Select Case oForm.Fields(lFld).ColorType
                     Case 2 '表示行色
                         m_strColorFunBack = oForm.Fields(lFld).ColorScript
+                        If m_strColorFun.Length = 0 Then m_strColorFun = m_strColorFunBack
                     Case 1 '== 单元格颜色
                         ColorFunCellAdd(lFld, 0, oForm.Fields(lFld).ColorScript)
                     Case 4 '链接模式
