@@ -500,7 +500,7 @@ Public Class CtlMT
             Dim lIndex As Integer
             Dim k As Integer
             ''20090929  解析控件事件
-            lIndex = G_oSvc.SB_SeperateGetCount(m_strAttEvents, ",")
+            lIndex = G_oSvc.SB_SeperateGetCount(m_strAttEvents, ";")
 
             For k = 1 To lIndex
                 strItem = G_oSvc.SB_SeperateGetItem(m_strAttEvents, k, ";")
