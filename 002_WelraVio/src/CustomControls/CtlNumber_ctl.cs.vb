@@ -373,7 +373,7 @@ Namespace CustomControls
                 Dim i As Integer
                 Dim iCount As Integer
                 Dim strEvents As String
-                iCount = G_oSvc.SB_SeperateGetCount(m_strAttEvents, ",")
+                iCount = G_oSvc.SB_SeperateGetCount(m_strAttEvents, ";")
                 For i = 1 To iCount
                     strEvents = G_oSvc.SB_SeperateGetItem(m_strAttEvents, i, ";")
                     ' In an edit grid, a user onkeyup gets the grid-move script appended.
