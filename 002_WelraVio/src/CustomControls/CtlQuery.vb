@@ -30,6 +30,7 @@ Public Class CtlQuery
     End Sub
 
     Protected Overrides Sub OnInit(ByVal e As EventArgs)
+        MyBase.OnInit(e)
         modSysCommon.G_GetPageSvc(Page, G_oSvc)
 
         If G_oSvc.SB_MyVal(G_oSvc.DB_GetSystemValue(10110)) > 0 Then m_lCols = CInt(G_oSvc.SB_MyVal(G_oSvc.DB_GetSystemValue(10110)))
@@ -110,6 +111,7 @@ Public Class CtlQuery
     End Property
 
     Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
+        MyBase.OnPreRender(e)
         CreateQryCtl()
     End Sub
 
@@ -261,9 +263,9 @@ Public Class CtlQuery
                     Me.Controls.Add(ctl)
 
                     If oForm.Fields(i).DataType = CalvoBex.SysConst.SysFieldTypeConstants.Constant Then
-                        m_strScriptClear = m_strScriptClear & "document.all('CtlQuery1_" & ctl.ID & "_ctlMain').value=-1;"
+                        m_strScriptClear = m_strScriptClear & "document.all('" & ctl.ClientID & "_ctlMain').value=-1;"
                     Else
-                        m_strScriptClear = m_strScriptClear & "document.all('CtlQuery1_" & ctl.ID & "_ctlMain').value='';"
+                        m_strScriptClear = m_strScriptClear & "document.all('" & ctl.ClientID & "_ctlMain').value='';"
                     End If
 
                 Next
@@ -272,6 +274,7 @@ Public Class CtlQuery
         Exit Sub
 ErrorHandler:
         G_oSvc.Sys_WriteDebug("CtlQuery CreateQryCtl", ErrorToString)
+        Resume Next
     End Sub
 
     Private Function GetQrySQLString() As String
