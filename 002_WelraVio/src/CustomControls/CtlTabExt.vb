@@ -41,6 +41,7 @@ Public Class CtlTabExt
         For lIdx = 0 To 19
             m_ArrLock(lIdx) = 0
         Next
+        MyBase.OnInit(e)
     End Sub
     Public Property TabWidth() As String
         Get
@@ -122,14 +123,14 @@ Public Class CtlTabExt
         Dim iIdx As Integer
 
         ' Each entry ends with a comma that PreRender removes from the last one.
-        strTabContense += "{title:'" + strTabCaption + "',html:'<iframe src=""" & strURL & """ width=""100%"" height=""100%"" frameborder=""0"" scrolling=""auto""></iframe>',autoLoad: ''},"
+        strTabContense += "{title:'" + strTabCaption.Replace("\", "\\").Replace("'", "\'") + "',html:'<iframe src=""" & strURL & """ width=""100%"" height=""100%"" frameborder=""0"" scrolling=""auto""></iframe>',autoLoad: ''},"
         Return iIdx
     End Function
 
     Public Function AddTabDIV(ByVal strTabCaption As String, ByVal strDIV As String) As Integer
         Dim iIdx As Integer
 
-        strTabContense += "{title:'" + strTabCaption + "',contentEl:'" + strDIV + "'},"
+        strTabContense += "{title:'" + strTabCaption.Replace("\", "\\").Replace("'", "\'") + "',contentEl:'" + strDIV + "'},"
         Return iIdx
     End Function
 
@@ -245,7 +246,7 @@ Public Class CtlTabExt
                     ' flag applies to any row.
                     If m_bLocked And G_oSvc.SB_MyVal(tbFrmTab.Rows(iIdx).Item("PrvLockType")) = 0 Then
                         strTabActive += "&Lock=1"
-                    ElseIf m_ArrLock(iIdx) > 0 Then
+                    ElseIf iIdx <= UBound(m_ArrLock) AndAlso m_ArrLock(iIdx) > 0 Then
                         strTabActive += "&Lock=1"
                     End If
                     strTabActive += "&ParaArr=" + ConvertToArrPara()
