@@ -391,7 +391,7 @@ Public Class CtlText
 
         blErr = False
         If (Not m_bLocked) And Len(m_strAttEvents) > 0 Then
-            For iCtlIdx = 1 To G_oSvc.SB_SeperateGetCount(m_strAttEvents, ",")
+            For iCtlIdx = 1 To G_oSvc.SB_SeperateGetCount(m_strAttEvents, ";")
                 ' Each item has the form "event|handler". In edit-grid mode onkeyup gets the grid
                 ' move script appended, and blErr stops the onkeyup add below from replacing it.
                 strStyle = G_oSvc.SB_SeperateGetItem(m_strAttEvents, iCtlIdx, ";")
