@@ -9,6 +9,7 @@ Namespace CustomControls
         dim G_oSvc as CalvoBex.SysServer=Nothing
 
         Protected Overrides Sub OnInit(e As EventArgs)
+            MyBase.OnInit(e)
             Call G_GetPageSvc(Page, G_oSvc)
         end sub
 
@@ -31,6 +32,7 @@ Namespace CustomControls
                 strTreeScript &= "oFather=oRoot;" & ControlChars.CrLf
             End If
             strTreeScript &= "tree.add(oFather,'last','" & JsStr(strCaption) & "','" & JsStr(strKeyNo) & "','" & JsStr(strIMG) & "','" & JsStr(strExeName) & "','" & JsStr(strURL) & "');" & ControlChars.CrLf
+            Return True
         End Function
 
         Private Shared Function JsStr(ByVal value As String) As String
