@@ -11,8 +11,14 @@ Namespace CustomControls
         Inherits System.Web.UI.WebControls.WebControl
         Implements System.Web.UI.INamingContainer
         Private G_oSvc As CalvoBex.SysServer = Nothing
+        Private m_strPendingHeader As String = Nothing
         Protected Overrides Sub OnInit(ByVal e As System.EventArgs)
             G_GetPageSvc(Me.Page, G_oSvc)
+            If Not m_strPendingHeader Is Nothing AndAlso Not G_oSvc Is Nothing Then
+                PricessHeaderString(m_strPendingHeader)
+                m_strPendingHeader = Nothing
+            End If
+            MyBase.OnInit(e)
         End Sub
 
         '********************************** PROPERTIES START*****************************
@@ -54,7 +60,11 @@ Namespace CustomControls
                 Return m_strHeaderCaption
             End Get
             Set(ByVal Value As String)
-                PricessHeaderString(Value)
+                If G_oSvc Is Nothing Then
+                    m_strPendingHeader = Value
+                Else
+                    PricessHeaderString(Value)
+                End If
             End Set
         End Property
         Public Property URLRequest() As String
@@ -92,6 +102,7 @@ Namespace CustomControls
         End Property
         Public Function AddBtn(ByVal strBtnName As String, ByVal strBtnCap As String, ByVal strClickFun As String, ByVal bUnLocked As Boolean) As Boolean
             m_strAddBtn = m_strAddBtn + GetOneAddBtn(strBtnName, strBtnCap, strClickFun, bUnLocked)
+            Return True
         End Function
         '********************************** PROPERTIES END*****************************
         Public Sub New()
@@ -234,7 +245,9 @@ Namespace CustomControls
             strRet = strRet + "	var y = scrollbars.element().scrollTop; "
             strRet = strRet + "	data.request(); "
             strRet = strRet + "	obj.refresh(); "
-            strRet = strRet + "crollbars = obj.getTemplate(""layout"").getContent(""scrollbars""); "
+            strRet = strRet + "	scrollbars = obj.getTemplate(""layout"").getContent(""scrollbars""); "
+            strRet = strRet + "	scrollbars.element().scrollLeft = x; "
+            strRet = strRet + "	scrollbars.element().scrollTop = y; "
             strRet = strRet + "}" + vbCrLf
             strRet = strRet + "function GetMulSelIDs()"
             strRet = strRet + "{"
