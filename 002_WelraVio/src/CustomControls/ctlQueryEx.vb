@@ -35,6 +35,16 @@ Public Class CtlQueryEx
 
     End Sub
 
+    Protected Overrides Sub LoadViewState(savedState As Object)
+
+        MyBase.LoadViewState(savedState)
+
+        If m_lQryIdx <= 0 Then m_lQryIdx = G_oSvc.SB_MyVal(Me.ViewState("G_CtlQryIdx"))
+
+        Call CreateQryCtl()
+
+    End Sub
+
     Public Property QryIdx() As Integer
         Get
             Return m_lQryIdx
@@ -172,7 +182,7 @@ Public Class CtlQueryEx
                     oCtlNum.CaptionIndex = oForm.Fields(lIdx).DBFieldIndex
                     oCtlNum.QryOperator = oForm.Fields(lIdx).SQLOperator
                     If Len(oForm.Fields(lIdx).DefaultVal) > 0 Then
-                        oCtlNum.Value = Convert.ToInt32(G_oSvc.PV_ConvertSQLVar(UCase(oForm.Fields(lIdx).DefaultVal)))
+                        oCtlNum.Value = Convert.ToDecimal(G_oSvc.PV_ConvertSQLVar(UCase(oForm.Fields(lIdx).DefaultVal)))
                     End If
                     oCtl = oCtlNum
 
@@ -187,6 +197,7 @@ Public Class CtlQueryEx
         Exit Sub
 EndLine:
         Call G_oSvc.Sys_WriteDebug("CtlQuery CreateQryCtl", ErrorToString())
+        Resume Next
     End Sub
 
     Private Function GetQrySQLString() As String
@@ -494,6 +505,7 @@ EndLine:
     End Function
 
     Protected Overrides Sub OnLoad(e As EventArgs)
+        MyBase.OnLoad(e)
 
     End Sub
 
