@@ -100,8 +100,8 @@ Public Class DBHelper
 
         Using conn As SqlConnection = getConnection()
             ' The INSERT itself returns no rows, so ExecuteScalar reads the identity from this
-            ' SELECT. It is DBNull when no identity value was generated on this connection.
-            strSQL += ";SELECT @@Identity"
+            ' SELECT. It is DBNull when no identity value was generated in this batch.
+            strSQL += ";SELECT SCOPE_IDENTITY()"
             Dim cmd As New SqlCommand(strSQL, conn)
             Try
                 Return cmd.ExecuteScalar()
