@@ -85,7 +85,7 @@ Public Class OMSLSOrderItem
         pOMSLSOrder.VolumnCount = tQty2
         pOMSLSOrder.UpdatePO(tOMSLSOrderID)
         If pOMSLSOrder.SaveToDB() = False Then
-            strErrorMsg = MyBase.ErrorMessage
+            strErrorMsg = "物流预订单信息更新失败!"
             Return False
         End If
         Return True
