@@ -514,6 +514,7 @@ Error_Handle:
         objProfit.ClearData(False)
         objShipper.ClearData(False)
         objDisVslvoyage.ClearData(False)
+        objOrderBill.ClearData(False)
 
     End Sub
 
@@ -601,6 +602,7 @@ L0:
                 Return False
             End If
         Else
+            objRds.Close()
             Return True
             'HBillID 为0 入库单需要独立出来
         End If
@@ -616,6 +618,7 @@ L0:
         If Not objRds.EOF Then
             lMyOBLID = G_objService.SB_MyVal(objRds.Fields("OrderBillID").Value)
         End If
+        objRds.Close()
 
 
         If lMyOBLID > 0 Then
