@@ -305,6 +305,7 @@ PROC_ERR:
             If objAir.SaveToDB = False Then strErrorMsg = objAir.ErrorMessage : GoTo PROC_ERR
             If objSea.SaveToDB = False Then strErrorMsg = objSea.ErrorMessage : GoTo PROC_ERR
             If objPort.SaveToDB = False Then strErrorMsg = objPort.ErrorMessage : GoTo PROC_ERR
+            If objDanger.SaveToDB = False Then strErrorMsg = objDanger.ErrorMessage : GoTo PROC_ERR
             If objStock.SaveToDB = False Then strErrorMsg = objStock.ErrorMessage : GoTo PROC_ERR
             If objCargoName.SaveToDB = False Then strErrorMsg = objCargoName.ErrorMessage : GoTo PROC_ERR
             If objProfit.SaveToDB = False Then strErrorMsg = objProfit.ErrorMessage : GoTo PROC_ERR
@@ -598,7 +599,7 @@ PROC_ERR:
             End If
             ' An OrderBillID of -1 marks a house bill attached to no master, and detaching sets
             ' that same value.
-            If objHBill.OrderBillID = -1 Then
+            If objHBill.OrderBillID <> lMyOrderBillID Then
                 strErrorMsg = "当前分单已脱离了主单,请先刷新页面,再进行操作."
                 Return bResult
             End If
@@ -716,7 +717,10 @@ PROC_ERR:
                 Next
                 '关联的订单未出运时 需要执行编号操作 否则不需要 
                 objOrderBill.IOType = 1
-                objOrderBill.SaveToDB()
+                If Not objOrderBill.SaveToDB() Then
+                    strErrorMsg += CType(objOrderBill, LanleTec.SvcOrderBill).ErrorMessage
+                    Return False
+                End If
             End If
         End If
         Return True
@@ -808,8 +812,8 @@ PROC_ERR:
                     strHBLID = G_objService.SB_MyVal(dr("HBillID"))
                     If objHbl.LoadFromDB(CInt(strHBLID)) Then
                         ' Every linked house bill must be released. The first unreleased one stops
-                        ' the method with False, and house bills handled before it, along with the
-                        ' master flag, stay saved.
+                        ' the method with False, and house bills handled before it stay saved. The
+                        ' master flag is saved only after every house bill has passed.
                         If objHbl.CustomRelFlag = 1 Then '已放行
                             '关联的订单未出运时 需要执行编号及出运操作 否则不执行
                             If objHbl.IOType = 0 Then
@@ -823,7 +827,6 @@ PROC_ERR:
                                     Return False
                                 Else
                                     objOrderBill.IOType = 1
-                                    objOrderBill.SaveToDB()
 
                                     '重新刷新舱单状态！
                                     objHbl.ReFashHBLStatus(G_objService, strHBLID)
@@ -832,7 +835,6 @@ PROC_ERR:
                                 End If
                             Else
                                 objOrderBill.IOType = 1
-                                objOrderBill.SaveToDB()
                             End If
                         Else
                             strErrorMsg += "ID=" & strHBLID & "未放行！"
@@ -840,6 +842,9 @@ PROC_ERR:
                         End If
                     End If
                 Next
+                If objOrderBill.IOType = 1 Then
+                    objOrderBill.SaveToDB()
+                End If
             End If
         End If
         Return True
