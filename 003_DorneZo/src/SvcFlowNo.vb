@@ -71,8 +71,8 @@ Module SvcFlowNo
             ' With no employee row found, the letter stays "O".
             If otb IsNot Nothing Then
                 If otb.Rows.Count > 0 Then
-                    If otb.Rows(0)("DepartmentNo") = "UXA" Then strMyHType = "Z"
-                    If otb.Rows(0)("DepartmentNo") = "0101" Then strMyHType = "H"
+                    If otb.Rows(0)("DepartmentNo").ToString() = "UXA" Then strMyHType = "Z"
+                    If otb.Rows(0)("DepartmentNo").ToString() = "0101" Then strMyHType = "H"
                 End If
             End If
             strMyFlowNo = strMyHType & strMyDateType & strMyDate
