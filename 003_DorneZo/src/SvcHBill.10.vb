@@ -22,10 +22,10 @@ Partial Public Class SvcHBill
         DicKey.Add("@Link", "Link")
         DicKey.Add("@U", "CustomerCode")
         DicKey.Add("@C", "CustomerCode")
+        DicKey.Add("@AC", "CustomerCode")
         DicKey.Add("@A", "CustomerCode")
         DicKey.Add("@J", "CustomerCode")
         DicKey.Add("@DR", "DRCode")
-        DicKey.Add("@AC", "CustomerCode")
         DicKey.Add("@EDI", "EDI")
 
         DicKey.Add("@分单号", "BLCode")
@@ -50,7 +50,7 @@ Partial Public Class SvcHBill
         strSelInvoNote &= " left join MTContact on   SvcOrderCustomer.Contactor=MTContact.ContactNo "
         strSelInvoNote &= " left join MTVessle on SvcOrderBill.VessleNo=MTVessle.VessleNo "
         dttTemp = G_objService.DB_ExecSelectSQLTable(strSelInvoNote, False)
-        If dttTemp Is Nothing Then Return strInvoNote
+        If dttTemp Is Nothing OrElse dttTemp.Rows.Count = 0 Then Return strInvoNote
         rsTemp = dttTemp.Rows(0)
 
         Dim strRepTemp As String = ""
@@ -210,13 +210,15 @@ Partial Public Class SvcHBill
             End If
         Else
             G_objService.Sys_WriteDebug("DSV自动销账失败", oFinVoucher.ErrorMessage)
+            Return False
         End If
         Dim oFinTsVoucherMain As New Fennoza.AWFinMain.FinTsVoucherMain
         oFinTsVoucherMain.SetService(G_objService)
         If Not oFinTsVoucherMain.MakeVoucher(oFinVoucher.VoucherID) Then
             G_objService.Sys_WriteDebug("DSV生成科目失败", oFinVoucher.VoucherCode & oFinTsVoucherMain.ErrorMessage)
+            Return False
         End If
-        ' Always returns True. Failures are only written through Sys_WriteDebug.
+        ' Returns False when the voucher save or ledger generation fails; the reason is written through Sys_WriteDebug.
         Return True
     End Function
 
@@ -369,7 +371,7 @@ Partial Public Class SvcHBill
         Dim importWorksheet = importExcel.Workbook.Worksheets(1)
 
         '判断当前sheet是不是空的，空的话就退出循环
-        If Not importWorksheet Is Nothing Then
+        If Not importWorksheet Is Nothing AndAlso Not importWorksheet.Dimension Is Nothing Then
 
             '把原始数据装到DataTable中
             Dim dataTable As New DataTable
