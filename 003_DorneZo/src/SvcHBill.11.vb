@@ -239,10 +239,10 @@ Partial Public Class SvcHBill
             Obj_CBPartBill.Obj_HBill.MakingDate = Now
             Obj_CBPartBill.Obj_HBill.HOPNo = G_objService.LG_GetParaStr(101)
             Obj_CBPartBill.Obj_Customer.CustomerNo = strOBJNo
-            ' Chargeable quantity is the larger of volume and weight/1000, but the stored value is
-            ' the undivided field. Example: PreVol 2.5 and PreWT 3000 give 3000/1000 = 3 > 2.5, so
-            ' WMCount = 3000; PreVol 4 with the same weight gives WMCount = 4.
-            Obj_CBPartBill.Obj_HBill.WMCount = IIf(Obj_CBPartBill.Obj_HBill.PreVol >= Obj_CBPartBill.Obj_HBill.PreWT / 1000, Obj_CBPartBill.Obj_HBill.PreVol, Obj_CBPartBill.Obj_HBill.PreWT)
+            ' Chargeable quantity is the larger of volume and weight/1000. Example: PreVol 2.5 and
+            ' PreWT 3000 give 3000/1000 = 3 > 2.5, so
+            ' WMCount = 3; PreVol 4 with the same weight gives WMCount = 4.
+            Obj_CBPartBill.Obj_HBill.WMCount = IIf(Obj_CBPartBill.Obj_HBill.PreVol >= Obj_CBPartBill.Obj_HBill.PreWT / 1000, Obj_CBPartBill.Obj_HBill.PreVol, Obj_CBPartBill.Obj_HBill.PreWT / 1000)
             Obj_CBPartBill.Obj_HBill.MatchFlag = 1
             Obj_CBPartBill.Obj_HBill.MatchDate = Now
             Obj_CBPartBill.Obj_HBill.MatchPersonNo = G_objService.LG_GetParaStr(101)
@@ -263,7 +263,7 @@ Partial Public Class SvcHBill
             End If
             strsql = " select HBillID from SvcHBill where BLCode='" & Replace(Obj_CBPartBill.Obj_HBill.BLCode, "'", "''") & "' And AirSeaType =6 and ImExType =6 And DeleteFlag<>1"
             tbBill = New DataTable
-            tbBill = G_objService.DB_ExecSelectSQLTable(strsql, False)
+            If Not (Obj_CBPartBill.Obj_HBill.BLCode = "") Then tbBill = G_objService.DB_ExecSelectSQLTable(strsql, False)
 
             If tbBill.Rows.Count > 0 Then
                 Row = tbBill.Rows(0)
