@@ -76,6 +76,8 @@ Partial Public Class SvcHBill
         End Select
         If objOF.SaveToDB = False Then
             Me.G_objService.Sys_WriteDebug("DSVMKFeeErro", objOF.ErrorMessage)
+            strErrorMsg = objOF.ErrorMessage
+            Return False
         End If
 
         Return True
