@@ -262,7 +262,7 @@ Partial Public Class SvcHBill
         O_PBillData.SetService(G_objService)
 
         If O_PBillData.LoadFromDB(lMyHBillID) = False Then
-            strErrorMsg = MyBase.ErrorMessage
+            strErrorMsg = O_PBillData.ErrorMessage
             Return 0
         End If
 
@@ -322,7 +322,9 @@ Partial Public Class SvcHBill
         If lType = 1 Then
             Dim sql As String = "select AccountID from SvcAccount where SvcAccount.CreditDebitType=1  and HBillID=" & lHBLID
             Dim rs As ADODB.Recordset = G_objService.DB_ExecSelectSQL(sql)
-            If rs.EOF Then
+            Dim bNoFee As Boolean = rs.EOF
+            rs.Close()
+            If bNoFee Then
                 strErrorMsg = "未存在应收费用,无法锁单！"
                 Return False
             End If
@@ -542,6 +544,9 @@ Partial Public Class SvcHBill
                     strErrorMsg = MyBase.ErrorMessage
                     Return False
                 End If
+            Else
+                strErrorMsg = CType(o_HBL, LanleTec.SvcOrderBill).ErrorMessage
+                Return False
             End If
         End If
         Return True
@@ -628,6 +633,9 @@ Partial Public Class SvcHBill
                         strErrorMsg = MyBase.ErrorMessage
                         Return False
                     End If
+                Else
+                    strErrorMsg = CType(o_HBL, LanleTec.SvcOrderBill).ErrorMessage
+                    Return False
                 End If
             End If
         End If
@@ -689,6 +697,9 @@ Partial Public Class SvcHBill
                     strErrorMsg = MyBase.ErrorMessage
                     Return False
                 End If
+            Else
+                strErrorMsg = CType(o_HBL, LanleTec.SvcOrderBill).ErrorMessage
+                Return False
             End If
         End If
         Return True
