@@ -72,7 +72,7 @@ Partial Public Class SvcHBill
     End Function
 
     Public Function GetHBLLOG(ByVal lMyHBID As Integer, ByVal strChange As String, ByVal strNew As Integer) As Boolean
-        If MyBase.LoadFromDB(lMyHBID) Then '加载
+        If Not MyBase.LoadFromDB(lMyHBID) Then '加载
             strErrorMsg = MyBase.ErrorMessage
             Return False
         Else
@@ -115,7 +115,7 @@ Partial Public Class SvcHBill
         Dim items As String = str
         Dim arr() As String = items.Split(",") '自定义导出表头
         lNum = arr.Length
-        oSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(0, 0, 0, lNum))
+        oSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(0, 0, 0, lNum - 1))
         '-1合并单元格后,创建一行
         oCell = oRow.CreateCell(0)
         '-1首行头添加标题文字
@@ -216,7 +216,7 @@ Partial Public Class SvcHBill
         Dim items As String = str
         Dim arr() As String = items.Split(",") '自定义导出表头
         lNum = arr.Length
-        oSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(0, 0, 0, lNum))
+        oSheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(0, 0, 0, lNum - 1))
         '-1合并单元格后,创建一行
         oCell = oRow.CreateCell(0)
         '-1首行头添加标题文字
