@@ -272,6 +272,7 @@ Partial Public Class SvcHBill
         Dim objUnitFeeRow As DataRow
         If objFeeData.Rows.Count > 0 Then
             objUnitFeeRow = objFeeData.Rows(0)
+            dHDANum = GetUnit(lHBLID, objUnitFeeRow)
         Else
             ' General rates: every valid row for this FCL flag except fee type 342 is summed.
             strSQL = " select * from TsInputFee where FeeGroupNo='918' and DefObjectNo='' And ValidFlag=1 And FeeTypeNo<>'342' And FCLFlag=" + CStr(MyBase.FCLFlag)
@@ -301,7 +302,7 @@ Partial Public Class SvcHBill
         ElseIf dUnitType = 4 Then ''按件
             ' Pieces are rounded up before pricing, with MinFee as the floor. For example, WMCount
             ' 2.2 gives 3 pieces; at UnitPrice 10 and MinFee 50 the charge is max(30, 50) = 50.
-            dHDANum = Math.Max(Math.Round(MyBase.WMCount + 0.5) * G_objService.SB_MyVal(oRow("UnitPrice")), G_objService.SB_MyVal(oRow("MinFee")))
+            dHDANum = Math.Max(Math.Ceiling(MyBase.WMCount) * G_objService.SB_MyVal(oRow("UnitPrice")), G_objService.SB_MyVal(oRow("MinFee")))
         ElseIf dUnitType = 6 Then ''按柜
             dHDANum = G_objService.SB_MyVal(oRow("UnitPrice")) * MyBase.PreQty
         End If
