@@ -276,10 +276,10 @@ Partial Public Class SvcHBill
             ' in step.
             oObjForIm.Obj_Customer.CustomerNo = "1477"
 
-            ' WMCount keeps PreVol when it is at least PreWT / 1000, otherwise PreWT itself,
-            ' unscaled. PreVol 4, PreWT 3000: 4 >= 3, so WMCount is 4. PreVol 2.5, PreWT 3000:
-            ' 2.5 < 3, so WMCount is 3000.
-            oObjForIm.Obj_HBill.WMCount = IIf(oObjForIm.Obj_HBill.PreVol >= oObjForIm.Obj_HBill.PreWT / 1000, oObjForIm.Obj_HBill.PreVol, oObjForIm.Obj_HBill.PreWT)
+            ' WMCount keeps PreVol when it is at least PreWT / 1000, otherwise PreWT / 1000,
+            ' the weight in tonnes. PreVol 4, PreWT 3000: 4 >= 3, so WMCount is 4. PreVol 2.5, PreWT 3000:
+            ' 2.5 < 3, so WMCount is 3.
+            oObjForIm.Obj_HBill.WMCount = IIf(oObjForIm.Obj_HBill.PreVol >= oObjForIm.Obj_HBill.PreWT / 1000, oObjForIm.Obj_HBill.PreVol, oObjForIm.Obj_HBill.PreWT / 1000)
 
             oObjForIm.Obj_HBill.MatchFlag = 1
             oObjForIm.Obj_HBill.MatchDate = Now()
