@@ -63,6 +63,8 @@ Partial Public Class SvcHBill
         End Select
         If Not objFee.SaveToDB Then
             G_objService.Sys_WriteDebug("DSVMKFeeErro", objFee.ErrorMessage)
+            strErrorMsg = objFee.ErrorMessage
+            Return False
         End If
         Return True
     End Function
@@ -167,7 +169,11 @@ Partial Public Class SvcHBill
     Public Shared Function GetFeeOBJList(ByVal G_objService As SysServer, strFeeIDs As String, lBrivevioType As Integer) As String
         Dim dtResult As New DataTable
         Dim strSQL As String = "select ObjectNo,ObjectNameC,RemberCode,TaxCode,EMail3,RMBBankName,RMBBankCode  "
-        strSQL += ",Channel"
+        If lBrivevioType = 0 Then
+            strSQL += ",Channel"
+        Else
+            strSQL += ",1 Channel"
+        End If
         strSQL += " from SvcOrderFee "
         strSQL += " inner join SvcAccount on SvcOrderFee.AccountID =SvcAccount.AccountID"
         strSQL += " and SvcOrderFee.OrderFeeID in(" & SubFormatIDList(strFeeIDs) & ")"
