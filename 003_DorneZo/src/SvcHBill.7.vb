@@ -82,8 +82,8 @@ Partial Public Class SvcHBill
 
     Public Function AOGNotice(ByVal lHBillID As Integer) As Boolean
 
-        ' Defaults to True. A failed send and any exception in the Try block are only logged,
-        ' and the function still returns True.
+        ' Defaults to True. A failed send or any exception in the Try block is logged,
+        ' and the function then returns False.
         AOGNotice = True
 
         ' Only negative IDs are rejected here. An ID of 0 is passed on to LoadFromDB.
@@ -139,8 +139,7 @@ Partial Public Class SvcHBill
             Dim strSql1 As String
             ' Sums only debit entries (CreditDebitType=0) of fee type '037' for this job.
             ' Because of the inner join, a job without such a fee returns no row. In that case
-            ' fee, date, B/L and both addresses stay empty, and the consignee e-mail check is
-            ' skipped.
+            ' the function stops with False and no mail is sent.
             strSql1 = "select SvcHBill.CusBLCode,SvcHBill.JobOperator,isnull(MTDSVEmployee.Email,'') as DSVEMail,isnull(MTObject.EMail2,'') as EMail,SUM( SvcAccount.TotalFeeAmount) as sumTotalFeeAmount,SvcHBill.HBillID,SvcHBill.ATADate,SvcAccount.FeeTypeNo,dbo.Fun_ConvertConst(61,SvcAccount.CurrencyType) as SvcCurrencyType"
             strSql1 = strSql1 + " from SvcHBill LEFT join MTObject on SvcHBill.CustomerNo=MTObject.ObjectNo LEFT join MTDSVEmployee on SvcHBill.JobOperator=MTDSVEmployee.RemberCode"
             strSql1 = strSql1 + " INNER join SvcAccount on SvcHBill.HBillID=SvcAccount.HBillID and SvcAccount.CreditDebitType=0 and SvcAccount.FeeTypeNo='037'"
@@ -187,6 +186,10 @@ Partial Public Class SvcHBill
                     strJobOpertorEmail = G_objService.SB_MyTrim(rs1.Fields("DSVEMail").Value)
                 End If
 
+            Else
+                AOGNotice = False
+                strErrorMsg = "未找到换单费或收件人信息,请检查！"
+                Exit Function
             End If
             strMail = "你好!" + "<br /><br />"
             strMail = strMail + "     " & "请使用附件保函，7.01日起，不再接受旧版保函换单，请知悉！谢谢配合！" + "<br /><br />"
@@ -241,10 +244,14 @@ Partial Public Class SvcHBill
                 G_objService.Sys_WriteDebug("DSV发送邮件(发送到货通知)", "发送成功" & lHBillID)
             Else
                 G_objService.Sys_WriteDebug("DSV发送邮件(发送到货通知)", "发送失败" & lHBillID)
+                AOGNotice = False
+                strErrorMsg = "邮件发送失败！"
             End If
 
         Catch ex As Exception
             G_objService.Sys_WriteDebug("AOGNotice", ex.Message)
+            AOGNotice = False
+            strErrorMsg = ex.Message
         End Try
 
     End Function
