@@ -81,9 +81,8 @@ Partial Public Class SvcHBill
                         ' Example: MasterCode ABC123 gives SettlementABC123 followed by the
                         ' timestamp digits and .xlsx. FileMode.Create replaces an existing file
                         ' with the same name.
-                        Dim HConf = "Settlement" & G_objService.SB_MyTrim(dtDetail.Rows(0)("MasterCode")) & Format(Now, "yyyyMMddhhmmss") & ".xlsx"
+                        Dim HConf = "Settlement" & G_objService.SB_MyTrim(dtDetail.Rows(0)("MasterCode")) & Format(Now, "yyyyMMddHHmmss") & ".xlsx"
                         pfile.strFile = (stFilePath + HConf)
-                        lstAccFile.Add(pfile)
                         fs = New FileStream((stFilePath + HConf), FileMode.Create)
 
                         sheet.Cells(4, 1).Value = "TO:" & G_objService.SB_MyTrim(dtDetail.Rows(0)("ObjectNameE"))
@@ -165,9 +164,13 @@ Partial Public Class SvcHBill
                      package.SaveAs(fs)
                      fs.Close()
                      fileStream.Close()
+                     If dtDetail IsNot Nothing Then
+                        lstAccFile.Add(pfile)
+                     End If
                   End Using
                End If
             End If
+            fileStream.Close()
          Next
       Catch ex As Exception
          ' The error is logged and not rethrown, so callers only see a shorter list.
