@@ -75,17 +75,22 @@ Partial Public Class SvcHBill
 
                 ' A bill with no confirmed charges of either kind gets no workbook and no entry in
                 ' the returned list.
-                If dttDetail.Rows.Count <= 0 And dttDetail2.Rows.Count <= 0 Then Continue For
+                If dttDetail.Rows.Count <= 0 And dttDetail2.Rows.Count <= 0 Then
+                    strTemplate.Close()
+                    Continue For
+                End If
 
+                Try
                 Using objPackage As New ExcelPackage(strTemplate)
 
                     Dim sheets = objPackage.Workbook.Worksheets(1)
 
                     Dim dttMaster As DataTable = G_objService.DB_ExecSelectSQLTable(strSQL, False)
+                    If dttMaster Is Nothing OrElse dttMaster.Rows.Count = 0 Then Continue For
                     If Not dttMaster Is Nothing Then
                         ' The file name is built from MasterCode and the current time to the
                         ' second.
-                        Dim dd = "Settlement" & G_objService.SB_MyTrim(dttMaster.Rows(0)("MasterCode")) & Format(Now, "yyyyMMddhhmmss") & ".xlsx"
+                        Dim dd = "Settlement" & G_objService.SB_MyTrim(dttMaster.Rows(0)("MasterCode")) & Format(Now, "yyyyMMddHHmmss") & ".xlsx"
                         objaccfile.strFile = strFileURL & dd
                         ' The entry is added before the workbook is saved. If a later step throws,
                         ' the returned list still names this file.
@@ -179,7 +184,7 @@ Partial Public Class SvcHBill
                         sheets.Cells(FeeAllRow + DetailLastRows + 1, 1).Style.Font.Size = 14
                         sheets.Cells(FeeAllRow + DetailLastRows + 1, 3).Style.HorizontalAlignment = Style.ExcelHorizontalAlignment.Left
                         sheets.Cells(FeeAllRow + DetailLastRows + 1, 1).Value = "Overseas Total"
-                        sheets.Cells(FeeAllRow + DetailLastRows + 1, 3).Formula = "=SUM(" & Left(indexStr, indexStr.Length - 1) & ")"
+                        sheets.Cells(FeeAllRow + DetailLastRows + 1, 3).Formula = "=SUM(" & If(indexStr.Length > 0, Left(indexStr, indexStr.Length - 1), "0") & ")"
 
                         sheets.Cells(FeeAllRow + DetailLastRows + 2, 1, FeeAllRow + DetailLastRows + 2, 2).Merge = True
                         sheets.Cells(FeeAllRow + DetailLastRows + 2, 3, FeeAllRow + DetailLastRows + 2, 5).Merge = True
@@ -187,7 +192,7 @@ Partial Public Class SvcHBill
                         sheets.Cells(FeeAllRow + DetailLastRows + 2, 1).Style.Font.Size = 14
                         sheets.Cells(FeeAllRow + DetailLastRows + 2, 3).Style.HorizontalAlignment = Style.ExcelHorizontalAlignment.Left
                         sheets.Cells(FeeAllRow + DetailLastRows + 2, 1).Value = "Overseas Total adding Tax"
-                        sheets.Cells(FeeAllRow + DetailLastRows + 2, 3).Formula = "=SUM(" & Left(indexStr, indexStr.Length - 1) & ")+" & decTaxTotal
+                        sheets.Cells(FeeAllRow + DetailLastRows + 2, 3).Formula = "=SUM(" & If(indexStr.Length > 0, Left(indexStr, indexStr.Length - 1), "0") & ")+" & decTaxTotal
                         ' After this, FeeAllRow points at the "adding Tax" row. Example: three fee
                         ' rows at 12 to 14 put the total at 15 and the tax row at 16, so FeeAllRow
                         ' becomes 16.
@@ -240,7 +245,7 @@ Partial Public Class SvcHBill
                         sheets.Cells(TraceAmendRows + TraceDetailLastRows + 1, 1).Style.Font.Size = 14
                         sheets.Cells(TraceAmendRows + TraceDetailLastRows + 1, 3).Style.HorizontalAlignment = Style.ExcelHorizontalAlignment.Left
                         sheets.Cells(TraceAmendRows + TraceDetailLastRows + 1, 1).Value = "Shanghai Local Charge Total"
-                        sheets.Cells(TraceAmendRows + TraceDetailLastRows + 1, 3).Formula = "=SUM(" & Left(indexTraceStr, indexTraceStr.Length - 1) & ")"
+                        sheets.Cells(TraceAmendRows + TraceDetailLastRows + 1, 3).Formula = "=SUM(" & If(indexTraceStr.Length > 0, Left(indexTraceStr, indexTraceStr.Length - 1), "0") & ")"
 
                         sheets.Cells(TraceAmendRows + TraceDetailLastRows + 2, 1, TraceAmendRows + TraceDetailLastRows + 2, 2).Merge = True
                         sheets.Cells(TraceAmendRows + TraceDetailLastRows + 2, 3, TraceAmendRows + TraceDetailLastRows + 2, 5).Merge = True
@@ -250,7 +255,7 @@ Partial Public Class SvcHBill
                         sheets.Cells(TraceAmendRows + TraceDetailLastRows + 2, 1).Value = "Shanghai Local Charge Total adding Tax"
                         ' decTotal holds the local "174" amounts. Like the overseas tax, it is
                         ' added as a fixed number, not a cell reference.
-                        sheets.Cells(TraceAmendRows + TraceDetailLastRows + 2, 3).Formula = "=SUM(" & Left(indexTraceStr, indexTraceStr.Length - 1) & ")+" & decTotal
+                        sheets.Cells(TraceAmendRows + TraceDetailLastRows + 2, 3).Formula = "=SUM(" & If(indexTraceStr.Length > 0, Left(indexTraceStr, indexTraceStr.Length - 1), "0") & ")+" & decTotal
                         ' zz stays 0 only when no local block was written. The Sub Total branch
                         ' below depends on that.
                         zz = TraceAmendRows + TraceDetailLastRows + 2
@@ -284,6 +289,11 @@ Partial Public Class SvcHBill
                     save.Close()
                     strTemplate.Close()
                 End Using
+                Finally
+                    If save IsNot Nothing Then save.Close()
+                    save = Nothing
+                    strTemplate.Close()
+                End Try
             Next
         Catch ex As Exception
             G_objService.Sys_WriteDebug("MakeSettlementTax", ex.Message.ToString)
