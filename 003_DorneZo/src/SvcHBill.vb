@@ -460,7 +460,7 @@ Partial Public Class SvcHBill
 			' The job is already saved and logged by this point. If this save fails, False is
 			' returned with the release still recorded on the job.
 			If objOPCustom.SaveToDB = False Then
-				Me.strErrorMsg = MyBase.ErrorMessage
+				Me.strErrorMsg = objOPCustom.ErrorMessage
 				Return False
 			Else
 				Return True
@@ -612,11 +612,15 @@ Partial Public Class SvcHBill
 
 		objSvcOrderBill.SetService(Me.G_objService)
 
-		' If no bill with this OrderBillID can be loaded, the delete is skipped and the cancel
-		' continues.
-		If objSvcOrderBill.LoadFromDB(Me.OrderBillID) = True Then
-			objSvcOrderBill.Delete(Me.OrderBillID)
+		' The order bill is deleted only when no other live job is linked to it. If no bill with
+		' this OrderBillID can be loaded, the delete is skipped and the cancel continues.
+		Dim rsOther As ADODB.Recordset = Fennoza.AWWMSMain.SubParaSQL(Me.G_objService, "select HBillID from SvcHBill where deleteflag<>1 and OrderBillID=? and HBillID<>?", Me.OrderBillID, lKey)
+		If rsOther.EOF Then
+			If objSvcOrderBill.LoadFromDB(Me.OrderBillID) = True Then
+				objSvcOrderBill.Delete(Me.OrderBillID)
+			End If
 		End If
+		rsOther.Close()
 
 		Me.DeleteFlag = 1
 		Me.DeleteDate = Now()
@@ -669,7 +673,7 @@ Partial Public Class SvcHBill
 		If Me.OrderBillID > 0 Then
 			' The having clause makes the result empty when no live job remains on the bill, and
 			' that empty result is what leads to the order bill cleanup.
-			Dim strCnt As String = " select count(hbillID) from svcHBill where deleteflag<>1  and orderbillID=" & Me.OrderBillID & " having COUNT(HBillID)>0 "
+			Dim strCnt As String = " select count(hbillID) from svcHBill where deleteflag<>1  and orderbillID=" & Me.OrderBillID & " and HBillID<>" & lKey & " having COUNT(HBillID)>0 "
 			tblTruck = G_objService.DB_ExecSelectSQLTable(strCnt)
 			If tblTruck.Rows.Count > 0 Then
 			Else
