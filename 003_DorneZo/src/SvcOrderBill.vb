@@ -149,7 +149,7 @@ Public Class SvcOrderBill
             TmpCBWholeBill.SetService(Me.G_objService)
 
             If TmpCBWholeBill.LoadFromDB(lMyOrderBillID) = False Then
-                strErrorMsg = MyBase.ErrorMessage
+                strErrorMsg = TmpCBWholeBill.ErrorMessage
                 Return 0
             End If
 
@@ -250,9 +250,11 @@ Public Class SvcOrderBill
         End If
 
         ' The merge runs before the checks below and stands even when they return False.
-        Me.G_objService.DB_ExecUpdateSQL("update svcorderbill set DeleteFlag=1 where orderbilliD=" & ldrcodeid, False)
+        If ldrcodeid <> 0 AndAlso lnomalid <> 0 Then
+            Me.G_objService.DB_ExecUpdateSQL("update svcorderbill set DeleteFlag=1 where orderbilliD=" & ldrcodeid, False)
 
-        Me.G_objService.DB_ExecUpdateSQL("update svchbill set orderbilliD=" & lnomalid & " where orderbilliD=" & ldrcodeid, False)
+            Me.G_objService.DB_ExecUpdateSQL("update svchbill set orderbilliD=" & lnomalid & " where orderbilliD=" & ldrcodeid, False)
+        End If
         If lMyasType = 0 Then
             If dttable.Rows.Count > 0 Then
                 If lMyDRCode <> "" Then
