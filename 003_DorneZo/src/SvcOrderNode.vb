@@ -888,6 +888,7 @@ ErrorHandle:
         ' ends in the handler.
         rsBuf = G_objService.DB_ExecSelectSQL("Select * From SvcOrderNode Where OrderNodeID = " & CStr(lKey), False)
         If rsBuf.EOF Then
+            Call CloseRecordset(rsBuf)
             LoadDataFromDB = False
             Exit Function
         Else
@@ -941,13 +942,24 @@ ErrorHandle:
         dtOrderNode10ActualDate = G_objService.DB_MyDate(rsBuf.Fields("OrderNode10ActualDate").Value)        'ActualDate
 
         ' Reached only when every column has been read without error.
+        Call CloseRecordset(rsBuf)
         LoadDataFromDB = blnResult
         Exit Function
 
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        Call CloseRecordset(rsBuf)
         LoadDataFromDB = False
     End Function
+
+    Private Sub CloseRecordset(ByVal rs As Recordset)
+        '--- 关闭记录集
+        If Not rs Is Nothing Then
+            If (rs.State And ObjectStateEnum.adStateOpen) <> 0 Then
+                rs.Close()
+            End If
+        End If
+    End Sub
 
     ''' <summary>
     ''' Builds the UPDATE for all 42 data columns, keyed by the current OrderNodeID. Every column is
