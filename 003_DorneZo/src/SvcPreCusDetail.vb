@@ -124,8 +124,8 @@ Public Class SvcPreCusDetail
                     ' True afterwards.
                     For i = 0 To otbHBDetail.Rows.Count - 1
 
-                        oPreCusBillDetail.MaterialNo = Me.G_objService.SB_MyVal(otbHBDetail.Rows(i)("MatnrNo"))
-                        oPreCusBillDetail.MaterialCode = Me.G_objService.SB_MyVal(otbHBDetail.Rows(i)("CargoNo"))
+                        oPreCusBillDetail.MaterialNo = Me.G_objService.SB_MyTrim(otbHBDetail.Rows(i)("CargoNo"))
+                        oPreCusBillDetail.MaterialCode = Me.G_objService.SB_MyTrim(otbHBDetail.Rows(i)("MatnrNo"))
                         oPreCusBillDetail.OrderQty = Val(otbHBDetail.Rows(i)("OrderQty"))
                         oPreCusBillDetail.PackageNo = Me.G_objService.SB_MyTrim(otbHBDetail.Rows(i)("PackageNo"))
                         oPreCusBillDetail.OrderNetWT = Me.G_objService.SB_MyVal(otbHBDetail.Rows(i)("OrderNetWT"))
