@@ -45,7 +45,7 @@ Public Class SvcTruckBill
                     otb = Nothing
                     otb = Me.G_objService.DB_ExecSelectSQLTable(strsql, False)
 
-                    ' If no truck bill with containers remains, HBLConChar is left as it was.
+                    ' If no truck bill with containers remains, HBLConChar is cleared.
                     If otb.Rows.Count > 0 Then
                         strOneResult = ""
                         For i = 0 To otb.Rows.Count - 1
@@ -55,6 +55,8 @@ Public Class SvcTruckBill
                         ' For example, address A with 2 containers and B with 1 gives "A*2,B*1".
                         strUpdateSQL = "update SvcHBill set HBLConChar='" & Replace(Left(strOneResult, strOneResult.Length - 1), "'", "''") & "'" & " where HBillID=" & lHbillID
                         Me.G_objService.DB_ExecUpdateSQL(strUpdateSQL, False)
+                    Else
+                        Fennoza.AWWMSMain.SubParaSQL(Me.G_objService, "update SvcHBill set HBLConChar='' where HBillID=?", lHbillID)
                     End If
                 Else
                     Me.strErrorMsg = "运输申请单不可删除"
@@ -81,6 +83,10 @@ Public Class SvcTruckBill
         Me.oTrkCarBill.SetService(Me.G_objService)
         If lTruckBillID > 0 And lTrkCarBillID > 0 Then
             If Me.oTruckBill.LoadFromDB(lTruckBillID) Then
+                If Me.oTruckBill.StatusTruckFlag = 1 Then
+                    Me.strErrorMsg = "派车单已分配车辆"
+                    Return False
+                End If
                 If Me.oTrkCarBill.LoadFromDB(lTrkCarBillID) Then
                     Me.oTruckBill.TruckCode = Me.MakeTruckCode()
                     Me.oTruckBill.CarBillID = lTrkCarBillID
