@@ -110,6 +110,9 @@ Public Class WMSRailway
                         ' Totals are recomputed only for items that saved, so a failed item leaves
                         ' its row's totals as they were.
                         CheckTotal(objItem.InPreItemOut2ID)
+                    Else
+                        strErrorMsg = "生成错误,保存明细失败！"
+                        Return False
                     End If
                 Next
                 Return True
@@ -119,7 +122,8 @@ Public Class WMSRailway
             MakeRailwayToWMSOrderIn = False
             Exit Function
         End If
-        Return True
+        strErrorMsg = "生成错误,保存单据失败！"
+        Return False
     End Function
 
     ''' <summary>
@@ -197,12 +201,18 @@ Public Class WMSRailway
                     objItem.OutPreMainID = objOutSale.OutPreMainID
                     If objItem.SaveToDB = True Then
                         CheckTotal(objItem.PreOutExt2ID)
+                    Else
+                        strErrorMsg = "生成错误,保存明细失败！"
+                        Return False
                     End If
                 Next
                 Return True
             End If
+            strErrorMsg = "生成错误,保存单据失败！"
+        Else
+            strErrorMsg = "生成错误,未找到对应物料明细！"
         End If
-        Return True
+        Return False
     End Function
 
     ''' <summary>
@@ -306,7 +316,8 @@ Public Class WMSRailway
             MakeRailwayToTMSOrderBill = False
             Exit Function
         End If
-        Return True
+        strErrorMsg = "生成错误,保存单据失败！"
+        Return False
     End Function
 
     ''' <summary>
