@@ -408,7 +408,10 @@ Public Class OMSLSOrder
                     ' Every pre-receipt item is tied to the order bill of the job saved just
                     ' above. It must run after objHbl.SaveToDB so that the ID exists.
                     objInPreItem.OrderBillID = objHbl.Obj_HBill.OrderBillID
-                    objInPreItem.SaveToDB()
+                    If objInPreItem.SaveToDB() = False Then
+                        strErrorMsg = "预收货明细保存失败"
+                        Return False
+                    End If
 
                 End If
                 ' The cursor advances even when an item fails to load, so one bad row is skipped
@@ -435,11 +438,11 @@ Public Class OMSLSOrder
                 ' The larger of the two values wins. When they are equal, or the volume is zero,
                 ' the actual weight WeightCount is used.
                 If myPrePVOL > mypreWt Then
-                    If (myPrePVOL - myPrePVOL) + 0.00001 >= 0.05 Then
-                        If (myPrePVOL - myPrePVOL) + 0.00001 >= 0.5 Then
-                            preFeeWeightCount = myPrePVOL + 1
+                    If (myPrePVOL - Math.Floor(myPrePVOL)) + 0.00001 >= 0.05 Then
+                        If (myPrePVOL - Math.Floor(myPrePVOL)) + 0.00001 >= 0.5 Then
+                            preFeeWeightCount = Math.Floor(myPrePVOL) + 1
                         Else
-                            preFeeWeightCount = myPrePVOL + 0.5
+                            preFeeWeightCount = Math.Floor(myPrePVOL) + 0.5
                         End If
                     Else
                         preFeeWeightCount = myPrePVOL
@@ -480,6 +483,7 @@ Public Class OMSLSOrder
         End If
         ' Empty entries are dropped, so "5,,7," yields IDs 5 and 7. A repeated ID creates a second
         ' logistics line for it, because nothing here removes duplicates.
+        Dim blnAllSaved As Boolean = True
         strMyKeyIDs.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries).ToList().ForEach(Sub(x)
                                                     Dim obj As New OMSCusOrderItem
                                                     Dim objLS As New OMSLSOrderItem
@@ -533,11 +537,17 @@ Public Class OMSLSOrder
                                                             ' The shipped quantity check runs only for lines
                                                             ' that saved.
                                                             objLS.ChkShippedQty(objLS.OMSLSOrderItemID)
+                                                        Else
+                                                            blnAllSaved = False
                                                         End If
                                                     End If
                                                 End Sub)
         ' Totals are recomputed once after all lines, including when some lines were skipped.
         If MakeLSTotal(lMyLSOrderID) = False Then
+            Return False
+        End If
+        If blnAllSaved = False Then
+            strErrorMsg = "物流明细保存失败"
             Return False
         End If
         Return True
