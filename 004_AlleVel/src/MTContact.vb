@@ -665,6 +665,7 @@ L1:
         rsTmp = G_objService.DB_ExecSelectSQL("Select * From MTContact Where ContactNo = '" & Replace(strKey, "'", "''") & "'", False)
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -707,10 +708,12 @@ L1:
         dtNetPointToETD = G_objService.DB_MyDate(rsTmp.Fields("NetPointToETD").Value)
         cNetPointCount = G_objService.SB_MyVal(rsTmp.Fields("NetPointCount").Value)
         cNetPointLeave = G_objService.SB_MyVal(rsTmp.Fields("NetPointLeave").Value)
+        rsTmp.Close()
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTmp.Close()
         Return False
     End Function
 
@@ -919,9 +922,11 @@ L0:
         rsTmp = G_objService.DB_ExecSelectSQL("Select ContactNo From MTContact Where ContactNo='" & Replace(strNo, "'", "''") & "'", False)
         If rsTmp.EOF Then
             CheckKeyExist = False
+            rsTmp.Close()
             Exit Function
         End If
 
+        rsTmp.Close()
         CheckKeyExist = True
     End Function
 
