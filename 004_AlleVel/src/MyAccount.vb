@@ -860,6 +860,7 @@ ErrorHandler:
         rs = G_objService.DB_ExecSelectSQL(strsql, False)
         ' On a missing row the fields are left unchanged, and the caller decides what to clear.
         If rs.EOF Then
+            rs.Close()
             LoadDataFromDB = False
             Exit Function
         Else
@@ -903,12 +904,16 @@ ErrorHandler:
         lInvoiceType = G_objService.SB_MyVal(rs.Fields("InvoiceType").Value)
         lTransFlag = G_objService.SB_MyVal(rs.Fields("TransFlag").Value)
         dtTransDate = G_objService.DB_MyDate(rs.Fields("TransDate").Value)
+        rs.Close()
 
 ExitSub:
         Exit Function
 
 ErrorHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing Then
+            If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
+        End If
         LoadDataFromDB = False
         GoTo ExitSub
 
@@ -1207,6 +1212,7 @@ ErrorHandler:
                     If Not rs.EOF Then
                         cOverFeeAmount = G_objService.SB_MyVal(rs.Fields("TotalFeeAmount").Value)
                     End If
+                    rs.Close()
                 Else
                     '付部分金额
                     If Not CheckAccOverPart(lAccID, cOverFeeAmount) Then
@@ -1383,6 +1389,7 @@ ErrorHandler:
             strErrorMsg = "此帐单为已销帐或未找到!"
             bReturn = False
         End If
+        rs.Close()
         CheckAccOverPart = bReturn
     End Function
     '-------------------------------------------------------------------
