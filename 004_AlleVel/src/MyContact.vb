@@ -708,9 +708,12 @@ L1:
             strDepartment = G_objService.SB_MyTrim(rs.Fields("Department").Value)       '主管部门
 
         End If
+        rs.Close()
         Exit Function
 L0:
         strErrorMsg &= ErrorToString()
+        On Error Resume Next
+        If Not rs Is Nothing Then rs.Close()
         Return False
     End Function
 
