@@ -446,6 +446,7 @@ L1:
         objRec = G_objService.DB_ExecSelectSQL(sTmp, False)
         ' Only the first matching row is read.
         If objRec.EOF Then
+            objRec.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -482,9 +483,11 @@ L1:
         lCreditDebitType = G_objService.SB_MyVal(objRec.Fields("CreditDebitType").Value)
 '		费用类型编号
         strFeeTypeNo = G_objService.SB_MyTrim(objRec.Fields("FeeTypeNo").Value)
+        objRec.Close()
         LoadDataFromDB = bTmp
         Exit Function
 L0:
+        If Not objRec Is Nothing AndAlso objRec.State <> ObjectStateEnum.adStateClosed Then objRec.Close()
         strErrorMsg = strErrorMsg & ErrorToString()        '保留错误信息
         LoadDataFromDB = False
     End Function
