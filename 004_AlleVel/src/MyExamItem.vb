@@ -374,10 +374,14 @@ L1:
             strManageNote = G_objService.SB_MyTrim(rec.Fields("ManageNote").Value)
             strDepartmentNo = G_objService.SB_MyTrim(rec.Fields("DepartmentNo").Value)
         End If
+        rec.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
         LoadDataFromDB = False
+        If Not rec Is Nothing Then
+            If rec.State <> ObjectStateEnum.adStateClosed Then rec.Close()
+        End If
     End Function
 
 	Private Function GetUpdateSQL() As String
