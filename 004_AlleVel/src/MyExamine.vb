@@ -385,6 +385,7 @@ L1:
 
 		If objRecord.EOF Then
 			bReturn = false
+			objRecord.Close()
 			Exit Function
 		End If
 
@@ -402,11 +403,14 @@ L1:
 		lCertFlag = G_objService.SB_MyVal(objRecord.Fields("CertFlag").Value)
 		dtCertDate = G_objService.DB_MyDate(objRecord.Fields("CertDate").Value)
 		strCertPersonNo = G_objService.SB_MyTrim(objRecord.Fields("CertPersonNo").Value)
+		objRecord.Close()
 		LoadDataFromDB = bReturn
 		Exit Function
 
 L0:
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If objRecord IsNot Nothing AndAlso objRecord.State <> ADODB.ObjectStateEnum.adStateClosed Then objRecord.Close()
+		Call ClearData(false)
 		LoadDataFromDB = false
 	End Function
 
