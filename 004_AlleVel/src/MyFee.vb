@@ -605,6 +605,7 @@ Public Class MyFee
 		End Get
 		Set(ByVal Value As Integer)
 			' 更改状态属性 
+			Call CheckArray()
 			If lIdx > 0 And lIdx <= lArrayCount Then
 				If ArrayItem(lIdx - 1).lChkFlag <> Value Then
 					' 写入业务逻辑
@@ -628,6 +629,7 @@ Public Class MyFee
 		End Get
 		Set(ByVal Value As String)
 			' 更改状态属性 
+			Call CheckArray()
 			If lIdx > 0 And lIdx <= lArrayCount Then
 				If ArrayItem(lIdx - 1).strChkPersonNo <> Value Then
 					' 写入业务逻辑
@@ -651,6 +653,7 @@ Public Class MyFee
 		End Get
 		Set(ByVal Value As Date)
 			' 更改状态属性 
+			Call CheckArray()
 			If lIdx > 0 And lIdx <= lArrayCount Then
 				If ArrayItem(lIdx - 1).dtChkDate <> Value Then
 					' 写入业务逻辑
@@ -832,6 +835,7 @@ L1:
 		' No matching row returns the default False before any field is changed.
 		If rsData.EOF Then
 			bFound = False
+			rsData.Close()
 			Exit Function
 		End If
 
@@ -877,21 +881,25 @@ L1:
 			ArrayItem(lIdx - 1).dtChkDate = G_objService.DB_MyDate(rsData.Fields("Chk" & lIdx & "Date").Value)
 		Next lIdx
 
+		rsData.Close()
 		LoadDataFromDB = bFound '设置函数的返回结果
 		Exit Function
 L0:
 		'出现错误, 则处理
 		strErrorMsg = strErrorMsg & ErrorToString() '增加错误描述
+		On Error Resume Next
+		If Not (rsData Is Nothing) Then rsData.Close()
 		'发生错误, 则返回错误
 		LoadDataFromDB = False
 	End Function
 
 	''' <summary>
-	''' The Chk columns are not part of this statement. Values set through ChkFlag, ChkPersonNo and
-	''' ChkDate reach the MyFee table only through GetInsertSQL.
+	''' The Chk columns of the allocated slots are written here, in the same way as in
+	''' GetInsertSQL.
 	''' </summary>
 	Private Function GetUpdateSQL() As String
 		Dim strSQL As String
+		Dim lCnt As Integer
 		' 产生更新数据的SQL语句
 		strSQL = "Update MyFee Set "
 		strSQL = strSQL & "AccountID=" & lAccountID & ","
@@ -924,6 +932,11 @@ L0:
 		strSQL = strSQL & "OvrFlag=" & lOvrFlag & ","
 		strSQL = strSQL & "OvrDate='" & Format(dtOvrDate, "yyyy-MM-dd HH:mm:ss") & "',"
 		strSQL = strSQL & "OvrPersonNo='" & G_objService.SB_FormatSQLString(strOvrPersonNo) & "'"
+		For lCnt = 1 To lArrayCount
+			strSQL = strSQL & ",Chk" & lCnt & "Flag=" & ArrayItem(lCnt - 1).lChkFlag _
+					& ",Chk" & lCnt & "PersonNo='" & G_objService.SB_FormatSQLString(ArrayItem(lCnt - 1).strChkPersonNo) & "'" _
+					& ",Chk" & lCnt & "Date='" & Format(ArrayItem(lCnt - 1).dtChkDate, "yyyy-MM-dd HH:mm:ss") & "'"
+		Next lCnt
 
 		' The row is chosen by the in-memory lMyFeeID, so that ID must belong to a loaded or
 		' inserted row.
@@ -1126,8 +1139,8 @@ L0:
 
 	''' <summary>
 	''' Allocates the two check slots only once, and only when G_objService is set. Until this runs,
-	''' lArrayCount stays 0, so ChkFlag, ChkPersonNo and ChkDate return defaults and ignore
-	''' assignments. Only LoadDataFromDB and GetInsertSQL call it.
+	''' lArrayCount stays 0, so ChkFlag, ChkPersonNo and ChkDate return defaults. LoadDataFromDB,
+	''' GetInsertSQL and the ChkFlag, ChkPersonNo and ChkDate setters call it.
 	''' </summary>
 	Private Sub CheckArray()
 		Dim lCnt As Integer
