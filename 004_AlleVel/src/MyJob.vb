@@ -511,6 +511,7 @@ ErrorHandler:
             If .EOF = True Then
                 '记录集中没有记录
                 LoadDataFromDB = False
+                .Close()
                 Exit Function
             Else
                 ' The result is set to True before the fields are copied. If a field read raises,
@@ -538,11 +539,17 @@ ErrorHandler:
             Me.dtCheckDate = G_objService.DB_MyDate(.Fields("CheckDate").Value)
             Me.strCheckPersonNo = G_objService.SB_MyTrim(.Fields("CheckPersonNo").Value)
         End With
+        rsTemp.Close()
 
         Exit Function
 ErrorHandler:
         strErrorMsg = strErrorMsg & ErrorToString
         LoadDataFromDB = False
+        If Not rsTemp Is Nothing Then
+            If (rsTemp.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then
+                rsTemp.Close()
+            End If
+        End If
     End Function
 
     '生成修改数据SQL
