@@ -396,7 +396,7 @@ ErrorHandler:
 			strSql = strSql & "Where JobDtlID= " & lKey
 			
       If G_objService.DB_ExecUpdateSQL(strSql, False) Then
-        lObjStatus = SysConst.SysObjStatusConstants.sysObjNull
+        If lKey = lJobDtlID Then lObjStatus = SysConst.SysObjStatusConstants.sysObjNull
         bResult = True
       Else
         strErrorMsg = "删除数据错误!"
@@ -411,9 +411,9 @@ ErrorHandler:
     
      End If
      
-    ' ClearData runs even when lKey named a different row than the one held here, and its Null
-    ' status overrides the one just set.
-    Call ClearData()
+    ' ClearData runs only when lKey named the row held here, and its Null status overrides the
+    ' one just set.
+    If lKey = lJobDtlID Then Call ClearData()
     Delete = bResult
     Exit Function
 
