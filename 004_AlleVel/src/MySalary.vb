@@ -232,10 +232,11 @@ UseDefaultValue:
         '检查主键
         If lKey < 0 Then lKey = lSalaryID
         If lKey < 0 Then Exit Function
-        ' Already loaded with the same key: dropping to NewEmpty is enough to make the next
-        ' SaveToDB insert a new row and take a new ID.
+        ' Already loaded with the same key: clearing the ID and dropping to NewEmpty makes the
+        ' next SaveToDB insert a new row and take a new ID.
         If lKey = lSalaryID And lObjStatus = SysObjStatusLoad Then
             '已经在内存中
+            lSalaryID = -1
             lObjStatus = SysObjStatusNewEmpty
             CopyFromDB = True
         Else
@@ -349,6 +350,7 @@ ErrorHandle:
             ' only ErrorToString.
             If .EOF Then
                 LoadDataFromDB = False
+                .Close()
                 Exit Function
             Else
                 LoadDataFromDB = True
@@ -364,11 +366,15 @@ ErrorHandle:
             lCloseFlag = G_objService.SB_MyVal(.Fields("CloseFlag").Value)
             dtCloseDate = G_objService.DB_MyDate(.Fields("CloseDate").Value)
             strClosePersonNo = G_objService.SB_MyTrim(.Fields("ClosePersonNo").Value)
+            .Close()
         End With
         Exit Function
 
 ErrorHandle:
         '返回出错
+        If Not objTmp Is Nothing Then
+            If objTmp.State = ADODB.ObjectStateEnum.adStateOpen Then objTmp.Close()
+        End If
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
         Exit Function
