@@ -452,6 +452,7 @@ L1:     '出错，不改变原有内容和键码
         Exit Function
 
 L0:     '所有见不到的运行时错误
+        LoadDataFromDB = False
         strErrorMsg = strErrorMsg & ErrorToString()
         Exit Function
     End Function
@@ -544,6 +545,10 @@ L0:     '所有见不到的运行时错误
         dtOverDate = "1900-01-01"
         strOverPersonNo = ""
         Call CheckArray()
+        Dim i As Integer
+        For i = 1 To lArrayCount
+            ArrayItem(i - 1).cFeeAmount = 0
+        Next i
     End Sub
 
     Private Sub SetDefaultNew()
