@@ -827,6 +827,7 @@ L1:
         ' field or strErrorMsg, and LoadFromDB then clears the object.
         If rdDetail.EOF Then
             LoadDataFromDB = False
+            rdDetail.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -885,12 +886,14 @@ L1:
 
         strMstCargoNameC = G_objService.SB_MyTrim(rdDetail.Fields("MstCargoNameC").Value)
 
+        rdDetail.Close()
         Exit Function
 ' Every column named above must be present in the result, because reading a missing name through
 ' Fields raises an error that lands here. Fields assigned before the failing column keep their new
 ' values until LoadFromDB clears them all.
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rdDetail Is Nothing AndAlso rdDetail.State <> ADODB.ObjectStateEnum.adStateClosed Then rdDetail.Close()
         LoadDataFromDB = False
         Exit Function
     End Function
@@ -926,11 +929,11 @@ L0:
         strSQL = strSQL & "MstWholePartType=" & CStr(lMstWholePartType) & ","
         strSQL = strSQL & "MstLineNo='" & G_objService.SB_FormatSQLString(strMstLineNo) & "',"
         strSQL = strSQL & "ContainerCount=" & CStr(lContainerCount) & ","
-        ' Decimal numbers are written with CStr, which takes its decimal separator from the
-        ' thread's current culture. The statement text expects a point, as in 12.5.
-        strSQL = strSQL & "WeightCount=" & CStr(cWeightCount) & ","
-        strSQL = strSQL & "VolumnCount=" & CStr(cVolumnCount) & ","
-        strSQL = strSQL & "BusinessCount=" & CStr(cBusinessCount) & ","
+        ' Decimal numbers are written in the invariant culture, so the decimal separator is a
+        ' point whatever the thread's culture. The statement text expects a point, as in 12.5.
+        strSQL = strSQL & "WeightCount=" & cWeightCount.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        strSQL = strSQL & "VolumnCount=" & cVolumnCount.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        strSQL = strSQL & "BusinessCount=" & cBusinessCount.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         strSQL = strSQL & "CustomerType=" & CStr(lCustomerType) & ","
         strSQL = strSQL & "CustomerDepNo='" & G_objService.SB_FormatSQLString(strCustomerDepNo) & "',"
         strSQL = strSQL & "SaleRemberCode='" & G_objService.SB_FormatSQLString(strSaleRemberCode) & "',"
@@ -1047,9 +1050,9 @@ L0:
         strSQL = strSQL & CStr(lMstWholePartType) & ","
         strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strMstLineNo) & "',"
         strSQL = strSQL & CStr(lContainerCount) & ","
-        strSQL = strSQL & CStr(cWeightCount) & ","
-        strSQL = strSQL & CStr(cVolumnCount) & ","
-        strSQL = strSQL & CStr(cBusinessCount) & ","
+        strSQL = strSQL & cWeightCount.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        strSQL = strSQL & cVolumnCount.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        strSQL = strSQL & cBusinessCount.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         strSQL = strSQL & CStr(lCustomerType) & ","
         strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strCustomerDepNo) & "',"
         strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strSaleRemberCode) & "',"
