@@ -910,6 +910,7 @@ L1:
         ' and LoadFromDB then clears them.
         If objRs.EOF Then
             LoadDataFromDB = False
+            objRs.Close()
             Exit Function
         Else
             ' The result is set to True before the fields are read. An error while reading a field
@@ -967,9 +968,11 @@ L1:
         dtRemindDate = G_objService.DB_MyDate(objRs.Fields("RemindDate").Value)
         strRemindTime = G_objService.SB_MyTrim(objRs.Fields("RemindTime").Value)
         lSaleStatus = G_objService.SB_MyVal(objRs.Fields("SaleStatus").Value)
+        objRs.Close()
 
         Exit Function
 L0:
+        If Not objRs Is Nothing AndAlso objRs.State = ObjectStateEnum.adStateOpen Then objRs.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
