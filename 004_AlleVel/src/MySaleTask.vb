@@ -698,6 +698,7 @@ L1:
 		' No matching row returns False without a message of its own.
 		If rsTemp.EOF Then
 			bLoad = False
+			rsTemp.Close()
 			LoadDataFromDB = bLoad
 			Exit Function
 		Else
@@ -738,9 +739,13 @@ L1:
 			ArrayItem(I - 1).strTaskNote = G_objService.SB_MyTrim(rsTemp.Fields("Task" & CStr(I) & "Note").Value)
 		Next I
 		
+		rsTemp.Close()
 		LoadDataFromDB = bLoad
 		Exit Function
 L0: 
+		If Not rsTemp Is Nothing Then
+			If rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
+		End If
 		strErrorMsg = strErrorMsg & ErrorToString()
 		LoadDataFromDB = False
 	End Function
@@ -781,7 +786,7 @@ L0:
 		' added last.
 		For I = 1 To lArrayCount
 			GetUpdateSQL = GetUpdateSQL & "," & "Task" & CStr(I) & "Flag=" & CStr(ArrayItem(I - 1).lTaskFlag)
-			GetUpdateSQL = GetUpdateSQL & "," & "Task" & CStr(I) & "Date='" & ArrayItem(I - 1).dtTaskDate & "'"
+			GetUpdateSQL = GetUpdateSQL & "," & "Task" & CStr(I) & "Date='" & Format(ArrayItem(I - 1).dtTaskDate, "yyyy-MM-dd HH:mm:ss") & "'"
 			GetUpdateSQL = GetUpdateSQL & "," & "Task" & CStr(I) & "PersonNo='" & G_objService.SB_FormatSQLString(ArrayItem(I - 1).strTaskPersonNo) & "'"
 			GetUpdateSQL = GetUpdateSQL & "," & "Task" & CStr(I) & "Note='" & G_objService.SB_FormatSQLString(ArrayItem(I - 1).strTaskNote) & "'"
 		Next I
