@@ -64,7 +64,7 @@ Public Class OADocAtt
     Private lFileAttachType As Integer
 
     ''' <summary>
-    ''' Set only by the FileData setter and cleared by ClearData. SavePicData writes the binary
+    ''' Set by the FileData setter and by CopyFromDB, and cleared by ClearData. SavePicData writes the binary
     ''' column only while this is True.
     ''' </summary>
     Private bAttachChange As Boolean = False
@@ -503,6 +503,7 @@ L1:
         ' read again.
         If (lKey = lFileAttachID And lObjStatus = SysConst.SysObjStatusConstants.SysStatusLoad) Then
             lObjStatus = SysConst.SysObjStatusConstants.SysStatusNew
+            bAttachChange = True
             Return True
         End If
         If LoadFromDB(lKey) Then
@@ -510,6 +511,7 @@ L1:
             ' is copied as well, so SetFlowNo keeps the source's code unless it is emptied first.
             lFileAttachID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SysStatusNew
+            bAttachChange = True
             Return True
         End If
         Return False
@@ -592,7 +594,7 @@ L1:
         If G_objService.DB_IsConnect Then
             Dim strSql As String = "Delete From DocFileAttach Where FileAttachID= " & CStr(lKey)
             If G_objService.DB_ExecUpdateSQL(strSql, False) Then
-                lObjStatus = SysConst.SysObjStatusConstants.SysStatusNew
+                If lKey = lFileAttachID Then lObjStatus = SysConst.SysObjStatusConstants.SysStatusNew
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -605,9 +607,9 @@ L1:
             Exit Function
         End If
 
-        ' After a successful delete, every field is reset and FileAttachID becomes -1, so a later
+        ' After a successful delete of the current row, every field is reset and FileAttachID becomes -1, so a later
         ' SaveToDB would insert a new row.
-        ClearData(False)
+        If lKey = lFileAttachID Then ClearData(False)
         Exit Function
 L1:
         strErrorMsg = strErrorMsg + ErrorToString()
@@ -629,6 +631,7 @@ L1:
         Dim rsTmp As ADODB.Recordset = G_objService.DB_ExecSelectSQL("Select * From DocFileAttach Where FileAttachID = " & CStr(lKey), False)
 
         If rsTmp.EOF Then
+            rsTmp.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -664,9 +667,11 @@ L1:
         ' Reads at most 20,000,000 bytes of the binary column. Any content beyond that is not
         ' loaded.
         oFileData = rsTmp("FileData").GetChunk(20000000)
+        rsTmp.Close()
 
         Exit Function
 L0:
+        If rsTmp IsNot Nothing AndAlso rsTmp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTmp.Close()
         strErrorMsg = strErrorMsg + ErrorToString()
         Return False
 
@@ -876,8 +881,8 @@ L0:
             If Not rsWork.EOF Then
                 rsWork("FileData").AppendChunk(oFileData)
                 rsWork.Update()
-                rsWork.Close()
             End If
+            rsWork.Close()
         End If
     End Sub
     ''' <summary>
