@@ -551,6 +551,7 @@ ErrHandler:
         ' No row for the key returns False with the fields untouched. LoadFromDB then clears them.
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -576,12 +577,16 @@ ErrHandler:
         strClassNo = G_objService.SB_MyTrim(rsTmp.Fields("ClassNo").Value)
         lManagmentType = CInt(G_objService.SB_MyVal(rsTmp.Fields("ManagmentType").Value))
         strFileObjectNo = G_objService.SB_MyTrim(rsTmp.Fields("FileObjectNo").Value)
+        rsTmp.Close()
 
         Exit Function
 
 ErrHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rsTmp Is Nothing Then
+            If rsTmp.State = ObjectStateEnum.adStateOpen Then rsTmp.Close()
+        End If
     End Function
 
     '/* ----------------------------------------------
