@@ -426,6 +426,7 @@ L1:
         rsData = G_objService.DB_ExecSelectSQL("Select * From MsgMessage Where MessageID = " & lKey, False)
         If rsData.EOF Then
             bReturn = False
+            rsData.Close()
             Exit Function
         End If
 
@@ -448,10 +449,12 @@ L1:
 		lValidFlag = G_objService.SB_MyVal(rsData.Fields("ValidFlag").Value)
 		lAutoDelFlag = G_objService.SB_MyVal(rsData.Fields("AutoDelFlag").Value)
 
+        rsData.Close()
         Return bReturn
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State = ObjectStateEnum.adStateOpen Then rsData.Close()
         Return False
     End Function
 
