@@ -258,6 +258,7 @@ L1:
         rsData = G_objService.DB_ExecSelectSQL("Select * From MsgToPerson Where ToPersonID = " & lKey, False)
         If rsData.EOF Then
             bReturn = False
+            rsData.Close()
             Exit Function
         End If
 
@@ -267,10 +268,14 @@ L1:
 		strToPersonNo = G_objService.SB_MyTrim(rsData.Fields("ToPersonNo").Value)
 		lReadFlag = G_objService.SB_MyVal(rsData.Fields("ReadFlag").Value)
 		lDeleteFlag = G_objService.SB_MyVal(rsData.Fields("DeleteFlag").Value)
+        rsData.Close()
 
         Return bReturn
 
 L0:
+        If Not rsData Is Nothing Then
+            If rsData.State = ObjectStateEnum.adStateOpen Then rsData.Close()
+        End If
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
