@@ -143,13 +143,17 @@ Public Class frmRegSvr
             myHttpWebRequest.Method = "GET"
             myHttpWebResponse = CType(myHttpWebRequest.GetResponse(), System.Net.HttpWebResponse)
             'Get response stream.  
-            Dim readStream As New System.IO.StreamReader(myHttpWebResponse.GetResponseStream(), _
-                System.Text.Encoding.GetEncoding("UTF-8"))
+            Dim readStream As System.IO.StreamReader = Nothing
             Dim oXMLDOM As New System.Xml.XmlDocument
             oXMLDOM.XmlResolver = Nothing
-            strResult = readStream.ReadToEnd
-            readStream.Close()
-            myHttpWebResponse.Close()
+            Try
+                readStream = New System.IO.StreamReader(myHttpWebResponse.GetResponseStream(), _
+                    System.Text.Encoding.GetEncoding("UTF-8"))
+                strResult = readStream.ReadToEnd
+            Finally
+                If readStream IsNot Nothing Then readStream.Close()
+                myHttpWebResponse.Close()
+            End Try
             If b_Debug Then
                 MsgBox("TestDBSvrURL-DBSvrXML：" & strResult)
             End If
@@ -197,10 +201,15 @@ Public Class frmRegSvr
         End If
         Try
             Dim oConnection As ADODB.Connection
-            Dim rstTemp As ADODB.Recordset
+            Dim rstTemp As ADODB.Recordset = Nothing
             oConnection = New ADODB.Connection
-            oConnection.Open(G_objService.Sys_ConnString(0))
-            rstTemp = oConnection.Execute("Select * from SystemSet where SetIndex=10000")
+            Try
+                oConnection.Open(G_objService.Sys_ConnString(0))
+                rstTemp = oConnection.Execute("Select * from SystemSet where SetIndex=10000")
+            Finally
+                If rstTemp IsNot Nothing AndAlso rstTemp.State <> ObjectStateEnum.adStateClosed Then rstTemp.Close()
+                If oConnection.State <> ObjectStateEnum.adStateClosed Then oConnection.Close()
+            End Try
             strMSG = CvtMSGShow(strMSG, "数据库服务器数据连接测试成功！")
             Return True
         Catch ex As Exception
