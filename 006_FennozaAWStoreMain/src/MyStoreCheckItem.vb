@@ -208,6 +208,7 @@ L1:
             '键值等于当前在载入数据时，不重载
             If lKey = lMyCheckItemID And lObjStatus = SysObjStatusConstants.FLAG_SAVE Then
                 ' The same row already held unmodified is not read again.
+                lMyCheckItemID = -1
                 lObjStatus = SysObjStatusConstants.FLAG_NEW
                 Return True
             Else
@@ -334,6 +335,7 @@ L1:
         rsData = G_objService.DB_ExecSelectSQL(strSQL, False)
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
 
@@ -350,11 +352,15 @@ L1:
         lCheckCacuQty = CInt(G_objService.SB_MyVal(rsData.Fields("CheckCacuQty").Value))
         lCheckRealQty = CInt(G_objService.SB_MyVal(rsData.Fields("CheckRealQty").Value))
         strCheckItemNote = G_objService.SB_MyTrim(rsData.Fields("CheckItemNote").Value)
+        rsData.Close()
         Exit Function
 
 L0:
         '出错处理
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing Then
+            If rsData.State <> ObjectStateEnum.adStateClosed Then rsData.Close()
+        End If
         Return False
     End Function
 
