@@ -412,6 +412,7 @@ L1:
         rsData = G_objService.DB_ExecSelectSQL(strSQL, False)
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
 
@@ -438,11 +439,15 @@ L1:
         dtCheckDate = G_objService.DB_MyDate(rsData.Fields("CheckDate").Value)
         strCheckPersonNo = G_objService.SB_MyTrim(rsData.Fields("CheckPersonNo").Value)
         strCheckNote = G_objService.SB_MyTrim(rsData.Fields("CheckNote").Value)
+        rsData.Close()
         Exit Function
 
 L0:
         '出错处理
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State <> ObjectStateEnum.adStateClosed Then
+            rsData.Close()
+        End If
         Return False
     End Function
 
