@@ -400,6 +400,7 @@ L1:
 		adoRst = G_objService.DB_ExecSelectSQL(strSQL, False)
 		If adoRst.EOF Then
 			'没有相应数据
+			adoRst.Close()
 			LoadDataFromDB = False
 			Exit Function
 		End If
@@ -418,10 +419,12 @@ L1:
         lStoreStatus = G_objService.SB_MyVal(adoRst.Fields("StoreStatus").Value)
         lTempQty = G_objService.SB_MyVal(adoRst.Fields("TempQty").Value)
         lIsCalOver = G_objService.SB_MyVal(adoRst.Fields("IsCalOver").Value)
+		adoRst.Close()
 		
 		LoadDataFromDB = blnSucc
 		Exit Function
 L0: 
+		If Not adoRst Is Nothing AndAlso adoRst.State = ADODB.ObjectStateEnum.adStateOpen Then adoRst.Close()
 		strErrorMsg = strErrorMsg & ErrorToString()
 		LoadDataFromDB = False
 	End Function
@@ -547,7 +550,7 @@ L0:
 		G_objService.DB_ExecSelectSQL("Update MyStoreInItem Set ItOutQty=" & lCount.ToString & " Where MyInItemID=" & lItemID.ToString, False)
 		' The in-memory value is updated only for an object that holds a loaded or saved line. The
 		' field is set directly, so lObjStatus does not change.
-		If lObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.Original Then
+		If lObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.Original And lItemID = lMyInItemID Then
 			lItOutQty = lCount
 		End If
 		ResetOutQty = True
@@ -638,8 +641,13 @@ L0:
 			' written, and lObjStatus is not changed.
 			lItOutQty = lItOutQty + lOutQty
 			strSQL = "Update MyStoreInItem Set ItOutQty=" & CStr(lItOutQty) & " Where MyInItemID=" & CStr(lInItemID)
-			G_objService.DB_ExecUpdateSQL(strSQL, False)
-			StoreOut = True
+			If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
+				StoreOut = True
+			Else
+				lItOutQty = lItOutQty - lOutQty
+				strErrorMsg = "更新数据错误!"
+				StoreOut = False
+			End If
 		End If
 		
 	End Function
