@@ -556,6 +556,7 @@ lErrorHandle:
         With rsTmp
             ' With no row, the function result stays at its default of False.
             If .EOF Then
+                .Close()
                 Exit Function
             End If
 
@@ -590,12 +591,14 @@ lErrorHandle:
             strVendorNo = G_objService.SB_MyTrim(.Fields("VendorNo").Value)
             cVendorFee = G_objService.SB_MyVal(.Fields("VendorFee").Value)
             strWareHouseNo = G_objService.SB_MyTrim(.Fields("WareHouseNo").Value)
+            .Close()
         End With
 
         Exit Function
 
 lErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If rsTmp IsNot Nothing AndAlso rsTmp.State <> ObjectStateEnum.adStateClosed Then rsTmp.Close()
         Return False
     End Function
     '获取更新命令SQL
@@ -818,7 +821,7 @@ lErrorHandle:
         ' refreshed, so a later update of this object writes the old in-memory value back over
         ' this total.
         strUpdateSQL = "Update MyStoreInMain Set VendorFee=(Select Sum(ItAmountPrice) From MyStoreInItem Where MyStoreInItem.MyInMainID=MyStoreInMain.MyInMainID) Where MyStoreInMain.MyInMainID=" & lMainID.ToString
-        G_objService.DB_ExecUpdateSQL(strUpdateSQL, False)
+        Return G_objService.DB_ExecUpdateSQL(strUpdateSQL, False)
 
     End Function
 End Class
