@@ -411,6 +411,7 @@ ErrorHandler:
         ' clears the object.
         If rs.EOF Then
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         End If
 
@@ -432,11 +433,13 @@ ErrorHandler:
         cPreItAmountPrice = CDec(G_objService.SB_MyVal(rs.Fields("PreItAmountPrice").Value))
         lPreStoreStatus = CInt(G_objService.SB_MyVal(rs.Fields("PreStoreStatus").Value))
 
+        rs.Close()
         Exit Function
 
 ErrorHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
 
     End Function
 
