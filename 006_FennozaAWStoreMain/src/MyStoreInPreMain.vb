@@ -670,7 +670,7 @@ L0:
         strSQL = "Update MyStoreInPreMain Set VendorFee=" & _
             "(Select Sum(PreItAmountPrice) From MyStoreInPreItem Where MyStoreInPreItem.MyInPreMainID=MyStoreInPreMain.MyInPreMainID)" & _
             " Where MyStoreInPreMain.MyInPreMainID=" & lMainID.ToString
-        G_objService.DB_ExecUpdateSQL(strSQL, False)
+        Return G_objService.DB_ExecUpdateSQL(strSQL, False)
     End Function
 
     ''' <summary>
