@@ -264,6 +264,8 @@ Public Class MyStoreOutItem
         On Error GoTo L1
         Dim bReturn As Boolean
         Dim strSql As String
+        Dim objOldRec As Recordset
+        Dim lOldInItemID As Integer
 
         If Not G_objService.DB_IsConnect Then
             strErrorMsg = "没有数据库联结!"
@@ -300,8 +302,24 @@ Public Class MyStoreOutItem
                     SaveToDB = False
                     Exit Function
                 End If
+                lOldInItemID = lMyInItemID
+                Dim cmdOld As New ADODB.Command
+                cmdOld.ActiveConnection = G_objService.DBConnection
+                cmdOld.CommandText = "Select MyInItemID From MyStoreOutItem Where MyOutItemID = ?"
+                cmdOld.Parameters.Append(cmdOld.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lMyOutItemID))
+                objOldRec = cmdOld.Execute()
+                If Not objOldRec.EOF Then
+                    lOldInItemID = G_objService.SB_MyVal(objOldRec.Fields("MyInItemID").Value)
+                End If
+                objOldRec.Close()
                 strSql = GetUpdateSQL()
                 If G_objService.DB_ExecUpdateSQL(strSql, False) Then
+                    ' 改变入仓的件数
+                    Call DoChangeInItemQty(lMyInItemID)
+                    If lOldInItemID <> lMyInItemID Then
+                        Call DoChangeInItemQty(lOldInItemID)
+                    End If
+
                     lObjStatus = SysObjStatusConstants.objStatusOnLoad
                     bReturn = True
                     ' 计算费用   
