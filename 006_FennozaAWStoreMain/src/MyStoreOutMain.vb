@@ -753,7 +753,7 @@ ErrorHandle:
             ' rows. For example, items of 12.50 and 7.50 give 20.00. With no item rows SUM yields
             ' NULL, not 0.
             Dim strSQL As String = "Update MyStoreOutMain Set BuyerFee=(Select Sum(MyOutAmountPrice) From MyStoreOutItem Where MyStoreOutItem.MyOutMainID=MyStoreOutMain.MyOutMainID) Where MyStoreOutMain.MyOutMainID=" & lMainID.ToString()
-            G_objService.DB_ExecUpdateSQL(strSQL, False)
+            CaculateTotalFee = G_objService.DB_ExecUpdateSQL(strSQL, False)
         End If
     End Function
 
