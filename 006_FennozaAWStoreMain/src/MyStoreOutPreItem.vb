@@ -548,7 +548,7 @@ L0:
 							' Every outbound record takes its prices from this planned line, not
 							' from the stock row.
 							.MyOutUnitPrice = cOutUnitPrice
-							.MyOutAmountPrice = cOutAmountPrice
+							.MyOutAmountPrice = cOutAmountPrice * iOutQty / lPreOutQty
 
 
 							' The stock row's out quantity is raised only after its outbound
@@ -571,6 +571,6 @@ L0:
 
 			rjh.MoveNext()
 		Next
-		Return True
+		Return lOutQty <= 0
 	End Function
 End Class
