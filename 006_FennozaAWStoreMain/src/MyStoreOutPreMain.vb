@@ -372,19 +372,21 @@ MyError:
         If lKey < 0 Then
             Exit Function
         End If
-        ' When this key is already loaded, no reload is needed. Switching to soCreate is enough,
-        ' and the old ID does no harm because the insert in SaveToDB replaces it with the new
-        ' identity value.
+        ' When this key is already loaded, no reload is needed. Switching to soCreate and clearing
+        ' the serial is enough, and the old ID does no harm because the insert in SaveToDB replaces
+        ' it with the new identity value.
         If lKey = lMyOutPreMainID And lObjStatus = SysConst.SysObjStatusConstants.soLoad Then
             lObjStatus = SysConst.SysObjStatusConstants.soCreate
+            strPreStoreOutCode = ""
             Return True
         End If
         '加载一个实例
         If LoadFromDB(lKey) Then
             ' Setting the ID to -1 after loading makes the next SaveToDB insert a new row instead
-            ' of updating the source row. The copied PreStoreOutCode is kept, so SetFlowNo will
-            ' not assign a fresh serial.
+            ' of updating the source row. The copied PreStoreOutCode is cleared, so SetFlowNo
+            ' assigns a fresh serial.
             lMyOutPreMainID = -1                                        '重新指定为新对象
+            strPreStoreOutCode = ""
             lObjStatus = SysConst.SysObjStatusConstants.soCreate
             Return True
         Else
@@ -500,6 +502,7 @@ MyError:
             ' A missing row returns False without setting a message. The caller's error text then
             ' comes only from ErrorToString, which is empty when no runtime error was raised.
             If objRst.EOF Then  '没找到相关记录，则返回错误
+                objRst.Close()
                 LoadDataFromDB = False
                 Exit Function
             End If
@@ -526,6 +529,7 @@ MyError:
             strBuyerNo = .SB_MyTrim(objRst.Fields("BuyerNo").Value)			'采购方
             cBuyerFee = .SB_MyVal(objRst.Fields("BuyerFee").Value)			'采购方总出库金额
             strWareHouseNo = .SB_MyTrim(objRst.Fields("WareHouseNo").Value)			'仓库编号
+            objRst.Close()
 
         End With
         LoadDataFromDB = MyReturn
@@ -533,6 +537,7 @@ MyError:
 
 MyError:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRst Is Nothing AndAlso objRst.State = ADODB.ObjectStateEnum.adStateOpen Then objRst.Close()
         LoadDataFromDB = False
     End Function
 
@@ -672,9 +677,8 @@ MyError:
     End Sub
 
     Private Sub SetFlowNo()
-        ' Only an empty code gets a generated serial. A code set by the caller or copied by
-        ' CopyFromDB is kept. If the generator returns an empty string, the row is saved with an
-        ' empty code.
+        ' Only an empty code gets a generated serial. A code set by the caller is kept. If the
+        ' generator returns an empty string, the row is saved with an empty code.
         If strPreStoreOutCode = "" Then
             Dim strFlowNo As String
             strFlowNo = G_objService.FL_GenerateFlowNo(1256, "") '流水号
@@ -695,7 +699,7 @@ MyError:
         ' total is written only to the database. cBuyerFee in memory keeps its old value until the
         ' record is reloaded.
         strSQL = "Update MyStoreOutPreMain Set BuyerFee=(Select Sum(OutAmountPrice) From MyStoreOutPreItem Where MyStoreOutPreItem.MyOutPreMainID=MyStoreOutPreMain.MyOutPreMainID) Where MyStoreOutPreMain.MyOutPreMainID=" & lMainID.ToString
-        G_objService.DB_ExecUpdateSQL(strSQL, False)
+        CaculateTotalFee = G_objService.DB_ExecUpdateSQL(strSQL, False)
     End Function
 
 
@@ -740,6 +744,7 @@ MyError:
                 objOutItem.MakeToStoreInItem(objRst.Fields("MyOutPreItemID").Value, objOutMain.MyOutMainID)
                 objRst.MoveNext()
             End While
+            objRst.Close()
         End If
         ' This runs whether or not the header save succeeded.
         objOutMain.CaculateTotalFee(-1)
