@@ -547,6 +547,7 @@ L1:
             ' An id with no matching row returns False without an error message. LoadFromDB then
             ' takes its failure path.
             LoadDataFromDB = False
+            objTmpRec.Close()
             Exit Function
         End If
 
@@ -570,12 +571,14 @@ L1:
         strMakingPersonNo = G_objService.SB_MyTrim(objTmpRec.Fields("MakingPersonNo").Value)
         dtMakingDate = G_objService.DB_MyDate(objTmpRec.Fields("MakingDate").Value)
         strCRMProObjectNo = G_objService.SB_MyTrim(objTmpRec.Fields("CRMProObjectNo").Value)
+        objTmpRec.Close()
 
         Exit Function
 
 L0:
 
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objTmpRec Is Nothing AndAlso objTmpRec.State = ADODB.ObjectStateEnum.adStateOpen Then objTmpRec.Close()
         LoadDataFromDB = False
         Exit Function
 
