@@ -582,8 +582,8 @@ Public Class CRMAgreement : Inherits SysBaseCargo
     Public Function LoadFromDB(Optional strKey As String = "") As Boolean
         On Error GoTo L1
         Dim bRe As Boolean
-        If strKey.Length < 0 Then strKey = strCRMAgreementNo
-        If strKey.Length < 0 Then Return False
+        If strKey.Length <= 0 Then strKey = strCRMAgreementNo
+        If strKey.Length <= 0 Then Return False
         bRe = False
         If G_objService.DB_IsConnect Then
             If LoadDataFromDB(strKey) Then
@@ -627,7 +627,7 @@ L1:
         ' next SaveToDB runs an insert rather than skipping the record.
         bRe = LoadFromDB(strKey)
         If bRe Then
-            strCRMAgreementNo = -1
+            strCRMAgreementNo = ""
             lObjStatus = SysConst.SysObjStatusConstants.ObjNew
             Return True
         Else
@@ -691,8 +691,8 @@ L1:
         Dim bRe As Boolean
         On Error GoTo L1
 
-        If strKey.Length < 0 Then strKey = strCRMAgreementNo
-        If strKey.Length < 0 Then
+        If strKey.Length <= 0 Then strKey = strCRMAgreementNo
+        If strKey.Length <= 0 Then
             Delete = False
             strErrorMsg = "请输入编号!"
             Exit Function
@@ -737,6 +737,7 @@ L1:
         ' A missing row returns False with no message of its own. LoadFromDB then clears the
         ' object.
         If objR.EOF Then
+            objR.Close()
             bRe = False
             Exit Function
         End If
@@ -782,8 +783,10 @@ L1:
         lAgreementCategory = G_objService.SB_MyVal(objR.Fields("AgreementCategory").Value)
         strDeletePersonNo = G_objService.SB_MyTrim(objR.Fields("DeletePersonNo").Value)
         dtDeleteDate = G_objService.DB_MyDate(objR.Fields("DeleteDate").Value)
+        objR.Close()
         Return bRe
 L0:
+        If Not objR Is Nothing AndAlso objR.State <> ADODB.ObjectStateEnum.adStateClosed Then objR.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
