@@ -352,6 +352,7 @@ DeleteErr:
         Dim rd As Recordset = G_objService.DB_ExecSelectSQL("Select * From CRMAgreementSup Where AgreementSupID = " & lKey, False)
 
         If rd.EOF() Then
+            rd.Close()
             Return False
         End If
 
@@ -365,10 +366,12 @@ DeleteErr:
         dtMakingDate = G_objService.DB_MyDate(rd.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rd.Fields("MakingPersonNo").Value)
         strCRMAgreementSupCode = G_objService.SB_MyTrim(rd.Fields("CRMAgreementSupCode").Value)
+        rd.Close()
 
         Exit Function
 
 SearchErr:
+        If Not rd Is Nothing AndAlso rd.State <> ObjectStateEnum.adStateClosed Then rd.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
