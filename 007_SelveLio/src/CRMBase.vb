@@ -773,9 +773,10 @@ L1:
     '加入高速代码，如果该ID已在内存中，则不再DB拷贝
     If (strKey = strCRMBaseNo) And (lObjStatus = SysObjStatusConstants.以保存) Then
       ' This shortcut applies only when the same key is already loaded and unchanged (以保存). No
-      ' database read happens and the fields in memory are kept as they are. Only the status
-      ' changes. An object in 已修改 does not take this path, so its pending edits are replaced by
-      ' a reload.
+      ' database read happens and the fields in memory are kept as they are. Only the number is
+      ' cleared and the status changes. An object in 已修改 does not take this path, so its pending
+      ' edits are replaced by a reload.
+      strCRMBaseNo = ""
       lObjStatus = SysObjStatusConstants.初始化
       CopyFromDB = True
       Exit Function
