@@ -72,9 +72,9 @@ Public Class CRMBaseBusiness
         ' attachment, is only written to the console, and the caller is not told.
         Try
 
-            Dim mailClient As New SmtpClient '实例化发送邮件客户端  
+            Using mailClient As New SmtpClient '实例化发送邮件客户端  
             mailClient.DeliveryMethod = SmtpDeliveryMethod.Network '指定电子邮件发送方式  
-            mailClient.EnableSsl = False '是否使用安全链接套接字  
+            mailClient.EnableSsl = isSSL '是否使用安全链接套接字  
             mailClient.Host = smtpserver '指定发件服务器 
             ' 配置 appSettings 的 SmtpHost 有值时改用该发件服务器（运行环境指向本机）
             If System.Configuration.ConfigurationManager.AppSettings("SmtpHost") <> "" Then mailClient.Host = System.Configuration.ConfigurationManager.AppSettings("SmtpHost")
@@ -86,7 +86,7 @@ Public Class CRMBaseBusiness
 
             Dim fromAddress As New MailAddress(strfrom, nickName) '发件人 
             Dim toAddress As New MailAddress(strto) '收件人 
-            Dim mailMessage As New MailMessage(fromAddress, toAddress) '发送邮件信息  
+            Using mailMessage As New MailMessage(fromAddress, toAddress) '发送邮件信息  
             mailMessage.Subject = subj '邮件主题,编码方法 
             mailMessage.SubjectEncoding = Encoding.UTF8 '主题编码  
             mailMessage.Body = bodys '邮件主体  
@@ -104,6 +104,8 @@ Public Class CRMBaseBusiness
 
 
             mailClient.Send(mailMessage)
+            End Using
+            End Using
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString())
@@ -134,7 +136,9 @@ Public Class CRMBaseBusiness
                 Try
                     ' The confirm date comes from the database clock through GETDATE(), not from
                     ' this machine.
-                    G_objService.DB_ExecUpdateSQL("Update CRMProObject Set ConfirmFlag=1,ConfirmDate=GETDATE(),ConfirmPersonNo='" & G_objService.LG_GetParaStr(101) & "' where CRMProObject.CRMProObjectNo='" & proObject.CRMProObjectNo & "'", False)
+                    If Not G_objService.DB_ExecUpdateSQL("Update CRMProObject Set ConfirmFlag=1,ConfirmDate=GETDATE(),ConfirmPersonNo='" & G_objService.LG_GetParaStr(101) & "' where CRMProObject.CRMProObjectNo='" & proObject.CRMProObjectNo & "'", False) Then
+                        ErrorMessage = ErrorMessage & "项目编号：" & strMyItemValue & "，项目确认失败！"
+                    End If
                 Catch ex As Exception
                     ErrorMessage = ErrorMessage & "项目编号：" & strMyItemValue & "，项目确认！" & ex.Message
                     Continue For
@@ -143,8 +147,8 @@ Public Class CRMBaseBusiness
                 ErrorMessage = ErrorMessage & "项目编号：" & strMyItemValue & "，加载数据失败！" & proObject.ErrorMessage
             End If
         Next
-        If ErrorMessage.Length <= 0 Then
-            Return False
+        If Len(ErrorMessage) <= 0 Then
+            Return True
         End If
 
     End Function
@@ -162,7 +166,9 @@ Public Class CRMBaseBusiness
 
         If tmpDT.Rows.Count > 0 Then
             For lMyIndex = 0 To tmpDT.Rows.Count - 1
-                G_objService.DB_ExecUpdateSQL("Update MTProCusObject Set ValidFlag=0 Where ProCusObjectNo='" & tmpDT.Rows(lMyIndex)("ProCusObjectNo") & "'", False)
+                If Not G_objService.DB_ExecUpdateSQL("Update MTProCusObject Set ValidFlag=0 Where ProCusObjectNo='" & tmpDT.Rows(lMyIndex)("ProCusObjectNo") & "'", False) Then
+                    ss = ss & "作废失败：" & tmpDT.Rows(lMyIndex)("ProCusObjectNo") & "；"
+                End If
 
             Next
             If ss <> "" Then
@@ -190,7 +196,7 @@ Public Class CRMBaseBusiness
         strSQL = "select "
         ' isnull turns null text columns into empty strings so the CStr casts below accept them.
         ' DISTINCT compares all selected columns together.
-        strSQL = strSQL & " distinct isnull(ObjectNameC,'') as ObjectNameC,isnull(RemberCode,'') as RemberCode,ValidFlag,isnull(CheckCode,'') as CheckCode,isnull(ObjectNameE,'') as ObjectNameE,MakingPersonNo,MakingDate,isnull(MTLastPersonNo,'') as MTLastPersonNo,MTLastDate,isnull(WebSite,'') as WebSite,isnull(CoutryNo,'') as CoutryNo,SectionNo,ObjectNo,ObjectNote,isnull(StandarCode,'') as StandarCode,MTAppType,isnull(TaxCode,'') as TaxCode,isnull(EMail3,'') as EMail3,isnull(RMBBankCode,'') as RMBBankCode,isnull(RMBBankName,'') as RMBBankName,ObjTypeIdx "
+        strSQL = strSQL & " distinct isnull(ObjectNameC,'') as ObjectNameC,isnull(RemberCode,'') as RemberCode,ValidFlag,isnull(CheckCode,'') as CheckCode,isnull(ObjectNameE,'') as ObjectNameE,isnull(MakingPersonNo,'') as MakingPersonNo,MakingDate,isnull(MTLastPersonNo,'') as MTLastPersonNo,MTLastDate,isnull(WebSite,'') as WebSite,isnull(CoutryNo,'') as CoutryNo,isnull(SectionNo,'') as SectionNo,ObjectNo,isnull(ObjectNote,'') as ObjectNote,isnull(StandarCode,'') as StandarCode,MTAppType,isnull(TaxCode,'') as TaxCode,isnull(EMail3,'') as EMail3,isnull(RMBBankCode,'') as RMBBankCode,isnull(RMBBankName,'') as RMBBankName,ObjTypeIdx "
         strSQL = strSQL & " from MTObject "
 
 
@@ -212,9 +218,9 @@ Public Class CRMBaseBusiness
                 Me.CRMBaseClassFlag = 7231
                 Me.CRMBaseNameE = CStr(tmpDT.Rows(lMyIndex)("ObjectNameE"))
                 Me.MakingPersonNo = CStr(tmpDT.Rows(lMyIndex)("MakingPersonNo"))
-                Me.MakingPersonDate = CDate(tmpDT.Rows(lMyIndex)("MakingDate"))
+                If Not IsDBNull(tmpDT.Rows(lMyIndex)("MakingDate")) Then Me.MakingPersonDate = CDate(tmpDT.Rows(lMyIndex)("MakingDate"))
                 Me.LastPersonNo = CStr(tmpDT.Rows(lMyIndex)("MTLastPersonNo"))
-                Me.LastDate = CDate(tmpDT.Rows(lMyIndex)("MTLastDate"))
+                If Not IsDBNull(tmpDT.Rows(lMyIndex)("MTLastDate")) Then Me.LastDate = CDate(tmpDT.Rows(lMyIndex)("MTLastDate"))
                 Me.CRMBaseWebURL = CStr(tmpDT.Rows(lMyIndex)("WebSite"))
                 Me.SalesAffiliatedNo = CStr(tmpDT.Rows(lMyIndex)("CoutryNo"))
                 Me.SalesSessionNo = CStr(tmpDT.Rows(lMyIndex)("SectionNo"))
