@@ -527,6 +527,7 @@ L1:
 		' LoadFromDB then clears them.
 		If objRecord.EOF Then
 			bRet = False
+			objRecord.Close()
 			Exit Function
 		Else
 			bRet = True
@@ -557,11 +558,13 @@ L1:
 		strOrderBillNote = G_objService.SB_MyTrim(objRecord.Fields("OrderBillNote").Value)
 		strCustomerNo = G_objService.SB_MyTrim(objRecord.Fields("CustomerNo").Value)
 		strMailContent = G_objService.SB_MyTrim(objRecord.Fields("MailContent").Value)
+		objRecord.Close()
 
 		LoadDataFromDB = bRet
 		Exit Function
 
 L0:   '错误的处理
+		If Not objRecord Is Nothing AndAlso objRecord.State = ADODB.ObjectStateEnum.adStateOpen Then objRecord.Close()
 		strErrorMsg = strErrorMsg & ErrorToString()
 		LoadDataFromDB = False
 	End Function
