@@ -372,6 +372,7 @@ L1:
         ' unchanged.
         If Len(strKey) <= 0 Then Exit Function
         If strKey = strCRMContactNo And lObjStatus = SysObjStatusConstants.lOSNormal Then
+            strCRMContactNo = ""
             lObjStatus = SysObjStatusConstants.lOSNew
             Return True
         Else
