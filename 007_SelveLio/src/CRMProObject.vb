@@ -332,10 +332,11 @@ L1:
             CopyFromDB = False
             Exit Function
         End If
-        ' The same key is already loaded, so the buffered fields are reused without a query and
-        ' only the status changes to New.
+        ' The same key is already loaded, so the buffered fields are reused without a query, the
+        ' number is cleared and the status changes to New.
         If strKey = strCRMProObjectNo And lObjStatus = SysConst.SysObjStatusConstants.objStatus_Load Then
             '已经在内部缓冲中
+            strCRMProObjectNo = ""
             lObjStatus = SysConst.SysObjStatusConstants.objStatus_New
             CopyFromDB = True
             Exit Function
