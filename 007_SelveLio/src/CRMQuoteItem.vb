@@ -389,6 +389,7 @@ L1:
         rsTemp = G_objService.DB_ExecSelectSQL("Select * From CRMQuoteItem Where CRMQuoteItemID = " & lKey, False)
         ' No row found returns False without setting an error message.
         If rsTemp.EOF Then
+            rsTemp.Close()
             bRet = False
             Return bRet
         End If
@@ -405,10 +406,14 @@ L1:
         dAfterTaxUnitPrice = G_objService.SB_MyVal(rsTemp.Fields("AfterTaxUnitPrice").Value)
         cTaxAmount = G_objService.SB_MyVal(rsTemp.Fields("TaxAmount").Value)
         cTaxRate = G_objService.SB_MyVal(rsTemp.Fields("TaxRate").Value)
+        rsTemp.Close()
 
         Return bRet
 
 L0:
+        If Not rsTemp Is Nothing Then
+            If rsTemp.State = ObjectStateEnum.adStateOpen Then rsTemp.Close()
+        End If
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
 
