@@ -329,10 +329,11 @@ L1:
 
         If strKey.Length <= 0 Then Return False
 
-        ' This shortcut keeps strCRMTaskNo, while the reload path below blanks it. It is taken
+        ' This shortcut blanks strCRMTaskNo without reloading, as the reload path below does. It is taken
         ' only when status is Loaded, so a Modifyed object is reloaded and its unsaved edits are
         ' discarded.
         If strKey = strCRMTaskNo And lObjStatus = SysConst.SysObjStatusConstants.Loaded Then
+            Me.strCRMTaskNo = ""
             lObjStatus = SysConst.SysObjStatusConstants.Start
             Return True
         End If
@@ -462,6 +463,7 @@ L1:
         ' An empty result returns before any field is touched. Only the first row is read.
         If rsData.EOF Then
             bResult = False
+            rsData.Close()
             Exit Function
         Else
             bResult = True
@@ -483,8 +485,10 @@ L1:
         strCRMProObjectNo = G_objService.SB_MyTrim(rsData.Fields("CRMProObjectNo").Value)
         lValidFlag = G_objService.SB_MyVal(rsData.Fields("ValidFlag").Value)
 
+        rsData.Close()
         Return bResult
 L0:
+        If rsData IsNot Nothing AndAlso rsData.State = ObjectStateEnum.adStateOpen Then rsData.Close()
         Me.strErrorMsg &= ErrorToString()
         Return False
 
