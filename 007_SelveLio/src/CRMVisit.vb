@@ -411,9 +411,10 @@ L1:
         If lKey < 0 Then lKey = lVisitID
         If lKey < 0 Then Return False
 
-        ' The fields in memory already hold this row, so no read is done. SaveToDB overwrites
-        ' VisitID with the inserted row's ID, so the ID kept here is not used by the insert.
+        ' The fields in memory already hold this row, so no read is done. The copy is detached
+        ' from the source row in the same way as below.
         If lKey = lVisitID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObj_Loaded Then
+            lVisitID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObj_New
             Return True
         End If
