@@ -268,7 +268,7 @@ MyError:
             ' The key is an Integer, so it goes into the SQL unquoted.
             strSQL = "Delete From JurisAffiliated Where JurisAffiliatedID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = SysObjStatusConstants.Unready
+                If lKey = lJurisAffiliatedID Then lObjStatus = SysObjStatusConstants.Unready
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -281,9 +281,8 @@ MyError:
             GoTo MyError
         End If
 
-        ' This runs whichever key was deleted, so the object is cleared even if the deleted row
-        ' was not the one it held.
-        Call ClearData()
+        ' The object is cleared only when the deleted row is the one it held.
+        If lKey = lJurisAffiliatedID Then Call ClearData()
 
         Exit Function
 MyError:
@@ -301,6 +300,7 @@ MyError:
         ' the caller.
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         End If
 
@@ -313,10 +313,14 @@ MyError:
         strAffiliatedNo = G_objService.SB_MyTrim(rsTemp.Fields("AffiliatedNo").Value)
         dtMakingDate = G_objService.DB_MyDate(rsTemp.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rsTemp.Fields("MakingPersonNo").Value)
+        rsTemp.Close()
 
         Exit Function
 MyError:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing Then
+            If (rsTemp.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then rsTemp.Close()
+        End If
         Return False
     End Function
 
