@@ -130,20 +130,22 @@ Public Class JurisAffiliatedBusiness
         strSQL += vbCrLf & vbTab & "JurisAffiliated.CRMAgreementNo='" & G_objService.SB_FormatSQLString(strCRMAgreementNo) & "' "
         strSQL += vbCrLf & vbTab & "And JurisAffiliated.AffiliatedNo='" & G_objService.SB_FormatSQLString(strAffiliatedNo) & "'"
         dtTable = G_objService.DB_ExecSelectSQLTable(strSQL, False)
-
-        '   获取 相应的 客户编号 
-        objAgreement = New CRMAgreement
-        objAgreement.SetService(G_objService)
-        objAgreement.LoadFromDB(strCRMAgreementNo)
-
-        ' The customer grant is attempted before the duplicate result is checked, and its result
-        ' is ignored. An existing customer grant therefore does not block the agreement grant.
-        Call MakeBaseJurisAffiliated(strAffiliatedNo, objAgreement.CRMBaseNo)
-
         If dtTable.Rows.Count > 0 Then
             ErrorMessage = "区域编号：" & strAffiliatedNo & " 在协议中以存在。请勿重复添加！"
             Return False
         End If
+
+        '   获取 相应的 客户编号 
+        objAgreement = New CRMAgreement
+        objAgreement.SetService(G_objService)
+        If Not objAgreement.LoadFromDB(strCRMAgreementNo) Then
+            ErrorMessage = "区域编号：" & strAffiliatedNo & " 保存失败！"
+            Return False
+        End If
+
+        ' The customer grant is attempted after the duplicate check, and its result is ignored:
+        ' an area the customer already holds does not block the agreement grant.
+        Call MakeBaseJurisAffiliated(strAffiliatedNo, objAgreement.CRMBaseNo)
 
         '   添加
         Call ClearData()
