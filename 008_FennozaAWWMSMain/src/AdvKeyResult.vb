@@ -340,6 +340,7 @@ ErrHandler:
             ' the loops depend on that order. If the query fails, the DataSet has no tables,
             ' ds.Tables(0) throws, and the Catch returns False.
             ds = DBSys_ExecSelectSQLNet(objAdoCon, strSQL, "admin")
+            objAdoCon.Close()
 
 
             Dim i As Integer
@@ -378,7 +379,10 @@ ErrHandler:
                 ' far more than 100 INSERTs. With 2 matching second-level rows × 60 third-level
                 ' rows, each batch holds 120.
                 If iNum > 100 Then
-                    G_objService.DB_ExecUpdateSQL(strSQLs, False)
+                    If Not G_objService.DB_ExecUpdateSQL(strSQLs, False) Then
+                        strErrorMsg = "新增数据错误!"
+                        Return False
+                    End If
                     strSQLs = ""
                     iNum = 0
                 End If
@@ -387,7 +391,10 @@ ErrHandler:
             ' Sends the last partial batch. With no rows at all, nothing is executed and True is
             ' still returned.
             If strSQLs.Length > 0 Then
-                G_objService.DB_ExecUpdateSQL(strSQLs, False)
+                If Not G_objService.DB_ExecUpdateSQL(strSQLs, False) Then
+                    strErrorMsg = "新增数据错误!"
+                    Return False
+                End If
             End If
 
             MakeAllResult = True
