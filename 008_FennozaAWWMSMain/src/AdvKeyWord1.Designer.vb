@@ -209,6 +209,7 @@ ErrHandler:
         rsData = G_objService.DB_ExecSelectSQL("Select * From " & "AdvKeyWord1" & " Where KeyWord1ID = " & lKey, False)
         If rsData.EOF Then
             bolResult = False
+            rsData.Close()
             Exit Function
         End If
         bolResult = True
@@ -216,9 +217,11 @@ ErrHandler:
         strKeyWord1Name = G_objService.SB_MyTrim(rsData.Fields("KeyWord1Name").Value)
         strKeyWordMstType = G_objService.SB_MyTrim(rsData.Fields("KeyWordMstType").Value)
         strKeyWord1Note = G_objService.SB_MyTrim(rsData.Fields("KeyWord1Note").Value)
+        rsData.Close()
         Return bolResult
 ErrHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State = ObjectStateEnum.adStateOpen Then rsData.Close()
         Return False
     End Function
     Private Function GetUpdateSQL() As String
