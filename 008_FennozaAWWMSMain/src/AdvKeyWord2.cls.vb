@@ -282,11 +282,12 @@ L1:
 	Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
 		On Error GoTo L0
 		
-		Dim RecLoc As Recordset
+		Dim RecLoc As Recordset = Nothing
 		RecLoc = G_objService.DB_ExecSelectSQL("Select * From AdvKeyWord2 Where KeyWord2ID = " & lKey, False)
 		' No matching row gives False without adding a message. Only the first row is read.
 		If RecLoc.EOF Then
 			LoadDataFromDB = False 'Can not load
+			RecLoc.Close()
 			Exit Function
 		End If
 		
@@ -301,10 +302,14 @@ L1:
 			.strKeyURL = G_objService.SB_MyTrim(RecLoc.Fields("KeyURL").Value)
 		End With
 		
+		RecLoc.Close()
 		Exit Function
 L0: 
 		strErrorMsg = strErrorMsg & ErrorToString()
 		LoadDataFromDB = False
+		If Not RecLoc Is Nothing Then
+			If RecLoc.State = ObjectStateEnum.adStateOpen Then RecLoc.Close()
+		End If
 	End Function
 	
 	'**************************************************
