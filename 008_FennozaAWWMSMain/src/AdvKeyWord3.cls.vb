@@ -259,6 +259,7 @@ L1:
 		' No matching row gives False with no message. Only the first row is read.
 		If RecLoc.EOF Then
 			LoadDataFromDB = False 'Can not load
+			RecLoc.Close()
 			Exit Function
 		End If
 		
@@ -270,10 +271,12 @@ L1:
 			.strKeyWord3Name = G_objService.SB_MyTrim(RecLoc.Fields("KeyWord3Name").Value)
 			.strKeyWord3Note = G_objService.SB_MyTrim(RecLoc.Fields("KeyWord3Note").Value)
 		End With
+		RecLoc.Close()
 		
 		Exit Function
 L0: 
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not RecLoc Is Nothing AndAlso RecLoc.State = ObjectStateEnum.adStateOpen Then RecLoc.Close()
 		LoadDataFromDB = False
 	End Function
 	
