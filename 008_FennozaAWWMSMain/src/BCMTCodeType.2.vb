@@ -470,6 +470,7 @@ ErrorHand:
 			' No matching row returns False without setting an error message.
 			If .EOF Then
 				LoadDataFromDB = False
+				.Close()
 				Exit Function
 			End If
 
@@ -493,10 +494,12 @@ ErrorHand:
 			Me.strBelongIdx = G_objService.SB_MyTrim(.Fields("BelongIdx").Value)
 			Me.strBelongVal = G_objService.SB_MyTrim(.Fields("BelongVal").Value)
 		End With
+		DataTable.Close()
 		Exit Function
 
 ErrorHand:
 		Me.strErrorMsg += ErrorToString()
+		If Not DataTable Is Nothing AndAlso DataTable.State <> ObjectStateEnum.adStateClosed Then DataTable.Close()
 		Return False
 	End Function
 
