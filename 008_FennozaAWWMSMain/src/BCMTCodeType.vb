@@ -411,6 +411,7 @@ L1:
         rsData = G_objService.DB_ExecSelectSQL("Select * From BCMTCodeType Where CodeTypeID = " & CStr(lKey), False)
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -433,9 +434,13 @@ L1:
         lCodeType = G_objService.SB_MyVal(rsData.Fields("CodeType").Value)
         strBelongIdx = G_objService.SB_MyTrim(rsData.Fields("BelongIdx").Value)
         strBelongVal = G_objService.SB_MyTrim(rsData.Fields("BelongVal").Value)
+        rsData.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing Then
+            If (rsData.State And ObjectStateEnum.adStateOpen) <> 0 Then rsData.Close()
+        End If
         LoadDataFromDB = False
     End Function
     ''' <summary>
