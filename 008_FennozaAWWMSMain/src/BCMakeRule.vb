@@ -373,6 +373,7 @@ Public Class BCMakeRule
         ' False here without touching strErrorMsg or the fields.
         If lKey < 0 Then lKey = lBCMakeRuleID
         If lKey < 0 Then Return False
+        strErrorMsg = ""
         Dim daData As Boolean = False
         If G_objService.DB_IsConnect Then
             ' LoadDataFromDB fills the fields directly. A missing row sends control to Err3, so
@@ -530,7 +531,7 @@ Err1:
     ''' </summary>
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
         On Error GoTo Err0
-        Dim rsData As ADODB.Recordset
+        Dim rsData As ADODB.Recordset = Nothing
         Dim strSQL As String
 
         Dim daData As Boolean
@@ -544,6 +545,7 @@ Err1:
         ' whatever ErrorToString() returns.
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
         daData = True
@@ -566,12 +568,14 @@ Err1:
         strMakeNote = G_objService.SB_MyTrim(rsData.Fields("MakeNote").Value)
         dtMakingDate = G_objService.DB_MyDate(rsData.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rsData.Fields("MakingPersonNo").Value)
+        rsData.Close()
 
         Return daData
 ' A bad or missing column lands here after some fields may already have been overwritten.
 ' LoadFromDB then clears the whole object.
 Err0:
         strErrorMsg &= ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
         Return False
     End Function
 
