@@ -590,7 +590,11 @@ testerror:
         objBCOrder.BCOrderOverFlag = 1
         objBCOrder.BCOrderOverDate = Now()
         objBCOrder.BCOrderOverPersonNo = G_objService.LG_GetParaStr(101)
-        objBCOrder.SaveToDB()
+        If objBCOrder.SaveToDB() = False Then
+            strErrorMsg = objBCOrder.ErrorMessage
+            MakeBarCode = False
+            Exit Function
+        End If
 
         lMyNo = 0
         ' Numbering continues across all orders with the same business unit, cargo number and
@@ -599,7 +603,7 @@ testerror:
         strSQL = "Select MAX(DtlBarCode) AS MyDtlBarCode From WMSInItemDtl,BCOrder Where WMSInItemDtl.ConBillID=BCOrder.BCOrderID"
         strSQL = strSQL & " And BCOrder.BCOrderObjectNo='" & G_objService.SB_FormatSQLString(objBCOrder.BCOrderObjectNo) & "'"
         strSQL = strSQL & " And BCOrder.BCOrderCargoNo='" & G_objService.SB_FormatSQLString(objBCOrder.BCOrderCargoNo) & "'"
-        strSQL = strSQL & " And (BCOrder.BCOrderDate='" & VB.Format(objBCOrder.BCOrderDate, "yyyy-MM-dd") & "')"
+        strSQL = strSQL & " And (BCOrder.BCOrderDate>='" & VB.Format(objBCOrder.BCOrderDate, "yyyy-MM-dd") & "' And BCOrder.BCOrderDate<'" & VB.Format(objBCOrder.BCOrderDate.Date.AddDays(1), "yyyy-MM-dd") & "')"
         rsTemp = G_objService.DB_ExecSelectSQL(strSQL, False)
         If rsTemp.EOF = False Then
             strDtlBarCode = G_objService.SB_MyTrim(rsTemp.Fields("MyDtlBarCode").Value)
