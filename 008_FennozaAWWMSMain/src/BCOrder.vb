@@ -622,15 +622,19 @@ L0:
     objBCOrder.BCOrderOverFlag = 1
     objBCOrder.BCOrderOverDate = Now()
     objBCOrder.BCOrderOverPersonNo = G_objService.LG_GetParaStr(101)
-    objBCOrder.SaveToDB()
+    If Not objBCOrder.SaveToDB() Then
+      strErrorMsg = objBCOrder.ErrorMessage
+      Return False
+    End If
 
     lNewFlag = 0
-    ' Numbering continues across every order with the same object, cargo and order day, so orders
-    ' on that day do not reuse serials. MAX compares the barcodes as text.
+    ' Numbering continues across every order with the same barcode prefix, cargo and order day, so
+    ' orders on that day do not reuse serials. MAX compares the barcodes as text.
     strSQL = "Select MAX(DtlBarCode) AS MyDtlBarCode From WMSInItemDtl,BCOrder Where WMSInItemDtl.ConBillID=BCOrder.BCOrderID"
-    strSQL &= " And BCOrder.BCOrderObjectNo='" & G_objService.SB_FormatSQLString(objBCOrder.BCOrderObjectNo) & "'"
+    strSQL &= " And WMSInItemDtl.DtlBarCode Like '" & G_objService.SB_FormatSQLString(strBarCode) & "%'"
     strSQL &= " And BCOrder.BCOrderCargoNo='" & G_objService.SB_FormatSQLString(objBCOrder.BCOrderCargoNo) & "'"
-    strSQL &= " And (BCOrder.BCOrderDate='" & Format(objBCOrder.BCOrderDate, "yyyy-MM-dd") & "')"
+    strSQL &= " And (BCOrder.BCOrderDate>='" & Format(objBCOrder.BCOrderDate, "yyyy-MM-dd") & "'"
+    strSQL &= " And BCOrder.BCOrderDate<'" & Format(objBCOrder.BCOrderDate.Date.AddDays(1), "yyyy-MM-dd") & "')"
     Dim rsMyData As Recordset
     rsMyData = G_objService.DB_ExecSelectSQL(strSQL, False)
     If Not rsMyData.EOF Then
@@ -650,7 +654,10 @@ L0:
       objWMSInItemDtl.MakingDate = Now()
       ' A serial above 9999 is formatted with five digits, which makes the barcode 21 characters.
       objWMSInItemDtl.DtlBarCode = strBarCode & Format(lNewFlag + lp, "0000")
-      objWMSInItemDtl.SaveToDB()
+      If Not objWMSInItemDtl.SaveToDB() Then
+        strErrorMsg = "新增数据错误!"
+        Return False
+      End If
     Next
     Return True
   End Function
