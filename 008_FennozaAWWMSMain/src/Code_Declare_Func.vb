@@ -121,7 +121,7 @@ Module modWMSCheck
             Return False
         End If
 
-        Return UCase(Left(strPalletBarCode, strBarCodeHeader.Length)) = UCase(strBarCodeHeader) OrElse True
+        Return UCase(Left(strPalletBarCode, strBarCodeHeader.Length)) = UCase(strBarCodeHeader)
     End Function
 
 
