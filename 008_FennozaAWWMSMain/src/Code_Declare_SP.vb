@@ -15,11 +15,12 @@ Partial Module modMMS
 
         strSQL = "Select SUM(PreItemDtlQty) AS AllocateQty From MMSOutPreItemDtl Where OutPreItemID=" & lOutPreItemID
         objRs = G_objService.DB_ExecSelectSQL(strSQL, False)
+        MMSSubGetAllocateQty = 0
         If objRs.EOF = False Then
-            Return (G_objService.SB_MyVal(objRs.Fields("AllocateQty").Value))
+            MMSSubGetAllocateQty = G_objService.SB_MyVal(objRs.Fields("AllocateQty").Value)
         End If
 
-        Return (0)
+        objRs.Close()
     End Function
 
 #End Region
@@ -165,6 +166,7 @@ Module modDBProcedure
         End If
         Exit Function
 L1:
+        G_objService.Sys_WriteDebug("ExecProcedure", strSPName & " " & Err.Description)
         Exit Function
     End Function
 End Module
@@ -190,6 +192,7 @@ Module modScript
         If objRsTemp.EOF = False Then
             lSvcLinkID = G_objService.SB_MyVal(objRsTemp.Fields("FormListBtnID").Value)
         End If
+        objRsTemp.Close()
 
         If lSvcLinkID < 1 Then
             Return False
@@ -228,6 +231,7 @@ Module modScript
                         Next
                     End If
                     script.Running(G_objService, Arg, Args)
+                    Return True
                 Catch ex As Exception
                     G_objService.Sys_WriteDebug("SubExecScript", " ExecScript Error! --InnerIdx=" & lInnerIdx & "  " & ex.Message)
                 End Try
