@@ -639,13 +639,14 @@ L1:
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
         On Error GoTo L0
         LoadDataFromDB = False
-        Dim rsData As ADODB.Recordset
+        Dim rsData As ADODB.Recordset = Nothing
         rsData = G_objService.DB_ExecSelectSQL("Select * From ConMInOut Where ConMInOutID = " & lKey, False)
 
         ' No row for this key returns False without adding a message. LoadFromDB then clears the
         ' whole object.
         If rsData.EOF = True Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
 
@@ -686,9 +687,13 @@ L1:
         strMakingPersonNo = G_objService.SB_MyTrim(rsData.Fields("MakingPersonNo").Value)
         dtMakingDate = G_objService.DB_MyDate(rsData.Fields("MakingDate").Value)
         strContainerCode = G_objService.SB_MyTrim(rsData.Fields("ContainerCode").Value)
+        rsData.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then
+            rsData.Close()
+        End If
         LoadDataFromDB = False
         Exit Function
     End Function
