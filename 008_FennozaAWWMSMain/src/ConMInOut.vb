@@ -601,11 +601,11 @@ L1:
     ''' and the caller then clears the object.
     ''' </summary>
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
-        Dim ReturnData As ADODB.Recordset
+        Dim ReturnData As ADODB.Recordset = Nothing
 
         On Error GoTo L0
         ReturnData = G_objService.DB_ExecSelectSQL("Select * From ConMInOut Where ConMInOutID = " & lKey)
-        If ReturnData.EOF Then LoadDataFromDB = False : Exit Function
+        If ReturnData.EOF Then LoadDataFromDB = False : GoTo L2
         LoadDataFromDB = True
         lOrderBillID = G_objService.SB_MyVal(ReturnData.Fields("OrderBillID").Value)
         strConDRCode = G_objService.SB_MyTrim(ReturnData.Fields("ConDRCode").Value)
@@ -637,10 +637,12 @@ L1:
         strMakingPersonNo = G_objService.SB_MyTrim(ReturnData.Fields("MakingPersonNo").Value)
         dtMakingDate = G_objService.DB_MyDate(ReturnData.Fields("MakingDate").Value)
         strContainerCode = G_objService.SB_MyTrim(ReturnData.Fields("ContainerCode").Value)
-        Exit Function
+        GoTo L2
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+L2:
+        If ReturnData IsNot Nothing AndAlso ReturnData.State <> ObjectStateEnum.adStateClosed Then ReturnData.Close()
     End Function
     ''' <summary>
     ''' Builds the Update for the row named by the held ID. Numbers go in unquoted, and text goes
