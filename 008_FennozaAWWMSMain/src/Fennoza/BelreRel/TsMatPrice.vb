@@ -626,8 +626,8 @@ L0:
 		strPriMaterialNo = ""
 		strPriCustomerNo = ""
 		strNote = ""
-		' ValidFlag and ConfirmFlag both start at 1, so a new quote saved without changing
-		' ConfirmFlag is stored with ConfirmFlag 1, and SubCheckDelete then refuses to delete it.
+		' ValidFlag starts at 1 and ConfirmFlag at 0, so a new quote saved without changing
+		' ConfirmFlag is stored as not yet approved.
 		lValidFlag = 1
 		dtValidFromDate = CDate("1900-01-01")
 		dtValidToDate = CDate("1900-01-01")
@@ -638,7 +638,7 @@ L0:
 		strMakingPersonNo = ""
 		dtLatestDate = CDate("1900-01-01")
 		strLatestPersonNo = ""
-		lConfirmFlag = 1
+		lConfirmFlag = 0
 		dtConfirmDate = CDate("1900-01-01")
 		strConfirmPersonNo = ""
 
