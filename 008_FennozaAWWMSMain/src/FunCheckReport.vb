@@ -95,7 +95,7 @@ Public Class FunCheckReport
 			SubSetCellValue(oSheet, lRow + lIdx + 1, 4, oData.Rows(lIdx)("InStkDate").ToString, 0)
 			SubSetCellValue(oSheet, lRow + lIdx + 1, 5, oData.Rows(lIdx)("InStkQty").ToString, 1)
 			' The first character of the cargo name is dropped.
-			SubSetCellValue(oSheet, lRow + lIdx + 1, 6, oData.Rows(lIdx)("InItemCargoName").ToString.Substring(1), 0)
+			SubSetCellValue(oSheet, lRow + lIdx + 1, 6, Mid(oData.Rows(lIdx)("InItemCargoName").ToString, 2), 0)
 
 			SubSetCellValue(oSheet, lRow + lIdx + 1, 7, oData.Rows(lIdx)("SOCode").ToString, 0)
 			SubSetCellValue(oSheet, lRow + lIdx + 1, 8, oData.Rows(lIdx)("OutCustomerCode").ToString, 0)
@@ -255,7 +255,7 @@ Public Class FunCheckReport
 			Dim hssPO As New NPOI.HSSF.UserModel.HSSFHyperlink(HyperlinkType.Document)
 			' The link targets the detail sheet named after this PO code, which the loop below
 			' creates.
-			hssPO.Address = "'" & oTmpData.Rows(lIdx)("POCode").ToString & "'!A1"
+			hssPO.Address = "'" & If(Me.G_objService.SB_MyTrim(oTmpData.Rows(lIdx)("POCode")).Length > 0, Me.G_objService.SB_MyTrim(oTmpData.Rows(lIdx)("POCode")), "NoPO") & "'!A1"
 			' Cells indexes the row's cell list, not a column. It matches column 1 only because
 			' SubInserRow creates cells from column 0 onward.
 			oSheet.GetRow(lRow + lIdx + 1).Cells(1).Hyperlink = hssPO
