@@ -291,6 +291,7 @@ Partial Public Class FunMakeFee
                 If Not objRec.EOF Then
                     lB2CCount = G_objService.SB_MyVal(objRec.Fields("B2CQty").Value)
                 End If
+                objRec.Close()
 
             Case SysConst.SvcTabShareTypeConstants.WMSOutPreMain
                 strSQL = "Select  * "
@@ -320,6 +321,7 @@ Partial Public Class FunMakeFee
                 If Not objRec.EOF Then
                     lB2CCount = G_objService.SB_MyVal(objRec.Fields("B2CQty").Value)
                 End If
+                objRec.Close()
 
             Case SysConst.SvcTabShareTypeConstants.WMSOutItem
                 strSQL = "Select  OutCustomerNo,WMSOutMain.WareHouseNo,OutMainCarType,OutItemQty,InItemWeight,InItemVolumn,InItemPCSPerPallet,InQtyPerPackage,OutMainFeeWT "
@@ -446,6 +448,7 @@ Partial Public Class FunMakeFee
                         lFEUCount = lFEUCount + 1
                         objRec.MoveNext()
                     Loop
+                    objRec.Close()
                     ' The last group is never closed inside the loop, so it is written out here.
                     If lTmpCount > 0 Then
                         strAllConTypeNo = strAllConTypeNo & strTmp & ","
@@ -929,7 +932,7 @@ Partial Public Class FunMakeFee
 
         rowTmp = oPara.NewRow
         rowTmp.Item("FieldName") = "CarType"
-        rowTmp.Item("FieldValue") = lFreeStockDays
+        rowTmp.Item("FieldValue") = lCarType
         oPara.Rows.Add(rowTmp)
 
         rowTmp = oPara.NewRow
