@@ -218,6 +218,7 @@ Partial Public Class FunMakeFee
                     strWMSInBuyAgentNo = G_objService.SB_MyTrim(rsTemp.Fields("BuyAgentNo").Value)
                     ' The header fields are all read before rsTemp is reused for this sum.
                     ' ISNULL makes a note with no items give 0.
+                    rsTemp.Close()
                     rsTemp = G_objService.DB_ExecSelectSQL("Select ISNULL(SUM(InItemBrokenQty),0) As InItemBrokenQty From WMSInItem Where InMainID=" & lKey, False)
                     If Not rsTemp.EOF Then
                         cItemBrokenQtyCount = G_objService.SB_MyVal(rsTemp.Fields("InItemBrokenQty").Value)
@@ -254,6 +255,7 @@ Partial Public Class FunMakeFee
                 If Not rsTemp.EOF Then
                     lB2CCount = G_objService.SB_MyVal(rsTemp.Fields("B2CQty").Value)
                 End If
+                rsTemp.Close()
             Case SvcTabShareTypeConstants.TruckingWMSSale
                 strSql = "Select CustomerToNo,FeeObjectToNo From  WMSOPOutSale Where OutSaleID = " & lKey
                 rsTemp = G_objService.DB_ExecSelectSQL(strSql, False)
@@ -286,12 +288,13 @@ Partial Public Class FunMakeFee
                 End If
                 rsTemp.Close()
                 '19-7-10以前的单量
-                '暂估收入时，在WMSOutMain中处理。由于传lKey实际为OutMainID，需要找到OutPreMainID，然后根据OutPreMainID查找到BookingID
-                strSql = "Select Count(*) AS B2CQty From B2CExpress,WMSOutPreMain Where B2CExpress.OutPreMainID=WMSOutPreMain.OutPreMainID And WMSOutPreMain.OutMainID=" & lKey
+                '暂估收入时，在WMSOutMain中处理。此处lKey为OutPreMainID，直接根据OutPreMainID统计单量
+                strSql = "Select Count(*) AS B2CQty From B2CExpress,WMSOutPreMain Where B2CExpress.OutPreMainID=WMSOutPreMain.OutPreMainID And WMSOutPreMain.OutPreMainID=" & lKey
                 rsTemp = G_objService.DB_ExecSelectSQL(strSql, False)
                 If Not rsTemp.EOF Then
                     lB2CCount = G_objService.SB_MyVal(rsTemp.Fields("B2CQty").Value)
                 End If
+                rsTemp.Close()
             Case SvcTabShareTypeConstants.TruckingWMSOutPart
                 strSql = "Select  OutCustomerNo,WMSOutMain.WareHouseNo,OutMainCarType,OutItemQty,InItemWeight,InItemVolumn,InItemPCSPerPallet,InQtyPerPackage,OutMainFeeWT "
                 strSql = strSql & " From WMSOutItem,WMSOutMain,WMSInItem "
@@ -311,7 +314,7 @@ Partial Public Class FunMakeFee
                         If lQuantity Mod G_objService.SB_MyVal(rsTemp.Fields("InItemPCSPerPallet").Value) = 0 Then
                             cWMSPalletCount = lQuantity / G_objService.SB_MyVal(rsTemp.Fields("InItemPCSPerPallet").Value)
                         Else
-                            cWMSPalletCount = lQuantity / G_objService.SB_MyVal(rsTemp.Fields("InItemPCSPerPallet").Value) + 1
+                            cWMSPalletCount = Int(lQuantity / G_objService.SB_MyVal(rsTemp.Fields("InItemPCSPerPallet").Value)) + 1
                         End If
                     End If
                     If G_objService.SB_MyVal(rsTemp.Fields("InQtyPerPackage").Value) > 0 Then
@@ -876,7 +879,7 @@ Partial Public Class FunMakeFee
 
         oDataRow = oPara.NewRow()
         oDataRow.Item("FieldName") = "CarMatchType"
-        oDataRow.Item("FieldValue") = lCarType
+        oDataRow.Item("FieldValue") = lCarMatchType
         oPara.Rows.Add(oDataRow)
 
         oDataRow = oPara.NewRow()
