@@ -68,6 +68,7 @@ Public Class FunMakeFeeFM
 
         Dim lNo As Integer
         Dim oMakeFee As FunMakeFee
+        Try
         Do While Not rdoTmp.EOF
 
             lNo = G_objService.SB_MyVal(rdoTmp.Fields("OutItemID").Value)
@@ -112,6 +113,9 @@ Public Class FunMakeFeeFM
             rdoTmp.MoveNext()
 
         Loop
+        Finally
+            rdoTmp.Close()
+        End Try
 
         '//取最高价
         Dim dcTmp As Decimal = -1
