@@ -122,6 +122,7 @@ Public Class FunMakeFeeFM
 
             rs.MoveNext()
         End While
+        rs.Close()
 
         ' Only one OrderProcessID 3 entry survives, the one with the highest UnitPrice. With a
         ' strict > while scanning backwards, a tie keeps the highest index. Example: prices 5, 8,
@@ -216,6 +217,7 @@ Public Class FunMakeFeeFM
             bFind = True
 
         End If
+        rs.Close()
 
     End Sub
 
