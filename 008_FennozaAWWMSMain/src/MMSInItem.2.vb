@@ -383,7 +383,7 @@ ErrHandle:
                     End If
 
                 Case SysConst.SysObjStatusConstants.SysObjStatusChanged
-
+                    If Not DataCheckUpdate() Then Exit Function
                     strSqlCmd = GetUpdateSQL()
                     If G_objService.DB_ExecUpdateSQL(strSqlCmd, False) Then
                         lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusOld
@@ -739,22 +739,23 @@ ErrHandle:
             cInOutQty = 0
             cInOutPkgQty = 0
             ' Only out items whose OutMainID matches an MMSOutMain row are counted, because of the
-            ' join. The sums are grouped by package size, and only the first row returned supplies
-            ' both the quantity and the package size.
+            ' join. The sums are grouped by package size, and every row returned adds its quantity
+            ' and its package count.
             strCmd = "Select SUM(OutItemQty) AS RealOutQty,MMSOutItem.OutQtyPerPackage" _
                 & " From MMSOutItem,MMSOutMain Where MMSOutItem.OutMainID=MMSOutMain.OutMainID" _
                 & " And MMSOutItem.InItemID= " & lKeyID & " group by OutQtyPerPackage"
             rsCalcQty = G_objService.DB_ExecSelectSQL(strCmd, False)
             ' No outgoing rows means EOF here, so the shipped quantity and package count stay 0.
-            If Not rsCalcQty.EOF Then
-                cInOutQty = G_objService.SB_MyVal(rsCalcQty.Fields("RealOutQty").Value)
+            Do While Not rsCalcQty.EOF
+                cInOutQty = cInOutQty + G_objService.SB_MyVal(rsCalcQty.Fields("RealOutQty").Value)
                 lInQtyPerPackage = G_objService.SB_MyVal(rsCalcQty.Fields("OutQtyPerPackage").Value)
                 ' A package size of 0 is replaced with 1 before it is passed to SubCvtPcsToPkg.
                 If lInQtyPerPackage = 0 Then
                     lInQtyPerPackage = 1
                 End If
-                cInOutPkgQty = SubCvtPcsToPkg(G_objService, cInOutQty, lInQtyPerPackage, lKeyID) '得到已出包数(based入库信息)
-            End If
+                cInOutPkgQty = cInOutPkgQty + SubCvtPcsToPkg(G_objService, G_objService.SB_MyVal(rsCalcQty.Fields("RealOutQty").Value), lInQtyPerPackage, lKeyID) '得到已出包数(based入库信息)
+                rsCalcQty.MoveNext()
+            Loop
 
             '实际配货件数
             cInAllocateQty = 0
