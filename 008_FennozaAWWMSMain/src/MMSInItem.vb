@@ -390,6 +390,7 @@ Load_Err:
                     End If
 
                 Case CalvoBex.SysConst.SysObjStatusConstants.sysobjstatusconstants_CHANGED
+                    If DataCheckUpdate() = False Then Return False
                     strSQL = GetUpdateSQL()
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                         lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysobjstatusconstants_SELECTED
@@ -451,6 +452,7 @@ Save_Err:
 
         bOK = False
         If G_objService.DB_IsConnect Then
+            If DataCheckDelete(lKey) = False Then Return False
             Dim oMI As MMSInItem
             oMI = New MMSInItem
             oMI.SetService(G_objService)
@@ -764,16 +766,18 @@ Load_Err:
             rsTemp = G_objService.DB_ExecSelectSQL(strSQL, False)
             ' With no outbound lines there is no row, and both the shipped quantity and the
             ' package count stay 0.
-            If Not rsTemp.EOF Then
-                lRealOut = G_objService.SB_MyVal(rsTemp.Fields("RealOutQty").Value)
+            Do While Not rsTemp.EOF
+                Dim lGrpOut As Decimal = G_objService.SB_MyVal(rsTemp.Fields("RealOutQty").Value)
+                lRealOut = lRealOut + lGrpOut
                 ' This overwrites the package size of this object, not of the loaded line, and it
                 ' is not saved by this method.
                 lInQtyPerPackage = G_objService.SB_MyVal(rsTemp.Fields("OutQtyPerPackage").Value)
                 ' A missing or zero package size is treated as 1 before the pieces are converted
                 ' to packages.
                 If lInQtyPerPackage = 0 Then lInQtyPerPackage = 1
-                lPkgQty = SubCvtPcsToPkg(G_objService, lRealOut, lInQtyPerPackage, lKeyID)
-            End If
+                lPkgQty = lPkgQty + SubCvtPcsToPkg(G_objService, lGrpOut, lInQtyPerPackage, lKeyID)
+                rsTemp.MoveNext()
+            Loop
 
             Dim lRealAlloc As Decimal = 0
             strSQL = "Select SUM(PreItemDtlQty) AS AllocateQty From MMSOutPreItemDtl,MMSOutPreItem,MMSOutPreMain " _
