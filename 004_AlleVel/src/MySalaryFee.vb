@@ -424,6 +424,7 @@ L1:     '出错，不改变原有内容和键码
             ' A missing row returns False with no message. LoadFromDB then clears the object.
             If .EOF Then
                 LoadDataFromDB = False
+                .Close()
                 Exit Function
             End If
 
@@ -448,10 +449,14 @@ L1:     '出错，不改变原有内容和键码
                 ' handler below records the failure.
                 ArrayItem(i - 1).cFeeAmount = G_objService.SB_MyVal(.Fields("Fee" & CStr(i) & "Amount").Value)
             Next i
+            .Close()
         End With
         Exit Function
 
 L0:     '所有见不到的运行时错误
+        If Not rs Is Nothing Then
+            If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
+        End If
         LoadDataFromDB = False
         strErrorMsg = strErrorMsg & ErrorToString()
         Exit Function
