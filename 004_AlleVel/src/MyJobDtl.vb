@@ -444,6 +444,7 @@ ErrorHandler:
 		' object.
 		If rsTemp.EOF Then
       LoadDataFromDB = False
+      rsTemp.Close()
       Exit Function
     Else
       bResult = True
@@ -461,12 +462,14 @@ ErrorHandler:
     lDtlOverFlag = G_objService.SB_MyVal(rsTemp.Fields("DtlOverFlag").Value)  'Integer 
     dtDtlOverDate = G_objService.DB_MyDate(rsTemp.Fields("DtlOverDate").Value)  'Date 
     strDtlOverPersonNo = G_objService.SB_MyTrim(rsTemp.Fields("DtlOverPersonNo").Value)  'String 
+    rsTemp.Close()
     
 		LoadDataFromDB = bResult
 		Exit Function
 		
 ErrorHandler:
     strErrorMsg = strErrorMsg & ErrorToString()
+    If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
     LoadDataFromDB = False
 		
  	End Function
