@@ -517,6 +517,7 @@ ErrHandle:
         ' clears the object.
         If objRS.EOF Then 'Is it an empty RecordSet
             LoadDataFromDB = False
+            objRS.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -546,9 +547,11 @@ ErrHandle:
         strMakingPersonNo = G_objService.SB_MyTrim(objRS.Fields("MakingPersonNo").Value) '制单人编号
         dtSignDate = G_objService.DB_MyDate(objRS.Fields("SignDate").Value) '签约日期
         lContractStatus = G_objService.SB_MyVal(objRS.Fields("ContractStatus").Value) '合同状态
+        objRS.Close()
         Exit Function
 ErrHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRS Is Nothing AndAlso objRS.State = ADODB.ObjectStateEnum.adStateOpen Then objRS.Close()
         LoadDataFromDB = False
     End Function
 
