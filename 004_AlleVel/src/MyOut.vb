@@ -488,6 +488,7 @@ L1:
       ' object.
       If .EOF Then
         LoadDataFromDB = False
+        .Close()
         Exit Function
       End If
       LoadDataFromDB = True
@@ -510,12 +511,14 @@ L1:
       cOutCount = G_objService.SB_MyVal(.Fields("OutCount").Value)
       lOutCountType = G_objService.SB_MyVal(.Fields("OutCountType").Value)
       cShowType = G_objService.SB_MyVal(.Fields("ShowType").Value)
+      .Close()
     End With
 
     Exit Function
 
 L0:
     strErrorMsg = strErrorMsg & ErrorToString()
+    If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
     LoadDataFromDB = False
     Exit Function
 
