@@ -498,6 +498,7 @@ DeleteDBerr:
         ' them.
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         End If
 
@@ -523,11 +524,13 @@ DeleteDBerr:
             ' that size.
             vFileData = rsTemp.Fields("FileData").GetChunk(10000000)
         End If
+        rsTemp.Close()
         
 
         Exit Function
 LoadDataerr:
         strErrorMsg += ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
         SysLogTrace("LoadDataFromDB: " + strErrorMsg)
         LoadDataFromDB = False
     End Function
@@ -673,6 +676,7 @@ LoadDataerr:
                 rsTemp.Fields("FileData").AppendChunk(vFileData)
                 rsTemp.Update()
             End If
+            rsTemp.Close()
         End If
     End Sub
 
