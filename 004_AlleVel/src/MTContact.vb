@@ -611,7 +611,7 @@ L1:
 
     ''' <summary>
     ''' An empty strKey falls back to the current ContactNo. A key other than the loaded one still
-    ''' deletes that row and then clears this object.
+    ''' deletes that row but leaves this object as it is.
     ''' </summary>
     Public Function Delete(Optional ByVal strKey As String = "") As Boolean
         Dim strSql As String
@@ -632,7 +632,7 @@ L1:
             ' Success means only that the statement ran. Whether a row matched is not checked
             ' here.
             If G_objService.DB_ExecUpdateSQL(strSql, False) Then
-                lObjStatus = SysObjStatusConstants.csNotLoad
+                If strKey = strContactNo Then lObjStatus = SysObjStatusConstants.csNotLoad
                 blnRet = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -643,9 +643,10 @@ L1:
             strErrorMsg = "没有数据库联结!"
             GoTo L1
         End If
-        ' Reached only after a successful delete. Every field is reset and the state is csNotLoad,
-        ' so saving again inserts a fresh row under the cleared, empty number.
-        ClearData()
+        ' Reached only after a successful delete. When strKey named the held record, every field is
+        ' reset and the state is csNotLoad, so saving again inserts a fresh row under the cleared,
+        ' empty number.
+        If strKey = strContactNo Then ClearData()
         Delete = blnRet
         Exit Function
 L1:
