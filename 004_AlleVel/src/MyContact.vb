@@ -636,7 +636,7 @@ L1:
             ' The key is numeric, so it is concatenated without quotes.
             strSQL = "Delete From " & "MyContact" & " Where " & "MyContactID" & "= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = SysObjStatusConstants.syOSTNew
+                If lKey = lMyContactID Then lObjStatus = SysObjStatusConstants.syOSTNew
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -648,9 +648,8 @@ L1:
             strErrorMsg = "没有数据库联结!"
             GoTo L1
         End If
-        ' Runs after any successful delete, even when lKey named a different row than the one this
-        ' object holds, so the loaded fields are wiped either way.
-        ClearData()
+        ' Runs after a successful delete only when lKey named the row this object holds.
+        If lKey = lMyContactID Then ClearData()
         Exit Function
 L1:
         strErrorMsg &= ErrorToString()
