@@ -396,7 +396,7 @@ L1:
         Dim sSQL As String
 
         ' When no key is given, the current ID is used. A key that is passed in may name a
-        ' different row, but this object's data is still cleared after a successful delete.
+        ' different row; this object's data is then kept.
         If lKey < 0 Then lKey = lMyContractPayID
         If (lKey < 0) Then
             bTmp = False
@@ -408,9 +408,9 @@ L1:
         If G_objService.DB_IsConnect Then
             sSQL = "Delete From MyContractPay Where MyContractPayID= " & lKey
             If G_objService.DB_ExecUpdateSQL(sSQL, False) Then
-                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_NEW           '设置成清空状态
+                If lKey = lMyContractPayID Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_NEW           '设置成清空状态
                 '设置成已被删除状态
-                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_DELETED
+                If lKey = lMyContractPayID Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_DELETED
                 bTmp = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -421,10 +421,10 @@ L1:
             strErrorMsg = "没有数据库联结!"
             GoTo L1
         End If
-        ' ClearData runs after the state was set to OBJ_DELETED, so a successful delete leaves the
-        ' object OBJ_NEW with ID -1 and default fields. Calling SaveToDB afterwards would insert a
-        ' new row.
-        ClearData()                                         '清空数据
+        ' ClearData runs after the state was set to OBJ_DELETED, so a successful delete of the held
+        ' row leaves the object OBJ_NEW with ID -1 and default fields. Calling SaveToDB afterwards
+        ' would insert a new row.
+        If lKey = lMyContractPayID Then ClearData()                                         '清空数据
         Delete = bTmp
         Exit Function
 L1:
