@@ -329,10 +329,10 @@ L1:
 
         If G_objService.DB_IsConnect() Then
             ' The row is deleted by the given key even when it differs from this object's own ID.
-            ' This object is cleared afterwards either way.
+            ' This object is cleared afterwards only when the key is its own.
             strSQL = "Delete From MyExamItem Where ExamItemID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.NObj
+                If lKey = lExamItemID Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.NObj
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -343,7 +343,7 @@ L1:
             strErrorMsg = "没有数据库联结!"
             GoTo L1
         End If
-        ClearData()
+        If lKey = lExamItemID Then ClearData()
         Exit Function
 L1:
         strErrorMsg = strErrorMsg + ErrorToString()
