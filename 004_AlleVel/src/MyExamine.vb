@@ -347,11 +347,11 @@ L1:
 
 		bReturn = false
 		If G_objService.DB_IsConnect() Then
-			' An explicit key may name another row, but this object is still cleared below once
-			' the delete succeeds.
+			' An explicit key may name another row; this object is cleared below only when the
+			' delete of its own row succeeds.
 			strSQL = "Delete From MyExamine Where ExamineID= " & lKey
 			If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-				lObjStatus = SysConst.SysObjStatusConstants.objNew
+				If lKey = lExamineID Then lObjStatus = SysConst.SysObjStatusConstants.objNew
 				bReturn = true
 			Else
 				strErrorMsg = "删除数据错误!"
@@ -366,7 +366,7 @@ L1:
 
 		' Clearing resets ExamineID to -1 and the status to objNew, so a later SaveToDB inserts
 		' rather than updates the deleted row.
-		Call ClearData(false)
+		If lKey = lExamineID Then Call ClearData(false)
 		Delete = bReturn
 		Exit Function
 L1:
