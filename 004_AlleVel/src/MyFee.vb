@@ -780,8 +780,8 @@ L1:
 	End Function
 
 	''' <summary>
-	''' A key of -1 means the current ID. Whatever row is deleted, this object is then cleared to a
-	''' blank New record.
+	''' A key of -1 means the current ID. When its own row is deleted, this object is then cleared to
+	''' a blank New record.
 	''' </summary>
 	Public Function Delete(Optional ByVal lKey As Long = -1) As Boolean
 		On Error GoTo L1 '捕获出现的错误
@@ -800,7 +800,7 @@ L1:
 			'执行更新操作
 			If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
 				' Status New lets the object be saved again later as a new row.
-				lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_New
+				If lKey = lMyFeeID Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_New
 				Delete = True
 			Else
 				strErrorMsg = "删除数据错误!" '增加错误信息
@@ -814,7 +814,7 @@ L1:
 			GoTo L1
 		End If
 		'删除成功, 清除相关数据
-		Call ClearData()
+		If lKey = lMyFeeID Then Call ClearData()
 		Exit Function
 L1:
 		'增加错误信息
