@@ -464,7 +464,7 @@ ErrorHandler:
             strSQL = strSQL + "Delete From MyJobFile Where JobID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
                 '成功
-                lObjStatus = SysConst.SysObjStatusConstants.OSC_NEW
+                If lKey = Me.lJobID Then lObjStatus = SysConst.SysObjStatusConstants.OSC_NEW
                 bIsOK = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -478,7 +478,7 @@ ErrorHandler:
         End If
 
         '删除成功后的后续工作
-        ClearData()
+        If lKey = Me.lJobID Then ClearData()
 
         '返回删除结果
         Delete = bIsOK
