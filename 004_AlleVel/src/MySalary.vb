@@ -308,8 +308,8 @@ ErrorHandle:
         On Error GoTo ErrorHandle
 
         Dim strSQL As String
-        ' The key may name a row other than the loaded one. After success this object is still
-        ' cleared to a new, empty state.
+        ' The key may name a row other than the loaded one. After success this object is cleared
+        ' to a new, empty state only when the key was its own.
         If lKey < 0 Then lKey = lSalaryID
         If lKey < 0 Then strErrorMsg = "请输入编号!" : Exit Function
         Delete = False
@@ -317,7 +317,7 @@ ErrorHandle:
         If G_objService.DB_IsConnect Then
             strSQL = "Delete From MySalary Where SalaryID= " & CStr(lKey)
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = SysObjStatusNewEmpty
+                If lKey = lSalaryID Then lObjStatus = SysObjStatusNewEmpty
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -330,7 +330,7 @@ ErrorHandle:
         End If
         ' This resets the ID to -1 and the status to NewEmpty, so a later SaveToDB inserts instead
         ' of updating a deleted row.
-        Call ClearData()
+        If lKey = lSalaryID Then Call ClearData()
         Exit Function
 
 ErrorHandle:
