@@ -390,7 +390,7 @@ L1:
             ' The key is joined into the SQL as a number.
             strSQL = "Delete From MySalaryFee Where SalaryFeeID= " & CStr(lKey)
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = SysConst.SysObjStatusConstants.ssEditing
+                If lKey = lSalaryFeeID Then lObjStatus = SysConst.SysObjStatusConstants.ssEditing
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -402,9 +402,9 @@ L1:
             GoTo L1
         End If
 
-        ' This runs whichever key was deleted, so deleting another record by key still clears this
-        ' object and resets it to ssEditing with key -1.
-        Call ClearData()
+        ' This runs only when the key deleted was this object's own: it is cleared and reset to
+        ' ssEditing with key -1.
+        If lKey = lSalaryFeeID Then Call ClearData()
 
         Exit Function
 
