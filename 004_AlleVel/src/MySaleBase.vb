@@ -785,7 +785,7 @@ L1:
             ' Deletes by key alone; the current status and field values play no part.
             strSQL = "Delete From MySaleBase Where SaleBaseID= " & CStr(lKey)
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = SysObjStatusConstants.sysObjNew
+                If lKey = lSaleBaseID Then lObjStatus = SysObjStatusConstants.sysObjNew
                 bSuccess = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -798,10 +798,9 @@ L1:
             GoTo L1
         End If
 
-        ' This runs after every successful delete, even when lKey named a different row than the
-        ' one held here, so this object's fields are wiped in both cases. On failure the fields
-        ' are kept.
-        Call ClearData(False)
+        ' This runs after a successful delete only when lKey named the row held here. On failure
+        ' the fields are kept.
+        If lKey = lSaleBaseID Then Call ClearData(False)
         Delete = bSuccess
         Exit Function
 L1:
