@@ -877,11 +877,11 @@ L1:
         End If
         bOK = False
         If G_objService.DB_IsConnect Then
-            ' The given key may differ from the loaded row. Either way, the object is cleared
-            ' below after a successful delete.
+            ' The given key may differ from the loaded row. The object is cleared below after a
+            ' successful delete only when the key is its own.
             strSQL = "Delete From MySaleDiary Where MySaleDiaryID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.objNoSaved
+                If lKey = lMySaleDiaryID Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.objNoSaved
                 bOK = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -894,7 +894,7 @@ L1:
         End If
         ' After a successful delete the object is emptied to ID -1 and objNoSaved. Saving it again
         ' would insert a row of ClearData defaults.
-        ClearData()
+        If lKey = lMySaleDiaryID Then ClearData()
         Return bOK
 L1:
         strErrorMsg = strErrorMsg & ErrorToString()
