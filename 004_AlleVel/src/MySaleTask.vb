@@ -663,7 +663,7 @@ L1:
 
 			If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
 				
-				lObjStatus = SysObjStatusConstants.SB_DELETED
+				If lKey = lMySaleTaskID Then lObjStatus = SysObjStatusConstants.SB_DELETED
 				bDeleted = True
 			Else
 				strErrorMsg = "删除数据错误!"
@@ -676,9 +676,9 @@ L1:
 			GoTo L1
 		End If
 		
-		' Resets this object's fields even when lKey named a different row. The DELETED status set
+		' Resets this object's fields only when lKey named its own row. The DELETED status set
 		' above is replaced by NEW here, and the ID becomes -1.
-		Call ClearData(False)
+		If lKey = lMySaleTaskID Then Call ClearData(False)
 		Delete = bDeleted
 		Exit Function
 L1: 
