@@ -510,7 +510,7 @@ ErrHandler:
                 strSQL = "Delete From DocFileManagment Where FileManagmentID= " & lKey
 
                 If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                    lObjStatus = SysObjStatusConstants.lObjStatusDefault
+                    If lKey = lFileManagmentID Then lObjStatus = SysObjStatusConstants.lObjStatusDefault
                     Delete = True
                 Else
                     strErrorMsg = "删除数据错误!"
@@ -523,9 +523,9 @@ ErrHandler:
             End If
         End If
 
-        ' This runs after any successful delete, so this object is emptied and reset to Default
-        ' even when lKey named a different row.
-        ClearData()
+        ' This runs after a successful delete of this object's own row: it is emptied and reset to
+        ' Default.
+        If lKey = lFileManagmentID Then ClearData()
         Exit Function
 
 ErrHandler:
