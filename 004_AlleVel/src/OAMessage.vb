@@ -394,7 +394,7 @@ L1:
             ' left as they are.
             strSQL = "Delete From MsgMessage Where MessageID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = SysConst.SysObjStatusConstants.Copy
+                If lKey = lMessageID Then lObjStatus = SysConst.SysObjStatusConstants.Copy
                 bReturn = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -406,9 +406,8 @@ L1:
             GoTo L1
         End If
 
-        ' Runs even when lKey named a different row from the loaded one, so the loaded fields are
-        ' dropped too.
-        ClearData()
+        ' Runs only when lKey named the loaded row; deleting another row keeps the loaded fields.
+        If lKey = lMessageID Then ClearData()
         Return bReturn
 
 L1:
