@@ -227,7 +227,7 @@ L1:
             ' Removes only this recipient row; the MsgMessage row is not touched.
             strSQL = "Delete From MsgToPerson Where ToPersonID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = SysConst.SysObjStatusConstants.Copy
+                If lKey = lToPersonID Then lObjStatus = SysConst.SysObjStatusConstants.Copy
                 bReturn = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -239,8 +239,8 @@ L1:
             GoTo L1
         End If
 
-        ' Clears the loaded fields even when lKey named another row.
-        ClearData()
+        ' Clears the loaded fields only when lKey named the loaded row.
+        If lKey = lToPersonID Then ClearData()
         Return bReturn
 
 L1:
