@@ -476,7 +476,7 @@ ErrHandle:
         Dim bRes As Boolean 'Was the operation successful
         On Error GoTo ErrHandle
         ' Any non-negative key is deleted, even one that differs from this object's ID. On success
-        ' this object is still cleared.
+        ' this object is cleared only when the key is its own.
         If lKey < 0 Then lKey = lMyContractID
         If lKey < 0 Then
             Delete = False
@@ -487,7 +487,7 @@ ErrHandle:
         If G_objService.DB_IsConnect Then
             strSQL = "Delete From MyContract Where MyContractID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.vbsSysNew
+                If lKey = lMyContractID Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.vbsSysNew
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -500,7 +500,7 @@ ErrHandle:
         End If
         ' After a delete the object is empty with ID -1 and status New, so a following save
         ' inserts.
-        Call ClearData(False)
+        If lKey = lMyContractID Then Call ClearData(False)
         Exit Function
 ErrHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
