@@ -464,7 +464,7 @@ SaveDBerr:
             strSQL = "Delete From MyJobFile Where JobFileID= " & lKey
 
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = SysObjStatusConstants.SB_OBJ_INSERT
+                If lKey = Me.lJobFileID Then lObjStatus = SysObjStatusConstants.SB_OBJ_INSERT
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -477,8 +477,8 @@ SaveDBerr:
             SysLogTrace("Delete: " + strErrorMsg)
             GoTo DeleteDBerr
         End If
-        ' Clears this object even when lKey named a different record than the one it holds.
-        ClearData()
+        ' Clears this object only when lKey named the record it holds.
+        If lKey = Me.lJobFileID Then ClearData()
         Exit Function
 DeleteDBerr:
         strErrorMsg += ErrorToString()
