@@ -436,8 +436,8 @@ L1:
   End Function
 
   ''' <summary>
-  ''' Without a key this uses OutID. After success this object is cleared even when the deleted row
-  ''' was a different one.
+  ''' Without a key this uses OutID. After success this object is cleared when the deleted row was
+  ''' its own.
   ''' </summary>
   Public Function Delete(Optional ByVal lKey As Integer = -1) As Boolean
 
@@ -454,7 +454,7 @@ L1:
       Dim strSQL As String
       strSQL = "Delete From MyOut Where OutID= " & lKey
       If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjIsNew
+        If lKey = lOutID Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjIsNew
         Delete = True
       Else
         strErrorMsg = "删除数据错误!"
@@ -466,7 +466,7 @@ L1:
       GoTo L1
     End If
 
-    ClearData()
+    If lKey = lOutID Then ClearData()
     Exit Function
 
 L1:
