@@ -540,9 +540,9 @@ L1:
         End If
 
         ' Shortcut for when this object already holds the unchanged source record: there is no
-        ' reload, and lMyContactID keeps the source ID until the insert in SaveToDB replaces it
-        ' with the new key.
+        ' reload, and lMyContactID is cleared as in the other branch.
         If lKey = lMyContactID And lObjStatus = SysObjStatusConstants.syOSTNoChange Then
+            lMyContactID = -1
             lObjStatus = SysObjStatusConstants.syOSTNew
             CopyFromDB = True
         Else
