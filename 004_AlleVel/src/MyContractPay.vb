@@ -319,6 +319,7 @@ L1:
             Exit Function
         '装入相同的记录
         ElseIf lKey = lMyContractPayID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_PERSIST Then
+            lMyContractPayID = -1                           '清除主键值
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_NEW                    '设置成新建状态
             CopyFromDB = True
             Exit Function
