@@ -247,7 +247,8 @@ L1:
         ' dropped.
         If lKey = lExamItemID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Obj Then
             ' NObj makes the next SaveToDB insert a new row and replace lExamItemID with the new
-            ' ID. The ID is left as it is in this branch.
+            ' ID. The ID is cleared as in the other branch.
+            lExamItemID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.NObj
             CopyFromDB = True
         Else
