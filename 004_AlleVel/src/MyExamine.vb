@@ -266,6 +266,7 @@ L1:
 		If lKey < 0 Then
 			CopyFromDB = false
 		ElseIf lKey = lExamineID And lObjStatus = SysConst.SysObjStatusConstants.objComplete Then
+			lExamineID = -1
 			lObjStatus = SysConst.SysObjStatusConstants.objNew
 			CopyFromDB = true
 		ElseIf LoadFromDB(lKey) Then
