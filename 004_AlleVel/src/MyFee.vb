@@ -701,10 +701,10 @@ L1:
 		If lKey < 0 Then
 			Exit Function
 		Else
-			' A record that is already loaded and unchanged is not read again. It is only switched
-			' to New, so the next SaveToDB inserts it as a new row, and SaveToDB then replaces
-			' lMyFeeID with the new ID.
+			' A record that is already loaded and unchanged is not read again. Its ID is dropped and
+			' it is switched to New, so the next SaveToDB inserts it as a new row.
 			If lKey = lMyFeeID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_Original Then
+				lMyFeeID = -1
 				lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_New
 				CopyFromDB = True
 			Else
