@@ -351,11 +351,12 @@ ErrorHandler:
             CopyFromDB = False
             Exit Function
         Else
-            ' If the key is the one already loaded, only the status flips to NEW. JobID and
-            ' JobCode stay as they are, so the next SaveToDB inserts a new row under the same
+            ' If the key is the one already loaded, JobID is reset and the status flips to NEW.
+            ' JobCode stays as it is, so the next SaveToDB inserts a new row under the same
             ' JobCode unless the caller clears JobCode first.
             If (lKey = Me.lJobID) And (Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OSC_EXIST) Then
                 '已经是显示此主键数据
+                Me.lJobID = -1
                 Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OSC_NEW
                 CopyFromDB = True
                 Exit Function
