@@ -296,6 +296,7 @@ L1:     '读新条目出错，清除内容
         Else
             '不是新条目，并且条目无改变直接返回
             If lKey = lSalaryFeeID And lObjStatus = SysConst.SysObjStatusConstants.ssLoaded Then
+                lSalaryFeeID = -1
                 lObjStatus = SysConst.SysObjStatusConstants.ssEditing
                 Return True
             End If
