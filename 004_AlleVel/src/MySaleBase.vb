@@ -688,10 +688,10 @@ L1:
             CopyFromDB = False
         Else
             ' When the requested key is the row already held and unchanged, nothing is reread. The
-            ' object only turns New, keeping its field values and its old lSaleBaseID, and
-            ' SaveToDB later replaces that key with the inserted row's key. A Changed object with
-            ' the same key is reloaded instead, which drops its unsaved edits.
+            ' object turns New, keeping its field values, and lSaleBaseID is reset to -1. A Changed
+            ' object with the same key is reloaded instead, which drops its unsaved edits.
             If lKey = lSaleBaseID And lObjStatus = SysObjStatusConstants.sysObjExist Then
+                lSaleBaseID = -1
                 lObjStatus = SysObjStatusConstants.sysObjNew
                 CopyFromDB = True
             Else
