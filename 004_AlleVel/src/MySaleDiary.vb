@@ -788,11 +788,11 @@ L1:
         If lKey < 0 Then lKey = lMySaleDiaryID
         If lKey < 0 Then Return False
         ' Shortcut for a row that is already loaded and unedited. Its in-memory values are reused
-        ' without a database read, and only the status flips to objNoSaved. The ID is kept here,
-        ' but the next SaveToDB still inserts a new row and replaces lMySaleDiaryID with the new
-        ' key. An object in objChangeSaved skips this branch and reloads, which discards its
-        ' edits.
+        ' without a database read; the ID is dropped and the status flips to objNoSaved, so the
+        ' next SaveToDB inserts a new row. An object in objChangeSaved skips this branch and
+        ' reloads, which discards its edits.
         If lKey = lMySaleDiaryID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.objOldSaved Then
+            lMySaleDiaryID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.objNoSaved
             Return True
         End If
