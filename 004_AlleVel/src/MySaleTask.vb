@@ -553,9 +553,11 @@ L1:
 			Exit Function
 		End If
 		
-		' If the same record is loaded and unchanged, it is only switched to NEW without reading
-		' again. A MODIFIED object with the same key is read again instead, which drops its edits.
+		' If the same record is loaded and unchanged, its ID is reset and it is switched to NEW
+		' without reading again. A MODIFIED object with the same key is read again instead, which
+		' drops its edits.
 		If (lKey = lMySaleTaskID) And (lObjStatus = SysObjStatusConstants.SB_READONLY) Then
+			lMySaleTaskID = - 1
 			lObjStatus = SysObjStatusConstants.SB_NEW
 			CopyFromDB = True
 			Exit Function
