@@ -402,10 +402,11 @@ ErrHandler:
         If lKey < 0 Then
             Exit Function
         Else
-            ' The record already matches this key and the database, so no reload is done. Only the
-            ' status drops to Default, which makes the next SaveToDB insert a new row from the
-            ' same fields.
+            ' The record already matches this key and the database, so no reload is done. The ID
+            ' is cleared and the status drops to Default, which makes the next SaveToDB insert a
+            ' new row from the same fields.
             If lKey = lFileManagmentID And lObjStatus = SysObjStatusConstants.lObjStatusSaved Then
+                lFileManagmentID = -1
                 lObjStatus = SysObjStatusConstants.lObjStatusDefault
                 CopyFromDB = True
                 Exit Function
