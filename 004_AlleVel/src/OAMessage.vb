@@ -301,10 +301,10 @@ L1:
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lMessageID
         If lKey < 0 Then Return False
-        ' If this row is already loaded and unchanged, the database is not read again; only the
-        ' status changes. lMessageID keeps the old key here, but an insert replaces it with the
-        ' new id anyway.
+        ' If this row is already loaded and unchanged, the database is not read again; the key is
+        ' cleared and the status changes, as in the other branch.
         If lKey = lMessageID And lObjStatus = SysConst.SysObjStatusConstants.Clean Then
+            lMessageID = -1
             lObjStatus = SysConst.SysObjStatusConstants.Copy
             Return True
         Else
