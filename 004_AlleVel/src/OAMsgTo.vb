@@ -147,9 +147,10 @@ L1:
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lToPersonID
         If lKey < 0 Then Return False
-        ' Already loaded and unchanged: only the status is switched, and the key is kept until the
-        ' insert replaces it.
+        ' Already loaded and unchanged: the key is cleared and the status is switched, without a
+        ' second read.
         If lKey = lToPersonID And lObjStatus = SysConst.SysObjStatusConstants.Clean Then
+            lToPersonID = -1
             lObjStatus = SysConst.SysObjStatusConstants.Copy
             Return True
         Else
