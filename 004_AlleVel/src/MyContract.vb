@@ -395,8 +395,9 @@ ErrHandle:
             ' under the same ID. A Modified object with the same ID is reloaded, and its unsaved
             ' edits are lost.
             If lKey = lMyContractID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.vbsSysInit Then
-                ' The ID is kept here, but SaveToDB replaces it with the inserted row's ID, so a
-                ' copy is written and the source row is left as it was.
+                ' The ID is cleared as in the other branch, so a copy is written and the source
+                ' row is left as it was.
+                lMyContractID = -1
                 lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.vbsSysNew
                 CopyFromDB = True
             Else
