@@ -364,9 +364,10 @@ LoadDBerr:
             Exit Function
         End If
 
-        ' Already holding this key unchanged, so the fields are kept without a second read and
-        ' only the status becomes INSERT. The old ID is replaced when SaveToDB inserts.
+        ' Already holding this key unchanged, so the fields are kept without a second read, the
+        ' ID is cleared and the status becomes INSERT.
         If lKey = Me.lJobFileID And Me.lObjStatus = SysObjStatusConstants.SB_OBJ_CHECK Then
+            Me.lJobFileID = -1
             lObjStatus = SysObjStatusConstants.SB_OBJ_INSERT
             CopyFromDB = True
         Else
