@@ -365,9 +365,10 @@ L1:
       Exit Function
     End If
 
-    ' The same row is already loaded and unedited, so it is not read again. OutID keeps the source
-    ' key until SaveToDB replaces it with the inserted key.
+    ' The same row is already loaded and unedited, so it is not read again. OutID is cleared as
+    ' in the other branch.
     If lKey = lOutID And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjLoaded) Then
+      lOutID = -1
       lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjIsNew
       CopyFromDB = True
       Exit Function
