@@ -281,6 +281,7 @@ L1:
             '键值等于当前在载入数据时，不重载
             If lKey = lMyCheckMainID And lObjStatus = SysObjStatusConstants.FLAG_SAVE Then
                 ' The same sheet already held unmodified is not read again.
+                lMyCheckMainID = -1
                 lObjStatus = SysObjStatusConstants.FLAG_NEW
                 Return True
             Else
