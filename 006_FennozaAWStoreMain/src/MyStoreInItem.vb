@@ -270,6 +270,7 @@ L1:
 		' This line is already loaded and saved, so no reload is needed. Setting Original makes
 		' the next SaveToDB insert a new row.
 		If lkey = lMyInItemID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SaveSucc Then
+			lMyInItemID = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Original
 			CopyFromDB = True
 			Exit Function
