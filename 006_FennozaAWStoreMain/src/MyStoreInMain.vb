@@ -420,11 +420,12 @@ lErrorHandle:
         If lKey < 0 Then
             Return False
         Else
-            ' An unchanged loaded record is reused without rereading it. Its ID stays the
-            ' source ID until SaveToDB inserts and replaces it. A record with unsaved edits is
+            ' An unchanged loaded record is reused without rereading it. Its ID is cleared so
+            ' that SaveToDB inserts it as a new receipt. A record with unsaved edits is
             ' in the Saving state, does not match here, and is reloaded, so those edits are
             ' lost.
             If lKey = lMyInMainID And lObjStatus = SysConst.SysObjStatusConstants.Saved Then
+                lMyInMainID = -1
                 lObjStatus = SysConst.SysObjStatusConstants.Created
                 Return True
             Else
