@@ -270,9 +270,9 @@ ErrorHandler:
         If lKey < 0 Then Exit Function
 
         ' The same key is already loaded and unchanged, so there is no reload and marking it New
-        ' is enough. The ID is kept, but the insert SQL has no MyInPreItemID column, so SaveToDB
-        ' replaces it with the new row's ID.
+        ' is enough once its key is dropped.
         If lKey = lMyInPreItemID And lObjStatus = SysObjStatusConstants.SysObjStatusNormal Then
+            lMyInPreItemID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
         Else
