@@ -342,14 +342,15 @@ L1:
     End Function
     ''' <summary>
     ''' Turns a stored record into an unsaved copy, so the next SaveToDB inserts a new row. If the
-    ''' key is already loaded, only the status flips to New. Otherwise the row is loaded and the ID
-    ''' set to -1. PreStoreCode is kept, so SetFlowNo will not give the copy a new code.
+    ''' key is already loaded, only the ID is set to -1 and the status flips to New. Otherwise the row
+    ''' is loaded and the ID set to -1. PreStoreCode is kept, so SetFlowNo will not give the copy a new code.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lMyInPreMainID
         If lKey < 0 Then Return False
 
         If lKey = lMyInPreMainID And lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusLoad Then
+            lMyInPreMainID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
             Return True
         Else
