@@ -243,9 +243,10 @@ Public Class MyStoreOutItem
         If lKey < 0 Then
             Exit Function
         End If
-        ' Already holding this row, so no reload is needed. Switching to Create is enough to make
-        ' the next save insert a copy.
+        ' Already holding this row, so no reload is needed. Dropping the key and switching to Create
+        ' is enough to make the next save insert a copy.
         If lKey = lMyOutItemID And lObjStatus = SysObjStatusConstants.objStatusOnLoad Then
+            lMyOutItemID = -1
             lObjStatus = SysObjStatusConstants.objStatusOnCreate
             CopyFromDB = True
             Exit Function
