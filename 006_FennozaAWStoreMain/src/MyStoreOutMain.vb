@@ -378,6 +378,7 @@ ErrorHandle:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lMyOutMainID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjNormal Then
+            lMyOutMainID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjInit
             Return True
         Else
