@@ -226,9 +226,10 @@ L1:
 			lKey = lMyOutPreItemID
 		End If
 		If lKey < 0 Then Exit Function
-		' When this key is already loaded and unchanged, it is only switched to insert, without
-		' reading the database again.
+		' When this key is already loaded and unchanged, its key is dropped and it is switched to
+		' insert, without reading the database again.
 		If lKey = lMyOutPreItemID And lObjStatus = SysObjStatusConstants.sysNormal Then
+			lMyOutPreItemID = -1
 			lObjStatus = SysObjStatusConstants.sysInsert
 			CopyFromDB = True
 		Else
