@@ -372,10 +372,10 @@ MyError:
         If lKey < 0 Then
             Exit Function
         End If
-        ' When this key is already loaded, no reload is needed. Switching to soCreate and clearing
-        ' the serial is enough, and the old ID does no harm because the insert in SaveToDB replaces
-        ' it with the new identity value.
+        ' When this key is already loaded, no reload is needed. Dropping the ID, switching to
+        ' soCreate and clearing the serial is enough.
         If lKey = lMyOutPreMainID And lObjStatus = SysConst.SysObjStatusConstants.soLoad Then
+            lMyOutPreMainID = -1
             lObjStatus = SysConst.SysObjStatusConstants.soCreate
             strPreStoreOutCode = ""
             Return True
