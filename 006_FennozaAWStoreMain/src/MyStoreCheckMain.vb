@@ -270,8 +270,8 @@ L1:
     '表单查询时使用
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         ' Loads a sheet as a template for a new one. The fields are kept, the state becomes
-        ' FLAG_NEW, and the next SaveToDB inserts. CheckMainCode is kept too, so the copy is not
-        ' given a new number unless the caller clears it.
+        ' FLAG_NEW, and the next SaveToDB inserts. CheckMainCode is cleared, so the copy is given
+        ' a new number.
         If lKey < 0 Then
             lKey = lMyCheckMainID
         End If
@@ -282,6 +282,7 @@ L1:
             If lKey = lMyCheckMainID And lObjStatus = SysObjStatusConstants.FLAG_SAVE Then
                 ' The same sheet already held unmodified is not read again.
                 lMyCheckMainID = -1
+                strCheckMainCode = ""
                 lObjStatus = SysObjStatusConstants.FLAG_NEW
                 Return True
             Else
@@ -290,6 +291,7 @@ L1:
                     ' -1 is never written on insert, because GetInsertSQL leaves the ID column
                     ' out.
                     lMyCheckMainID = -1
+                    strCheckMainCode = ""
                     lObjStatus = SysObjStatusConstants.FLAG_NEW
                     Return True
                 Else
@@ -572,8 +574,8 @@ L0:
     '补充代码开始    
 
     Private Sub SetFlowNo()
-        ' A code already present, whether set by the caller or kept by CopyFromDB, is never
-        ' replaced. The field is written directly, without ChangeObjStatus, because the state is
+        ' A code already present, set by the caller, is never replaced. The field is written
+        ' directly, without ChangeObjStatus, because the state is
         ' FLAG_NEW whenever this runs.
         If strCheckMainCode = "" Then
             Dim strFlowNo As String = G_objService.FL_GenerateFlowNo(1257, "")
