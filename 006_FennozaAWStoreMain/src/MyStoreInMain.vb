@@ -426,6 +426,7 @@ lErrorHandle:
             ' lost.
             If lKey = lMyInMainID And lObjStatus = SysConst.SysObjStatusConstants.Saved Then
                 lMyInMainID = -1
+                strStoreCode = ""
                 lObjStatus = SysConst.SysObjStatusConstants.Created
                 Return True
             Else
@@ -433,6 +434,7 @@ lErrorHandle:
                     ' The copy is detached from the source row so that SaveToDB inserts it as
                     ' a new receipt.
                     lMyInMainID = -1
+                    strStoreCode = ""
                     lObjStatus = SysConst.SysObjStatusConstants.Created
                     Return True
                 Else
@@ -764,8 +766,8 @@ lErrorHandle:
     Private Sub SetFlowNo()
         Dim strFlowNo As String
 
-        ' Only an empty StoreCode is numbered, so a copied receipt keeps the source's
-        ' StoreCode unless the caller clears it first. If the generator returns an empty
+        ' Only an empty StoreCode is numbered; CopyFromDB clears it, so a copied receipt gets
+        ' a new one. If the generator returns an empty
         ' string, the insert still goes ahead with an empty code.
         If strStoreCode = "" Then
             strFlowNo = G_objService.FL_GenerateFlowNo(1250, "")
