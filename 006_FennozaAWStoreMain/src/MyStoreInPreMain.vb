@@ -343,7 +343,7 @@ L1:
     ''' <summary>
     ''' Turns a stored record into an unsaved copy, so the next SaveToDB inserts a new row. If the
     ''' key is already loaded, only the ID is set to -1 and the status flips to New. Otherwise the row
-    ''' is loaded and the ID set to -1. PreStoreCode is kept, so SetFlowNo will not give the copy a new code.
+    ''' is loaded and the ID set to -1. PreStoreCode is cleared, so SetFlowNo gives the copy a new code.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lMyInPreMainID
@@ -351,11 +351,13 @@ L1:
 
         If lKey = lMyInPreMainID And lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusLoad Then
             lMyInPreMainID = -1
+            strPreStoreCode = ""
             lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
             Return True
         Else
             If LoadFromDB(lKey) Then
                 lMyInPreMainID = -1
+                strPreStoreCode = ""
                 lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
                 Return True
             Else
