@@ -367,8 +367,8 @@ ErrorHandle:
 
     ''' <summary>
     ''' Loads a record as a template for a new one. Status goes to Init, so the next SaveToDB
-    ''' inserts a new row and takes the new ID. The copied StoreOutCode is kept, so SetFlowNo does
-    ''' not assign a fresh code.
+    ''' inserts a new row and takes the new ID. The copied StoreOutCode is cleared, so SetFlowNo
+    ''' assigns a fresh code.
     ''' </summary>
     Function CopyFromDB(Optional ByVal lKey As Long = -1) As Boolean
         If lKey < 0 Then
@@ -379,11 +379,13 @@ ErrorHandle:
             Return False
         ElseIf lKey = lMyOutMainID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjNormal Then
             lMyOutMainID = -1
+            strStoreOutCode = ""
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjInit
             Return True
         Else
             If LoadFromDB(lKey) Then
                 lMyOutMainID = -1
+                strStoreOutCode = ""
                 lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjInit
                 Return True
             Else
@@ -693,8 +695,8 @@ ErrorHandle:
 	End Sub
 	
 	''' <summary>
-	''' A code is generated only when none is set, so a code set by the caller or copied by
-	''' CopyFromDB is kept. If the generator returns an empty string, the record is inserted with an
+	''' A code is generated only when none is set, so a code set by the caller is kept. If the
+	''' generator returns an empty string, the record is inserted with an
 	''' empty code.
 	''' </summary>
 	Private Sub SetFlowNo()
