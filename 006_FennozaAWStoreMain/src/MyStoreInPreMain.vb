@@ -468,6 +468,7 @@ L1:
 
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -496,11 +497,13 @@ L1:
         ' SB_MyVal's result is converted with CDec so the fee is held as Decimal.
         cVendorFee = CDec(G_objService.SB_MyVal(rsTmp.Fields("VendorFee").Value))
         strWareHouseNo = G_objService.SB_MyTrim(rsTmp.Fields("WareHouseNo").Value)
+        rsTmp.Close()
 
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If rsTmp IsNot Nothing AndAlso rsTmp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTmp.Close()
         Return False
     End Function
     ''' <summary>
