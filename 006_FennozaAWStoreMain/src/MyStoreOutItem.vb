@@ -421,6 +421,7 @@ Public Class MyStoreOutItem
         ' No matching row returns False without an error message.
         If objrec.EOF Then
             LoadDataFromDB = false
+            objrec.Close()
             Exit Function
         End If
 
@@ -435,10 +436,12 @@ Public Class MyStoreOutItem
         cMyOutUnitPrice = G_objService.SB_MyVal(objrec.Fields("MyOutUnitPrice").Value)
         cMyOutAmountPrice = G_objService.SB_MyVal(objrec.Fields("MyOutAmountPrice").Value)
         strMyOutNote = G_objService.SB_MyTrim(objrec.Fields("MyOutNote").Value)
+        objrec.Close()
 
         Exit Function
         L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objrec Is Nothing AndAlso objrec.State <> ObjectStateEnum.adStateClosed Then objrec.Close()
         LoadDataFromDB = False
         Exit Function
     End Function
