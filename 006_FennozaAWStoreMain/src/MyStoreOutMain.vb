@@ -508,6 +508,7 @@ ErrorHandle:
         With RecTemp
             If .EOF Then
                 LoadDataFromDB = False
+                .Close()
                 Exit Function
             Else
                 LoadDataFromDB = True
@@ -533,6 +534,7 @@ ErrorHandle:
             strBuyerNo = G_objService.SB_MyTrim(.Fields("BuyerNo").Value)
             cBuyerFee = G_objService.SB_MyVal(.Fields("BuyerFee").Value)
 			strWareHouseNo = G_objService.SB_MyTrim(.Fields("WareHouseNo").Value)
+            .Close()
 
         End With
 
@@ -540,6 +542,7 @@ ErrorHandle:
 
 ErrorHandle:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If RecTemp IsNot Nothing AndAlso RecTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then RecTemp.Close()
         Return False
 
     End Function
