@@ -345,6 +345,7 @@ L1:
 		rjh = G_objService.DB_ExecSelectSQL(strSQL, False)
 		If rjh.EOF Then
 			LoadDataFromDB = False
+			rjh.Close()
 			Exit Function
 		End If
 
@@ -359,10 +360,12 @@ L1:
 		cOutUnitPrice = G_objService.SB_MyVal((rjh.Fields("OutUnitPrice").Value))
 		cOutAmountPrice = G_objService.SB_MyVal((rjh.Fields("OutAmountPrice").Value))
 		strPreOutNote = G_objService.SB_MyTrim((rjh.Fields("PreOutNote").Value))
+		rjh.Close()
 
 		Exit Function
 L0:
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not rjh Is Nothing AndAlso rjh.State <> ObjectStateEnum.adStateClosed Then rjh.Close()
 		LoadDataFromDB = False
 	End Function
 
