@@ -387,6 +387,7 @@ L1:
         ' No matching row returns False with no message, and LoadFromDB then clears the object.
         If objRec.EOF Then
             LoadDataFromDB = False
+            objRec.Close()
             Exit Function
         End If
 
@@ -407,10 +408,12 @@ L1:
         strFatherNo = G_objService.SB_MyTrim(objRec.Fields("FatherNo").Value) ' varchar 22 父库位号
         lLocationType = CInt(G_objService.SB_MyVal(objRec.Fields("LocationType").Value)) ' int 4 库位类型
         strWareHouseNo = G_objService.SB_MyTrim(objRec.Fields("WareHouseNo").Value) ' varchar 22 仓库号
+        objRec.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRec Is Nothing AndAlso objRec.State <> ADODB.ObjectStateEnum.adStateClosed Then objRec.Close()
         Return False
     End Function
 
