@@ -579,6 +579,7 @@ L1:
 		'检查是否有记录
 		If objRs.EOF Then
 			LoadDataFromDB = False
+			objRs.Close()
 			Exit Function
 		End If
 		LoadDataFromDB = True
@@ -608,10 +609,12 @@ L1:
 		lKeepDay = G_objService.SB_MyVal(objRs.Fields("KeepDay").Value) '保质期[天]
 		lKeepTempliture = G_objService.SB_MyVal(objRs.Fields("KeepTempliture").Value) '保存温度
 		lMixPackageType = G_objService.SB_MyVal(objRs.Fields("MixPackageType").Value)
+		objRs.Close()
 		Exit Function
 
 L0:
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not objRs Is Nothing AndAlso objRs.State <> ADODB.ObjectStateEnum.adStateClosed Then objRs.Close()
 		Return False
 	End Function
 
