@@ -475,6 +475,7 @@ L0:
 		Else
 			QtyMaxRest = 0
 		End If
+		rjh.Close()
 	End Function
 	'03
 	'根据指定的货物编号和先进先出原则从相应的库存记录中出库，并生成相应的出库记录
@@ -520,6 +521,7 @@ L0:
 		rjh = G_objService.DB_ExecSelectSQL(strSQL, False)
 		If rjh.EOF Then
 			strErrorMsg = "库存中没有找到对应的货物!"
+			rjh.Close()
 			Exit Function
 		End If
 
@@ -575,6 +577,7 @@ L0:
 
 			rjh.MoveNext()
 		Next
+		rjh.Close()
 		Return lOutQty <= 0
 	End Function
 End Class
