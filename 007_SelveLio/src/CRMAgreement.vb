@@ -617,9 +617,11 @@ L1:
         bRe = (strKey.Length < 0)
         If bRe Then Return False
         ' When the same key is already loaded and unchanged, the record is only switched to ObjNew
-        ' without another database read. The field values in memory become the copy.
+        ' without another database read, and its number is cleared. The field values in memory
+        ' become the copy.
         bRe = ((strKey = strCRMAgreementNo) And (lObjStatus = SysConst.SysObjStatusConstants.ObjReadonly))
         If bRe Then
+            strCRMAgreementNo = ""
             lObjStatus = SysConst.SysObjStatusConstants.ObjNew
             Return True
         End If
