@@ -28,4 +28,40 @@ Public Class SelveLioTests
         Assert.True(oBaseLoad.LoadFromDB(oBase.CRMBaseNo), oBaseLoad.ErrorMessage)
         Assert.Equal("测试客户", oBaseLoad.CRMBaseNameC)
     End Sub
+
+    ' Issue 43: an agreement deleted without a key removes its own row, and a copy of it saves under a new number.
+    <Fact>
+    Public Sub AgreementDeleteWithoutKeyAndCopyOfLoaded()
+        Dim o = TestDB.Service()
+        Dim oAgr As New SelveLio.CRMAgreement
+        oAgr.SetService(o)
+        oAgr.CRMAgreementName = "测试协议"
+        Assert.True(oAgr.SaveToDB(), oAgr.ErrorMessage)
+        Dim strNo As String = oAgr.CRMAgreementNo
+        Dim oCopy As New SelveLio.CRMAgreement
+        oCopy.SetService(o)
+        Assert.True(oCopy.CopyFromDB(strNo), oCopy.ErrorMessage)
+        Assert.True(oCopy.SaveToDB(), oCopy.ErrorMessage)
+        Assert.NotEqual(strNo, oCopy.CRMAgreementNo)
+        Assert.True(oCopy.LoadFromDB(), oCopy.ErrorMessage)
+        Assert.True(oCopy.Delete(), oCopy.ErrorMessage)
+        Assert.Equal(0, o.DB_ExecSelectSQLTable("Select CRMAgreementNo From CRMAgreement Where CRMAgreementNo='" & oCopy.CRMAgreementNo & "'").Rows.Count)
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select CRMAgreementNo From CRMAgreement Where CRMAgreementNo='" & strNo & "'").Rows.Count)
+    End Sub
+
+    ' Issue 43: a copy of the customer the object already holds saves under a new number.
+    <Fact>
+    Public Sub CopyOfLoadedCustomerSavesUnderNewNumber()
+        Dim o = TestDB.Service()
+        Dim oBase As New SelveLio.CRMBase
+        oBase.SetService(o)
+        oBase.CRMBaseNameC = "复制客户"
+        Assert.True(oBase.SaveToDB(), oBase.ErrorMessage)
+        Dim strNo As String = oBase.CRMBaseNo
+        Assert.True(oBase.LoadFromDB(strNo), oBase.ErrorMessage)
+        Assert.True(oBase.CopyFromDB(strNo))
+        Assert.True(oBase.SaveToDB(), oBase.ErrorMessage)
+        Assert.NotEqual(strNo, oBase.CRMBaseNo)
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select CRMBaseNo From CRMBase Where CRMBaseNo='" & strNo & "'").Rows.Count)
+    End Sub
 End Class
