@@ -374,6 +374,7 @@ L1:
         '直接拷贝
         '条件:编号相同,当前对象状态为未修改,则只需改变状态即可.
         If lKey = lSalesAddressID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SOS_STATUS_NONE Then
+            lSalesAddressID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SOS_STATUS_INSERT
             Return True
         End If
