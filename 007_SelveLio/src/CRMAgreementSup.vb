@@ -230,9 +230,10 @@ NoData:
             Return False
         End If
 
-        ' If the object already holds that row unedited, nothing is reloaded and only the status
-        ' changes. The ID is kept here; SaveToDB replaces it with the inserted row's ID.
+        ' If the object already holds that row unedited, nothing is reloaded; the ID is reset and
+        ' the status changes, as below.
         If (lKey = lAgreementSupID And lObjStatus = SysObjStatusConstants.Original) Then
+            lAgreementSupID = -1
             lObjStatus = SysObjStatusConstants.Added
             Return True
         End If
