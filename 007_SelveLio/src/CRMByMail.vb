@@ -402,10 +402,10 @@ L1:   '错误的处理
 			CopyFromDB = False
 		Else
 			' The record is already loaded and unedited, so it is reused without a database read.
-			' lID keeps the old key, but the insert ignores lID and SaveToDB replaces it with the
-			' new ID.
+			' lID is reset to -1 as below, so the copy no longer points at the source row.
 			bRet = (lKey = lID) And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_STATUS_READY)
 			If bRet Then
+				lID = -1
 				lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_STATUS_NEW
 				CopyFromDB = True
 			Else
