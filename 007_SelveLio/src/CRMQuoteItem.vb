@@ -255,6 +255,7 @@ L1:
         ' row, so only the status flips to NEW and nothing is read again.
         If lKey = lCRMQuoteItemID And lObjStatus = SysObjStatusConstants.STATUS_COPY Then
 
+            lCRMQuoteItemID = -1
             lObjStatus = SysObjStatusConstants.STATUS_NEW
             Return True
 
