@@ -185,10 +185,11 @@ MyError:
         If lKey < 0 Then
             Return False
         Else
-            ' The record is already loaded and unchanged, so marking it Unready is enough for the
-            ' next SaveToDB to insert a copy. For example, with record 7 loaded, CopyFromDB then
-            ' SaveToDB leaves row 7 as is and the ID becomes the newly inserted key.
+            ' The record is already loaded and unchanged, so the ID is reset and it is marked
+            ' Unready for the next SaveToDB to insert a copy. For example, with record 7 loaded,
+            ' CopyFromDB then SaveToDB leaves row 7 as is and the ID becomes the newly inserted key.
             If lKey = lJurisAffiliatedID And lObjStatus = SysObjStatusConstants.Ready Then
+                lJurisAffiliatedID = -1
                 lObjStatus = SysObjStatusConstants.Unready
                 Return True
             Else
