@@ -339,11 +339,12 @@ ErrorPart:
         End If
         If (lKey < 0) Then Return False
 
-        ' Same key and already saved means memory already holds that row, so it only flips to
-        ' sysNEW without a reload. The next SaveToDB inserts a copy and replaces lOrderPicID with
-        ' the new ID. A sysCHANGED object with the same key is reloaded instead, which discards
-        ' its unsaved edits.
+        ' Same key and already saved means memory already holds that row, so it flips to sysNEW
+        ' with lOrderPicID -1 without a reload. The next SaveToDB inserts a copy and sets
+        ' lOrderPicID to the new ID. A sysCHANGED object with the same key is reloaded instead,
+        ' which discards its unsaved edits.
         If (lKey = lOrderPicID And lObjStatus = SysConst.SysObjStatusConstants.sysSAVED) Then
+            lOrderPicID = -1
             lObjStatus = SysConst.SysObjStatusConstants.sysNEW
             Return True
         Else
