@@ -476,10 +476,10 @@ L1:
             Return False
         End If
 
-        ' Reusing the quote already loaded and unchanged skips a second read. Only the status
-        ' flips to Appending, so the ID keeps its value here, unlike the loaded path below.
-        ' SaveToDB overwrites it once the insert runs.
+        ' Reusing the quote already loaded and unchanged skips a second read. The ID is reset and
+        ' the status flips to Appending, as in the loaded path below.
         If lKey = lQuotedPriceID And lObjStatus = SysObjStatusConstants.Origin Then
+            lQuotedPriceID = -1
             lObjStatus = SysObjStatusConstants.Appending
             Return True
         End If
