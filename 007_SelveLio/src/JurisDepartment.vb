@@ -182,9 +182,10 @@ MyError:
         If lKey < 0 Then
             Return False
         Else
-            ' The loaded, unchanged record is only marked Unready, so the next SaveToDB inserts a
-            ' copy and the old ID is replaced by the new key.
+            ' The loaded, unchanged record gets ID -1 and is marked Unready, so the next SaveToDB
+            ' inserts a copy and the ID becomes the new key.
             If lKey = lJurisDepartmentID And lObjStatus = SysObjStatusConstants.Ready Then
+                lJurisDepartmentID = -1
                 lObjStatus = SysObjStatusConstants.Unready
                 Return True
             Else
