@@ -228,6 +228,7 @@ L1:
 
         '判断是否可以不用访问数据库
         If lKey = lJurisSessionID And lObjStatus = SysConst.SysObjStatusConstants.ObjPersistence Then
+            lJurisSessionID = -1
             lObjStatus = SysConst.SysObjStatusConstants.ObjTransient
             CopyFromDB = True
             Exit Function
