@@ -468,6 +468,7 @@ ERRORPART:
         ' object.
         If (user.EOF) Then
             LoadDataFromDB = False
+            user.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -493,8 +494,10 @@ ERRORPART:
         strPicLocation = G_objService.SB_MyTrim(user.Fields("PicLocation").Value)
         strQuotedPriceCode = G_objService.SB_MyTrim(user.Fields("QuotedPriceCode").Value)
         strVisitcode = G_objService.SB_MyTrim(user.Fields("Visitcode").Value)
+        user.Close()
         Exit Function
 ERRORPART:
+        If Not user Is Nothing AndAlso user.State = ADODB.ObjectStateEnum.adStateOpen Then user.Close()
         strErrorMsg = strErrorMsg + ErrorToString()
         Return False
     End Function
