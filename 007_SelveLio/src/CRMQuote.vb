@@ -622,6 +622,7 @@ L1:
 
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
 
@@ -658,6 +659,7 @@ L1:
         strPortNo = G_objService.SB_MyTrim(rsData.Fields("PortNo").Value)
         strSiteNo = G_objService.SB_MyTrim(rsData.Fields("SiteNo").Value)
         strConsignee = G_objService.SB_MyTrim(rsData.Fields("Consignee").Value)
+        rsData.Close()
 
 
         Return LoadDataFromDB
