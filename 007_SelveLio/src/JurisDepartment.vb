@@ -294,6 +294,7 @@ MyError:
         ' An empty result gives False and leaves the message to the caller.
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         End If
 
@@ -306,10 +307,12 @@ MyError:
         strDepartmentNo = G_objService.SB_MyTrim(rsTemp.Fields("DepartmentNo").Value)
         dtMakingDate = G_objService.DB_MyDate(rsTemp.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rsTemp.Fields("MakingPersonNo").Value)
+        rsTemp.Close()
 
         Exit Function
 MyError:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
         Return False
     End Function
 
