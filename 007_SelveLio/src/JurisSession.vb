@@ -347,6 +347,7 @@ L1:
         ' object.
         If ADOR.EOF Then
             LoadDataFromDB = False
+            ADOR.Close()
             Exit Function
         End If
 
@@ -367,9 +368,11 @@ L1:
         dtMakingDate = G_objService.DB_MyDate(ADOR.Fields("MakingDate").Value)
         ' 制单人编号
         strMakingPersonNo = G_objService.SB_MyTrim(ADOR.Fields("MakingPersonNo").Value)
+        ADOR.Close()
 
         Exit Function
 L0:
+        If Not ADOR Is Nothing AndAlso ADOR.State = ADODB.ObjectStateEnum.adStateOpen Then ADOR.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
         Exit Function
