@@ -169,7 +169,7 @@ Module modWMSCheck
         ' Case-insensitive prefix compare. Left returns the whole code when it is shorter than the
         ' head.
         If UCase(Left(strPalletBarCode, strPBarCodeHead.Length)) <> UCase(strPBarCodeHead) Then
-            Return True
+            Return False
         End If
 
         Return True
