@@ -579,10 +579,9 @@ L0:
         strMakingPersonNo = ""
         dtLatestDate = "1900-01-01"
         strLatestPersonNo = ""
-        ' New and cleared objects start with ConfirmFlag 1, so a record inserted without
-        ' resetting it is stored as approved. Delete then refuses it and MakeConfirm rejects
-        ' it.
-        lConfirmFlag = 1
+        ' New and cleared objects start with ConfirmFlag 0, so a record inserted without
+        ' setting it is stored as not yet approved.
+        lConfirmFlag = 0
         dtConfirmDate = "1900-01-01"
         strConfirmPersonNo = ""
     End Sub
