@@ -420,6 +420,7 @@ Partial Public Class FunMakeFee
                         lFEUCount = lFEUCount + 1
                         rsTemp.MoveNext()
                     Loop
+                    rsTemp.Close()
                     If lTeuCount > 0 Then
                         strAllConTypeNo = strAllConTypeNo & strContType & ","
                         strAllConCount = strAllConCount & lTeuCount & ","
