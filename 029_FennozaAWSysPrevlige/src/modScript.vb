@@ -56,6 +56,7 @@ Module modScript
                             Next
                         End If
                         oScript.Running(G_objService, oAjaxPara, oAjaxArray)
+                        Return True
                     Catch ex As Exception
                         G_objService.Sys_WriteDebug("SubExecScript", " ExecScript Error! --InnerIdx=" & lInnerIdx & "  " & ex.Message)
                     End Try
