@@ -69,6 +69,7 @@ Module modScript
                         ' Errors from adding references or from running the script are caught
                         ' below and only logged.
                         clsSysScriptRuntime.Running(G_objService, objParas, objMyService)
+                        SubExecScript = True
                     Catch ex As Exception
                         G_objService.Sys_WriteDebug("SubExecScript", " ExecScript Error! --" & ex.Message)
                     End Try
