@@ -220,9 +220,10 @@ Module modDBProcedure
         End If
         Exit Function
 
-' Err is neither inspected nor logged, and nothing is rethrown.
+' The error is logged, and nothing is rethrown.
 Err_Handle:
         ExecProcedure = False
+        G_objService.Sys_WriteDebug("ExecProcedure", strSQL & " " & Err.Description)
 
     End Function
 
