@@ -181,8 +181,8 @@ Module modDBProcedure
         End If
 
         Exit Function
-' The error handler does no cleanup or logging. It falls straight through to End Function with the
-' result still False.
+' The error handler logs the error and falls through to End Function with the result still False.
 PROC_ERR:
+        G_objService.Sys_WriteDebug("ExecProcedure", strPrcName & " " & Err.Description)
     End Function
 End Module
