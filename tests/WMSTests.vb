@@ -91,4 +91,28 @@ Public Class WMSTests
         rs.MoveNext()
         Assert.Equal(250D, CDec(rs.Fields(0).Value))
     End Sub
+
+    ' 008 AWWMSMain: barcode orders of one cargo on one day (dated with the time of day, for two
+    ' objects) share the barcode prefix, so MakeBarCode continues one serial run: no barcode repeats.
+    <Fact>
+    Public Sub BarcodeOrdersOfOneCargoAndDayGetDistinctBarcodes()
+        Dim o = TestDB.Service()
+        Dim strCargo = "MAT-BC" & (DateTime.Now.Ticks Mod 1000000000L)
+        Dim lType = o.DB_GetInsertID("INSERT INTO BCMTCodeType (CodeValue) VALUES ('ABCDEFGHIJKLM')", False)
+        o.DB_ExecUpdateSQL("INSERT INTO BCMakeRule (MakeCargoNo,MakeType1No) VALUES ('" & strCargo & "','" & lType & "')", False)
+        Dim strIDs = "0"
+        For Each strObject In New String() {"CUST-A", "CUST-B", "CUST-A"}
+            Dim oOrder As New Fennoza.AWWMSMain.BCOrder
+            oOrder.SetService(o)
+            oOrder.BCOrderObjectNo = strObject
+            oOrder.BCOrderCargoNo = strCargo
+            oOrder.MakeCount = 2
+            Assert.True(oOrder.SaveToDB(), oOrder.ErrorMessage)
+            Assert.True(oOrder.MakeBarCode(oOrder.BCOrderID), oOrder.ErrorMessage)
+            strIDs &= "," & oOrder.BCOrderID
+        Next
+        Dim rs = o.DB_ExecSelectSQL("SELECT COUNT(*),COUNT(DISTINCT DtlBarCode) FROM WMSInItemDtl WHERE ConBillID IN (" & strIDs & ") AND DtlBarCode LIKE 'ABCDEFGHIJKLM%'", False)
+        Assert.Equal(6, CInt(rs.Fields(0).Value))
+        Assert.Equal(6, CInt(rs.Fields(1).Value))
+    End Sub
 End Class
