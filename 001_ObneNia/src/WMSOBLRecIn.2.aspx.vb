@@ -127,6 +127,8 @@ Public Class WMSOBLRecInNew
             ' order's ID.
             PageAfterSaveInit("", "WMSOBLRecIn.aspx?MainKey=" & oOBL.Obj_OrderBill.OrderBillID.ToString, 2)
             Return True
+        Else
+            m_strErrorMsg = "Save Data Error!" & oOBL.ErrorMessage
         End If
 
     End Function
