@@ -44,15 +44,18 @@ Partial Public Class WMSFeeVoucherRec
                 ShowFrObj()
             End If
         Else
-            ' On postback the voucher is not reloaded here; only the key is read back from
-            ' ViewState.
+            ' On postback the key is read back from ViewState and a stored voucher is loaded
+            ' again without being shown.
             lKey = G_GetFormIDKeyInt(Me.ViewState.Item("VS_IDKey"))
+            If lKey > 0 Then
+                oVoucher.LoadFromDB(lKey)
+            End If
         End If
 
         CtlTabExt1.FormPageIndex = 10504
         CtlTabExt1.TabPara(0) = lKey
-        ' On postback oVoucher has not been loaded at this point, so this reads the value held by
-        ' the freshly created object.
+        ' On postback of a stored voucher oVoucher has already been loaded above, so this reads
+        ' the stored value.
         CtlTabExt1.TabPara(1) = oVoucher.VoucherObjNo
 
         '设置按钮标题
