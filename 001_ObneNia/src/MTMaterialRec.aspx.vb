@@ -59,7 +59,9 @@ Partial Public Class MTMaterialRec
                 lOK = 1
             End If
         Else
-
+            If strKey.Length > 0 Then
+                oMTMaterial.LoadFromDB(strKey)
+            End If
         End If
         ' This runs on every request, postbacks included, so the barcode of an existing record
         ' can't be edited. ShowFrObj also locks it on first load whenever it holds a value.
@@ -77,9 +79,9 @@ Partial Public Class MTMaterialRec
         ctTolWtType.AttEvents = "onchange|DoOnChange()"
         m_lInputChkIdx = 50017
         CtlTabExt1.FormPageIndex = 3002
-        ' oMTMaterial is loaded only on a first request with a key. On postbacks and new records,
-        ' TabPara 1 to 3 get the values of an unloaded object. Page_Load also runs before the
-        ' click handler, so TabPara never reflects a save made in the same request.
+        ' oMTMaterial is loaded on every request with a key. For new records TabPara 1 to 3 get
+        ' the values of an unloaded object. Page_Load also runs before the click handler, so
+        ' TabPara never reflects a save made in the same request.
         CtlTabExt1.TabPara(0) = strKey
         CtlTabExt1.TabPara(1) = oMTMaterial.MaterialNo
         CtlTabExt1.TabPara(2) = oMTMaterial.CargoStyleNo
