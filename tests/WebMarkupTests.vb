@@ -34,4 +34,12 @@ Public Class WebMarkupTests
         Next
         Assert.Contains("SysLogin.aspx", m_oSite.Send("SysLogOut.htm"))   ' where logout (SysAction.aspx?OPType=1) lands
     End Sub
+
+    ' A location that holds no pallet is drawn with its code and no link (its empty PalletID makes no broken query).
+    <Fact>
+    Public Sub LocationWithoutPalletIsDrawn()
+        Dim strWH As String = "W" & Now.Ticks.ToString
+        TestDB.Service().DB_ExecUpdateSQL("Insert Into MTLocation (LocationNo,FatherNo,StandarCode,ValidFlag,LCStatus,LCTop,LCLeft,LCLen,LCWid) Values ('L" & strWH & "','" & strWH & "','SC-E1',1,0,10,20,30,40)", False)
+        Assert.Contains(">SC-E1</div>", m_oSite.Send("VisualLocation.aspx?FatherNo=" & strWH))
+    End Sub
 End Class
