@@ -50,4 +50,14 @@ Public Class WebEditGridNoticeTests
         Dim strTab As String = m_oSite.Send(Text.RegularExpressions.Regex.Match(strRecHtml, "<iframe src=""([^""]+)""").Groups(1).Value)
         Return Text.RegularExpressions.Regex.Match(strTab, "<Recordset.*?</Recordset>").Value
     End Function
+
+    ' WMSInPreItemRec stores a notice line whose goods number has no material row.
+    <Fact>
+    Public Sub NoticeLineWithUnknownGoodsIsStored()
+        m_oSite.Login("admin")
+        Dim lMain As Integer = TestDB.Service().DB_GetInsertID("Insert Into WMSInPreMain (InPreMainCode) Values ('NLU')")
+        Dim strNote As String = "N" & Now.Ticks.ToString, strPage As String = "../WMS/WMSInPreItemRec.aspx?MyID=" & lMain
+        m_oSite.PostBack(strPage, m_oSite.Send(strPage), "BtnSave", "mtInPreItemCargoNo%24ctlMain=NOSUCH%2F&nmInPreItemQty%24ctlMain=4&txtInPreItemNote%24ctlMain=" & strNote)
+        Assert.Equal(1, TestDB.Service().DB_ExecSelectSQLTable("Select InPreItemID From WMSInPreItem Where InPreItemNote='" & strNote & "'", False).Rows.Count)
+    End Sub
 End Class
