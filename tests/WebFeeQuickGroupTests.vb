@@ -26,4 +26,17 @@ Public Class WebFeeQuickGroupTests
         Assert.Contains("参数OrderBillID不能为空!", strHtml)
         Assert.Matches("<input[^>]*name=""BtnSave""[^>]*disabled", strHtml)
     End Sub
+
+    ' WMSInItemQuickGroup caps every grid row at what is left of the line: two rows of 20 on a line of 30 put 30 on pallets.
+    <Fact>
+    Public Sub InItemRowsCappedAtWhatIsLeft()
+        Dim o = TestDB.Service()
+        Dim lInMain As Integer = o.DB_GetInsertID("Insert Into WMSInMain (InMainCode) Values ('QG')")
+        Dim lItem As Integer = o.DB_GetInsertID("Insert Into WMSInItem (InMainID,InItemCargoNo,InItemQty,InQtyPerPackage) Values (" & lInMain & ",'QG1',30,10)")
+        m_oSite.Login("admin")
+        Dim strPage As String = "WMSInItemQuickGroup.aspx?InItemID=" & lItem
+        Dim strHtml As String = m_oSite.PostBack(strPage, m_oSite.Send(strPage), "", "GD_RowCount_CtlGridEdit1=2")    ' the grid shown with a second row
+        m_oSite.PostBack(strPage, strHtml, "BtnSave", "GD_RowCount_CtlGridEdit1=2&CtlGridEdit1%24Ctl_0_3%24ctlMain=20&CtlGridEdit1%24Ctl_0_5%24ctlMain=LA&CtlGridEdit1%24Ctl_1_3%24ctlMain=20&CtlGridEdit1%24Ctl_1_5%24ctlMain=LB")
+        Assert.Equal(30D, CDec(o.DB_ExecSelectSQLTable("Select SUM(PalletInCount) From WMSPalletDtl Where InItemID=" & lItem, False).Rows(0)(0)))
+    End Sub
 End Class
