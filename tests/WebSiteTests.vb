@@ -75,6 +75,21 @@ Public Class WebSiteTests
             Assert.DoesNotContain("</form>", Text.Encoding.ASCII.GetString(bFile))
         Next
     End Sub
+
+    ' The unlocked-jobs export still downloads when two profit centers share a name.
+    <Fact>
+    Public Sub UnlockedJobExportTakesProfitCentersOfOneName()
+        m_oSite.Login("admin")
+        Dim o = TestDB.Service()
+        Dim strTag As String = "U" & (Now.Ticks Mod 100000000).ToString
+        Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,MBLCloseFlag,DeleteFlag,MakingDate) Values ('" & strTag & "',0,0,'2026-03-05')")
+        For Each strCC As String In {"A", "B"}
+            o.DB_ExecUpdateSQL("Insert Into MTProfitCenter (ProfitCenterNo,ProfitCenterNameC) Values ('" & strCC & strTag & "','PC" & strTag & "')", False)
+            o.DB_ExecUpdateSQL("Insert Into SvcAccount (HBillID,Costcenter,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,InnerFeeType,AccountType,MakingDate) Values (" & lBill & ",'" & strCC & strTag & "',0,1,100,100,0,1,'2026-03-05')", False)
+        Next
+        Dim bFile() As Byte = m_oSite.SendBytes("UnlockedJobExl.aspx?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode='" & strTag & "'"))))
+        Assert.Equal(&HD0, CInt(bFile(0)))
+    End Sub
 End Class
 
 ' A browser's session on the running site (WEB_URL, the address run-web.sh prints, without the page): cookies kept,
