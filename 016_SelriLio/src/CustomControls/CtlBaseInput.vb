@@ -453,7 +453,7 @@ Namespace CustomControls
             If [Locked] = False Then
                 ' 2008.04.25 ADD
                 If Len(Me.AttEvents) > 0 Then
-                    Dim lNumEvent As Integer = Svc.SB_SeperateGetCount(Me.AttEvents, ",")
+                    Dim lNumEvent As Integer = Svc.SB_SeperateGetCount(Me.AttEvents, ";")
                     Dim strEventItem As String
                     For lEAIdx As Integer = 1 To lNumEvent
                         strEventItem = Svc.SB_SeperateGetItem(Me.AttEvents, lEAIdx, ";")
