@@ -190,9 +190,9 @@ Namespace CustomControls
                     CtlTemp.Width = Unit.Pixel(250)
                     Controls.Add(CtlTemp)
                     If oForm.Fields(lCnt).DataType = SysFieldTypeConstants.SysFieldTypeConst Then
-                        m_strScriptClear &= "document.all('CtlQuery1_" & CtlTemp.ID & "_ctlMain').value=-1;"
+                        m_strScriptClear &= "document.all('" & CtlTemp.ClientID & "_ctlMain').value=-1;"
                     Else
-                        m_strScriptClear &= "document.all('CtlQuery1_" & CtlTemp.ID & "_ctlMain').value='';"
+                        m_strScriptClear &= "document.all('" & CtlTemp.ClientID & "_ctlMain').value='';"
                     End If
                 Next
             End If
