@@ -199,6 +199,7 @@ Namespace CustomControls
             Exit Sub
 ErrHandle:
             Svc.Sys_WriteDebug("CtlQuery CreateQryCtl", ErrorToString())
+            Resume Next
         End Sub
 
         Private Function GetQrySQLString() As String
