@@ -34,4 +34,12 @@ Public Class WebControlTests
         Assert.Contains("2026-03-14", strHtml)                 ' CtlDate
         Assert.Contains("<Row id=""admin""><CL>admin</CL><CL>系统管理员</CL>", strHtml)   ' CtlListView: the rows of form list 1001
     End Sub
+
+    ' CtlListViewGrid: a caption without its [width/align] part still gets a column model, so jqGrid has as many models as names.
+    <Fact>
+    Public Sub ListViewGridModelsEveryCaptionColumn()
+        Dim strHtml As String = RenderOnPage(New CtlListViewGrid With {.ID = "lvGrid", .CaptionString = "Cargo,Qty[1500/1]"})
+        Assert.Contains("colNames:['Cargo',""Qty""]", strHtml)
+        Assert.Contains("colModel:[{name:'GCOL1',index:'GCOL1'}", strHtml)
+    End Sub
 End Class

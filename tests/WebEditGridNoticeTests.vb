@@ -60,4 +60,17 @@ Public Class WebEditGridNoticeTests
         m_oSite.PostBack(strPage, m_oSite.Send(strPage), "BtnSave", "mtInPreItemCargoNo%24ctlMain=NOSUCH%2F&nmInPreItemQty%24ctlMain=4&txtInPreItemNote%24ctlMain=" & strNote)
         Assert.Equal(1, TestDB.Service().DB_ExecSelectSQLTable("Select InPreItemID From WMSInPreItem Where InPreItemNote='" & strNote & "'", False).Rows.Count)
     End Sub
+
+    ' A price column whose grid definition gives a default with decimals still offers the blank item line, at that price.
+    <Fact>
+    Public Sub GridOffersItsLineWithAFractionalPriceDefault()
+        Dim o = TestDB.Service()
+        o.DB_ExecUpdateSQL("Update SysListDetail Set DefaultSet='2.5' Where FormListIndex=2401 And DBFieldIndex=92020108", False)
+        Try
+            m_oSite.Login("admin")
+            Assert.Contains("value=""2.5"" name=""CtlGridEdit1$Ctl_0_7$ctlMain""", m_oSite.Send("WMSInPreMainRecNew.aspx"))
+        Finally
+            o.DB_ExecUpdateSQL("Update SysListDetail Set DefaultSet='' Where FormListIndex=2401 And DBFieldIndex=92020108", False)
+        End Try
+    End Sub
 End Class
