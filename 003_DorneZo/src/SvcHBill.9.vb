@@ -92,9 +92,6 @@ Partial Public Class SvcHBill
                         ' second.
                         Dim dd = "Settlement" & G_objService.SB_MyTrim(dttMaster.Rows(0)("MasterCode")) & Format(Now, "yyyyMMddHHmmss") & ".xlsx"
                         objaccfile.strFile = strFileURL & dd
-                        ' The entry is added before the workbook is saved. If a later step throws,
-                        ' the returned list still names this file.
-                        objAccList.Add(objaccfile)
 
                         save = New FileStream(strFileURL & dd, FileMode.Create)
                         sheets.Cells(4, 1).Value = "TO:" & G_objService.SB_MyTrim(dttMaster.Rows(0)("ObjectNameE"))
@@ -285,6 +282,8 @@ Partial Public Class SvcHBill
                     End If
 
                     objPackage.SaveAs(save)
+                    ' The entry is added only once the workbook is saved.
+                    objAccList.Add(objaccfile)
 
                     save.Close()
                     strTemplate.Close()
