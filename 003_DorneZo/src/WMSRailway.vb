@@ -307,6 +307,9 @@ Public Class WMSRailway
                         ' TrkCargoItem.RailwayID feeds CumCarBillWeight in CheckTotal, so it must
                         ' be set before the save.
                         CheckTotal(objItem1.RailwayID)
+                    Else
+                        strErrorMsg = "生成错误,保存明细失败！"
+                        Return False
                     End If
                 Next
                 Return True
