@@ -102,4 +102,20 @@ Public Class WebPagesTests
         Assert.Contains("MainKey=", strLocation)
         Assert.Equal("O" & strCode, TestDB.Service().DB_ExecSelectSQLTable("Select VOverCode From FinVoucher Where VoucherCode='" & strCode & "'", False).Rows(0)(0))
     End Sub
+
+    ' FMSATDlDateRec's shipping stops at a house bill not yet released and leaves the master unshipped, so shipping
+    ' again once it is released ships it too.
+    <Fact>
+    Public Sub ShippingAgainAfterReleaseShipsTheRest()
+        Dim o = TestDB.Service()
+        Dim lOBL As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (AirSeaType,ImExType,IOType,DeleteFlag) Values (0,0,0,0)")
+        o.DB_ExecUpdateSQL("Insert Into SvcHBill (BLCode,OrderBillID,CustomRelFlag,IOType,DeleteFlag,ChFlag) Values ('SH1'," & lOBL & ",1,0,0,1)", False)
+        Dim lHBL As Integer = o.DB_GetInsertID("Insert Into SvcHBill (BLCode,OrderBillID,CustomRelFlag,IOType,DeleteFlag,ChFlag) Values ('SH2'," & lOBL & ",0,0,0,1)")
+        LoginAdmin()
+        Dim strPage As String = "FMSATDlDateRec.aspx?type=1&MainKey=" & lOBL
+        m_oSite.PostBack(strPage, m_oSite.Send(strPage), "BtnSave", "dtATDDate%24ctlMain=2026-12-01")
+        o.DB_ExecUpdateSQL("Update SvcHBill Set CustomRelFlag=1 Where HBillID=" & lHBL, False)
+        m_oSite.PostBack(strPage, m_oSite.Send(strPage), "BtnSave", "dtATDDate%24ctlMain=2026-12-01")
+        Assert.Equal(1, CInt(o.DB_ExecSelectSQLTable("Select IOType From SvcHBill Where HBillID=" & lHBL).Rows(0)(0)))
+    End Sub
 End Class
