@@ -90,6 +90,21 @@ Public Class WebSiteTests
         Dim bFile() As Byte = m_oSite.SendBytes("UnlockedJobExl.aspx?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode='" & strTag & "'"))))
         Assert.Equal(&HD0, CInt(bFile(0)))
     End Sub
+
+    ' A new house bill gets its job number also when the user's employee row has no department.
+    <Fact>
+    Public Sub HouseBillSavesForEmployeeWithoutDepartment()
+        m_oSite.Login("admin")
+        Dim strCode As String = "H" & Now.Ticks.ToString
+        Dim strDep As String = TestDB.Service().DB_ExecSelectSQLTable("Select DepartmentNo From MTEmployee Where EmployeeNo='admin'", False).Rows(0)(0).ToString
+        TestDB.Service().DB_ExecUpdateSQL("Update MTEmployee Set DepartmentNo=NULL Where EmployeeNo='admin'", False)
+        Try
+            m_oSite.PostBack("../CargoFMS/FMScustomHBL.aspx", m_oSite.Send("../CargoFMS/FMScustomHBL.aspx"), "BtnSave", "txtBLCode%24ctlMain=" & strCode)
+        Finally
+            TestDB.Service().DB_ExecUpdateSQL("Update MTEmployee Set DepartmentNo='" & strDep & "' Where EmployeeNo='admin'", False)
+        End Try
+        Assert.Equal(1, TestDB.Service().DB_ExecSelectSQLTable("Select HBillID From SvcHBill Where BLCode='" & strCode & "'", False).Rows.Count)
+    End Sub
 End Class
 
 ' A browser's session on the running site (WEB_URL, the address run-web.sh prints, without the page): cookies kept,
