@@ -14,7 +14,7 @@ Public Class WMSOpInBarCodeList
         'CODEGEN: 该方法调用是 ASP.NET Web 窗体设计器所必需的。
         '不要使用代码编辑器修改它。
         InitializeComponent()
-        m_bCheckLogin = False
+        m_bCheckLogin = True
     End Sub
 
 #End Region
