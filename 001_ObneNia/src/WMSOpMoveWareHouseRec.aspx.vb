@@ -73,6 +73,7 @@ Public Class WMSOpMoveWareHouseRec
                     End If
                 End If
             Else
+                m_strErrorMsg = "Save Data But Load Error!" + oWMSOPOutSale.ErrorMessage
             End If
         Else
             ViewState("VS_ObjStatus") = SysObjStatusConstants.NotSave
