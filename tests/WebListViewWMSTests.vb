@@ -41,4 +41,33 @@ Public Class WebListViewWMSTests
         Assert.Contains("<C8>40</C8>", oSite.PostBack("AnalysisWMS.aspx?WeekIndex=500", oSite.Send("AnalysisWMS.aspx?WeekIndex=500"), "", strFields))
         Assert.Contains("<C2>GB" & strTag & "</C2>", oSite.PostBack("AnalysisWMS.aspx?WeekIndex=502", oSite.Send("AnalysisWMS.aspx?WeekIndex=502"), "", strFields))
     End Sub
+
+    ' WMSOPStkFeeAllMake: the warehouse and period the user posts are the ones the button makes the fees for.
+    <Fact>
+    Public Sub StorageFeeForAllKeepsThePostedPeriod()
+        Dim oSite As New SiteSession
+        oSite.Login("admin")
+        Dim strHtml As String = oSite.PostBack("WMSOPStkFeeAllMake.aspx", oSite.Send("WMSOPStkFeeAllMake.aspx"), "BtnSave", "mtWarehouseNo%24ctlNo=WF1&dtFeeFromDate%24ctlMain=2025-03-01&dtFeeToDate%24ctlMain=2025-03-31")
+        Assert.Contains("value=""2025-03-01""", strHtml)
+        Assert.Contains("value=""2025-03-31""", strHtml)
+    End Sub
+
+    ' WMSPalletMoveRec: 4 of a detail's 10 pieces to an empty location: the location holds the new pallet, the new line weighs 4 pieces.
+    <Fact>
+    Public Sub PalletMoveMarksTargetAndWeighsMovedPieces()
+        Dim o = TestDB.Service()
+        Dim strTag As String = "M" & Now.Ticks.ToString
+        Dim lInMain = o.DB_GetInsertID("Insert Into WMSInMain (WareHouseNo,InCustomerNo) Values ('W" & strTag & "','C" & strTag & "')")
+        Dim lInItem = o.DB_GetInsertID("Insert Into WMSInItem (InMainID,InItemCargoNo,InItemQty,InQtyPerPackage,InItemWeight) Values (" & lInMain & ",'G" & strTag & "',10,1,2.5)")
+        o.DB_ExecUpdateSQL("Insert Into MTLocation (LocationNo,LCStatus,PalletID,MixCargoFlag,MixOrderFlag) Values ('T" & strTag & "',0,-1,1,1)")
+        Dim lPallet = o.DB_GetInsertID("Insert Into WMSPallet (LocationNo,InMainID,ClearFlag) Values ('F" & strTag & "'," & lInMain & ",1)")
+        Dim lDtl = o.DB_GetInsertID("Insert Into WMSPalletDtl (PalletID,InItemID,PalletInCount,OutPcsQty) Values (" & lPallet & "," & lInItem & ",10,0)")
+        Dim oSite As New SiteSession
+        oSite.Login("admin")
+        Dim strPage As String = "WMSPalletMoveRec.aspx?Type=0&PalletID=" & lPallet & "&PalletDtlID=" & lDtl
+        oSite.PostBack(strPage, oSite.Send(strPage), "BtnSave", "nmPalletPCS%24ctlMain=4&mtToLocationNo%24ctlNo=T" & strTag & "&mtToLocationNo%24ctlMain=T" & strTag)
+        Dim lNewPallet As Integer = CInt(o.DB_ExecSelectSQLTable("Select PalletID From WMSPallet Where LocationNo='T" & strTag & "'").Rows(0)(0))
+        Assert.Equal(lNewPallet, CInt(o.DB_ExecSelectSQLTable("Select PalletID From MTLocation Where LocationNo='T" & strTag & "'").Rows(0)(0)))
+        Assert.Equal(10D, CDec(o.DB_ExecSelectSQLTable("Select InItemTolWt From WMSInItem Where FromInItemID=" & lInItem).Rows(0)(0)))
+    End Sub
 End Class
