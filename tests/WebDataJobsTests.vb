@@ -50,4 +50,14 @@ Public Class WebDataJobsTests
             Assert.Equal(9D, CDec(o.DB_ExecSelectSQLTable("Select PalletInCount From WMSPalletDtl Where PalletDtlID=" & lDtl(i)).Rows(0)(0)))
         Next
     End Sub
+
+    ' A backslash in a master-data name comes back in the lookup's json as that backslash.
+    <Fact>
+    Public Sub LookupJsonKeepsABackslash()
+        Dim strNo As String = "BS" & Now.Ticks.ToString
+        TestDB.Service().DB_ExecUpdateSQL("Insert Into MTEmployee (EmployeeNo,EmployeeNameC,ValidFlag) Values ('" & strNo & "','A\B',1)", False)
+        m_oSite.Login("admin")
+        Dim oJson = Newtonsoft.Json.Linq.JObject.Parse(m_oSite.Send("../SysBase/SysData/GetDataMTReq.aspx?ParaMTType=4&ResType=json&rows=10&page=1&q=" & strNo))
+        Assert.Equal("A\B", CStr(oJson("rows")(0)("C2")))
+    End Sub
 End Class
