@@ -73,4 +73,14 @@ Public Class WebEditGridNoticeTests
             o.DB_ExecUpdateSQL("Update SysListDetail Set DefaultSet='' Where FormListIndex=2401 And DBFieldIndex=92020108", False)
         End Try
     End Sub
+
+    ' WMSOutPreMainRecNew stores the picking person the form holds.
+    <Fact>
+    Public Sub OutboundNoticeStoresPickingPerson()
+        Dim lOBL As Integer = TestDB.Service().DB_GetInsertID("Insert Into SvcOrderBill (DRCode) Values ('EGP')")
+        m_oSite.Login("admin")
+        Dim strPage As String = "WMSOutPreMainRecNew.aspx?OrderBillID=" & lOBL
+        m_oSite.PostBack(strPage, m_oSite.Send(strPage), "BtnSave", "mtPickingPerson%24ctlNo=admin&CtlGridEdit1_ctlXml=" & Uri.EscapeDataString("<root><row><c_0>-1</c_0><c_1>EGP1/Cargo</c_1><c_4>5</c_4></row></root>"))
+        Assert.Equal("admin", CStr(TestDB.Service().DB_ExecSelectSQLTable("Select PickingPerson From WMSOutPreMain Where OrderBillID=" & lOBL).Rows(0)(0)))
+    End Sub
 End Class
