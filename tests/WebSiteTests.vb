@@ -105,6 +105,16 @@ Public Class WebSiteTests
         End Try
         Assert.Equal(1, TestDB.Service().DB_ExecSelectSQLTable("Select HBillID From SvcHBill Where BLCode='" & strCode & "'", False).Rows.Count)
     End Sub
+
+    ' The warehouse barcode pages, which list stock or change pallets and locations, ask for a login first.
+    <Fact>
+    Public Sub WarehouseBarcodePagesAskForLogin()
+        For Each strPage As String In {"WMSOpInBarCodeList.aspx?InItemID=1", "WMSOpOutBarCodeList.aspx?OutPreItemID=1", "WMSOpOutBarCodeRec.aspx?OutPreItemID=1", "WMSOpPalletBarCode.aspx"}
+            Dim strLocation As String = ""
+            m_oSite.Send(strPage, Nothing, strLocation)
+            Assert.Contains("SysLogin.aspx", strLocation)
+        Next
+    End Sub
 End Class
 
 ' A browser's session on the running site (WEB_URL, the address run-web.sh prints, without the page): cookies kept,
