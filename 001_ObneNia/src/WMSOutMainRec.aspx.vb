@@ -97,8 +97,8 @@ Public Class WMSOutMainRec
     Protected WithEvents BtnSave As Global.System.Web.UI.HtmlControls.HtmlInputButton
 
     ''' <summary>
-    ''' Created anew on every request. Page_Load calls LoadFromDB only on the first request, so on a
-    ''' postback this object stays freshly constructed until DoSave reloads it.
+    ''' Created anew on every request. Page_Load loads a stored order on every request, and DoSave
+    ''' reloads it before saving.
     ''' </summary>
     Public oOutMain As New WMSOutMain
     Public oWMSOutPreItem As New WMSOutPreItem
@@ -156,6 +156,8 @@ Public Class WMSOutMainRec
                 oOutMain.OutMainType = G_objService.SB_MyVal(Request("OrderType"))
                 ShowFrObj()
             End If
+        ElseIf m_lKeyID > 0 Then
+            oOutMain.LoadFromDB(m_lKeyID)
         End If
         ' Caption and tooltip are looked up again on every request, including postbacks.
         BtnSave.Value = G_objService.DB_GetFieldCaption(7004008)
@@ -177,7 +179,7 @@ Public Class WMSOutMainRec
         End If
         CtlTabExt1.FormPageIndex = 10120
         ' For a new order this passes the key as text, for example "0". On a postback OrderBillID
-        ' is read from the freshly constructed object, because it has not been loaded yet.
+        ' is read from the order loaded above.
         CtlTabExt1.TabPara(0) = CStr(m_lKeyID)
         CtlTabExt1.TabPara(1) = CStr(oOutMain.OrderBillID)
         PrvCheck()
