@@ -33,12 +33,12 @@ L0:
             End If
             ' SET NOCOUNT ON stops the insert from reporting a row count. The identity value is
             ' read from the first row of Tables(0).
-            strSQL = "SET NOCOUNT ON;" & strInsertSQL & ";SELECT @@IDENTITY;"
+            strSQL = "SET NOCOUNT ON;" & strInsertSQL & ";SELECT SCOPE_IDENTITY();"
             Dim oDS As DataSet = DBSys_ExecSelectSQLNet(G_Connection, strSQL, "")
             If Not DBSys_Eof(oDS) Then
                 Dim oValue As Object = oDS.Tables(0).Rows(0)(0)
                 If Not IsDBNull(oValue) Then
-                    ' @@IDENTITY comes back as a decimal and Int drops any fraction before CInt. A
+                    ' SCOPE_IDENTITY() comes back as a decimal and Int drops any fraction before CInt. A
                     ' value beyond the Integer range throws and ends in the Catch, returning -1.
                     Return CInt(Int(oDS.Tables(0).Rows(0)(0)))
                 End If
