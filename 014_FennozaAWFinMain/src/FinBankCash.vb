@@ -82,7 +82,7 @@ Public Class FinBankCash
                                    OverFeeAmount, OccupyAmount, DepartmentNo, SectionNo, MakingDate, MakingPersonNo, LatestDate, LatestPersonNo}
         Try
             If BankCashID <= 0 Then
-                Dim rsID As ADODB.Recordset = NewCommand("SET NOCOUNT ON;Insert Into FinBankCash (" & strFields & ") Values (" & String.Join(",", Enumerable.Repeat("?", oValues.Length)) & ");SELECT @@IDENTITY", oValues).Execute()
+                Dim rsID As ADODB.Recordset = NewCommand("SET NOCOUNT ON;Insert Into FinBankCash (" & strFields & ") Values (" & String.Join(",", Enumerable.Repeat("?", oValues.Length)) & ");SELECT SCOPE_IDENTITY()", oValues).Execute()
                 BankCashID = G_objService.SB_MyVal(rsID.Fields(0).Value)
                 If BankCashID <= 0 Then ErrorMessage = "新增数据错误!" : Return False
             Else
