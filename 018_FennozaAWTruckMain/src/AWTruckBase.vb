@@ -116,7 +116,7 @@ Namespace Global.Fennoza.AWTruckBase
                     End If
                 Next
                 If lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew Then
-                    strSQL = "SET NOCOUNT ON;Insert Into " & strTable & " (" & strSQL & ") Values (" & String.Join(",", Enumerable.Repeat("?", oValues.Count)) & ");Select @@IDENTITY"
+                    strSQL = "SET NOCOUNT ON;Insert Into " & strTable & " (" & strSQL & ") Values (" & String.Join(",", Enumerable.Repeat("?", oValues.Count)) & ");Select SCOPE_IDENTITY()"
                     pKey.SetValue(Me, CInt(SubExec(strSQL, oValues).Fields(0).Value))
                 Else
                     oValues.Add(pKey.GetValue(Me))
