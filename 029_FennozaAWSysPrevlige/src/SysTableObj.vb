@@ -127,7 +127,7 @@ Public MustInherit Class SysTableObj
             If bNew Then
                 strSQL = "Insert Into " & strTable & " (" & strSQL & ") Values (" & String.Join(",", Enumerable.Repeat("?", oValues.Count)) & ")"
                 If bIdentity Then
-                    pKey.SetValue(Me, CInt(SubExec("SET NOCOUNT ON;" & strSQL & ";Select @@IDENTITY", oValues).Fields(0).Value))
+                    pKey.SetValue(Me, CInt(SubExec("SET NOCOUNT ON;" & strSQL & ";Select SCOPE_IDENTITY()", oValues).Fields(0).Value))
                 Else
                     SubExec(strSQL, oValues)
                 End If
