@@ -33,7 +33,7 @@ Public Module modParaSQL
     '新增记录并返回新编号,失败返回-1
     Friend Function SubParaInsertID(ByVal G_objService As SysServer, ByVal strSQL As String, ByVal ParamArray oValues() As Object) As Integer
         Try
-            Dim rs As ADODB.Recordset = SubParaSQL(G_objService, "SET NOCOUNT ON;" & strSQL & ";SELECT @@IDENTITY AS NewID;", oValues)
+            Dim rs As ADODB.Recordset = SubParaSQL(G_objService, "SET NOCOUNT ON;" & strSQL & ";SELECT SCOPE_IDENTITY() AS NewID;", oValues)
             If rs.EOF Then Return -1
             Return G_objService.SB_MyVal(rs.Fields("NewID").Value)
         Catch ex As Exception
