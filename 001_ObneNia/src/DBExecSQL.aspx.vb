@@ -44,7 +44,7 @@ Public Class DBExecSQL
                     'Insert:
                     strSQL = "SET NOCOUNT ON;" _
                              & strSQL & ";" _
-                             & "SELECT @@IDENTITY"
+                             & "SELECT SCOPE_IDENTITY()"
                     Dim cmd As New OleDbCommand(strSQL, conn)
                     Dim oDR As OleDbDataReader
                     oDR = cmd.ExecuteReader()
@@ -71,7 +71,7 @@ Public Class DBExecSQL
                     '执行查询：
                     strSQL = "SET NOCOUNT ON;" _
                              & strSQL & ";" _
-                             & "SELECT @@IDENTITY"
+                             & "SELECT SCOPE_IDENTITY()"
                     Dim cmd As New OleDbCommand(strSQL, conn)
                     Dim lResult As Integer
                     lResult = cmd.ExecuteNonQuery()
