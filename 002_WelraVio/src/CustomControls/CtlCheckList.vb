@@ -19,6 +19,7 @@ Public Class CtlCheckList
     Private m_strLockItems As String = ""           '锁定的项(列表顺序,从0起)
 
     Protected Overrides Sub OnInit(ByVal e As EventArgs)
+        MyBase.OnInit(e)
         modSysCommon.G_GetPageSvc(Page, G_oSvc)
     End Sub
 
@@ -77,6 +78,7 @@ Public Class CtlCheckList
     End Property
 
     Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
+        MyBase.OnPreRender(e)
         Page.RegisterRequiresPostBack(Me)
     End Sub
 
