@@ -39,6 +39,7 @@ Public Class CtlConst
     '------------------------------------------------
 
     Protected Overrides Sub OnInit(ByVal e As EventArgs)
+        MyBase.OnInit(e)
         ' The service must be fetched first, because InitQryCbo and InitCombox both read from it.
         modSysCommon.G_GetPageSvc(Page, G_oSvc)
         ' IsQuery must be set before OnInit runs. Otherwise no condition list is created, yet
@@ -247,6 +248,7 @@ Public Class CtlConst
     '     </div>
     ' </div>
     Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
+        MyBase.OnPreRender(e)
         ' Registering on every request makes LoadPostData run on each postback, even though no
         ' posted field is named after this control.
         Page.RegisterRequiresPostBack(Me)
