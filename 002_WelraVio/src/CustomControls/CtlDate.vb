@@ -41,6 +41,7 @@ Public Class CtlDate
     Private m_dtValue As DateTime = Convert.ToDateTime("1900-01-01")       '//存储的日期
     '------------------------------------------------
     Protected Overrides Sub OnInit(ByVal e As EventArgs)
+        MyBase.OnInit(e)
         modSysCommon.G_GetPageSvc(Me.Page, G_oSvc)
         ' IsQuery must be set before OnInit runs. Otherwise no condition list exists for
         ' LoadPostData and Render.
@@ -226,6 +227,7 @@ Public Class CtlDate
     '     </div>
     ' </div>
     Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
+        MyBase.OnPreRender(e)
         ' Registering makes LoadPostData run on every postback.
         Page.RegisterRequiresPostBack(Me)
         ' Value is written back into the box on each render, so a value set by page code after
