@@ -223,6 +223,7 @@ Public Class CtlEditGrid
     End Sub
 
     Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
+        MyBase.OnPreRender(e)
         Dim I As Integer
 
         ' The form fills <ID>_ctlXml from the grid's cells (GetGridXMLScript) before it posts.
