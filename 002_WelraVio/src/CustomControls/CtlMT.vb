@@ -53,6 +53,7 @@ Public Class CtlMT
         MyBase.New()
     End Sub
     Protected Overrides Sub OnInit(ByVal e As System.EventArgs)
+        MyBase.OnInit(e)
         G_GetPageSvc(Me.Page, G_oSvc)
         If m_bQry = True Then
             m_ctlcboCondition = New DropDownList
@@ -309,6 +310,7 @@ Public Class CtlMT
     End Property
 
     Protected Overrides Sub OnPreRender(ByVal e As System.EventArgs)
+        MyBase.OnPreRender(e)
         'RegisterPostBack of Page must call to Process POST Data Method
         Page.RegisterRequiresPostBack(Me)
         m_ctlAttSQL.Value = PrcAttSQL(m_strAttSQL)
