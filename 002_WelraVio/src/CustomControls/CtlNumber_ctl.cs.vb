@@ -40,6 +40,7 @@ Namespace CustomControls
         ''' LoadPostData and Render use it whenever IsQuery is true.
         ''' </summary>
         Protected Overrides Sub OnInit(ByVal e As EventArgs)
+            MyBase.OnInit(e)
             G_GetPageSvc(Page, G_oSvc)
             If m_bQry = True Then
                 m_ctlcboCondition = New DropDownList
@@ -203,6 +204,7 @@ Namespace CustomControls
         End Property
 
         Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
+            MyBase.OnPreRender(e)
             ' Registering here makes the page call LoadPostData on the next postback even though
             ' no posted field carries this control's own name.
             Page.RegisterRequiresPostBack(Me)
