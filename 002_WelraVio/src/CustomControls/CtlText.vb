@@ -45,6 +45,7 @@ Public Class CtlText
     Private m_bAutoHei As Boolean = False
 
     Protected Overrides Sub OnInit(ByVal e As EventArgs)
+        MyBase.OnInit(e)
         G_GetPageSvc(Me.Page, G_oSvc)
 
         ' IsQuery must be set before Init, for example in markup. The drop-down exists only when
@@ -244,6 +245,7 @@ Public Class CtlText
     End Property
 
     Protected Overrides Sub OnPreRender(e As EventArgs)
+MyBase.OnPreRender(e)
 
         ' Enable post back
         Me.Page.RegisterRequiresPostBack(Me)
