@@ -37,6 +37,7 @@ Public Class CtlTreeGrid
     Private m_ArrPara(9) As Object
 
     Protected Overrides Sub OnInit(ByVal e As EventArgs)
+        MyBase.OnInit(e)
         G_GetPageSvc(Page, G_oSvc)
     End Sub
 
