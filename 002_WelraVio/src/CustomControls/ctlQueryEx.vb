@@ -20,6 +20,7 @@ Public Class CtlQueryEx
     End Sub
 
     Protected Overrides Sub OnInit(e As EventArgs)
+MyBase.OnInit(e)
 
         Call modSysCommon.G_GetPageSvc(Page, G_oSvc)
         Call oForm.SetService(G_oSvc)
@@ -75,6 +76,7 @@ Public Class CtlQueryEx
     End Function
 
     Protected Overrides Sub OnPreRender(e As EventArgs)
+MyBase.OnPreRender(e)
 
         Call CreateQryCtl()
 
