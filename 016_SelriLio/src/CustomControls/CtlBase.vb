@@ -135,11 +135,13 @@ Public Class CtlBase
     End Property
 
     Protected Overrides Sub OnInit(e As EventArgs)
+        MyBase.OnInit(e)
         ' Looks up the page's data service for this control during Init.
         G_GetPageSvc(Page, m_oSvc)
     End Sub
 
     Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
+        MyBase.OnPreRender(e)
         ' The fixed key "isIE" means the flag script is emitted once per page however many
         ' controls render.
         RunScript("isIE", "var _IsIE=! -[1, ];")
