@@ -1101,6 +1101,11 @@ UpdateData_Err:
                 Exit Function
             End If
 
+            If Not DataCheckDelete(lKey) Then
+                Delete = False
+                Exit Function
+            End If
+
 
             Dim objSubItem As New MMSInItem
             Dim rsSubItem As Recordset
@@ -1641,24 +1646,27 @@ GetData_Err:
         Dim strSQL As String
         Dim rsData As Recordset
         Dim bSaveOK As Boolean
+        Dim objInMain As MMSInMain
 
         bSaveOK = False
 
-        ' This fills this object's own fields, but lInMainID and ObjStatus stay as they were. If
-        ' the object is then saved, its current state decides whether it inserts or updates.
-        If Not LoadDataFromDB(lKeyID) Then
+        ' A separate object is loaded so that this instance's fields and status stay untouched.
+        objInMain = New MMSInMain
+        objInMain.SetService(G_objService)
+
+        If Not objInMain.LoadFromDB(lKeyID) Then
             strErrorMsg = "装载数据错误！"
             Return False
         End If
 
         '客户和仓库信息必须填写
-        If strWareHouseNo.Length = 0 Or strInCustomerNo.Length = 0 Then
+        If objInMain.WareHouseNo.Length = 0 Or objInMain.InCustomerNo.Length = 0 Then
             strErrorMsg = "入库客户和仓库信息不能为空，请检查！"
             Return False
         End If
 
         '已经点击过确认货物到仓的情况
-        If lCommitFlag = 1 Then
+        If objInMain.CommitFlag = 1 Then
             ' Only the value 1 is treated as committed here.
             strErrorMsg = "该订单已确认收货，不可重复进行操作！"
             Return False
@@ -1682,8 +1690,8 @@ GetData_Err:
                     "Where InMainID=" & lKeyID
 
         If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-            ' The log takes OrderBillID and lInMainID from this object's fields, not from lKeyID.
-            G_MakeLogWMS(G_objService, SysLogType.Log_MMS_InMain, "确认收货(CommitFlag) N->Y", OrderBillID, -1, lInMainID, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
+            ' The log takes OrderBillID and InMainID from the loaded record.
+            G_MakeLogWMS(G_objService, SysLogType.Log_MMS_InMain, "确认收货(CommitFlag) N->Y", objInMain.OrderBillID, -1, objInMain.InMainID, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
             bSaveOK = True
         Else
             '保存失败
