@@ -486,11 +486,13 @@ L1:
             Return False
         End If
         If lKey = lInMainID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_SAVED Then
+            ClearCopyFields()
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_NEW
             Return True
         End If
         If LoadFromDB(lKey) Then
             lInMainID = -1
+            ClearCopyFields()
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_NEW
             Return True
         Else
@@ -576,6 +578,9 @@ L1:
                 strErrorMsg = "已采购审核，不可删除!"
                 Return False
             End If
+            If DataCheckDelete(lKey) = False Then
+                Return False
+            End If
 
             Dim objItem As MMSInItem
             Dim rs As ADODB.Recordset
@@ -586,10 +591,12 @@ L1:
                 If objItem.Delete(rs.Fields("InItemID").Value) = False Then
                     strErrorMsg = objItem.ErrorMessage
                     G_objService.Sys_WriteDebug("Delete_MMSInMain_DeleteSubItems", "InItemID=" & rs.Fields("InItemID").Value & "  " & objItem.ErrorMessage)
+                    rs.Close()
                     Return False
                 End If
                 rs.MoveNext()
             End While
+            rs.Close()
             strSQL = "Delete From MMSInMain Where InMainID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then '删除数据
                 lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_NEW
@@ -615,6 +622,7 @@ L1:
         Dim tRec As ADODB.Recordset
         tRec = G_objService.DB_ExecSelectSQL("Select * From MMSInMain Where InMainID = " & lKey, False)
         If tRec.EOF Then
+            tRec.Close()
             Return False
         End If
         bRes = True '设置数据过程返回值
@@ -652,6 +660,7 @@ L1:
         lOut1ID = G_objService.SB_MyVal(tRec.Fields("Out1ID").Value)
         lOut2ID = G_objService.SB_MyVal(tRec.Fields("Out2ID").Value)
         lOut3ID = G_objService.SB_MyVal(tRec.Fields("Out3ID").Value)
+        tRec.Close()
         Return bRes
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
@@ -819,6 +828,16 @@ L0:
     Private Sub SetDefaultNew()
         ClearData()
     End Sub
+    Private Sub ClearCopyFields()
+        strInMainFlowNo = ""
+        lOrderBillID = -1
+        lCommitFlag = 0
+        dtCommitDate = "1900-01-01"
+        strCommitPersonNo = ""
+        lConfirmFlag = 0
+        dtConfirmDate = "1900-01-01"
+        strConfirmPersonNo = ""
+    End Sub
     Private Sub ChangeObjStatus()
         Select Case lObjStatus
             Case CalvoBex.SysConst.SysObjStatusConstants.STATUS_NEW
@@ -845,16 +864,20 @@ L0:
         strSQL = "Select * From MMSOutPreItemDtl,MMSInItem Where MMSOutPreItemDtl.InItemID=MMSInItem.InItemID And (MMSInItem.InMainID=" & lKey & ")"
         rsAdd = G_objService.DB_ExecSelectSQL(strSQL, False)
         If (rsAdd.EOF = False) Then
+            rsAdd.Close()
             strErrorMsg = "此入库已有出库,不能删除!"
             Return False
         End If
+        rsAdd.Close()
         '判断费用
         strSQL = "Select SvcOrderFee.OrderFeeID From SvcOrderFee Where (SvcOrderFee.InMainID=" & lKey & ")"
         rsAdd = G_objService.DB_ExecSelectSQL(strSQL, False)
         If (rsAdd.EOF = False) Then
+            rsAdd.Close()
             strErrorMsg = "此入库信息有费用记录,不能删除!"
             Return False
         End If
+        rsAdd.Close()
         Return True
     End Function
     '*****************************************************************************
@@ -915,9 +938,11 @@ L0:
         strSQL = "Select MMSOutPreItemDtl.OutPreItemDtlID from MMSOutPreItemDtl,MMSInItem,MMSInMain where MMSOutPreItemDtl.InItemID=MMSInItem.InItemID And MMSInItem.InMainID=MMSInMain.InMainID And (MMSInMain.InMainID=" & lKeyID & ")"
         rsVoid = G_objService.DB_ExecSelectSQL(strSQL, False)
         If rsVoid.EOF = False Then  '已有配货
+            rsVoid.Close()
             strErrorMsg = "此入库记录有已配货，不可取消入库!"
             Return False
         End If
+        rsVoid.Close()
         strSQL = "Update MMSInMain Set ConfirmFlag=0,ConfirmDate='1900-01-01',ConfirmPersonNo='' Where InMainID=" & lKeyID
         If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
             '取消入库完成
@@ -931,15 +956,18 @@ L0:
     Public Function MakeInCommit(ByVal lKeyID As Int32) As Boolean
         Dim rs As ADODB.Recordset
         Dim strSQL As String
-        If LoadDataFromDB(lKeyID) = False Then
+        Dim objData As MMSInMain
+        objData = New MMSInMain
+        objData.SetService(G_objService)
+        If objData.LoadFromDB(lKeyID) = False Then
             strErrorMsg = "装载数据错误！"
             Return False
         End If
-        If strWareHouseNo.Length = 0 Or strInCustomerNo.Length = 0 Then   '客户和仓库
+        If objData.WareHouseNo.Length = 0 Or objData.InCustomerNo.Length = 0 Then   '客户和仓库
             strErrorMsg = "入库客户和仓库信息不能为空，请检查！"
             Return False
         Else    '执行完成操作,
-            If lCommitFlag = 1 Then
+            If objData.CommitFlag = 1 Then
                 strErrorMsg = "该订单已确认收货，不可重复进行操作！"
                 Return False
             End If
@@ -948,14 +976,16 @@ L0:
         strSQL = "SELECT InItemID FROM MMSInItem WHERE InMainID=" & lKeyID
         rs = G_objService.DB_ExecSelectSQL(strSQL, False)
         If rs.EOF Then
+            rs.Close()
             strErrorMsg = "该入库信息下没有货物，不可确认收货！"
             Return False
         End If
+        rs.Close()
         '修改入库信息->已确认
         strSQL = "Update MMSInMain Set CommitFlag=1,CommitDate=GETDATE(),CommitPersonNo='" & G_objService.LG_GetParaStr(101) & "' Where InMainID=" & lKeyID
         If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
             '记录日志
-            G_MakeLogWMS(G_objService, SysLogType.Log_MMS_InMain, "确认收货(CommitFlag) N->Y", lOrderBillID, -1, lKeyID, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
+            G_MakeLogWMS(G_objService, SysLogType.Log_MMS_InMain, "确认收货(CommitFlag) N->Y", objData.OrderBillID, -1, lKeyID, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
             Return True
         End If
         Return False
