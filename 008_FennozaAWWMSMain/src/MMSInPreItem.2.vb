@@ -313,6 +313,7 @@ ErrorHandle:
 
         '如果是当前对象则不载入一遍数据，加快运行速度
         If lKey = lInPreItemID And lObjStatus = SysConst.SysObjStatusConstants.CurrencyUnchanged Then
+            lInPreItemID = -1
             lObjStatus = SysConst.SysObjStatusConstants.NewUnchanged
             Return True
         End If
