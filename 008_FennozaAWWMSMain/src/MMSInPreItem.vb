@@ -450,7 +450,7 @@ L1:
     '/
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
         On Error GoTo L0
-        Dim mrc As ADODB.Recordset
+        Dim mrc As ADODB.Recordset = Nothing
 
         ' The key is the only filter; the row ID field itself is not set here but by LoadFromDB
         ' after success.
@@ -460,6 +460,7 @@ L1:
         ' into its own failure.
         If mrc.EOF Then
             LoadDataFromDB = False
+            mrc.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -482,10 +483,12 @@ L1:
         strInPreItemPkgPackge = G_objService.SB_MyTrim(mrc.Fields("InPreItemPkgPackge").Value)
         strInPreItemPackge = G_objService.SB_MyTrim(mrc.Fields("InPreItemPackge").Value)
 
+        mrc.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not mrc Is Nothing AndAlso mrc.State <> ADODB.ObjectStateEnum.adStateClosed Then mrc.Close()
     End Function
 
     '########################################################################
