@@ -487,6 +487,7 @@ Exception:
 		If lKey < 0 Then
 			Return False
 		ElseIf lKey = lInPreMainID And lObjStatus = SysObjStatusConstants.cObjFromDB Then
+			lInPreMainID = -1
 			lObjStatus = SysObjStatusConstants.cObjNew
 			Return True
 		Else
@@ -551,6 +552,7 @@ Exception:
 		rsDB = G_objService.DB_ExecSelectSQL("Select * From MMSInPreMain Where InPreMainID = " & lKey, False)
 		If rsDB.EOF Then
 			LoadDataFromDB = False
+			rsDB.Close()
 			Exit Function
 		End If
 
@@ -588,11 +590,13 @@ Exception:
 		lOut1ID = G_objService.SB_MyVal(rsDB.Fields("Out1ID").Value)
 		lOut2ID = G_objService.SB_MyVal(rsDB.Fields("Out2ID").Value)
 		lOut3ID = G_objService.SB_MyVal(rsDB.Fields("Out3ID").Value)
+		rsDB.Close()
 
 
 		Exit Function
 Exception:
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not rsDB Is Nothing AndAlso rsDB.State = ADODB.ObjectStateEnum.adStateOpen Then rsDB.Close()
 		Return False
 	End Function
 	''' <summary>
