@@ -969,7 +969,7 @@ L0:
         ' Refreshes InItemOutQty from the existing outbound lines, but only for the stock rows
         ' this plan's details point at. The stock check below depends on that fresh value.
         strSQL = "Update MMSInItem Set InItemOutQty=(Select ISNULL(SUM(OutItemQty),0) From MMSOutItem Where InItemID=MMSInItem.InItemID),"
-        strSQL = strSQL & "InItemAllocQty=(Select ISNULL(SUM(PreItemDtlQty),0) From MMSOutPreItem,MMSOutPreItemDtl Where MMSOutPreItem.OutPreItemID=MMSOutPreItemDtl.OutPreItemID And (MMSOutPreItem.OutPreMainID=" & lMyOutPreMainID & "))"
+        strSQL = strSQL & "InItemAllocQty=(Select ISNULL(SUM(PreItemDtlQty),0) From MMSOutPreItemDtl Where MMSOutPreItemDtl.InItemID=MMSInItem.InItemID)"
         strSQL = strSQL & " Where InItemID IN (Select InItemID From MMSOutPreItem,MMSOutPreItemDtl Where MMSOutPreItem.OutPreItemID=MMSOutPreItemDtl.OutPreItemID And (MMSOutPreItem.OutPreMainID=" & lMyOutPreMainID & "))"
         G_objService.DB_ExecUpdateSQL(strSQL, False)
         strSQL = "Select OutPreItemDtlID,InItemQty,MMSInItem.InItemID,InItemQty,InItemOutQty,InItemAllocQty,PreItemDtlQty  From MMSOutPreItem,MMSOutPreItemDtl,MMSInItem "
@@ -1054,7 +1054,10 @@ L0:
                 ' It is not copied from the plan item's amount.
                 myOutItem.OutItemAmount = myOutItem.OutItemPri * myOutItem.OutItemQty
                 myOutItem.OutItemPackge = G_objService.SB_MyTrim(recItems.Fields("OutPreItemPackge").Value)
-                myOutItem.SaveToDB(-1)
+                If myOutItem.SaveToDB(-1) = False Then
+                    strErrorMsg = "生成OutItem错误!"
+                    Return False
+                End If
                 recItems.MoveNext()
             Loop
             ' Only the field is updated here. ObjStatus is not changed by this assignment.
@@ -1075,9 +1078,9 @@ L0:
             ' not refreshed. The load above only confirms that the row exists.
             strSQL = "Update MMSOutPreMain Set OutPreMainQuantity=(Select ISNULL(SUM(OutPreItemQty), 0) From MMSOutPreItem Where MMSOutPreItem.OutPreMainID=MMSOutPreMain.OutPreMainID),"
             strSQL = strSQL & "OutPreMainPkgQty=(Select ISNULL(SUM(OutPrePackageQty), 0) From MMSOutPreItem Where MMSOutPreItem.OutPreMainID=MMSOutPreMain.OutPreMainID),"
-            ' ISNULL is applied inside SUM here, so with no items the amount becomes NULL, while
-            ' the two quantities become 0.
-            strSQL = strSQL & "OutPreMainAmount=(Select SUM(ISNULL(OutPreItemAmount, 0)) From MMSOutPreItem Where  MMSOutPreItem.OutPreMainID=MMSOutPreMain.OutPreMainID)"
+            ' ISNULL is applied around SUM here, so with no items the amount becomes 0, like
+            ' the two quantities.
+            strSQL = strSQL & "OutPreMainAmount=(Select ISNULL(SUM(OutPreItemAmount), 0) From MMSOutPreItem Where  MMSOutPreItem.OutPreMainID=MMSOutPreMain.OutPreMainID)"
             strSQL = strSQL & " Where MMSOutPreMain.OutPreMainID=" & lKeyID
             G_objService.DB_ExecUpdateSQL(strSQL, False)
         End If
@@ -1170,7 +1173,10 @@ L0:
         recTemp = G_objService.DB_ExecSelectSQL(strSQL, False)
         Do While recTemp.EOF = False
             myOutPreItem.ClearData()
-            myOutPreItem.MakeItemAllocateCancel(recTemp.Fields("OutPreItemID").Value)
+            If myOutPreItem.MakeItemAllocateCancel(recTemp.Fields("OutPreItemID").Value) = False Then
+                strErrorMsg = myOutPreItem.ErrorMessage
+                Return False
+            End If
             recTemp.MoveNext()
         Loop
 
@@ -1290,7 +1296,7 @@ L0:
 
         If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
             ' 记录日志
-            G_MakeLogWMS(G_objService, SysLogType.Log_MMS_OutPreMain, "出库库管确认(CommitFlag) Y->N", lOrderBillID, -1, -1, lKeyID, -1, -1, -1, -1, -1, -1, -1, "", "", "")
+            G_MakeLogWMS(G_objService, SysLogType.Log_MMS_OutPreMain, "出库库管确认(CommitFlag) Y->N", myOutPreMain.OrderBillID, -1, -1, lKeyID, -1, -1, -1, -1, -1, -1, -1, "", "", "")
             Return True
         Else
             strErrorMsg = G_objService.ErrorMessage
