@@ -1028,7 +1028,7 @@ ErrorHandle:
 
         '更新库存出库数量
         strSQL = "Update MMSInItem Set InItemOutQty=(Select ISNULL(SUM(OutItemQty),0) From MMSOutItem Where InItemID=MMSInItem.InItemID),"
-        strSQL = strSQL & "InItemAllocQty=(Select ISNULL(SUM(PreItemDtlQty),0) From MMSOutPreItem,MMSOutPreItemDtl Where MMSOutPreItem.OutPreItemID=MMSOutPreItemDtl.OutPreItemID And (MMSOutPreItem.OutPreMainID=" & CStr(lMyOutPreMainID) & "))"
+        strSQL = strSQL & "InItemAllocQty=(Select ISNULL(SUM(PreItemDtlQty),0) From MMSOutPreItem,MMSOutPreItemDtl Where MMSOutPreItem.OutPreItemID=MMSOutPreItemDtl.OutPreItemID And MMSOutPreItemDtl.InItemID=MMSInItem.InItemID)"
         strSQL = strSQL & " Where InItemID IN (Select InItemID From MMSOutPreItem,MMSOutPreItemDtl Where MMSOutPreItem.OutPreItemID=MMSOutPreItemDtl.OutPreItemID And (MMSOutPreItem.OutPreMainID=" & CStr(lMyOutPreMainID) & "))"
         ' This update recomputes stock-row totals from the tables before the stock check below, so
         ' that check does not rely on figures stored earlier. InItemOutQty becomes the sum of
@@ -1047,7 +1047,7 @@ ErrorHandle:
             strErrorMsg = "库存错误，不可操作!"
             strItems = "OutPreMainID=" & CStr(lMyOutPreMainID) & "  "
             While Not rsTmp.EOF
-                strItems = strItems & "InItemID=" & G_objService.SB_MyTrim(rsTmp.Fields("InItemID").Value) & " InQty=" & G_objService.SB_MyTrim(rsTmp.Fields("InItemOutQty").Value) _
+                strItems = strItems & "InItemID=" & G_objService.SB_MyTrim(rsTmp.Fields("InItemID").Value) & " InQty=" & G_objService.SB_MyTrim(rsTmp.Fields("InItemQty").Value) _
                     & " OutQty=" & G_objService.SB_MyTrim(rsTmp.Fields("InItemOutQty").Value) & " AllocQty=" & G_objService.SB_MyTrim(rsTmp.Fields("PreItemDtlQty").Value) & vbCrLf
                 rsTmp.MoveNext()
             End While
@@ -1106,7 +1106,12 @@ ErrorHandle:
                 ' For example, a price of 2.5 and a quantity of 30 give an amount of 75.
                 objOutItem.OutItemAmount = objOutItem.OutItemPri * objOutItem.OutItemQty
                 objOutItem.OutItemPackge = G_objService.SB_MyTrim(rsItem.Fields("OutPreItemPackge").Value)
-                objOutItem.SaveToDB(-1)
+                If Not objOutItem.SaveToDB(-1) Then
+                    strErrorMsg = "生成OutItem错误!"
+                    objOutMain.Delete(objOutMain.OutMainID)
+                    G_objService.DB_ExecUpdateSQL("Update MMSOutPreMain Set OutMainID=-1 Where OutPreMainID=" & lMyOutPreMainID.ToString, False)
+                    Return False
+                End If
                 rsItem.MoveNext()
             End While
             ' This in-memory link matches the value written to the plan row at the start of the
@@ -1336,7 +1341,7 @@ ErrorHandle:
         ' ClearData gives an unconfirmed plan.
         strSQL = "Update MMSOutPreMain Set PreCommitFlag=0,PreCommitDate='1900-01-01',PreCommitPersonNo=''" & " Where OutPreMainID=" & CStr(lKeyID)
         If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-            G_MakeLogWMS(G_objService, SysLogType.Log_MMS_OutPreMain, "出库库管确认(CommitFlag) Y->N", lOrderBillID, -1, -1, lKeyID, -1, -1, -1, -1, -1, -1, -1, "", "", "")
+            G_MakeLogWMS(G_objService, SysLogType.Log_MMS_OutPreMain, "出库库管确认(CommitFlag) Y->N", objOutPreMain.OrderBillID, -1, -1, lKeyID, -1, -1, -1, -1, -1, -1, -1, "", "", "")
             Return True
         Else
             ' On a failed update, the service's own message is passed on.
