@@ -216,6 +216,7 @@ ErrHand:
         End If
         ' When this row is already loaded and unchanged, no second read is made.
         If lKey = lAssociateUserID And lObjStatus = 1 Then
+            lAssociateUserID = -1
             lObjStatus = 0
             CopyFromDB = True
         Else
@@ -317,6 +318,7 @@ ErrHand:
         rsData = G_objService.DB_ExecSelectSQL("Select * From MTAssociateUser Where AssociateUserID = " & lKey, False)
         If rsData.EOF = True Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -330,8 +332,10 @@ ErrHand:
             strLastPersonNo = G_objService.SB_MyTrim(rsData.Fields("LastPersonNo").Value)       ''异动管理员
             dtLastDate = G_objService.DB_MyDate(rsData.Fields("LastDate").Value)         ''异动时间
         End If
+        rsData.Close()
         Exit Function
 ErrHand:
+        If Not rsData Is Nothing AndAlso rsData.State <> ADODB.ObjectStateEnum.adStateClosed Then rsData.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
