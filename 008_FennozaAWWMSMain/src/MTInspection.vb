@@ -269,6 +269,7 @@ ErrHand:
         End If
         ' When this row is already loaded and unchanged, the copy skips a second read.
         If lKey = lInspectionID And lObjStatus = 1 Then
+            lInspectionID = -1
             lObjStatus = 0
             CopyFromDB = True
         Else
