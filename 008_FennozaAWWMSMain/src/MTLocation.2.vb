@@ -1280,7 +1280,7 @@ ErrorHandle:
             ' The log records the location number, the new pallet and a label. PutInWhReport is
             ' logged as 移位 and everything else as 上架. The log's own SaveToDB result is ignored.
             ' True is returned once the location update succeeds.
-            objPrevlige.AccLogType = objPrevlige.WMSPalletID
+            objPrevlige.AccLogType = 2500
             objPrevlige.MstType = AccLogMstType.WMS
             objPrevlige.MTKeyNo = strMyLocationNo
             objPrevlige.MTType = MaintainTypeConstants.WMS_LOCNO
