@@ -1405,7 +1405,6 @@ L0:
                 objAccLog.MTType = 102
                 objAccLog.WMSPalletID = ArrNewPalletID(i)
 
-                objAccLog.SaveToDB()
                 strSQL1 = strSQL1 & objAccLog.GetInsertSQL()
                 strALLSQL = strALLSQL & strSQL1 & ";"
 
@@ -1452,6 +1451,7 @@ L0:
                     G_objService.DB_ExecUpdateSQL(strSQL1)
                 End If
             End If
+            Return True
         End If
     End Function
 
@@ -1810,7 +1810,10 @@ L0:
             Next
         End If
         If strSQL1.Length > 0 Then
-            G_objService.DB_ExecUpdateSQL(strSQL1)
+            If G_objService.DB_ExecUpdateSQL(strSQL1) = False Then
+                strErrorMsg = "新增数据错误!"
+                Return 0
+            End If
         End If
         Return lCreateLCCount
     End Function
