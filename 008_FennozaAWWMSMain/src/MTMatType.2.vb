@@ -267,6 +267,7 @@ L2:
 		Else
 			CheckKeyExist = True
 		End If
+		objRs.Close()
 	End Function
 	Public Function Delete(Optional ByVal strKey As String = "") As Boolean
 		Dim strSQL As String
@@ -307,6 +308,7 @@ L1:
 		' No row returns False with no message added. LoadFromDB then treats this as a failure.
 		If objRs.EOF() Then
 			LoadDataFromDB = False
+			objRs.Close()
 			Exit Function
 		Else
 			LoadDataFromDB = True
@@ -323,10 +325,14 @@ L1:
 		strFatherNo =  G_objService.SB_MyTrim(objRs.Fields("FatherNo").Value)  
 		strMakingPersonNo =  G_objService.SB_MyTrim(objRs.Fields("MakingPersonNo").Value)  
 		dtMakingDate =  G_objService.DB_MyDate(objRs.Fields("MakingDate").Value)  
+		objRs.Close()
 		Exit Function
 L0:
 		strErrorMsg = strErrorMsg & VB.ErrorToString()
 		LoadDataFromDB = False
+		If Not objRs Is Nothing Then
+			If objRs.State <> ADODB.ObjectStateEnum.adStateClosed Then objRs.Close()
+		End If
 	End Function
 	''' <summary>
 	''' Every column is rewritten, not only the ones that changed, and the row is found by the
