@@ -598,7 +598,9 @@ L1:
 
         ' ** 1 check input 
 
-        If strKey.Length < 0 Then
+        If strKey = "" Then strKey = strMatTypeNo
+
+        If strKey.Length = 0 Then
 
             Delete = False
             strErrorMsg = "请输入编号!"
@@ -614,8 +616,8 @@ L1:
             ' ** 直接删除指定的记录，不管是否存在
 
             Dim sSql As String
-            ' The key is used as given: unlike LoadFromDB and CopyFromDB, an empty strKey is
-            ' not replaced by strMatTypeNo. No existence check runs before the DELETE.
+            ' As in LoadFromDB and CopyFromDB, an empty strKey has already been replaced by
+            ' strMatTypeNo. No existence check runs before the DELETE.
             sSql = "Delete MTMatType Where MatTypeNo= '" & G_objService.SB_FormatSQLString(strKey) & "'"
 
             If G_objService.DB_ExecUpdateSQL(sSql, False) Then
