@@ -416,8 +416,9 @@ Public Function LoadFromDB(Optional ByVal lKey As String = "") As Boolean
 
    On Error GoTo GetErr
 
-   If lKey < 0 Then lKey = strWareHouseNo
-   If lKey < 0 Then
+   strErrorMsg = ""
+   If lKey = "" Then lKey = strWareHouseNo
+   If lKey = "" Then
       LoadFromDB = False
       Exit Function
    End If
@@ -452,7 +453,7 @@ Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
       lObjStatus = SysObjStatusNew
       CopyFromDB = True
    ElseIf LoadFromDB(lKey) Then
-      strWareHouseNo = -1
+      strWareHouseNo = ""
       lObjStatus = SysObjStatusNew
       CopyFromDB = True
    Else
@@ -465,6 +466,7 @@ Public Function SaveToDB() As Boolean
    Dim strSQL    As String
    On Error GoTo errHandle
    
+   strErrorMsg = ""
    If G_objService.DB_IsConnect Then
       Select Case lObjStatus
             Case SysObjStatusNew
@@ -509,8 +511,9 @@ Public Function Delete(Optional ByVal lKey As String = "") As Boolean
    Dim strSQL    As String
    On Error GoTo errHandle
 
-   If lKey < 0 Then lKey = strWareHouseNo
-   If lKey < 0 Then
+   strErrorMsg = ""
+   If lKey = "" Then lKey = strWareHouseNo
+   If lKey = "" Then
       Delete = False
       strErrorMsg = "璇疯緭鍏ョ紪鍙?"
       Exit Function
@@ -538,15 +541,16 @@ errHandle:
    Delete = False
 End Function
 
-Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
+Private Function LoadDataFromDB(ByVal lKey As String) As Boolean
 
    Dim rs        As ADODB.Recordset
    
    On Error GoTo errHandle
    
-   rs = G_objService.DB_ExecSelectSQL("Select * From MTWareHouse Where WareHouseNo = " & lKey, False)
+   rs = G_objService.DB_ExecSelectSQL("Select * From MTWareHouse Where WareHouseNo = '" & G_objService.SB_FormatSQLString(lKey) & "'", False)
    
    If rs.EOF Then
+      rs.Close()
       LoadDataFromDB = False
       Exit Function
    End If
@@ -576,8 +580,10 @@ Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
       cStandardPalletQty = G_objService.SB_MyVal(.Fields("StandardPalletQty").Value)
       strWSObjectNo = G_objService.SB_MyTrim(.Fields("WSObjectNo").Value)
    End With
+   rs.Close()
    Exit Function
 errHandle:
+   If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
    strErrorMsg = strErrorMsg & ErrorToString()
    LoadDataFromDB = False
 End Function
