@@ -441,10 +441,10 @@ Public Class MTWareHouse
     Public Function LoadFromDB(Optional ByVal lKey As String = "") As Boolean
         '根据自己的属性装载对象
         On Error GoTo ErrorHandler
-        If lKey < 0 Then
+        If String.IsNullOrEmpty(lKey) Then
             lKey = strWareHouseNo
         End If
-        If lKey < 0 Then
+        If String.IsNullOrEmpty(lKey) Then
             Return False
         End If
 
@@ -482,23 +482,24 @@ ErrorHandler:
         Return False
     End Function
 
-    Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
+    Public Function CopyFromDB(Optional ByVal lKey As String = "") As Boolean
         '根据自己的属性装载对象
-        If lKey < 0 Then
+        If String.IsNullOrEmpty(lKey) Then
             lKey = strWareHouseNo
         End If
-        If lKey < 0 Then
+        If String.IsNullOrEmpty(lKey) Then
             Return False
         End If
         ' If the requested record is already loaded and unchanged, the current values are
         ' reused without reading the database again. Switching to AddNew makes the next
         ' SaveToDB insert them as a new row.
         If lKey = strWareHouseNo And lObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_SaveAndReady Then
+            strWareHouseNo = ""
             lObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_AddNew
             Return True
         End If
         If LoadFromDB(lKey) Then
-            strWareHouseNo = -1 '按照密令生成新的键值
+            strWareHouseNo = "" '按照密令生成新的键值
             ' AddNew makes the next SaveToDB run the insert branch instead of an update.
             lObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_AddNew
             Return True
@@ -568,10 +569,10 @@ ErrorHandler:
     Public Function Delete(Optional ByVal lKey As String = "") As Boolean
         '删除指明编号的对象
         On Error GoTo ErrorHandler
-        If lKey < 0 Then
+        If String.IsNullOrEmpty(lKey) Then
             lKey = strWareHouseNo
         End If
-        If lKey < 0 Then
+        If String.IsNullOrEmpty(lKey) Then
             Delete = False
             strErrorMsg = "请输入编号"
             Exit Function
@@ -611,11 +612,12 @@ ErrorHandler:
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
         '从数据库装载数据
         On Error GoTo ErrorHandler
-        Dim oRS As ADODB.Recordset ' 记录集
+        Dim oRS As ADODB.Recordset = Nothing ' 记录集
         oRS = G_objService.DB_ExecSelectSQL("Select * From MTWareHouse Where WareHouseNo = " & lKey, False)
         ' No matching row returns False without setting a message. LoadFromDB then jumps to
         ' its error handler and clears the object.
         If oRS.EOF Then
+            oRS.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -648,9 +650,10 @@ ErrorHandler:
         cStandardPalletQty = G_objService.SB_MyVal(oRS.Fields("StandardPalletQty").Value)
         strWSObjectNo = G_objService.SB_MyTrim(oRS.Fields("WSObjectNo").Value)
 
-
+        oRS.Close()
         Exit Function
 ErrorHandler:
+        If oRS IsNot Nothing AndAlso oRS.State = ObjectStateEnum.adStateOpen Then oRS.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
