@@ -362,10 +362,11 @@ L1:     '错误处理
     ''' </summary>
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
         On Error GoTo L0
-        Dim ds1 As ADODB.Recordset
+        Dim ds1 As ADODB.Recordset = Nothing
         ds1 = G_objService.DB_ExecSelectSQL("Select * From ObjHumidity Where ObjHumidityID = " & lKey, False)
         If ds1.EOF = True Then
             LoadDataFromDB = False
+            ds1.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -385,8 +386,12 @@ L1:     '错误处理
         cQWenduYJ = G_objService.SB_MyVal(ds1.Fields("QWenduYJ").Value)
         cQShiduYJ = G_objService.SB_MyVal(ds1.Fields("QShiduYJ").Value)
         cMeanTemperatYJ = G_objService.SB_MyVal(ds1.Fields("MeanTemperatYJ").Value)
+        ds1.Close()
         Exit Function
 L0:     '错误处理
+        If Not ds1 Is Nothing Then
+            If (ds1.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then ds1.Close()
+        End If
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
