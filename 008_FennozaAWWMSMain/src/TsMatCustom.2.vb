@@ -91,12 +91,15 @@ Public Class TsMatCustom
     End Property
     Public Property TsMatCustomerID() As Integer
         Get
-            ' Like the ID, changing the customer ID does not mark a loaded object ToBeSaved, so on
-            ' its own it is not written by SaveToDB.
+            ' Unlike the ID, changing the customer ID marks a loaded object ToBeSaved, so it is
+            ' written by SaveToDB.
             TsMatCustomerID = lTsMatCustomerID
         End Get
         Set(ByVal Value As Integer)
-            lTsMatCustomerID = Value
+            If lTsMatCustomerID <> Value Then
+                lTsMatCustomerID = Value
+                Call ChangeObjStatus()
+            End If
         End Set
     End Property
     Public Property CusMaterialNo() As String
@@ -456,6 +459,7 @@ L1:
         ' object.
         If objRecordset.EOF Then
             LoadDataFromDB = False
+            objRecordset.Close()
             Exit Function
         End If
 
@@ -483,10 +487,14 @@ L1:
         strLatestPersonNo = G_objService.SB_MyTrim(objRecordset.Fields("LatestPersonNo").Value)
         'Add Auto For DB Table TsMatCustom End-----
 
+        objRecordset.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not objRecordset Is Nothing AndAlso objRecordset.State <> ADODB.ObjectStateEnum.adStateClosed Then
+            objRecordset.Close()
+        End If
 
     End Function
 
