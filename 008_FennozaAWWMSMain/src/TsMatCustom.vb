@@ -325,6 +325,7 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lTsMatCustomID And lObjStatus = SysObjStatusConstants.SysObjStatusLoad Then
+            lTsMatCustomID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNew
             Return True
         Else
@@ -430,10 +431,11 @@ L1:
     ''' </summary>
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
         On Error GoTo L0
-        Dim rsTmp As Recordset
+        Dim rsTmp As Recordset = Nothing
         rsTmp = G_objService.DB_ExecSelectSQL("Select * From TsMatCustom Where TsMatCustomID = " & lKey, False)
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -456,9 +458,11 @@ L1:
         strMakingPersonNo = G_objService.SB_MyTrim(rsTmp.Fields("MakingPersonNo").Value)  '制作人
         dtLatestDate = G_objService.DB_MyDate(rsTmp.Fields("LatestDate").Value)  '最近修改
         strLatestPersonNo = G_objService.SB_MyTrim(rsTmp.Fields("LatestPersonNo").Value)  '修改人
+        rsTmp.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If rsTmp IsNot Nothing AndAlso rsTmp.State = CInt(ObjectStateEnum.adStateOpen) Then rsTmp.Close()
         Return False
     End Function
 
