@@ -360,9 +360,10 @@ L1:
             Return False
         Else
             ' If the object already holds this freshly loaded record, no read is needed and only
-            ' the status changes. The ID keeps its old value here, but SaveToDB's insert branch
+            ' the ID and status change. The ID is set to -1 here, and SaveToDB's insert branch
             ' replaces it with the new key.
             If lKey = lTsMatCustomerID And lObjStatus = SysObjStatusConstants.JUSTLOADED Then
+                lTsMatCustomerID = -1
                 lObjStatus = SysObjStatusConstants.NEW_UNSAVED
                 Return True
             Else
@@ -499,7 +500,7 @@ L1:
         Dim bResult As Boolean
         On Error GoTo L0
 
-        Dim adoRs As ADODB.Recordset
+        Dim adoRs As ADODB.Recordset = Nothing
         ' The key is joined into the query as an integer, and at most one row is expected for it.
         adoRs = G_objService.DB_ExecSelectSQL("Select * From TsMatCustomer Where TsMatCustomerID = " & lKey, False)
 
@@ -508,6 +509,7 @@ L1:
             ' values. The caller, LoadFromDB, then clears them.
             If .EOF Then
                 LoadDataFromDB = False
+                .Close()
                 Exit Function
             End If
 
@@ -532,11 +534,13 @@ L1:
             strLatestPersonNo = G_objService.SB_MyTrim(!LatestPersonNo)
 
         End With
+        adoRs.Close()
         LoadDataFromDB = bResult
         Exit Function
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
         LoadDataFromDB = False
+        If Not adoRs Is Nothing AndAlso adoRs.State = ADODB.ObjectStateEnum.adStateOpen Then adoRs.Close()
     End Function
 
     '**************************************************************************
