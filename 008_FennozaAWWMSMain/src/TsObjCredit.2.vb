@@ -96,10 +96,10 @@ Public Class TsObjCredit
             Return lCreditCurrType
         End Get
         Set(ByVal Value As Integer)
-            ' Unlike most setters here, this one does not call ChangeObjStatus, so a change made
-            ' only through this property leaves a loaded record at StatusSelect and SaveToDB
-            ' writes nothing.
-            lCreditCurrType = Value
+            If lCreditCurrType <> Value Then
+                lCreditCurrType = Value
+                Call ChangeObjStatus()
+            End If
         End Set
     End Property
 
@@ -108,7 +108,7 @@ Public Class TsObjCredit
             Return lConfirmFlag
         End Get
         Set(ByVal Value As Integer)
-            ' Like CreditCurrType, this does not mark the record modified. MakeConfirm and
+            ' This does not mark the record modified. MakeConfirm and
             ' MakeConfirmCancel are the calls that change the stored flag.
             lConfirmFlag = Value
         End Set
@@ -318,7 +318,7 @@ L2:
         On Error GoTo L1
         Dim bIsDeleteOK As Boolean
         Dim strSQL As String
-        Dim oMatPrice As New TsMatPrice
+        Dim oCredit As New TsObjCredit
 
         If lKey < 0 Then
             lKey = lTsObjCreditID
@@ -333,9 +333,10 @@ L2:
         bIsDeleteOK = False
 
         If G_objService.DB_IsConnect Then
-            oMatPrice.SetService(G_objService)
-            If oMatPrice.LoadFromDB(lKey) Then
-                If SubCheckDelete(oMatPrice) = False Then
+            oCredit.SetService(G_objService)
+            If oCredit.LoadFromDB(lKey) Then
+                If oCredit.ConfirmFlag > 0 Then
+                    strErrorMsg = "此数据已审核，不可删除!"
                     Return False
                 End If
             End If
@@ -344,7 +345,7 @@ L2:
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                 lObjStatus = SysConst.SysObjStatusConstants.StatusNew
                 bIsDeleteOK = True
-                Call SubCheckTotalCredit(oMatPrice.PriCustomerNo)
+                Call SubCheckTotalCredit(oCredit.CustomerNo)
             Else
                 strErrorMsg = "删除数据错误!"
                 GoTo L1
