@@ -100,21 +100,22 @@ Public Class TsObjCredit
     End Property
 
     ''' <summary>
-    ''' This setter does not call ChangeObjStatus. Changing only this value on a loaded record
-    ''' leaves the status at SYS_IS_NEW_EXIST, and SaveToDB will not write it.
+    ''' A real change moves a loaded record to SYS_IS_OLD_Modify, so SaveToDB writes it.
     ''' </summary>
     Public Property CreditCurrType() As Integer
         Get
             Return lCreditCurrType
         End Get
         Set(ByVal vNewValue As Integer)
+            If lCreditCurrType = vNewValue Then Exit Property
             lCreditCurrType = vNewValue
+            Call ChangeObjStatus()
         End Set
     End Property
 
 
     ''' <summary>
-    ''' This setter does not call ChangeObjStatus either. Approval should go through MakeConfirm and
+    ''' This setter does not call ChangeObjStatus. Approval should go through MakeConfirm and
     ''' MakeConfirmCancel, which write the flag directly.
     ''' </summary>
     Public Property ConfirmFlag() As Integer
@@ -349,12 +350,12 @@ L1:
         Dim blnResult1 As Boolean = False
 
         If G_objService.DB_IsConnect Then
-            Dim oMatPrice As New TsMatPrice
-            oMatPrice.SetService(G_objService)
-            If oMatPrice.LoadFromDB(lKey) Then
+            Dim oCredit As New TsObjCredit
+            oCredit.SetService(G_objService)
+            If oCredit.LoadFromDB(lKey) Then
                 ' A loaded record with ConfirmFlag above zero stops the delete. SubCheckDelete
                 ' puts the reason in strErrorMsg.
-                If Not SubCheckDelete(oMatPrice) Then
+                If Not SubCheckDelete(oCredit) Then
                     Return False
                 End If
             End If
@@ -366,7 +367,7 @@ L1:
                 ' record. Saving it again would insert a new row.
                 Me.lObjStatus = SysObjStatusConstants.SYS_IS_NEW_Duplicate
                 blnResult1 = True
-                Call SubCheckTotalCredit(oMatPrice.PriCustomerNo)
+                Call SubCheckTotalCredit(oCredit.CustomerNo)
             Else
                 strErrorMsg = "删除数据错误!"
                 GoTo L1
@@ -401,6 +402,7 @@ L1:
         If rs.EOF Then
             ' No row for this key. LoadFromDB treats this as a failure and clears the object.
             blnResult = False
+            rs.Close()
             Exit Function
         Else
             blnResult = True
@@ -420,11 +422,13 @@ L1:
         dtLatestDate = G_objService.DB_MyDate(rs.Fields("LatestDate").Value)
         strLatestPersonNo = G_objService.SB_MyTrim(rs.Fields("LatestPersonNo").Value)
         strConfirmPersonNo = G_objService.SB_MyTrim(rs.Fields("ConfirmPersonNo").Value)
+        rs.Close()
 
         Return blnResult
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
         Return False
     End Function
 
@@ -577,6 +581,15 @@ L0:
 
     Private Function SubCheckDelete(oMatPrice As TsMatPrice) As Boolean
         If oMatPrice.ConfirmFlag > 0 Then
+            strErrorMsg = "此数据已审核，不可删除!"
+            Return False
+        End If
+
+        Return True
+    End Function
+
+    Private Function SubCheckDelete(oCredit As TsObjCredit) As Boolean
+        If oCredit.ConfirmFlag > 0 Then
             strErrorMsg = "此数据已审核，不可删除!"
             Return False
         End If
