@@ -287,9 +287,10 @@ ErrorHandle:
 		End If
 
 		' Shortcut when this object already holds record lKey with the raw status 1 that
-		' LoadFromDB sets. No database read happens, and lUseWorkerID is kept as it is here,
-		' unlike the reload branch below.
+		' LoadFromDB sets. No database read happens, and lUseWorkerID is dropped to -1 here,
+		' as in the reload branch below.
 		If lKey = lUseWorkerID And lObjStatus = 1 Then
+			lUseWorkerID = -1
 			lObjStatus = 0
 			CopyFromDB = True
 		ElseIf Not (Me.LoadFromDB(lKey)) Then
@@ -443,6 +444,7 @@ ErrorHandle:
 		' Only the first row of the result is read.
 		If objRec.EOF Then
 			LoadDataFromDB = False
+			objRec.Close()
 			Exit Function
 		Else
 			LoadDataFromDB = True
@@ -463,11 +465,14 @@ ErrorHandle:
 		lUnit = G_objService.SB_MyVal(objRec.Fields("Unit").Value)
 		lRoleType = G_objService.SB_MyVal(objRec.Fields("RoleType").Value)
 		cWorkHour = G_objService.SB_MyVal(objRec.Fields("WorkHour").Value)
+		objRec.Close()
 		Exit Function
 
 ErrorHandle:
+		If LoadDataFromDB Then Me.ClearData(False)
 		strErrorMsg = strErrorMsg & ErrorToString()
 		LoadDataFromDB = False
+		If Not objRec Is Nothing AndAlso objRec.State <> ADODB.ObjectStateEnum.adStateClosed Then objRec.Close()
 	End Function
 
 	' #Private Method#
@@ -515,7 +520,6 @@ ErrorHandle:
 		' The column list here and the value list below must keep the same count and order,
 		' because values are matched to columns only by position.
 		strSQL = "Insert Into TsUseWorker ("
-		strSQL = strSQL & "UseWorkerID,"
 		strSQL = strSQL & "WorkerGroupNo,"
 		strSQL = strSQL & "TsWorkType,"
 		strSQL = strSQL & "TsPrice,"
@@ -532,7 +536,6 @@ ErrorHandle:
 		strSQL = strSQL & "RoleType,"
 		strSQL = strSQL & "WorkHour"
 		strSQL = strSQL & ") Values("
-		strSQL = strSQL & lUseWorkerID & ","
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strWorkerGroupNo) & "',"
 		strSQL = strSQL & lTsWorkType & ","
 		strSQL = strSQL & cTsPrice & ","
