@@ -343,8 +343,9 @@ L1:
     End If
 
     ' The same key is already loaded and unedited, so the fields in memory are reused without
-    ' reading the database. Only the status flips to NEW; the ID is kept.
+    ' reading the database. The status flips to NEW and the ID becomes -1.
     If lKey = lUseWorkerID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_STATE_NORMAL Then
+      lUseWorkerID = -1
       lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_STATE_NEW
       Return True
     End If
@@ -373,7 +374,7 @@ L1:
       Select Case lObjStatus
         Case CalvoBex.SysConst.SysObjStatusConstants.OBJ_STATE_NEW
           strSQL = GetInsertSQL()
-          ' The ID the database returns replaces the one sent in the insert. A value of zero or
+          ' The ID the database gives the new row becomes the record's ID. A value of zero or
           ' less counts as a failed insert.
           lUseWorkerID = G_objService.DB_GetInsertID(strSQL, False)
           If lUseWorkerID > 0 Then
@@ -465,6 +466,7 @@ L1:
   ' No row has this key. The function returns False and leaves the current fields as they were.
   If rsTmp.EOF Then
     bRet = False
+    rsTmp.Close()
     Exit Function
   Else
     bRet = True
@@ -487,11 +489,13 @@ L1:
           lRoleType = CInt(G_objService.SB_MyVal(rsTmp.Fields("RoleType").Value))
           cWorkHour = CDec(G_objService.SB_MyVal(rsTmp.Fields("WorkHour").Value))
   End If
+  rsTmp.Close()
 
     Return bRet
 
 L0:
     strErrorMsg = strErrorMsg + ErrorToString()
+    If Not rsTmp Is Nothing AndAlso rsTmp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTmp.Close()
     Return False
   End Function
 
@@ -526,7 +530,6 @@ L0:
 
     'Insert与Values部分的字段数量要一致!
     Dim strSQL As String = "Insert Into TsUseWorker ("
-    strSQL &= "UseWorkerID,"
     strSQL &= "WorkerGroupNo,"
     strSQL &= "TsWorkType,"
     strSQL &= "TsPrice,"
@@ -544,8 +547,7 @@ L0:
     strSQL &= "WorkHour"
     strSQL &= ") Values("
     ' The values must follow the same order as the column list above, pair by pair. UseWorkerID is
-    ' sent as held, which is -1 for a record that was never loaded.
-    strSQL &= lUseWorkerID & ","
+    ' not sent: the database gives the new row its key, which SaveToDB reads back.
     strSQL &= "'" & G_objService.SB_FormatSQLString(strWorkerGroupNo) & "',"
     strSQL &= lTsWorkType & ","
     strSQL &= cTsPrice & ","
