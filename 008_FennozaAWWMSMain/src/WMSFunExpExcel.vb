@@ -113,7 +113,11 @@ Public Class WMSFunExpExcel
             ' application base. Its first sheet is never filled in; it is cloned once per
             ' style and colour pair and removed at the end.
             fs = New FileStream(AppDomain.CurrentDomain.SetupInformation.ApplicationBase.ToString + "SysCSVFile\Exp_ZTStkFee.xls", FileMode.Open, FileAccess.Read)
-            oExcel = New HSSFWorkbook(fs)
+            Try
+                oExcel = New HSSFWorkbook(fs)
+            Finally
+                fs.Close()
+            End Try
             hssfworkbook = oExcel
 
             ' One sheet is made for each distinct style and colour pair in this fee run. The
@@ -335,7 +339,11 @@ Public Class WMSFunExpExcel
         Dim lColCount As Integer
 
         fs = New FileStream(AppDomain.CurrentDomain.SetupInformation.ApplicationBase.ToString + "SysCSVFile\Exp_ZTStkFee.xls", FileMode.Open, FileAccess.Read)
-        oExcel = New HSSFWorkbook(fs)
+        Try
+            oExcel = New HSSFWorkbook(fs)
+        Finally
+            fs.Close()
+        End Try
         Dim hssfworkbook As HSSFWorkbook
         hssfworkbook = oExcel
         Dim sheet As HSSFSheet
