@@ -186,7 +186,7 @@ Partial Public Class WMSFunHandle
                                     ' sharing its barcode, since one barcode can cover several
                                     ' rows whose total may differ from the grouped figure above.
                                     strSQL = "SELECT SUM(PalletInCount-WMSPalletDtl.OutPcsQty) As StockQty FROM WMSPALLET,WMSINITEM,WMSPALLETDTL,WMSINMAIN "
-                                    strSQL &= vbCrLf & "WHERE  WMSPALLETDTL.PALLETID=WMSPALLET.PALLETID And WMSPalletDtl.InItemID=WMSInItem.InItemID AND WMSINITEM.INMAINID=WMSINMAIN.INMAINID And PalletInCount-WMSPallet.OutPcsQty>0 "
+                                    strSQL &= vbCrLf & "WHERE  WMSPALLETDTL.PALLETID=WMSPALLET.PALLETID And WMSPalletDtl.InItemID=WMSInItem.InItemID AND WMSINITEM.INMAINID=WMSINMAIN.INMAINID And PalletInCount-WMSPalletDtl.OutPcsQty>0 "
                                     strSQL &= vbCrLf & strStockFilter
                                     strSQL &= vbCrLf & "And WMSPallet.PalletBarCode='" & Replace(strBarCodeChg, "'", "''") & "'"
                                     objRec = G_objService.DB_ExecSelectSQL(strSQL, False)
