@@ -64,7 +64,7 @@ Partial Public Class WMSFunHandle
         ' ISNULL turns that case into AllocQty 0. AllocQty counts only unchecked allocation lines
         ' for this outbound on the scanned pallet. PalletInCount is the remaining stock on those
         ' same pallet detail lines.
-        mStrTemp = "Select ISNULL(SUM(PreItemDtlQty),0) AS AllocQty,ISNULL(SUM(PalletInCount),0)-ISNULL(SUM(OutPcsQty),0) As PalletInCount From WMSOutPreItemDtl,WMSOutPreItem,WMSPalletDtl"
+        mStrTemp = "Select ISNULL(SUM(PreItemDtlQty),0) AS AllocQty,(Select ISNULL(SUM(PD.PalletInCount),0)-ISNULL(SUM(PD.OutPcsQty),0) From WMSPalletDtl PD Where PD.PalletID=" & mPalletID & " And PD.PalletDtlID In (Select D.PrePalletDtlID From WMSOutPreItemDtl D,WMSOutPreItem I Where D.OutPreItemID=I.OutPreItemID And D.PreItemType=0 And D.PreChkFlag=0 And I.OutPreMainID=" & mOutPreMainID & ")) As PalletInCount From WMSOutPreItemDtl,WMSOutPreItem,WMSPalletDtl"
         mStrTemp &= " Where WMSOutPreItemDtl.OutPreItemID=WMSOutPreItem.OutPreItemID And WMSOutPreItemDtl.PrePalletDtlID=WMSPalletDtl.PalletDtlID"
         mStrTemp &= " And PreItemType=0 And WMSOutPreItemDtl.PreChkFlag=0 And WMSOutPreItem.OutPreMainID =" & mOutPreMainID & " and WMSPalletDtl.PalletID=" & mPalletID
 
@@ -326,9 +326,14 @@ Partial Public Class WMSFunHandle
                                                     End If
 
                                                 End If
+                                                ' The candidate gets its original barcode back when the second half does not complete.
+                                                mWMSPallet.PalletBarCode = mBarCodeStr
+                                                mWMSPallet.SaveToDB(-1)
                                             End If
                                         End If
                                     End If
+                                    SubMakeRetData(oDataRet, False, "换托失败！PalletID=" & mPalletID, "", "", "", -1)
+                                    Return False
 
                                 Else
                                     SubMakeRetData(oDataRet, False, "获取已配托盘剩余库存错误！PalletID=" & mPalletID, "", "", "", -1)
