@@ -188,6 +188,7 @@ Partial Public Class WMSFunHandle
                 End If
             End If
         End If
-        Return True
+        SubMakeRetData(oDataRet, False, "托盘" & UCase(oDataRecv.BarCode1Array(0)) & "换托失败!", "", "", "", -1)
+        Return False
     End Function
 End Class
