@@ -92,6 +92,7 @@ Public Class WMSFunHandle
             Case 132
                 Return HandleInventPalletDtl(oDataRecv, oDataRet)
             Case 133 '逐件盘点（通过入库明细进行盘点）
+                Return HandleInventByInItemDtl(oDataRecv, oDataRet)
             Case 140 '查找托盘
                 Return HandleQryPallet(0, oDataRecv, oDataRet)
             Case 141 '托盘移位
@@ -232,9 +233,9 @@ Public Class WMSFunHandle
         If Not (rsTemp.EOF) Then
             decDtlPCS = G_objService.SB_MyVal(rsTemp.Fields("MakePltQty").Value)
         End If
-        ' The limit is compared against ScanCount, the quantity per pallet. The loop below
-        ' still creates one pallet of ScanCount pieces for every scanned barcode.
-        If (decCount > (oInItem.InItemQty - decDtlPCS)) Then
+        ' The limit is compared against ScanCount times the number of barcodes, because the
+        ' loop below creates one pallet of ScanCount pieces for every scanned barcode.
+        If (decCount * oDataRecv.BarCode1Array.Length > (oInItem.InItemQty - decDtlPCS)) Then
             SubMakeRetData(oDataRet, False, "件数错误,不能超过" & CStr(oInItem.InItemQty - decDtlPCS) & "!", "", "", "", -1)
             Return False
         End If
@@ -372,6 +373,7 @@ Public Class WMSFunHandle
                 Return True
             Else
                 strErrorMsg(0) = (strErrorMsg(0) & "库位条码" & strBarCode & "没有上架成功!" & oPallet.ErrorMessage)
+                SubMakeRetData(oDataRet, False, "生成托盘错误!", "", SubGetHTMLRet(strOrderNo, strOPMsg, strErrorMsg), "", -1)
             End If
         Else
             SubMakeRetData(oDataRet, False, "库位条码错误!", "", "", "", -1)
@@ -457,7 +459,7 @@ Public Class WMSFunHandle
         If Not (rsTemp.EOF) Then
             decDtlPCS = G_objService.SB_MyVal(rsTemp.Fields("MakePltQty").Value)
         End If
-        If (decCount > (oInItem.InItemQty - decDtlPCS) * decCount) Then
+        If (decCount * oDataRecv.BarCode1Array.Length > (oInItem.InItemQty - decDtlPCS)) Then
             SubMakeRetData(oDataRet, False, "序列号条码数错误,不能超过" & CStr((oInItem.InItemQty - decDtlPCS) / decCount) & "!", "", "", "", -1)
             Return False
         End If
@@ -660,7 +662,7 @@ Public Class WMSFunHandle
 
         ' An empty extra clause means the barcode is looked up regardless of OverFlag.
         lPltID2 = SubCvtPalletBarCodeToID(G_objService, oDataRecv.BarCode1Array(0), "", strErrorMsg)
-        If (lPltID2 > 1) Then
+        If (lPltID2 > 0) Then
             SubMakeRetData(oDataRet, False, "托盘条码已经存在，不可操作!", "", "", "", -1)
             Return False
         End If
@@ -840,6 +842,7 @@ Public Class WMSFunHandle
         G_objService.DB_GetRecordSet(rsTemp, strMoveSQL, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly, -1)
         If (rsTemp.EOF) Then
             strErrorMsg = "未找打对应序列号条码!"
+            SubMakeRetData(oDataRet, False, strErrorMsg, "", "", "", -1)
             Return False
         End If
 
@@ -1191,10 +1194,12 @@ Public Class WMSFunHandle
                         nGet = nGet + 1
                     Else
                         strErrorMsg = "返回的盘点货物序列号ID值错误，请检查数据!"
+                        SubMakeRetData(oDataRet, False, strErrorMsg, "", SubGetHTMLRet(strOrderNo, strOPMsg, strErrMsg), "", -1)
                         Return False
                     End If
                 Else
                     strOPMsg(4) = strOPMsg(4) & "未找到条码为" & strSQLClause & "的序列号!" & "<BR>"
+                    SubMakeRetData(oDataRet, False, "未找到条码为" & strSQLClause & "的序列号!", "", SubGetHTMLRet(strOrderNo, strOPMsg, strErrMsg), "", -1)
                     Return False
                 End If
             Next
@@ -1291,6 +1296,8 @@ Public Class WMSFunHandle
                 oInventPalletDtl.PltDtlRealLoctionNo = oLocation.LocationNo
                 oInventPalletDtl.SaveToDB()
             End If
+            SubMakeRetData(oDataRet, True, "OK!", "", "", "", -1)
+            Return True
         Else
             lMixType = 1
             oInvent.MakeInventPallet(1, lInventoryID, lPltID, False, False, oLocation.LocationNo)
@@ -1458,7 +1465,7 @@ Public Class WMSFunHandle
                 strUID = oDataRecv.MakeGetAttPara("UID")
                 oDataRet.URLShow = oDataRecv.BaseURL & "/WMSHandle/HD_WMS_PalletRec.aspx?MainKey=" & lPalletID & "&UID=" & strUID
                 oDataRet.ReturnID = lPalletID
-                oDataRet.RetCode = G_objService.SB_MyVal(rsTemp.Fields("PalletBarCode").Value)
+                oDataRet.RetCode = G_objService.SB_MyTrim(rsTemp.Fields("PalletBarCode").Value)
                 oDataRet.ErrorMessage = "OK!"
                 oDataRet.IsOK = True
             Else
@@ -1485,7 +1492,7 @@ Public Class WMSFunHandle
                 strUID = oDataRecv.MakeGetAttPara("UID")
                 oDataRet.URLShow = oDataRecv.BaseURL & "/WMSHandle/HD_WMS_OutPalletRec.aspx?MainKey=" & lPalletID & "&UID=" & strUID
                 oDataRet.ReturnID = lPalletID
-                oDataRet.RetCode = G_objService.SB_MyVal(rsTemp.Fields("OutPalletBoxBarCode").Value)
+                oDataRet.RetCode = G_objService.SB_MyTrim(rsTemp.Fields("OutPalletBoxBarCode").Value)
                 oDataRet.ErrorMessage = "OK!"
                 oDataRet.IsOK = True
             Else
@@ -1546,7 +1553,7 @@ Public Class WMSFunHandle
                     oDataRet.URLShow = oDataRecv.BaseURL & "/WMSHandle/HD_WMS_PalletRecCombine.aspx?MainKey=" & lPalletID & "&UID=" & strUID
                 End If
                 oDataRet.ReturnID = lPalletID
-                oDataRet.RetCode = G_objService.SB_MyVal(rsTemp.Fields("PalletBarCode").Value)
+                oDataRet.RetCode = G_objService.SB_MyTrim(rsTemp.Fields("PalletBarCode").Value)
                 oDataRet.ErrorMessage = "OK!"
                 oDataRet.IsOK = True
             Else
@@ -2159,7 +2166,7 @@ Public Class WMSFunHandle
         lInPreItemID = -1
         For i = 0 To nCount - 1
             lInPreItemID = G_objService.SB_MyVal(arrScan(i, 3))
-            If (lInPreItemID > 1) Then
+            If (lInPreItemID > 0) Then
                 oInPreItem.LoadFromDB(lInPreItemID)
                 oInPreItem.ReadyItemQty = oInPreItem.ReadyItemQty + G_objService.SB_MyVal(arrScan(i, 1))
                 ' Amount, package count and expiry are only updated in the
@@ -2648,6 +2655,9 @@ Public Class WMSFunHandle
             oItemDtl.MakingDate = Now
             If (oItemDtl.SaveToDB()) Then
                 lItemDtlID = oItemDtl.ItemDtlID
+            Else
+                SubMakeRetData(oDataRet, False, oItemDtl.ErrorMessage, "", "", "", -1)
+                Return False
             End If
             For k = 0 To dtScan.Rows.Count - 1
                 oDtlCargo.ClearData(False)
@@ -2855,6 +2865,7 @@ Public Class WMSFunHandle
                 oInItem.InItemQty = G_objService.SB_MyVal(arrScan(i, 1))
                 oInItem.InMainID = lInMainID
                 oInItem.SaveToDB()
+                arrScan(i, 3) = oInItem.InItemID
             End If
         Next
         oPallet = New WMSPallet
