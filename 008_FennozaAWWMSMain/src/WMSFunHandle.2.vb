@@ -108,6 +108,8 @@ Partial Public Class WMSFunHandle
                 Return True
             Else
                 strValue(0) = strValue(0) & "库位条码" & strBarCode & "没有上架成功!" & objPallet.ErrorMessage
+                Call SubMakeRetData(oDataRet, False, "生成托盘错误!", "", SubGetHTMLRet(strMsg, strTitle, strValue), "", -1)
+                Return False
             End If
         Else
             Call SubMakeRetData(oDataRet, False, "库位条码错误!", "", "", "", -1)
@@ -209,7 +211,7 @@ Partial Public Class WMSFunHandle
             If oRs.EOF = False Then
                 d_qty = G_objService.SB_MyVal(oRs.Fields("MakePltQty").Value)
             End If
-            If tmpQty > (objInItem.InItemQty - d_qty) * tmpQty Then
+            If oDataRecv.BarCode1Array.Length * tmpQty > (objInItem.InItemQty - d_qty) Then
                 Call SubMakeRetData(oDataRet, False, "序列号条码数错误,不能超过" & (objInItem.InItemQty - d_qty) / tmpQty & "!", "", "", "", -1)
                 Return False
             Else
@@ -606,7 +608,7 @@ Partial Public Class WMSFunHandle
         ' belong to a pallet. The empty filter checks pallets regardless of OverFlag.
         pid = SubCvtPalletBarCodeToID(G_objService, oDataRecv.BarCode1Array(0), "", strErrorMsg)
 
-        If pid > 1 Then
+        If pid > 0 Then
             Call SubMakeRetData(oDataRet, False, "托盘条码已经存在，不可操作!", "", "", "", -1)
             Return False
         End If
