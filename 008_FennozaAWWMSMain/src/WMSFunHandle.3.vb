@@ -216,14 +216,14 @@ Partial Public Class WMSFunHandle
             arrMsgError(1) = "目标库位： " & oPallet2.LocationNo & "<br/>"
             arrMsgError(2) = "目标托盘： " & oPallet2.PalletBarCode & "<br/>"
             arrMsgError(3) = "移位数量：" & dMoveQty & "<br>"
-            SubMakeRetData(oDataRet, bMoveOK, "", , SubGetHTMLRet(strHeader, arrMsgError, arrMsgNormal))
+            SubMakeRetData(oDataRet, False, "", , SubGetHTMLRet(strHeader, arrMsgError, arrMsgNormal))
             bMoveOK = False
         Else
-            SubMakeRetData(oDataRet, True, "目标托盘码不能为空!")
+            SubMakeRetData(oDataRet, True, "拆托合并成功!")
             strErrorMsg = "拆托合并成功!<BR>"
         End If
 
-        Return bOK
+        Return bMoveOK
     End Function
 
     '序码条码移位，不影响库存
@@ -290,6 +290,7 @@ Partial Public Class WMSFunHandle
         G_objService.DB_GetRecordSet(rsTemp, strSQL, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly, -1)
         If rsTemp.EOf Then
             strErrorMsg = "未找到对应序列号条码!"
+            SubMakeRetData(oDataRet, False, strErrorMsg)
             bOK = False
             Return bOK
         End If
@@ -347,6 +348,7 @@ Partial Public Class WMSFunHandle
             arrMsgError(1) = "目标库位： " & oLoc.LocationNo & "<br/>"
             arrMsgError(2) = "移位数量：" & oDataRecv.BarCode1Array.Length & "<br>"
             SubMakeRetData(oDataRet, True, "", , SubGetHTMLRet(strHeader, arrMsgError, arrMsgNormal))
+            bOK = True
         Else
             SubMakeRetData(oDataRet, False, "条码移位错误!" & oPallet.ErrorMessage)
             bOK = False
@@ -412,7 +414,7 @@ Partial Public Class WMSFunHandle
             ' lUpPallet holds the ID from the last scanned barcode only, whether or not that
             ' pallet shelved. It can be -1 or 0 if the last scan failed.
             oPallet.CheckTotal(lUpPallet)
-            If lUpPallet > 1 And oPallet.LoadFromDB(lUpPallet) Then
+            If lUpPallet > 0 And oPallet.LoadFromDB(lUpPallet) Then
                 arrMsgError(0) = "上架库位: " & oPallet.LocationNo
                 arrMsgError(1) = "货物名称: " & oPallet.PalletCargoNames
                 arrMsgError(2) = "托盘数量: " & CStr(lPalletUpCount)
@@ -484,7 +486,7 @@ Partial Public Class WMSFunHandle
         oOutPreItem.SetService(G_objService)
         If oOutPreItem.MakeItemAllocateInItemDtl(lOutPreItemID, strItemDtlID) Then
             SubMakeRetData(oDataRet, True, "序列号条码配货成功!")
-            Return False
+            Return True
         Else
             SubMakeRetData(oDataRet, False, oOutPreItem.ErrorMessage)
             Return False
@@ -526,6 +528,7 @@ Partial Public Class WMSFunHandle
         oOutPre.SetService(G_objService)
         If oOutPre.MakeAllocatePalletDtlCon(lOutPreMainID, iPalletDtlID, dcAllocateQty, -1) Then
             SubMakeRetData(oDataRet, True, "装箱配货成功!")
+            bOK = True
         Else
             SubMakeRetData(oDataRet, False, "出库装箱配货失败!")
         End If
