@@ -68,10 +68,9 @@ Partial Public Class WMSFunHandle
         If oLocation.LoadFromDBByBarCode(strBarCode) Then
             For intCurCol = 0 To oDataRecv.BarCode1Array.Length - 1
                 strCurLocationNo = oDataRecv.BarCode1Array(intCurCol)
-                ' LIKE with a trailing % matches any DtlBarCode that starts with the scanned
-                ' text, and only the first row returned is used. A short scan such as "A1"
-                ' also hits "A10" and "A123", and % or _ inside a scan act as wildcards.
-                strSQL = "Select ItemDtlID from WMSInItemDtl Where DtlBarCode LIKE '" & Replace(strCurLocationNo, "'", "''") & "%'"
+                ' Only a DtlBarCode equal to the scanned text matches, and only the first
+                ' row returned is used.
+                strSQL = "Select ItemDtlID from WMSInItemDtl Where DtlBarCode='" & Replace(strCurLocationNo, "'", "''") & "'"
                 oRecordset = G_objService.DB_ExecSelectSQL(strSQL, False)
 
                 If Not oRecordset.EOF Then
@@ -93,6 +92,7 @@ Partial Public Class WMSFunHandle
                     strCaptions(4) = strCaptions(4) & "未找到条码为" & strCurLocationNo & "的序列号!<BR>"
                     ' The loop stops at the first unknown serial. Serials handled before it
                     ' keep their stocktake rows.
+                    SubMakeRetData(oDataRet, False, "未找到条码为" & strCurLocationNo & "的序列号!", "", "", "", -1)
                     Return False
                 End If
             Next
@@ -220,9 +220,8 @@ Partial Public Class WMSFunHandle
         End If
 
 
-        ' Only the mixed-pallet path fills oDataRet here. The single-pallet path ends the
-        ' function with its default False result.
-        If intMixType = 1 Then
+        ' Both the single-pallet and the mixed-pallet paths fill oDataRet here.
+        If intMixType = 0 Or intMixType = 1 Then
 
             objRs2 = G_objService.DB_ExecSelectSQL("Select InventoryPalletID From WMSInventoryPallet Where InventoryID=" & intInventID & " And PalletID=" & intPalletID, False)
             If Not objRs2.EOF Then
