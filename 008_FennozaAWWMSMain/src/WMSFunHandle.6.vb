@@ -152,7 +152,7 @@ Partial Public Class WMSFunHandle
 
             For iLineIndex = 0 To iOutIndex - 1
                 iItemID = G_objService.SB_MyVal(vSingleLine(iLineIndex, 3))
-                If iItemID > 1 Then
+                If iItemID >= 1 Then
                     objOutItem.LoadFromDB(iItemID)
                     objOutItem.OutPreItemOutQty = objOutItem.OutPreItemOutQty + G_objService.SB_MyVal(vSingleLine(iLineIndex, 1))
                     objOutItem.SaveToDB()
@@ -251,6 +251,7 @@ Partial Public Class WMSFunHandle
             Me.SubMakeRetData(oDataRet, False, "条码不能为空!", "", "", "", -1)
             oDataRet.IsOK = False
         End If
+        Return oDataRet.IsOK
     End Function
 
     ''' <summary>
@@ -389,9 +390,9 @@ Partial Public Class WMSFunHandle
         ' object first.
         For iLineIndex = 0 To iOutIndex - 1
             iItemID = G_objService.SB_MyVal(vSingleLine(iLineIndex, 3))
-            ' Rows whose ID is above 1 update the existing line. All others create a new line on
+            ' Rows whose ID is 1 or above update the existing line. All others create a new line on
             ' this bill.
-            If iItemID > 1 Then
+            If iItemID >= 1 Then
                 objInItem.LoadFromDB(iItemID)
                 objInItem.ReadyItemQty += G_objService.SB_MyVal(vSingleLine(iLineIndex, 1))
                 ' Package count and expiry date are only set when each scan counts as one piece.
