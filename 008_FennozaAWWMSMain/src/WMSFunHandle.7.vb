@@ -41,6 +41,7 @@ Partial Public Class WMSFunHandle
         Dim PalletCanAllocateTotal As Integer
         Dim objItem As WMSOutPreItem
         Dim objItemDtl As WMSOutPreItemDtl
+        Dim dicPalletDtlUsed As New System.Collections.Generic.Dictionary(Of Integer, Decimal)
         Dim Rs_Ck As ADODB.Recordset
 
         '初始化界面输出变量
@@ -114,9 +115,13 @@ Partial Public Class WMSFunHandle
         Else
             Dim totalPlaneCount As Integer = 0
             While Not Rs_Ck.EOF
-                ' Each row adds PalletInCount minus AllocateQty, so the total is the pallet's free
-                ' units across all matched rows.
-                totalPlaneCount = totalPlaneCount + G_objService.SB_MyVal(Rs_Ck.Fields("PalletInCount").Value) - G_objService.SB_MyVal(Rs_Ck.Fields("AllocateQty").Value)
+                ' Each pallet detail adds PalletInCount minus AllocateQty once, so the total is the
+                ' pallet's free units across all matched rows.
+                Dim intSumDtlID As Integer = G_objService.SB_MyVal(Rs_Ck.Fields("PalletDtlID").Value)
+                If Not dicPalletDtlUsed.ContainsKey(intSumDtlID) Then
+                    dicPalletDtlUsed.Add(intSumDtlID, 0)
+                    totalPlaneCount = totalPlaneCount + G_objService.SB_MyVal(Rs_Ck.Fields("PalletInCount").Value) - G_objService.SB_MyVal(Rs_Ck.Fields("AllocateQty").Value)
+                End If
                 Rs_Ck.MoveNext()
             End While
             If ScanCount > totalPlaneCount Then
@@ -141,16 +146,19 @@ Partial Public Class WMSFunHandle
 
             intOutPreItemDtl = G_objService.SB_MyVal(Rs_Ck.Fields("OutPreItemDtlID").Value)
             PalletDtlID = G_objService.SB_MyVal(Rs_Ck.Fields("PalletDtlID").Value) '托盘明细编号，也可按照Inventoryid处理分配
-            ' These quantities come from the snapshot read before the loop. Allocations made in
-            ' earlier iterations do not change this row's fields.
-            PalletCanAllocateTotal = G_objService.SB_MyVal(Rs_Ck.Fields("PalletInCount").Value) - G_objService.SB_MyVal(Rs_Ck.Fields("AllocateQty").Value)
+            ' These quantities come from the snapshot read before the loop, less what earlier
+            ' iterations allocated from the same pallet detail.
+            PalletCanAllocateTotal = G_objService.SB_MyVal(Rs_Ck.Fields("PalletInCount").Value) - G_objService.SB_MyVal(Rs_Ck.Fields("AllocateQty").Value) - CInt(dicPalletDtlUsed(PalletDtlID))
             ' The order line is reloaded each row so the decrement below starts from the stored
             ' quantity.
             objItemDtl.LoadFromDB(intOutPreItemDtl)
+            If PalletCanAllocateTotal > objItemDtl.PreItemDtlQty Then
+                PalletCanAllocateTotal = CInt(objItemDtl.PreItemDtlQty)
+            End If
             ' Rows are consumed in OutPreItemDtlID order until ScanCount reaches 0; later rows are
             ' skipped. Example: scanning 50 against rows with 30 and 40 free allocates 30, then
             ' 20.
-            If ScanCount > 0 Then
+            If ScanCount > 0 AndAlso PalletCanAllocateTotal > 0 Then
                 '如果还有剩余可分配数量
                 If PalletCanAllocateTotal <= ScanCount Then
                     '如果可分配数量全部小于等于分配数量，分配全部 MakeItemAllocatePalletDtl各分配数量应该根据订单明细未被配足的数量 进行调整。
@@ -158,6 +166,7 @@ Partial Public Class WMSFunHandle
                     If objAllocRet Then
                         '分配成功
                         ScanCount = ScanCount - PalletCanAllocateTotal
+                        dicPalletDtlUsed(PalletDtlID) = dicPalletDtlUsed(PalletDtlID) + PalletCanAllocateTotal
                         '把发货单明细中的未配完数量减少
                         objItemDtl.PreItemDtlQty = objItemDtl.PreItemDtlQty - PalletCanAllocateTotal
                         objItemDtl.SaveToDB()
@@ -176,6 +185,7 @@ Partial Public Class WMSFunHandle
                     If objAllocRet Then
                         '分配成功
                         objItemDtl.PreItemDtlQty = objItemDtl.PreItemDtlQty - ScanCount
+                        dicPalletDtlUsed(PalletDtlID) = dicPalletDtlUsed(PalletDtlID) + ScanCount
                         objItemDtl.SaveToDB()
                         ScanCount = 0
                     Else
