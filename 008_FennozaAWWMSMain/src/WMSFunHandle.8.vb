@@ -67,7 +67,7 @@ Partial Public Class WMSFunHandle
         sMainSql &= " Where WMSOutPreItemDtl.OutPreItemID=WMSOutPreItem.OutPreItemID And WMSOutPreItemDtl.PrePalletDtlID=WMSPalletDtl.PalletDtlID"
         strSql = sMainSql & " And PreItemType=0 And WMSOutPreItemDtl.PreChkFlag=0 And WMSOutPreItem.OutPreMainID =" & lOutPreMainID & " and WMSPalletDtl.PalletID=" & lPalletID
         rsPtr = G_objService.DB_ExecSelectSQL(strSql, False)
-        If Not rsPtr.EOF Then
+        If Not rsPtr.EOF AndAlso Not IsDBNull(rsPtr.Fields("AllocQty").Value) Then
 
             ' The scan must match the allocation exactly; there is no partial check.
             If G_objService.SB_MyVal(rsPtr.Fields("AllocQty").Value) <> dbValue Then
@@ -218,6 +218,7 @@ Partial Public Class WMSFunHandle
                 objInItem.InItemQty = G_objService.SB_MyVal(strArrayData(I, 1))
                 objInItem.InMainID = nInMainID
                 objInItem.SaveToDB()
+                strArrayData(I, 3) = SubCvtCargoNoToInItemID(G_objService, nInMainID, strArrayData(I, 2))
             End If
         Next
 
