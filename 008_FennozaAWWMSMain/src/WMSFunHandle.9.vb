@@ -34,6 +34,8 @@ Partial Public Class WMSFunHandle
         Dim strBoxBarCode As String
         Dim lngBoxID As Integer
         Dim dcCargoNewQty As Decimal
+        Dim j As Integer
+        Dim dcLineScanQty As Decimal
 
         strHeadText = ""
         For i = 0 To arrReturnMsg.GetLength(0) - 1
@@ -44,8 +46,8 @@ Partial Public Class WMSFunHandle
 		
 		' Each row is one distinct barcode. Column 0 is the barcode, 1 the scanned quantity, 2 the
 		' material number, 3 the OutPreItemID (-1 if there is no open line) and 4 the quantity
-		' still open on that line. Rows 0 to 100 give room for 101 distinct barcodes.
-		ReDim arrCargoInfo(100, 4)
+		' still open on that line. There is one row for every entry in BarCode1Array.
+		ReDim arrCargoInfo(oDataRecv.BarCode1Array.Length, 4)
 		lngCargoCount = 0
 		
         lngOutPreMainID = G_objService.SB_MyVal(oDataRecv.MakeGetAttPara("OutPreMainID"))
@@ -152,9 +154,15 @@ Partial Public Class WMSFunHandle
                 strErrorMsg = strErrorMsg & "条码" & arrCargoInfo(i, 0) & "出库货物未匹配到!<BR>"
             End If
             ' Example: a line with OutPreItemQty 10 and OutPreItemOutQty 7 leaves 3 open. Scanning
-            ' 4 fails, and scanning 3 passes.
-            If G_objService.SB_MyVal(arrCargoInfo(i, 1)) > G_objService.SB_MyVal(arrCargoInfo(i, 4)) Then
-                strErrorMsg = strErrorMsg & "条码" & arrCargoInfo(i, 0) & "扫描数量" & CStr(G_objService.SB_MyVal(arrCargoInfo(i, 1))) _
+            ' 4 fails, and scanning 3 passes. Barcodes on the same line are summed.
+            dcLineScanQty = 0
+            For j = 0 To lngCargoCount - 1
+                If arrCargoInfo(j, 3) = arrCargoInfo(i, 3) Then
+                    dcLineScanQty += G_objService.SB_MyVal(arrCargoInfo(j, 1))
+                End If
+            Next
+            If dcLineScanQty > G_objService.SB_MyVal(arrCargoInfo(i, 4)) Then
+                strErrorMsg = strErrorMsg & "条码" & arrCargoInfo(i, 0) & "扫描数量" & CStr(dcLineScanQty) _
                               & "不能大于出库数量" & CStr(G_objService.SB_MyVal(arrCargoInfo(i, 4))) & "!<BR>"
             End If
             
@@ -170,9 +178,15 @@ Partial Public Class WMSFunHandle
 
         ' Only the first box barcode is used. Any others in BarCode2Array are ignored.
         strBoxBarCode = oDataRecv.BarCode2Array(0).ToUpper
-        ' An existing box with this barcode is reused. Otherwise a new outbound pallet is created
-        ' for this order with AddType 1.
+        ' An existing box with this barcode is reused when it belongs to this order. Otherwise a
+        ' new outbound pallet is created for this order with AddType 1.
         lngBoxID = SubCvtOutPalletBoxBarCodeToID(G_objService, strBoxBarCode, "", "")
+        If lngBoxID > 0 Then
+            If SubCvtOutPalletBoxBarCodeToID(G_objService, strBoxBarCode, " And WMSOutPallet." & "OutPreMainID" & "=" & lngOutPreMainID, "") < 1 Then
+                SubMakeRetData(oDataRet, False, "箱子条码" & strBoxBarCode & "已属于其他出库单!")
+                Return False
+            End If
+        End If
 
         If lngBoxID < 1 Then
             oPallet = New WMSOutPallet
@@ -210,7 +224,10 @@ Partial Public Class WMSFunHandle
             oBoxDtl.MakingDate = Now
             oBoxDtl.MakingPersonNo = G_objService.LG_GetParaStr(101)
             oBoxDtl.OutPreItemID = G_objService.SB_MyVal(arrCargoInfo(i, 3))
-            oBoxDtl.SaveToDB()
+            If oBoxDtl.SaveToDB() = False Then
+                SubMakeRetData(oDataRet, False, arrCargoInfo(i, 0) & "装箱错误!")
+                Return False
+            End If
         Next
 
 		lngCargoTotal = 0
