@@ -334,6 +334,7 @@ Partial Public Class WMSFunHandle
             SubMakeRetData(oDataRet, True, "", "", SubGetHTMLRet(strHtml, sngArray, strArray))
             Return True
         Else
+            SubMakeRetData(oDataRet, False, objInItem.ErrorMessage)
             Return False
         End If
 
@@ -463,9 +464,9 @@ Partial Public Class WMSFunHandle
             decMakePltQty = CDec(G_objService.SB_MyVal(rs.Fields("MakePltQty").Value))
         End If
 
-        ' The single scan count is compared with what is not yet on any pallet. For example 200
-        ' ordered with 120 already palletised allows at most 80.
-        If decScannerCount > (objInItem.InItemQty - decMakePltQty) Then
+        ' The scan count times the number of pallets is compared with what is not yet on any
+        ' pallet. For example 200 ordered with 120 already palletised allows at most 80.
+        If decScannerCount * decNeedCount > (objInItem.InItemQty - decMakePltQty) Then
             SubMakeRetData(oDataRet, False, "件数错误,不能超过" & (objInItem.InItemQty - decMakePltQty) & "!")
             Return False
         End If
