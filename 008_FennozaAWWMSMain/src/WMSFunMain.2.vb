@@ -34,10 +34,11 @@ Partial Public Class WMSFunMain
         'If Attributes is Null use ""
         '***************Get Sql String Of InItem Sum
         Dim rec As Recordset
-        ' Frozen pieces and the three customer quantities are taken off the received quantity.
+        ' Shipped pieces, frozen pieces and the three customer quantities are taken off the
+        ' received quantity.
         ' The CASE gives 0 instead of NULL when no line matches. Unlike QtyPkgMaxRest,
         ' unconfirmed lines are counted here.
-        Dim strSQL As String = "Select case when Sum(InItemQty-InItemFreezePCS-InItemQtyCus1-InItemQtyCus2-InItemQtyCus3) is null then 0 else Sum(InItemQty-InItemFreezePCS-InItemQtyCus1-InItemQtyCus2-InItemQtyCus3) end from WMSInItem,WMSInMain Where WMSInItem.InMainID=WMSInMain.InMainID And WMSInItem.ItemLock=0   "
+        Dim strSQL As String = "Select case when Sum(InItemQty-InItemOutQty-InItemFreezePCS-InItemQtyCus1-InItemQtyCus2-InItemQtyCus3) is null then 0 else Sum(InItemQty-InItemOutQty-InItemFreezePCS-InItemQtyCus1-InItemQtyCus2-InItemQtyCus3) end from WMSInItem,WMSInMain Where WMSInItem.InMainID=WMSInMain.InMainID And WMSInItem.ItemLock=0   "
         strSQL = strSQL & " And InItemCargoNo='" & Replace(strCargoNo, "'", "''") & "'"
         ' The style number only narrows the match when system value 21011 is 1. Otherwise
         ' every style of the cargo number is summed. The code number works the same way with
@@ -199,6 +200,10 @@ Partial Public Class WMSFunMain
             objPalletDtl.InItemID = lInItemID
             ' Packages are rounded up, so 40 pieces at 12 per package give Ceiling(3.33) = 4
             ' packages.
+            If G_objService.SB_MyVal(rec.Fields(1).Value) = 0 Then
+                strErrorMsg = "入库明细的每包件数不能为0!"
+                GoTo ExitHere
+            End If
             objPalletDtl.PackageQty = Math.Ceiling(objPalletDtl.PalletInCount / G_objService.SB_MyVal(rec.Fields(1).Value))
             If Not objPalletDtl.SaveToDB(-1) Then
                 strErrorMsg = objPalletDtl.ErrorMessage
