@@ -136,6 +136,7 @@ Partial Public Class WMSFunMain
         Dim objPallet As WMSPallet
         If lPalletID <= 0 Then
             strErrorMsg = "请先选择托盘!"
+            Return False
         End If
 
         ' With bAllAdd, lQty is replaced by the part of the item not yet on any pallet.
@@ -153,6 +154,7 @@ Partial Public Class WMSFunMain
         End If
         If lQty <= 0 Then
             strErrorMsg = "装托数量不能为空!"
+            Return False
         End If
         objPallet = New WMSPallet
         objPallet.SetService(G_objService)
