@@ -120,6 +120,7 @@ Public Class WMSFunReport
         ' and column indexes below depend on the template's layout, with the format row at row 2.
         oNetFile = New FileStream(System.AppDomain.CurrentDomain.SetupInformation.ApplicationBase.ToString & "SysCSVFile\Prc_BHQD.xls", FileMode.Open, FileAccess.Read)
         oExcel = New HSSFWorkbook(oNetFile)
+        oNetFile.Close()
         With CType(oExcel, HSSFWorkbook)
             oSheet = .GetSheetAt(0)
             lRowIdx = 2
@@ -179,7 +180,7 @@ Public Class WMSFunReport
             '--设置格式行
             oFormatRow = .GetSheetAt(1).GetRow(lRowIdx)
             ' lColIdx - 1 columns, 0 to 6, are created. Column 1 is left unwritten.
-            Call SubInserRow(oSheet, lRowIdx, rsTemp.RecordCount, 0, lColIdx - 1, oFormatRow)
+            Call SubInserRow(oSheet, lRowIdx, oData.Rows.Count, 0, lColIdx - 1, oFormatRow)
             '--相关内容
             For i = 0 To oData.Rows.Count - 1
                 Call SubSetCellValue(oSheet, lRowIdx + i + 1, 0, G_objService.SB_MyTrim(oData.Rows(i).Item("DtlBarCode")))
@@ -247,6 +248,7 @@ Public Class WMSFunReport
 
         oNetFile = New FileStream(System.AppDomain.CurrentDomain.SetupInformation.ApplicationBase.ToString & "SysCSVFile\PrintPlanList.xls", FileMode.Open, FileAccess.Read)
         oExcel = New HSSFWorkbook(oNetFile)
+        oNetFile.Close()
         With CType(oExcel, HSSFWorkbook)
             ' The first row opens a new sheet only if its code differs from this text.
             strTempOutPreItemCode = "google"
@@ -351,6 +353,7 @@ Public Class WMSFunReport
         Call MakeRsToTable(oData, rsTemp)
         oNetFile = New FileStream(System.AppDomain.CurrentDomain.SetupInformation.ApplicationBase.ToString & "SysCSVFile\PrintPlanListDetailSH.xls", FileMode.Open, FileAccess.Read)
         oExcel = New HSSFWorkbook(oNetFile)
+        oNetFile.Close()
         With CType(oExcel, HSSFWorkbook)
             oSheet = .GetSheetAt(0)
             lRowIdx = 2
@@ -409,12 +412,12 @@ Public Class WMSFunReport
                 ' Values are read by position in the select list. Ordinal 6 (Address) goes to row
                 ' 7, LinkMan1 to row 8 and Tel1 to row 9, while Fax1 is read but never written.
                 ' Reordering the select list moves values between rows.
-                Call SubSetCellValue(oSheet, 4, "1,2", G_objService.SB_MyTrim(rsTemp(0).Value))
-                Call SubSetCellValue(oSheet, 5, "1,2", G_objService.SB_MyTrim(rsTemp(1).Value))
-                Call SubSetCellValue(oSheet, 6, "1,2", G_objService.SB_MyTrim(rsTemp(2).Value))
-                Call SubSetCellValue(oSheet, 7, "1,2", G_objService.SB_MyTrim(rsTemp(6).Value))
-                Call SubSetCellValue(oSheet, 8, "1,2", G_objService.SB_MyTrim(rsTemp(3).Value))
-                Call SubSetCellValue(oSheet, 9, "1,2", G_objService.SB_MyTrim(rsTemp(4).Value))
+                Call SubSetCellValue(oSheet, 4, 12, G_objService.SB_MyTrim(rsTemp(0).Value))
+                Call SubSetCellValue(oSheet, 5, 12, G_objService.SB_MyTrim(rsTemp(1).Value))
+                Call SubSetCellValue(oSheet, 6, 12, G_objService.SB_MyTrim(rsTemp(2).Value))
+                Call SubSetCellValue(oSheet, 7, 12, G_objService.SB_MyTrim(rsTemp(6).Value))
+                Call SubSetCellValue(oSheet, 8, 12, G_objService.SB_MyTrim(rsTemp(3).Value))
+                Call SubSetCellValue(oSheet, 9, 12, G_objService.SB_MyTrim(rsTemp(4).Value))
             End If
             For i = 0 To oData.Rows.Count - 1
                 Call SubSetCellValue(oSheet, lRowIdx + i + 1, 0, G_objService.SB_MyTrim(oData.Rows(i).Item("InPreItemCargoModel")))
@@ -646,12 +649,13 @@ Public Class WMSFunReport
         '--按照日期计算存货数据
         oFinance = New RenveTor.Finance
         Call oFinance.SetService(G_objService)
-        oData = oFinance.GetWMSAnalysis(lFinanceIdx, False, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut, bTotalRow)
+        oData = oFinance.GetWMSAnalysis(lFinanceIdx, False, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut, bWithTotalRow)
 
         ' The day-stock template's first day block sits at column 17, with in/out/stock headers in
         ' row 1 and the format row at row 2.
         oNetFile = New FileStream(System.AppDomain.CurrentDomain.SetupInformation.ApplicationBase.ToString & "SysCSVFile\WMSHisDayStock.XLS", FileMode.Open, FileAccess.Read)
         oExcel = New HSSFWorkbook(oNetFile)
+        oNetFile.Close()
         With CType(oExcel, HSSFWorkbook)
             oSheet = .GetSheetAt(0)
             lRowIdx = 2
@@ -757,6 +761,7 @@ Public Class WMSFunReport
             ' copies visible.
             oSheet.GetRow(2).ZeroHeight = True
         End With
+        MakeExcelDayStock = True
     End Function
 
     '日结存-----品名、存货地、客户、年月日列示
@@ -797,6 +802,7 @@ Public Class WMSFunReport
         ' 13.
         oNetFile = New FileStream(System.AppDomain.CurrentDomain.SetupInformation.ApplicationBase.ToString & "SysCSVFile\WMSHisDayStockItem.XLS", FileMode.Open, FileAccess.Read)
         oExcel = New HSSFWorkbook(oNetFile)
+        oNetFile.Close()
         With CType(oExcel, HSSFWorkbook)
             oSheet = .GetSheetAt(0)
             lRowIdx = 2
@@ -880,6 +886,7 @@ Public Class WMSFunReport
 
             oSheet.GetRow(2).ZeroHeight = True
         End With
+        MakeExcelDayStockItem = True
     End Function
 
     '日结存-----品名、存货地、客户、年月日列示
@@ -922,6 +929,7 @@ Public Class WMSFunReport
         ' 10.
         oNetFile = New FileStream(System.AppDomain.CurrentDomain.SetupInformation.ApplicationBase.ToString & "SysCSVFile\WMSHisDayStockOrder.XLS", FileMode.Open, FileAccess.Read)
         oExcel = New HSSFWorkbook(oNetFile)
+        oNetFile.Close()
         With CType(oExcel, HSSFWorkbook)
             oSheet = .GetSheetAt(0)
             lRowIdx = 2
@@ -1003,6 +1011,7 @@ Public Class WMSFunReport
             oMyData2 = oData
             oSheet.GetRow(2).ZeroHeight = True
         End With
+        MakeExcelDayStockOrder = True
     End Function
 
 End Class
