@@ -1807,14 +1807,17 @@ L0:
     End Function
 
     ''' <summary>
-    ''' Checked in this order: pieces already shipped on this instance, barcode details, a confirmed
+    ''' Checked in this order: pieces already shipped on the stored row, barcode details, a confirmed
     ''' header (ConfirmFlag=1), outbound allocation lines, customs records, and pallet lines. The
     ''' first one found sets its message and blocks the delete.
     ''' </summary>
     Private Function SubCheckDelete(ByVal lKey As Integer) As Boolean
         Dim rsTmp As Recordset
-        If cInItemOutQty > 0 Then
-            strErrorMsg = "此入库信息已有" & cInItemOutQty.ToString & "PCS出库,不能删除!"
+        Dim objChk As New WMSInItem
+        objChk.SetService(G_objService)
+        objChk.LoadFromDB(lKey)
+        If objChk.InItemOutQty > 0 Then
+            strErrorMsg = "此入库信息已有" & objChk.InItemOutQty.ToString & "PCS出库,不能删除!"
             Return False
         End If
         rsTmp = G_objService.DB_ExecSelectSQL("Select ItemDtlID from WMSInItemDtl Where InItemID=" & lKey.ToString, False)
@@ -1899,7 +1902,7 @@ L0:
 
     ''' <summary>
     ''' Splits lSepQty pieces off an existing line into a new line. It returns the new InItemID, or
-    ''' -1 when the source cannot be loaded. For example, a source of 100 and a split of 30 leave
+    ''' -1 when the source cannot be loaded or saved. For example, a source of 100 and a split of 30 leave
     ''' the source at 70 and create a new line of 30, with amount, total weight and total volume
     ''' recomputed per piece on both.
     ''' </summary>
@@ -1937,7 +1940,10 @@ L0:
             objSep.InItemTolVol = objSep.InItemVolumn * objSep.InItemQty
             ' The source is saved first, under the same SubCheckUpdate floors as any update. The
             ' new line is built only after that.
-            objSep.SaveToDB()
+            If objSep.SaveToDB() = False Then
+                strErrorMsg = objSep.ErrorMessage
+                Return -1
+            End If
             ' The new line starts as a fresh read of the source row, so it inherits every field,
             ' and then the split-specific fields are overwritten below.
             objNew.LoadFromDB(lMyInItemID)
@@ -2033,6 +2039,7 @@ L0:
             Dim cRealOutPCS As Decimal
             Dim cRealOutPkg As Decimal
             Dim cAlcPCS As Decimal
+            Dim cGrpPCS As Decimal
             '得到已出库的件数PCS,从WMSOutItem和WMSOutMain表(需联结)
             cRealOutPCS = 0
             cRealOutPkg = 0
@@ -2040,14 +2047,16 @@ L0:
             ' same record as the shipped sum.
             strSe = "Select SUM(OutItemQty) AS RealOutQty,WMSOutItem.OutQtyPerPackage From WMSOutItem,WMSOutMain Where WMSOutItem.OutMainID=WMSOutMain.OutMainID And WMSOutItem.InItemID= " & lKeyID & "group by OutQtyPerPackage"
             rs = G_objService.DB_ExecSelectSQL(strSe, False)
-            If Not rs.EOF Then
-                cRealOutPCS = G_objService.SB_MyVal(rs.Fields("RealOutQty").Value)
+            Do While Not rs.EOF
+                cGrpPCS = G_objService.SB_MyVal(rs.Fields("RealOutQty").Value)
+                cRealOutPCS = cRealOutPCS + cGrpPCS
                 ' This overwrites this instance's field, not objTmp's. A zero becomes 1 before the
                 ' conversion, so 12 pieces at size 0 are converted with size 1.
                 cInQtyPerPackage = G_objService.SB_MyVal(rs.Fields("OutQtyPerPackage").Value)
                 If cInQtyPerPackage = 0 Then cInQtyPerPackage = 1
-                cRealOutPkg = SubCvtPcsToPkg(G_objService, cRealOutPCS, cInQtyPerPackage, lKeyID)
-            End If
+                cRealOutPkg = cRealOutPkg + SubCvtPcsToPkg(G_objService, cGrpPCS, cInQtyPerPackage, lKeyID)
+                rs.MoveNext()
+            Loop
             '已配货的数量 WMSOutPreItemDtl与WMSOutPreItem与WMSOutPreMain表需要联结
             cAlcPCS = 0
             ' Only allocation details with PreItemType=0 count toward the allocated quantity.
@@ -2121,6 +2130,7 @@ L0:
                 cInItemAmount = cInItemPri * cInItemQty
                 cInItemTolWt = cInItemWeight * cInItemQty
                 cInItemTolVol = InItemVolumn * cInItemQty
+                MakeDefFromMaterial = True
             End If
         End If
     End Function
@@ -2201,7 +2211,10 @@ L0:
             objInItem.InItemColor = strNewInItemColor
             objInItem.InItemHSCode = strNewItemHSCode
 
-            objInItem.SaveToDB()
+            If objInItem.SaveToDB() = False Then
+                strErrorMsg = objInItem.ErrorMessage
+                Return False
+            End If
             ' This log is written with Log_WMS_Pallet, not Log_WMS_InMain.
             Call G_MakeLogWMS(G_objService, SysLogType.Log_WMS_Pallet, strLogInfo, _
                                 -1, -1, objInItem.InMainID, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
