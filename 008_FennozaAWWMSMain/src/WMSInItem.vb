@@ -2191,8 +2191,13 @@ L0:
     Private Function SubCheckDelete(ByVal lKey As Integer) As Boolean
         Dim objRs As ADODB.Recordset
 
-        If cInItemOutQty > 0 Then
-            strErrorMsg = "此入库信息已有" & cInItemOutQty.ToString & "PCS出库,不能删除!"
+        Dim cStoredOutQty As Decimal = 0
+        objRs = SubParaSQL(G_objService, "Select InItemOutQty From WMSInItem Where InItemID=?", lKey)
+        If Not objRs.EOF Then
+            cStoredOutQty = G_objService.SB_MyVal(objRs.Fields("InItemOutQty").Value)
+        End If
+        If cStoredOutQty > 0 Then
+            strErrorMsg = "此入库信息已有" & cStoredOutQty.ToString & "PCS出库,不能删除!"
             Return False
         End If
 
@@ -2497,7 +2502,7 @@ L0:
             End If
 
             strNote = "商品拆分，拆分数量：" & lSepQty & "　　入库数量：" & cOldInQty & "  商品：" & objNewInItem.InItemCargoNo
-            Call G_MakeLogWMS(G_objService, SysLogType.Log_WMS_InMain, strNote, -1, objNewInItem.InMainID, -1, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
+            Call G_MakeLogWMS(G_objService, SysLogType.Log_WMS_InMain, strNote, objNewInItem.OrderBillID, -1, objNewInItem.InMainID, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
 
             ' In the whole-quantity branch this is the source row's own ID.
             MakeInItemSeperate = objNewInItem.InItemID
@@ -2691,7 +2696,10 @@ L0:
             objInItem.ExpiryDate = dtExpiryDate
 
             ' SaveToDB runs SubCheckUpdate, so the stock rules still apply to this change.
-            objInItem.SaveToDB()
+            If Not objInItem.SaveToDB() Then
+                strErrorMsg = objInItem.ErrorMessage
+                Return False
+            End If
             G_MakeLogWMS(G_objService, SysLogType.Log_WMS_Pallet, strLogNote, -1, -1, objInItem.InMainID, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
             Return True
         Else
