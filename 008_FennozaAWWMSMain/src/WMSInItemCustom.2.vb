@@ -827,6 +827,8 @@ MyErrorHandler:
             strSQL = strSQL & " and CustomFlag=1)"
         ElseIf lType = 2 Then
             strSQL = strSQL & " and CustomFlag=1 and ClearanceFlag=1)"
+        Else
+            strSQL = strSQL & ")"
         End If
         rs = G_objService.DB_ExecSelectSQL(strSQL, False)
         ' When the query returns no row, the check passes.
