@@ -828,13 +828,15 @@ L0:
         iCustomType = GetCustomType(DoInItemID)
         ' The CASE WHEN turns a null sum into 0, so an item with no customs records is
         ' compared against its full stock on hand.
-        sql = "select (select InItemQty-InItemOutQty from WMSInItem where InItemID=" & Me.InItemID & ")-(select case when sum(CustomQty) is null then 0 else sum(CustomQty) end from WMSInItemCustom where InItemID=" & DoInItemID
+        sql = "select (select InItemQty-InItemOutQty from WMSInItem where InItemID=" & DoInItemID & ")-(select case when sum(CustomQty) is null then 0 else sum(CustomQty) end from WMSInItemCustom where InItemID=" & DoInItemID
         ' Type 1 counts only records with CustomFlag=1; type 2 counts only records where both
         ' CustomFlag and ClearanceFlag are 1.
         If iCustomType = 1 Then
             sql = sql & " and CustomFlag=1)"
         ElseIf iCustomType = 2 Then
             sql = sql & " and CustomFlag=1 and ClearanceFlag=1)"
+        Else
+            sql = sql & ")"
         End If
 
         rs = G_objService.DB_ExecSelectSQL(sql, False)
@@ -903,7 +905,7 @@ L0:
     ''' </summary>
     Public Function Getkc(ByVal DoInItemID As Integer) As Integer
         Dim rs As Recordset, sql As String, iCustomType As Integer
-        sql = "select InItemQty-InItemOutQty from WMSInItem where InItemID=" & Me.InItemID
+        sql = "select InItemQty-InItemOutQty from WMSInItem where InItemID=" & DoInItemID
         rs = G_objService.DB_ExecSelectSQL(sql, False)
         If Not rs.EOF Then
             iCustomType = rs.Fields(0).Value
