@@ -966,13 +966,13 @@ L0:
                 cPreOutQty = cPreAllocateQty
             End If
             ' The result of this update is not checked.
-            strSQL = "Update WMSInItemDtl Set DtlOutQty=" & cPreOutQty & ",DtlAllocateQty=" & cPreAllocateQty & " Where InItemDtlID=" & lKeyID
+            strSQL = "Update WMSInItemDtl Set DtlOutQty=" & cPreOutQty & ",DtlAllocateQty=" & cPreAllocateQty & " Where ItemDtlID=" & lKeyID
 
             G_objService.DB_ExecUpdateSQL(strSQL, False)
-            If objInItemDtl.cDtlQty < Me.cDtlOutQty Then
+            If objInItemDtl.cDtlQty < cPreOutQty Then
                 G_objService.Sys_WriteDebug("严重错误", "InItemDtl.CheckTotal方法 InItemDtlID=" & lKeyID & " 出库数量出现负数！")
             End If
-            If objInItemDtl.cDtlQty < Me.cDtlAllocateQty Then
+            If objInItemDtl.cDtlQty < cPreAllocateQty Then
                 G_objService.Sys_WriteDebug("严重错误", "InItemDtl.CheckTotal方法 InItemDtlID=" & lKeyID & " 出库配货数量出现负数！")
             End If
         End If
@@ -1002,7 +1002,7 @@ L0:
             ' WMSPalletDtl.MakeAllocate creates one and returns its ID, and a value below 1 means
             ' it failed.
             If lMyOutPreItemDtlID < 1 Then     '还没有配货的
-                lMyOutPreItemDtlID = objMyWMSPalletDtl.MakeAllocate(objMyInItemDtl.PalletDtlID, lMyOutPreItemDtlID, lQty, -1, False)
+                lMyOutPreItemDtlID = objMyWMSPalletDtl.MakeAllocate(objMyInItemDtl.PalletDtlID, lOutPreItemID, lQty, -1, False)
                 If lMyOutPreItemDtlID < 1 Then
                     Me.strErrorMsg = objMyWMSPalletDtl.ErrorMessage
                     Return False
