@@ -1179,7 +1179,7 @@ LErrorHandle:
             If lOutPreItemDtlID < 1 Then
                 ' No line exists yet, so the pallet-side allocation creates one. Its id comes back
                 ' as the result, and a value below 1 means it failed.
-                lOutPreItemDtlID = objPalletDtl.MakeAllocate(objItemDtl.PalletDtlID, lOutPreItemDtlID, lQty, -1, False)
+                lOutPreItemDtlID = objPalletDtl.MakeAllocate(objItemDtl.PalletDtlID, lOutPreItemID, lQty, -1, False)
                 If lOutPreItemDtlID < 1 Then
                     strErrorMsg = objPalletDtl.ErrorMessage
                     Return False
@@ -1381,13 +1381,15 @@ LErrorHandle:
                     objServItemDtl.DtlQty = objServItemDtl.DtlOutQty
 
                     Return objServItemDtl.SaveToDB
+                Else
+                    strErrorMsg = objTargetItemDtl.ErrorMessage
+                    Return False
                 End If
 
             End If
         End If
 
-        ' Reached when the load fails or the new record cannot be saved. The message is taken from
-        ' the source copy in both cases.
+        ' Reached when the load fails. The message is taken from the source copy.
         strErrorMsg = objServItemDtl.ErrorMessage
         Return False
     End Function
