@@ -844,7 +844,8 @@ ErrorHandler:
 
         '如果没有变化，不需要重新装入
         If lKey = lInMainID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_LOADED Then
-            ' This shortcut only resets the status. lInMainID keeps its value in this branch.
+            ' This shortcut clears the key and resets the status without reloading.
+            lInMainID = -1 '清除关键数据
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_DEFAULT
             CopyFromDB = True
             Exit Function
@@ -1614,7 +1615,7 @@ ErrorHandler:
         strSql = "Update WMSInMain Set CommitFlag=0,CommitDate='1900-01-01',CommitPersonNo='' Where InMainID=" & CStr(lKeyID)
 
         If G_objService.DB_ExecUpdateSQL(strSql, False) Then
-            G_MakeLogWMS(G_objService, SysLogType.Log_WMS_InMain, "取消确认收货(CommitFlag) Y->N", lOrderBillID, -1, lInMainID, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
+            G_MakeLogWMS(G_objService, SysLogType.Log_WMS_InMain, "取消确认收货(CommitFlag) Y->N", objTmp.OrderBillID, -1, objTmp.InMainID, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
             Return True
         Else
             strErrorMsg = G_objService.ErrorMessage
@@ -1884,6 +1885,7 @@ ErrorHandler:
                 Loop
             End If
 
+            rs1 = G_objService.DB_ExecSelectSQL("Select PalletID,LocationNo From WMSPallet Where InMainID='" & CStr(lKeyID) & "' Order By LocationNo", False)
             Do Until rs1.EOF = True
                 objPallet.Delete( _
                     CInt(G_objService.SB_MyTrim(rs1.Fields("PalletID").Value)))
