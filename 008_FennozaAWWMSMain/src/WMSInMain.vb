@@ -856,6 +856,7 @@ Partial Public Class WMSInMain
             If strCustomerCode <> strValue Then
                 strCustomerCode = strValue
                 ChangeObjStatus()
+                bContentChange = True
             End If
         End Set
     End Property
@@ -1328,6 +1329,7 @@ ProcError:
         Exit Function
 
 ProcErr:
+        LoadDataFromDB = False
         strErrorMsg = strErrorMsg + ErrorToString()
         Exit Function
     End Function
@@ -1859,6 +1861,7 @@ ProcErr:
             MakeInCommit = False
             Exit Function
         End If
+        lInMainID = lKeyID
 
         ' Warehouse and customer must both be filled before receipt.
         If strWareHouseNo.Length = 0 Or strInCustomerNo.Length = 0 Then
@@ -1911,6 +1914,8 @@ ProcErr:
             Call G_MakeLogWMS(G_objService, SysLogType.Log_WMS_InMain, "确认收货(CommitFlag) N->Y", lOrderBillID, -1, lInMainID, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
             MakeInCommit = True
         Else
+            strErrorMsg = G_objService.ErrorMessage
+            MakeInCommit = False
         End If
 
 
@@ -1946,7 +1951,7 @@ ProcErr:
         ' uses.
         strSQL = "Update WMSInMain Set CommitFlag=0,CommitDate='1900-01-01',CommitPersonNo='' Where InMainID=" & lKeyID
         If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-            Call G_MakeLogWMS(G_objService, SysLogType.Log_WMS_InMain, "取消确认收货(CommitFlag) Y->N", lOrderBillID, -1, lInMainID, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
+            Call G_MakeLogWMS(G_objService, SysLogType.Log_WMS_InMain, "取消确认收货(CommitFlag) Y->N", objBak.OrderBillID, -1, objBak.InMainID, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
             Return True
         End If
 
@@ -2246,6 +2251,8 @@ Proc_Exit:
         objItem.ConfirmPersonNo = G_objService.LG_GetParaStr(101)
         If objItem.SaveToDB() Then
             bReturn = True
+        Else
+            strErrorMsg = objItem.ErrorMessage
         End If
 
 
@@ -2616,6 +2623,9 @@ Proc_Exit:
         objInMain.InMainPrtPerson = G_objService.LG_GetParaStr(101)
         If objInMain.SaveToDB(-1) Then
             objLog.SaveToDB()
+        Else
+            strErrorMsg = objInMain.ErrorMessage
+            Return False
         End If
         Return True
     End Function
