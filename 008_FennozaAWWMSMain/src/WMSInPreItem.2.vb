@@ -1759,13 +1759,13 @@ L0:
         End If
     End Sub
     ''' <summary>
-    ''' Runs on every insert and update. Any ExpiryDate below 1910-01-01 counts as blank, and that
-    ''' includes the 1900-01-01 set by ClearData. A blank expiry date means ProductionDate is
-    ''' overwritten with the current time, so a production date set by the caller is lost. When
-    ''' ExpiryDate is 1910 or later, ProductionDate keeps whatever value it already has.
+    ''' Runs on every insert and update. Any date below 1910-01-01 counts as blank, and that
+    ''' includes the 1900-01-01 set by ClearData. A blank ProductionDate is filled with the current
+    ''' time, or derived from ExpiryDate when that is set. A production date set by the caller is
+    ''' kept.
     ''' </summary>
     Private Sub SubPrcProductionDate()
-        If dtExpiryDate < CDate("1910-01-01") Then
+        If dtProductionDate < CDate("1910-01-01") Then
             dtProductionDate = Now()
             If G_objService.SB_MyVal(G_objService.DB_GetSystemValue(21045)) = 0 Then
                 If dtExpiryDate > CDate("1910-01-01") AndAlso strInPreItemCargoNo.Length > 0 Then
