@@ -1806,7 +1806,8 @@ L0:
     ''' Moves lSepQty out of line lMyInItemID into a new line that copies every other field. The new
     ''' line gets its own note, the batch in Match1No, and the given total volume and weight. The
     ''' original line is then reduced by the same amounts. Returns 0 when the source line cannot be
-    ''' loaded, and -1 when copying or saving the new line fails. The work is done on separate
+    ''' loaded, and -1 when copying or saving the new line fails, or when the reduced original
+    ''' cannot be saved (the new line is then deleted again). The work is done on separate
     ''' instances, so this object's own fields are not changed.
     ''' </summary>
     Public Function MakeSeperate(ByVal lMyInItemID As Integer, ByVal lSepNote As String, ByVal lSepQty As Decimal, ByVal strSepBatch As String, ByVal lNewInItemTolVol As Decimal, lNewInItemTolWt As Decimal) As Integer
@@ -1856,8 +1857,18 @@ L0:
                 Else
                     oOriInPreItem.InPrePackageQty = CLng(oOriInPreItem.InPreItemQty) \ CLng(oOriInPreItem.InPreQtyPerPackage)
                 End If
-                oOriInPreItem.SaveToDB()
-                Return oNewInPreItem.InItemID
+                If Not oOriInPreItem.SaveToDB() Then
+                    strErrorMsg = oOriInPreItem.ErrorMessage
+                    SubParaExec(G_objService, "Delete From WMSInPreItem Where InPreItemID=?", oNewInPreItem.InPreItemID)
+                    SubCheckTotal(oNewInPreItem.InPreMainID, oNewInPreItem.OrderBillID)
+                    If oNewInPreItem.RailwayID > 0 Then
+                        Dim oRailway As New WMSRailway
+                        oRailway.SetService(G_objService)
+                        oRailway.CheckTotal(oNewInPreItem.RailwayID)
+                    End If
+                    Return -1
+                End If
+                Return oNewInPreItem.InPreItemID
             Else
                 Return -1
             End If
@@ -2045,7 +2056,7 @@ L0:
         oInItem.ProductionDate = oInPreItem.ProductionDate
         oInItem.ExpiryDate = oInPreItem.ExpiryDate
 
-        oInItem.InItemQty = oInItem.InItemQty - oInItem.InItemLossWt - oInItem.InItemActualLossWt
+        oInItem.InItemQty = oInItem.InItemQty - oInPreItem.InPreItemLossQty - oInPreItem.InPreItemActualLossQty
         ' A partial package rounds up: 50 pieces at 12 per package is 4.17, which gives 5.
         oInItem.InPackageQty = Math.Ceiling(oInItem.InItemQty / oInItem.InQtyPerPackage)
         If Not oInItem.SaveToDB Then
@@ -2057,7 +2068,10 @@ L0:
         ' The link is written straight to the table. The advance line object used above was never
         ' put into Load status and is not saved.
         strSQL = "Update WMSInPreItem Set InItemID= " & CStr(oInItem.InItemID) & " Where InPreItemID=" & CStr(lMyInPreItemID)
-        G_objService.DB_ExecUpdateSQL(strSQL, False)
+        If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then
+            strErrorMsg = "更新数据错误!"
+            Return False
+        End If
         Return True
     End Function
 
@@ -2253,7 +2267,7 @@ L0:
         ' them. All writes go through oInPreItem, so the object this is called on is not changed.
         Dim lOrderBillID As Integer = -1
         Dim sMaterialNo As String
-        Dim lOldQty As Integer = 0
+        Dim lOldQty As Decimal = 0
         Dim lOldInPreItemID As Integer = -1
         Dim dtTempDate As Date
         Dim lInPreItemID As Integer = -1
