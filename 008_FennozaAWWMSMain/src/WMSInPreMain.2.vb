@@ -951,6 +951,7 @@ L1:
         If lKey < 0 Then
             Exit Function
         ElseIf lKey = lInPreMainID And lObjStatus = SysObjStatusConstants.Browsing Then
+            lInPreMainID = -1
             lObjStatus = 0
             Return (True)
         End If
@@ -1508,7 +1509,7 @@ L0:
     ''' <summary>
     ''' Turns the plan into an actual inbound receipt and copies every item line into it. It refuses
     ''' when the plan cannot be loaded, lacks a warehouse or customer, or already has InMainID
-    ''' greater than 1.
+    ''' greater than 0.
     ''' </summary>
     Public Function MakeToInMain(ByVal lPreInMain As Integer) As Boolean
         If LoadFromDB(lPreInMain) = False Then
@@ -1521,7 +1522,7 @@ L0:
         End If
         ' This guard is what stops a second conversion. It relies on InMainID being written back
         ' by the update below.
-        If lInMainID > 1 Then
+        If lInMainID > 0 Then
             strErrorMsg = "出库计划已生成实际入库，不可重复生成！"
             Exit Function
         End If
@@ -1678,6 +1679,7 @@ L0:
             strWareHouseNo = G_objService.LG_GetParaStr(110)
         End If
         strInPreCustomerNo = strCustomerNo
+        MakeFromOutPreMain = True
 
     End Function
 
@@ -1720,8 +1722,8 @@ L0:
         strSql = "Select InMainID,OrderBillID From WMSInPreMain where WMSInPreMain.InPreMainID=" & lKeyID
         objRs = G_objService.DB_ExecSelectSQL(strSql)
         If objRs.EOF = False Then
-            ' InMainID greater than 1 counts as already turned into an actual receipt, the same
-            ' test MakeToInMain uses. Merging is refused then, so the actual receipt's lines and
+            ' InMainID greater than 1 counts as already turned into an actual receipt.
+            ' Merging is refused then, so the actual receipt's lines and
             ' the plan's lines stay in step.
             If G_objService.SB_MyVal(objRs.Fields("InMainID").Value) > 1 Then
                 MakeCombineItem = False
@@ -1750,8 +1752,8 @@ L0:
                 ' Adds the duplicate row's quantity, package count, gross weight, volume, net
                 ' weight and amount onto the kept row. For example, a kept row with quantity 10
                 ' and a duplicate with quantity 5 leaves one row with quantity 15. The values go
-                ' into the SQL as trimmed text from the recordset.
-                strSql = "Update WMSInPreItem Set InPreItemQty=InPreItemQty+" & G_objService.SB_MyTrim(objRs.Fields("InPreItemQty").Value) & ",InPrePackageQty=InPrePackageQty+" & G_objService.SB_MyTrim(objRs.Fields("InPrePackageQty").Value) & ",InPreItemTolWt=InPreItemTolWt+" & G_objService.SB_MyTrim(objRs.Fields("InPreItemTolWt").Value) & ",InPreItemTolVol=InPreItemTolVol+" & G_objService.SB_MyTrim(objRs.Fields("InPreItemTolVol").Value) & ",InPreItemNetWt=InPreItemNetWt+" & G_objService.SB_MyTrim(objRs.Fields("InPreItemNetWt").Value) & ",InPreItemAmount=InPreItemAmount+" & G_objService.SB_MyTrim(objRs.Fields("InPreItemAmount").Value) & " Where InPreItemID=" & objInPreItem.InPreItemID & vbCrLf
+                ' into the SQL as numbers read from the recordset.
+                strSql = "Update WMSInPreItem Set InPreItemQty=InPreItemQty+" & G_objService.SB_MyVal(objRs.Fields("InPreItemQty").Value) & ",InPrePackageQty=InPrePackageQty+" & G_objService.SB_MyVal(objRs.Fields("InPrePackageQty").Value) & ",InPreItemTolWt=InPreItemTolWt+" & G_objService.SB_MyVal(objRs.Fields("InPreItemTolWt").Value) & ",InPreItemTolVol=InPreItemTolVol+" & G_objService.SB_MyVal(objRs.Fields("InPreItemTolVol").Value) & ",InPreItemNetWt=InPreItemNetWt+" & G_objService.SB_MyVal(objRs.Fields("InPreItemNetWt").Value) & ",InPreItemAmount=InPreItemAmount+" & G_objService.SB_MyVal(objRs.Fields("InPreItemAmount").Value) & " Where InPreItemID=" & objInPreItem.InPreItemID & vbCrLf
                 ' The add and the delete are joined by vbCrLf and sent in one DB_ExecUpdateSQL
                 ' call. If that call returns False, nothing is logged and bRet is left unchanged
                 ' for this row.
@@ -1770,6 +1772,15 @@ L0:
                 objInPreItem.InPreItemCargoNo = G_objService.SB_MyTrim(objRs.Fields("InPreItemCargoNo").Value)
                 objInPreItem.InPreItemStyleNo = G_objService.SB_MyTrim(objRs.Fields("InPreItemStyleNo").Value)
                 objInPreItem.InPreItemCodeNo = G_objService.SB_MyTrim(objRs.Fields("InPreItemCodeNo").Value)
+                objInPreItem.InPreItemMatch1No = G_objService.SB_MyTrim(objRs.Fields("InPreItemMatch1No").Value)
+                objInPreItem.InPreItemMatch2No = G_objService.SB_MyTrim(objRs.Fields("InPreItemMatch2No").Value)
+                objInPreItem.InPreItemMatch3No = G_objService.SB_MyTrim(objRs.Fields("InPreItemMatch3No").Value)
+                objInPreItem.InPreItemMatch4No = G_objService.SB_MyTrim(objRs.Fields("InPreItemMatch4No").Value)
+                objInPreItem.InPreItemMatch5No = G_objService.SB_MyTrim(objRs.Fields("InPreItemMatch5No").Value)
+                objInPreItem.InPreItemMatch6No = G_objService.SB_MyTrim(objRs.Fields("InPreItemMatch6No").Value)
+                objInPreItem.InPreItemMatch7No = G_objService.SB_MyTrim(objRs.Fields("InPreItemMatch7No").Value)
+                objInPreItem.InPreItemMatch1Type = G_objService.SB_MyTrim(objRs.Fields("InPreItemMatch1Type").Value)
+                objInPreItem.InPreItemMatch2Type = G_objService.SB_MyTrim(objRs.Fields("InPreItemMatch2Type").Value)
             End If
             objRs.MoveNext()
         Loop
