@@ -1472,7 +1472,7 @@ L0:
     ''' <summary>
     ''' Creates an actual inbound receipt (WMSInMain) from this plan, converts every plan item into
     ''' an inbound item, and links the plan to the new receipt. It requires a warehouse and an
-    ''' inbound customer, and it refuses a plan whose InMainID is already above 1.
+    ''' inbound customer, and it refuses a plan whose InMainID is already above 0.
     ''' </summary>
     Public Function MakeToInMain(ByVal lPreInMain As Integer, Optional ByVal lType As Integer = 0) As Boolean
         Dim objAWInMain As AWWMSMain.WMSInMain
@@ -1488,10 +1488,9 @@ L0:
             strErrorMsg = "入库计划信息不完整，请检查！"
             Return False
         End If
-        ' ClearData sets InMainID to -1, so a plan that was never converted passes. Here only
-        ' values above 1 count as already generated, while SubCheckDelete blocks deletion for any
-        ' value above 0.
-        If lInMainID > 1 Then
+        ' ClearData sets InMainID to -1, so a plan that was never converted passes. Any value
+        ' above 0 counts as already generated, as in SubCheckDelete.
+        If lInMainID > 0 Then
             strErrorMsg = "入库计划已生成实际入库，不可重复生成！"
             Return False
         End If
@@ -1651,6 +1650,7 @@ L0:
             strWareHouseNo = G_objService.LG_GetParaStr(110)
         End If
         strInPreCustomerNo = strCustomerNo
+        Return True
 
     End Function
 
@@ -1681,7 +1681,7 @@ L0:
     ''' <summary>
     ''' Merges item lines of one plan that share cargo, style, code, match and match-type values
     ''' into a single line. It is refused once the plan has an actual inbound receipt (InMainID
-    ''' above 1) or when the plan row does not exist. It returns True only if at least one merge
+    ''' above 0) or when the plan row does not exist. It returns True only if at least one merge
     ''' batch succeeded.
     ''' </summary>
     Public Function MakeCombineItem(ByVal lKeyID As Integer) As Boolean
@@ -1695,7 +1695,7 @@ L0:
         strSQL = "Select InMainID,OrderBillID From WMSInPreMain where WMSInPreMain.InPreMainID=" & CStr(lKeyID)
         rsTemp = G_objService.DB_ExecSelectSQL(strSQL, False)
         If Not rsTemp.EOF Then
-            If G_objService.SB_MyVal(rsTemp.Fields("InMainID").Value) > 1 Then
+            If G_objService.SB_MyVal(rsTemp.Fields("InMainID").Value) > 0 Then
                 strErrorMsg = "此入库计划已实际入库，不可合并货物信息!"
                 Return False
             End If
@@ -1752,6 +1752,15 @@ L0:
                 objAWInPreItem.InPreItemCargoNo = G_objService.SB_MyTrim(rsTemp.Fields("InPreItemCargoNo").Value)
                 objAWInPreItem.InPreItemStyleNo = G_objService.SB_MyTrim(rsTemp.Fields("InPreItemStyleNo").Value)
                 objAWInPreItem.InPreItemCodeNo = G_objService.SB_MyTrim(rsTemp.Fields("InPreItemCodeNo").Value)
+                objAWInPreItem.InPreItemMatch1No = G_objService.SB_MyTrim(rsTemp.Fields("InPreItemMatch1No").Value)
+                objAWInPreItem.InPreItemMatch2No = G_objService.SB_MyTrim(rsTemp.Fields("InPreItemMatch2No").Value)
+                objAWInPreItem.InPreItemMatch3No = G_objService.SB_MyTrim(rsTemp.Fields("InPreItemMatch3No").Value)
+                objAWInPreItem.InPreItemMatch4No = G_objService.SB_MyTrim(rsTemp.Fields("InPreItemMatch4No").Value)
+                objAWInPreItem.InPreItemMatch5No = G_objService.SB_MyTrim(rsTemp.Fields("InPreItemMatch5No").Value)
+                objAWInPreItem.InPreItemMatch6No = G_objService.SB_MyTrim(rsTemp.Fields("InPreItemMatch6No").Value)
+                objAWInPreItem.InPreItemMatch7No = G_objService.SB_MyTrim(rsTemp.Fields("InPreItemMatch7No").Value)
+                objAWInPreItem.InPreItemMatch1Type = G_objService.SB_MyTrim(rsTemp.Fields("InPreItemMatch1Type").Value)
+                objAWInPreItem.InPreItemMatch2Type = G_objService.SB_MyTrim(rsTemp.Fields("InPreItemMatch2Type").Value)
             End If
 
             rsTemp.MoveNext()
