@@ -441,6 +441,11 @@ L2:
                End If
 
 			
+			' The count rows (item lines, pallet lines, pallets) go first.
+			If Not SubParaExec(G_objService, "Delete From WMSInventoryItemDtl Where InventoryID=?" & vbCrLf & "Delete From WMSInventoryPalletDtl Where InventoryID=?" & vbCrLf & "Delete From WMSInventoryPallet Where InventoryID=?", lKey, lKey, lKey) Then
+				strErrorMsg = "删除数据错误!"
+				GoTo L1
+			End If
 			' Both tables are cleared in one batch, detail rows before the header.
 			strSQL = "Delete From WMSInventoryDtl Where InventoryID= " & lKey & vbCrLf
 			strSQL = strSQL & "Delete From WMSInventory Where InventoryID= " & lKey
