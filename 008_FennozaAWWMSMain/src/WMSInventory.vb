@@ -1809,6 +1809,7 @@ L0:
                 objInventPallet.PltRealQty = dRealQty
 
                 objInventPallet.PltFromType = lFromType
+                objInventPallet.PltOpType = lOpType
 
                 If objInventPallet.SaveToDB Then
                     SubMakeInvePallet = objInventPallet.InventoryPalletID
@@ -2067,7 +2068,10 @@ L0:
             lInvenPalletID = G_objService.SB_MyVal(rsPalletDtl.Fields("InventoryPalletID").Value)
         End If
 
-        If lInvenPalletID < 1 Then lInvenPalletID = SubMakeInvePallet(0, lInventID, G_objService.SB_MyVal(rsPalletDtl.Fields("PalletID").Value), strRealLocationNo, 0, 1)
+        If lInvenPalletID < 1 Then
+            rsPalletDtl = SubParaSQL(G_objService, "Select PalletID from WMSPalletDtl Where PalletDtlID=?", lPalletDtlID)
+            lInvenPalletID = SubMakeInvePallet(0, lInventID, G_objService.SB_MyVal(rsPalletDtl.Fields("PalletID").Value), strRealLocationNo, 0, 1)
+        End If
         If lInvenPalletID > 0 Then
             ' Without a location, the line takes the location already held by the count pallet.
             If strRealLocationNo.Length = 0 Then
