@@ -455,6 +455,7 @@ ErrorHandler:
         rdoTable = G_objService.DB_ExecSelectSQL("Select * From WMSInventoryItemDtl" & " Where InventoryItemDtlID = " & lKey, False)
         If rdoTable.EOF Then
             LoadDataFromDB = False
+            rdoTable.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -475,11 +476,15 @@ ErrorHandler:
         strMakingPersonNo = G_objService.SB_MyTrim(rdoTable.Fields("MakingPersonNo").Value)
         strInItemDtlRealLoctionNo = G_objService.SB_MyTrim(rdoTable.Fields("InItemDtlRealLoctionNo").Value)
         lInItemDtlFromType = G_objService.SB_MyVal(rdoTable.Fields("InItemDtlFromType").Value)
+        rdoTable.Close()
         
         Exit Function
 ErrorHandler: 
         strErrorMsg = strErrorMsg & ErrorToString
         LoadDataFromDB = False
+        If rdoTable IsNot Nothing AndAlso rdoTable.State <> ObjectStateEnum.adStateClosed Then
+            rdoTable.Close()
+        End If
     End Function
     
     
