@@ -356,7 +356,7 @@ MyErrorHandler:
 
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
         On Error GoTo MyErrorHandler
-        Dim rsTemp As ADODB.Recordset
+        Dim rsTemp As ADODB.Recordset = Nothing
         Dim strsql As String
 
         strsql = "Select * From WMSInventoryPallet Where InventoryPalletID = " & lKey
@@ -365,6 +365,7 @@ MyErrorHandler:
         ' from a bad key by ErrorMessage alone.
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -382,10 +383,12 @@ MyErrorHandler:
         strPltRealLoctionNo = G_objService.SB_MyTrim(rsTemp.Fields("PltRealLoctionNo").Value)
         cPltRealQty = G_objService.SB_MyVal(rsTemp.Fields("PltRealQty").Value)
         lPltFromType = G_objService.SB_MyVal(rsTemp.Fields("PltFromType").Value)
+        rsTemp.Close()
 
         Exit Function
 MyErrorHandler:
-
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
+        Call ClearData()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
