@@ -503,12 +503,13 @@ L1:
     Private Function LoadDataFromDB(ByVal lKey As Int32) As Boolean
         On Error GoTo L0
         Dim bResult As Boolean
-        Dim rdsTST As Recordset
+        Dim rdsTST As Recordset = Nothing
         rdsTST = G_objService.DB_ExecSelectSQL("Select * From WMSInventoryPallet Where InventoryPalletID = " & (lKey), False)
         ' An empty result leaves through Exit Function, which returns False, the default Boolean
         ' result.
         If rdsTST.EOF Then
             bResult = False
+            rdsTST.Close()
             Exit Function
         End If
 
@@ -534,10 +535,14 @@ L1:
         lPltErrorType = G_objService.SB_MyVal(rdsTST.Fields("PltErrorType").Value)
         strPltError = G_objService.SB_MyTrim(rdsTST.Fields("PltError").Value)
         lPltOpType = G_objService.SB_MyVal(rdsTST.Fields("PltOpType").Value)
+        rdsTST.Close()
         Return (bResult)
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rdsTST Is Nothing Then
+            If rdsTST.State <> ObjectStateEnum.adStateClosed Then rdsTST.Close()
+        End If
         Return (False)
     End Function
 
