@@ -528,6 +528,7 @@ errDel:
         Exit Function
 
 errLoad:
+        LoadDataFromDB = False
         strErrorMsg = strErrorMsg & ErrorToString()
         Exit Function
     End Function
