@@ -466,6 +466,7 @@ L1:
 		objRecordset = G_objService.DB_ExecSelectSQL("Select * From WMSInventoryPalletDtl Where InventoryPalletDtlID = " & lKey, False)
 		' When no row matches, this returns False without setting a message.
 		If objRecordset.EOF Then
+			objRecordset.Close()
 			LoadDataFromDB = False
 			Exit Function
 		End If
@@ -495,9 +496,13 @@ L1:
 		strWareHouseNo = G_objService.SB_MyTrim(objRecordset.Fields("WareHouseNo").Value)
 		strPackgeNo = G_objService.SB_MyTrim(objRecordset.Fields("PackgeNo").Value)
 		lInQtyPerPackge = G_objService.SB_MyVal(objRecordset.Fields("InQtyPerPackge").Value)
+		objRecordset.Close()
 		Return b
 L0:
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not objRecordset Is Nothing Then
+			If objRecordset.State <> ADODB.ObjectStateEnum.adStateClosed Then objRecordset.Close()
+		End If
 		Return False
 	End Function
 	''' <summary>
