@@ -452,6 +452,7 @@ ErrorHandle:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lWMSPackageID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjStatusLoaded Then
+            lWMSPackageID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjStatusNull
             CopyFromDB = True
         Else
@@ -620,6 +621,7 @@ ErrorHandle:
         ' return value is assigned.
         If rsTemp.EOF Then
             bResult = False
+            rsTemp.Close()
             Exit Function
         Else
             bResult = True
@@ -651,11 +653,13 @@ ErrorHandle:
         dVOLCount = G_objService.SB_MyVal(rsTemp.Fields("VOLCount").Value)
         cUnitPrice = G_objService.SB_MyVal(rsTemp.Fields("UnitPrice").Value)
         cNetWTCount = G_objService.SB_MyVal(rsTemp.Fields("NetWTCount").Value)
+        rsTemp.Close()
         LoadDataFromDB = bResult
         Exit Function
 
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTemp.Close()
         Return False
     End Function
 
