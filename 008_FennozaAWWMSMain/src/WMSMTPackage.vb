@@ -581,6 +581,7 @@ L1:
         rsTemp = G_objService.DB_ExecSelectSQL("Select * From WMSMTPackage Where WMSPackageID = " & lKey, False)
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         End If
 
@@ -614,9 +615,11 @@ L1:
         cUnitPrice = G_objService.SB_MyVal(rsTemp("UnitPrice").Value)
         cNetWTCount = G_objService.SB_MyVal(rsTemp("NetWTCount").Value)
 
+        rsTemp.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
         Return False
     End Function
 
