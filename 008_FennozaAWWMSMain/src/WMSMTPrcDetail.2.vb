@@ -344,15 +344,19 @@ ErrHandle:
             lPrcInnerType = G_objService.SB_MyVal(rec.Fields("PrcInnerType").Value)
             lPrcDetailType = G_objService.SB_MyVal(rec.Fields("PrcDetailType").Value)
             strSubCargoNo = G_objService.SB_MyTrim(rec.Fields("SubCargoNo").Value)
-            strSubPackageID = G_objService.SB_MyVal(rec.Fields("SubPackageID").Value)
+            strSubPackageID = G_objService.SB_MyTrim(rec.Fields("SubPackageID").Value)
             cSubCargoQty = G_objService.SB_MyVal(rec.Fields("SubCargoQty").Value)
             strPrcDetailNote = G_objService.SB_MyTrim(rec.Fields("PrcDetailNote").Value)
         End If
+        rec.Close()
         Exit Function
 
 ErrHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rec Is Nothing Then
+            If rec.State <> ADODB.ObjectStateEnum.adStateClosed Then rec.Close()
+        End If
     End Function
 
     Private Function GetUpdateSQL() As String
