@@ -381,7 +381,7 @@ L1:
         strSubCargoNo = G_objService.SB_MyTrim(rsTemp.Fields("SubCargoNo").Value)
 
         'strSubPackageID
-        strSubPackageID = G_objService.SB_MyVal(rsTemp.Fields("SubPackageID").Value)
+        strSubPackageID = G_objService.SB_MyTrim(rsTemp.Fields("SubPackageID").Value)
 
         'cSubCargoQty
         cSubCargoQty = CDec(G_objService.SB_MyVal(rsTemp.Fields("SubCargoQty").Value))
