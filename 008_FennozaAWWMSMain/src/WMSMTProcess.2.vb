@@ -289,6 +289,7 @@ L1:
             CopyFromDB = False
             Exit Function
         ElseIf lKey = lWMSProcessID And lObjStatus = SysConst.SysObjStatusConstants.sosFromDatabase Then
+            lWMSProcessID = -1
             lObjStatus = SysConst.SysObjStatusConstants.sosNothing
             CopyFromDB = True
             Exit Function
@@ -422,6 +423,7 @@ L1:
 
         ' No row with that key; the fields keep their earlier values.
         If (rs.EOF) Then
+            rs.Close()
             LoadDataFromDB = False
             Exit Function
         Else
@@ -445,6 +447,7 @@ L1:
             strWareHouseNo = G_objService.SB_MyTrim(.Fields("WareHouseNo").Value)
 
         End With
+        rs.Close()
         '
         Exit Function
 L0:
@@ -589,9 +592,11 @@ L0:
         strSQL = "Select BomID From WMSInPreItem Where BomID=" & lMyBomID
         rs = G_objService.DB_ExecSelectSQL(strSQL, False)
         If (rs.EOF = False) Then
+            rs.Close()
             strErrorMsg = "此BOM已经有加工记录，不可删除！"
             Return False
         End If
+        rs.Close()
         '
         SubCheckDelete = True
     End Function
@@ -606,7 +611,11 @@ L0:
         If strAttSQL.Length > 0 Then strSQL = G_objService.SB_AddSQLString(strSQL, strAttSQL)
         rs = G_objService.DB_ExecSelectSQL(strSQL, False)
         ' No other row holds this code, so the code is unique.
-        If rs.EOF Then Return True
+        If rs.EOF Then
+            rs.Close()
+            Return True
+        End If
+        rs.Close()
         '
         Return False
     End Function
