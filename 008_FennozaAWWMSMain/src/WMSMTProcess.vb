@@ -521,6 +521,7 @@ L1:
         ' clears the object.
         If rsTemp.EOF Then
             bFlag = False
+            rsTemp.Close()
             Exit Function
         End If
 
@@ -572,9 +573,11 @@ L1:
         strWareHouseNo = G_objService.SB_MyTrim(rsTemp.Fields("WareHouseNo").Value)
 
 
+        rsTemp.Close()
         LoadDataFromDB = bFlag
         Exit Function
 L0:
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
@@ -746,10 +749,12 @@ L0:
         rsTemp = G_objService.DB_ExecSelectSQL(strSQL, False)
         ' Even one row that refers to this job blocks the delete and sets the message.
         If rsTemp.EOF = False Then
+            rsTemp.Close()
             strErrorMsg = "此BOM已经有加工记录，不可删除！"
             Return False
         End If
 
+        rsTemp.Close()
         Return True
     End Function
 
@@ -771,9 +776,11 @@ L0:
         ' No matching row means the code is free. Any match, even the job's own row when no
         ' exclusion was passed, returns False.
         If rsTemp.EOF = True Then
+            rsTemp.Close()
             Return True
         End If
 
+        rsTemp.Close()
         Return False
     End Function
 End Class
