@@ -1002,7 +1002,10 @@ L0:
                     End If
 
                     '删除解押货物记录，恢复库存货物记录
-                    myPalletDtl.Delete(lPalletDtlID)
+                    If Not myPalletDtl.Delete(lPalletDtlID) Then
+                        strErrorMsg = "PalletDtl删除错误！" + myPalletDtl.ErrorMessage
+                        Return False
+                    End If
                     ' Releasing everything undoes the split. Example: source line at 50, pledged
                     ' line at 50 with nothing shipped, releasing 50 deletes the pledged line and
                     ' brings the source back to 100.
@@ -1075,8 +1078,8 @@ L0:
                     myPalletDtlFrom.MortRate = myPalletDtl.MortRate
                     myPalletDtlFrom.MortUnitPrice = myPalletDtl.MortUnitPrice
 
-                    myPalletDtl.PalletInCount = lQty
-                    myPalletDtl.PackageQty = lPkgQty
+                    myPalletDtl.PalletInCount = lQty + myPalletDtl.OutPcsQty
+                    myPalletDtl.PackageQty = lPkgQty + myPalletDtl.OutPkgQty
                     ' The released line drops the pledge price and rate; both were already copied
                     ' to the new pledged line.
                     myPalletDtl.MortUnitPrice = 0
