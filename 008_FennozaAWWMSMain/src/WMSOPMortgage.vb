@@ -934,7 +934,10 @@ L0:
                 ' The same LG_GetParaStr(101) value fills CustomPsn here and ClosePersonNo in
                 ' MakeConfirm.
                 objCustom.CustomPsn = G_objService.LG_GetParaStr(101)
-                objCustom.SaveToDB()
+                If objCustom.SaveToDB() = False Then
+                    strErrorMsg = "InItemCustom新增失败！"
+                    Return False
+                End If
                 '直接add到Mortage中。
                 Dim strSql As String = "Update WMSPalletDtl Set MortgageID=" + CStr(lMyMortgageID) + " " +
                     "Where PalletDtlID=" + CStr(lPalletDtlID)
@@ -986,6 +989,9 @@ L0:
                         Return True
                     Else
                         strErrorMsg = "PalletDtl新增保存错误！" & objPalletDtlNew.ErrorMessage
+                        objPalletDtl.PalletInCount = objPalletDtl.PalletInCount + lQty
+                        objPalletDtl.PackageQty = objPalletDtl.PackageQty + lPkgQty
+                        objPalletDtl.SaveToDB(-1)
                         Return False
                     End If
                 Else
@@ -1062,7 +1068,10 @@ L0:
             If Not bPalletMerge Then
                 If (objPalletDtl.PalletInCount - objPalletDtl.OutPcsQty) = lQty Then
                     strSQL = "Update WMSPalletDtl Set MortgageID=-1 Where PalletDtlID=" + CStr(lPalletDtlID)
-                    G_objService.DB_ExecUpdateSQL(strSQL, False)
+                    If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then
+                        strErrorMsg = G_objService.ErrorMessage
+                        Return False
+                    End If
 
                     objCustom.PalletDtlID = lPalletDtlID
                     objCustom.MortgageID = lMyMortgageID
@@ -1098,8 +1107,8 @@ L0:
 
                         ' The existing line keeps its PalletDtlID and becomes the released part,
                         ' while the still-pledged remainder moves to a new ID.
-                        objPalletDtl.PalletInCount = lQty
-                        objPalletDtl.PackageQty = lPkgQty
+                        objPalletDtl.PalletInCount = lQty + objPalletDtl.OutPcsQty
+                        objPalletDtl.PackageQty = lPkgQty + objPalletDtl.OutPkgQty
                         objPalletDtl.MortUnitPrice = 0
                         objPalletDtl.MortRate = 0
                         objPalletDtl.MortgageID = -1
@@ -1168,20 +1177,42 @@ L0:
                         objCustom.CustomPsn = G_objService.LG_GetParaStr(101)
                         objCustom.SaveToDB()
                     End If
-                    objPalletDtl.Delete(lPalletDtlID)
-
                     objPalletDtlFrom.PalletInCount = objPalletDtlFrom.PalletInCount + lQty
                     objPalletDtlFrom.PackageQty = objPalletDtlFrom.PackageQty + lPkgQty
-                    objPalletDtlFrom.SaveToDB(-1)
+                    If objPalletDtlFrom.SaveToDB(-1) = False Then
+                        strErrorMsg = "PalletDtl保存错误！" & objPalletDtlFrom.ErrorMessage
+                        Return False
+                    End If
+
+                    If objPalletDtl.Delete(lPalletDtlID) = False Then
+                        strErrorMsg = "PalletDtl删除错误！" & objPalletDtl.ErrorMessage
+                        objPalletDtlFrom.PalletInCount = objPalletDtlFrom.PalletInCount - lQty
+                        objPalletDtlFrom.PackageQty = objPalletDtlFrom.PackageQty - lPkgQty
+                        objPalletDtlFrom.SaveToDB(-1)
+                        Return False
+                    End If
 
                 Else
+                    If lQty > (objPalletDtl.PalletInCount - objPalletDtl.OutPcsQty) Then
+                        strErrorMsg = "解除抵押数量" & CStr(lQty) & "不能大于库存数量" & CStr(objPalletDtl.PalletInCount - objPalletDtl.OutPcsQty)
+                        Return False
+                    End If
                     objPalletDtl.PalletInCount = objPalletDtl.PalletInCount - lQty
                     objPalletDtl.PackageQty = objPalletDtl.PackageQty - lPkgQty
-                    objPalletDtl.SaveToDB(-1)
+                    If objPalletDtl.SaveToDB(-1) = False Then
+                        strErrorMsg = "PalletDtl保存错误！" & objPalletDtl.ErrorMessage
+                        Return False
+                    End If
 
                     objPalletDtlFrom.PalletInCount = objPalletDtlFrom.PalletInCount + lQty
                     objPalletDtlFrom.PackageQty = objPalletDtlFrom.PackageQty + lPkgQty
-                    objPalletDtlFrom.SaveToDB(-1)
+                    If objPalletDtlFrom.SaveToDB(-1) = False Then
+                        strErrorMsg = "PalletDtl保存错误！" & objPalletDtlFrom.ErrorMessage
+                        objPalletDtl.PalletInCount = objPalletDtl.PalletInCount + lQty
+                        objPalletDtl.PackageQty = objPalletDtl.PackageQty + lPkgQty
+                        objPalletDtl.SaveToDB(-1)
+                        Return False
+                    End If
 
                     ' The release record is attached to the source line, not to this still-pledged
                     ' line.
