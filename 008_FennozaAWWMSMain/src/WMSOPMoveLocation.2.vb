@@ -381,6 +381,7 @@ Delete_DB_Error:
         objData = G_objService.DB_ExecSelectSQL(strSQL, False)
         If objData.EOF Then
             LoadDataFromDB = False
+            objData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -400,11 +401,15 @@ Delete_DB_Error:
         strMoveCode = G_objService.SB_MyTrim(objData.Fields("MoveCode").Value)
         strWareHouseNo = G_objService.SB_MyTrim(objData.Fields("WareHouseNo").Value)
         cMovePcsQty = G_objService.SB_MyVal(objData.Fields("MovePcsQty").Value)
+        objData.Close()
         Exit Function
 
 LoadData_Error:
 
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objData Is Nothing AndAlso objData.State = ADODB.ObjectStateEnum.adStateOpen Then
+            objData.Close()
+        End If
         LoadDataFromDB = False
 
     End Function
