@@ -449,6 +449,7 @@ L1:
         ' An empty result returns False with no message; LoadFromDB then clears the object.
         If (tADOrs.EOF) Then
             LoadDataFromDB = False
+            tADOrs.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -466,9 +467,11 @@ L1:
         strMoveCode = G_objService.SB_MyTrim(tADOrs.Fields("MoveCode").Value)
         strWareHouseNo = G_objService.SB_MyTrim(tADOrs.Fields("WareHouseNo").Value)
         cMovePcsQty = G_objService.SB_MyVal(tADOrs.Fields("MovePcsQty").Value)
+        tADOrs.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If tADOrs IsNot Nothing AndAlso tADOrs.State <> ADODB.ObjectStateEnum.adStateClosed Then tADOrs.Close()
         Return False
     End Function
 
