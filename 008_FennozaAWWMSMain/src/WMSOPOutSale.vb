@@ -640,8 +640,8 @@ L1:
 	End Function
 
 	''' <summary>
-	''' All loaded values are kept, including the code and every linked plan and order ID. Only the
-	''' ID and status are reset, so the next SaveToDB takes the insert path.
+	''' All loaded values are kept, including the code. The ID, status and every linked plan and
+	''' order ID are reset, so the next SaveToDB takes the insert path and makes its own plans.
 	''' </summary>
 	Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
 		'---------------------------------------------------------
@@ -657,11 +657,19 @@ L1:
 		ElseIf (lKey = lOutSaleID And lObjStatus = SysObjStatusConstants.ObjIsGet) Then
 			'对象与数据库完全一致
 			lObjStatus = SysObjStatusConstants.ObjIsEmpty
+			lInPreMainID = -1
+			lInMainID = -1
+			lOutPreMainID = -1
+			lOutMainID = -1
 			Return True
 		ElseIf (LoadFromDB(lKey)) Then
 			'对象重新赋值
 			lOutSaleID = -1
 			lObjStatus = SysObjStatusConstants.ObjIsEmpty
+			lInPreMainID = -1
+			lInMainID = -1
+			lOutPreMainID = -1
+			lOutMainID = -1
 			Return True
 		Else
 			Return False
@@ -733,7 +741,7 @@ L1:
 
 						' Header edits are pushed down to the existing outbound plan. They reach
 						' the inbound plan only for processing orders.
-						If (lOutPreMainID > 1) Then
+						If (lOutPreMainID > 0) Then
 							Dim objOutPalletMain As New WMSOutPreMain
 							objOutPalletMain.SetService(G_objService)
 							If (objOutPalletMain.LoadFromDB(lOutPreMainID)) Then
@@ -747,7 +755,7 @@ L1:
 							End If
 						End If
 
-						If (lOPType = SysWMSInType.conWMSInTypeProcess And lInPreMainID > 1) Then
+						If (lOPType = SysWMSInType.conWMSInTypeProcess And lInPreMainID > 0) Then
 							Dim objInPalletMain As New WMSInPreMain
 							objInPalletMain.SetService(G_objService)
 							If (objInPalletMain.LoadFromDB(lInPreMainID)) Then
@@ -1196,15 +1204,15 @@ L0:
 			objInPreMain.SetService(G_objService)
 			objInPreMain.InPreMainType = lMyOPType
 			objInPreMain.OrderBillID = lInOrderBillID
-			objInPreMain.InPreCustomerNo = strCustomerFromNo
+			objInPreMain.InPreCustomerNo = strCustomerToNo
 			objInPreMain.WareHouseNo = strWareHouseFromNo
 			objInPreMain.DepartmentNo = strDepartmentNo
-			objInPreMain.InFeeGrpNo = strFeeGrpFromNo
+			objInPreMain.InFeeGrpNo = strFeeGrpToNo
 			objInPreMain.CustomerCode = strCustomerToCode
 			objInPreMain.MakingDate = Now
 			objInPreMain.MakingPersonNo = G_objService.LG_GetParaStr(SysParaCache.conPara_LoginPersonNo)
 			objInPreMain.WMSInnerType = SysWMSInnerType.WMSTypeWMS
-			objInPreMain.InPreMainDate = dtOutSaleDate
+			objInPreMain.OrderInDate = dtOutSaleDate
 			objInPreMain.InPreMainDate = Now
 
 			If (objInPreMain.SaveToDB) Then
@@ -1296,7 +1304,7 @@ L0:
 
 				If (objInMain.MakeToInMain(lInPreMainID)) Then
 
-					strSQL = "Update WMSOPOutSale Set CheckFlag=1,CheckPersonNo='" & G_objService.SB_FormatSQLString(G_objService.LG_GetParaStr(SysParaCache.conPara_LoginPersonNo)) & "',CheckDate='" & Now & "',InMainID=" & objInMain.InMainID & " Where OutSaleID=" & lOutSaleID
+					strSQL = "Update WMSOPOutSale Set CheckFlag=1,CheckPersonNo='" & G_objService.SB_FormatSQLString(G_objService.LG_GetParaStr(SysParaCache.conPara_LoginPersonNo)) & "',CheckDate='" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',InMainID=" & objInMain.InMainID & " Where OutSaleID=" & lOutSaleID
 					G_objService.DB_ExecUpdateSQL(strSQL, False)
 
 					'增加日志
@@ -1480,7 +1488,7 @@ L0:
 
 				If (objInMain.MakeToInMain(lInPreMainID)) Then
 
-					strSQL = "Update WMSOPOutSale Set CheckFlag=1,CheckPersonNo='" & G_objService.SB_FormatSQLString(G_objService.LG_GetParaStr(SysParaCache.conPara_LoginPersonNo)) & "',CheckDate='" & Now & "',InMainID=" & objInMain.InMainID & " Where OutSaleID=" & lOutSaleID
+					strSQL = "Update WMSOPOutSale Set CheckFlag=1,CheckPersonNo='" & G_objService.SB_FormatSQLString(G_objService.LG_GetParaStr(SysParaCache.conPara_LoginPersonNo)) & "',CheckDate='" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',InMainID=" & objInMain.InMainID & " Where OutSaleID=" & lOutSaleID
 
 					'回写vender到入单
 					strSQL = strSQL & " Update WMSInMain set VenderNo=(select CustomerToNo from WMSOPOutSale Where OutSaleID=" & lOutSaleID & ") Where InMainID=" & objInMain.InMainID
@@ -1500,7 +1508,10 @@ L0:
 									strInPayCustomerNo = strCustomerToNo
 							End Select
 
-							objInMainTemp.MakeInConfirm(objInMain.InMainID)
+							If (objInMainTemp.MakeInConfirm(objInMain.InMainID) = False) Then
+								strErrorMsg = objInMainTemp.ErrorMessage
+								Return False
+							End If
 
 							'增加日志
 							G_objService.DB_ExecUpdateSQL(GetAccLogSQL(G_objService, lKeyID, SysAccLogType.conSvcLogWMSBase, "货权转移成功完成!(自动上架)", "", "", "", "", 0D, 0, "", ""), False)
@@ -1901,7 +1912,7 @@ L0:
 			Return False
 		End If
 
-		If (lInMainID > 1) Then
+		If (lInMainID > 0) Then
 			strErrorMsg = "对应成品已经入库，不可操作！"
 			Return False
 		End If
@@ -1948,7 +1959,7 @@ L0:
 			Return False
 		End If
 
-		If (lInMainID > 1) Then
+		If (lInMainID > 0) Then
 			strErrorMsg = "成品已实际入库，不可操作！"
 			Return False
 		End If
@@ -2141,7 +2152,7 @@ L0:
 				objOutPreItem.SaveToDB()
 			Else
 				objInPreItem.ClearData(False)
-				objInPreItem.InPreMainID = lInPreMainID
+				objInPreItem.InPreMainID = lInMyPreMainID
 				objInPreItem.InPreItemCode = strInPreItemCode
 				objInPreItem.InPreItemCargoNo = G_objService.SB_MyTrim(rsData.Fields("SubCargoNo").Value)
 				objInPreItem.InPreItemCodeNo = objMaterial.CargoCodeNo
