@@ -459,7 +459,7 @@ L2:
             GoTo L1
         End If
 
-        ' ClearData leaves OverFlag and OverPersonNo at their previous values.
+        ' ClearData also resets OverFlag and OverPersonNo.
         Call ClearData()
         Exit Function
 
@@ -619,7 +619,9 @@ L0:
         dtFeeFromDate = "1900-01-01"
         dtFeeToDate = "1900-01-01"
         strFeeMakeNote = ""
+        lOverFlag = 0
         dtOverDate = "1900-01-01"
+        strOverPersonNo = ""
         lFeeMakeType = 0
         lFeeMakeSubType = 0
         cMultiCount = 0
@@ -696,9 +698,9 @@ L0:
                             ' An empty warehouse creates a run for the customer across all
                             ' warehouses. Only the run header is created here, with no items.
                             iStartIdx = SubMakeOneFeeCustomer(strCheckCustomer, "", dtFromDate, dtToDate)
-                            ' Only returned IDs greater than 1 are counted. A failed save returns
+                            ' Only returned IDs greater than 0 are counted. A failed save returns
                             ' -1.
-                            If iStartIdx > 1 Then
+                            If iStartIdx > 0 Then
                                 lTotalCount = lTotalCount + 1
                             End If
                         End If
@@ -808,7 +810,10 @@ L0:
                 strSQL = strSQL & oWMSOPStkFeeMakeItem.GetInsertSQL() & vbCrLf
             Next
             If strSQL.Length > 0 Then
-                G_objService.DB_ExecUpdateSQL(strSQL, False)
+                If G_objService.DB_ExecUpdateSQL(strSQL, False) = False Then
+                    strErrorMsg = "保存费用明细错误!"
+                    Return False
+                End If
             End If
         End If
         Return True
@@ -1090,7 +1095,7 @@ L0:
                 ' Days with no fee are skipped without closing the current line.
                 If G_objService.SB_MyVal(rs.Fields("UnitPri" & lIdx).Value) <> cPrePri Or cPreStkVol <> ccStkWT Then
                     If cPrePri > 0 Then
-                        strRet = strRet & strPreDateBeg & " 到 " & Format(dtFeeFromDate, "yyyy-MM-") & Format(lIdx - 1, "00") & "  " & cPrePri & "/吨*天 X " & cPreStkVol * cMultiCount & "吨 X " & cFeeTotal & "天 = " & cPrePri * ccStkWT * cMultiCount * cFeeTotal & vbCrLf
+                        strRet = strRet & strPreDateBeg & " 到 " & Format(dtFeeFromDate, "yyyy-MM-") & Format(lIdx - 1, "00") & "  " & cPrePri & "/吨*天 X " & cPreStkVol * cMultiCount & "吨 X " & cFeeTotal & "天 = " & cPrePri * cPreStkVol * cMultiCount * cFeeTotal & vbCrLf
                     End If
                     strPreDateBeg = Format(dtFeeFromDate, "yyyy-MM-") & Format(lIdx, "00")
 
@@ -1278,7 +1283,7 @@ L0:
                     ' on a day are still charged for that day.
                     Call CallByName(oMakeItem, "FeeTotal" & iDateIdx, CallType.Set, cStkDayUnitPrice * (cWeightStk + cWeightOut) * cWeightBase)
                     '计算费用（只考虑单价的递增）
-                    cTotalFee = cTotalFee + cStkDayUnitPrice * (cWeightStk + cWeightOut)
+                    cTotalFee = cTotalFee + cStkDayUnitPrice * (cWeightStk + cWeightOut) * cWeightBase
                 End If
             End If
         Next
