@@ -905,8 +905,12 @@ L0:
         '计费说明
         strFeeMakeNote = ""
 
+        '费用导出标志
+        lOverFlag = 0
         '费用导出时间
         dtOverDate = "1900-01-01"
+        '费用导出人编号
+        strOverPersonNo = ""
 
         '费用生成类型
         lFeeMakeType = 0
@@ -988,8 +992,8 @@ L0:
                             ' Only the bill header is saved here; item lines are built later by
                             ' MakeInItem.
                             lOldMakeID = SubMakeOneFeeCustomer(strOldCustomer, strOldWarehouse, dtFromDate, dtToDate)
-                            ' Only IDs above 1 are counted.
-                            If lOldMakeID > 1 Then
+                            ' Only IDs above 0 are counted.
+                            If lOldMakeID > 0 Then
                                 lCount = lCount + 1
                             End If
                         End If
@@ -1139,7 +1143,7 @@ L0:
                 curWT = G_objService.SB_MyVal(rs.Fields("OutWT" & lDay).Value) + G_objService.SB_MyVal(rs.Fields("StkWT" & lDay).Value)
                 If G_objService.SB_MyVal(rs.Fields("UnitPri" & lDay).Value) <> curUnitPrice Or preWT <> curWT Then
                     If curUnitPrice > 0 Then
-                        strNote = strNote & strItemDayTitle & " 到 " & Format(dtFeeFromDate, "yyyy-MM-") & Format(lDay - 1, "00") & "  " & curUnitPrice & "/吨*天 X " & preWT * cMultiCount & "吨 X " & lDayCount & "天 = " & curUnitPrice * curWT * cMultiCount * lDayCount & vbCrLf
+                        strNote = strNote & strItemDayTitle & " 到 " & Format(dtFeeFromDate, "yyyy-MM-") & Format(lDay - 1, "00") & "  " & curUnitPrice & "/吨*天 X " & preWT * cMultiCount & "吨 X " & lDayCount & "天 = " & curUnitPrice * preWT * cMultiCount * lDayCount & vbCrLf
                     End If
                     strItemDayTitle = Format(dtFeeFromDate, "yyyy-MM-") & Format(lDay, "00")
                     curUnitPrice = G_objService.SB_MyVal(rs.Fields("UnitPri" & lDay).Value)
@@ -1716,10 +1720,10 @@ L0:
         Dim lDayCount As Integer = 1
         Dim strTemp As String
 
-        ' Out lines (lOutType 0) under FeeMakeType 1 do not charge the out day itself. This
+        ' Out lines (lOutType 0) under any FeeMakeType other than 0 do not charge the out day itself. This
         ' matches SubMakeItemByQty, where only FeeMakeType 0 charges out quantities on their out
         ' day.
-        If lOutType = 0 And lFeeMakeType = 1 Then
+        If lOutType = 0 And lFeeMakeType <> 0 Then
             lOutDay = lOutDay - 1
         End If
         ' lDayCount is 1 for receivable bills and 0 for payable ones, and it is handed unchanged
