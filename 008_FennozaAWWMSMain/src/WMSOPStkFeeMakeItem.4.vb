@@ -21,7 +21,7 @@ Partial Public Class WMSOPStkFeeMakeItem
         ' after an error can leave the object half loaded.
         On Error GoTo ErrorHandler
 
-        Dim objData As ADODB.Recordset
+        Dim objData As ADODB.Recordset = Nothing
         ' lKey is an Integer, so the text added to the WHERE clause is a plain number. Select *
         ' makes every column of the table available by name to the Fields lookups below, so the
         ' table needs no column order.
@@ -30,6 +30,7 @@ Partial Public Class WMSOPStkFeeMakeItem
         ' any member is touched, so a missing row leaves the object exactly as it was, unlike the
         ' error path.
         If objData.EOF = True Then
+            objData.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -352,6 +353,7 @@ Partial Public Class WMSOPStkFeeMakeItem
         ' PalletID is read last. An error on any earlier field leaves lPalletID and strFeeItemDesc
         ' at their previous values.
         lPalletID = G_objService.SB_MyVal(objData.Fields("PalletID").Value)
+        objData.Close()
 
         ' This exit keeps the success path from falling through into ErrorHandler, which would
         ' turn a found row into a False result and append an empty error text.
@@ -360,6 +362,7 @@ ErrorHandler:
         ' The new message is appended so that text already in strErrorMsg from earlier calls is
         ' kept. ErrorToString with no argument describes the error that triggered this handler.
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objData Is Nothing AndAlso objData.State = ADODB.ObjectStateEnum.adStateOpen Then objData.Close()
         ' Return False here replaces the True set before the field reads, so a failure partway
         ' through the row is never reported as success.
         Return False
