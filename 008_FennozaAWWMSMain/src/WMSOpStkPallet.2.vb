@@ -626,10 +626,10 @@ L0:
                     recPallet1 = G_objService.DB_ExecSelectSQL(strSQL1, False)
                     If recPallet1.EOF = False Then
                         lPalletInCkeck = G_objService.SB_MyVal(recPallet1.Fields(0).Value)
-                        ' Yesterday's rows are matched by class, customer and MakingDate only, not
-                        ' by warehouse. The result of the update is not checked, so a failure does
+                        ' Yesterday's rows are matched by class, customer, warehouse and
+                        ' MakingDate. The result of the update is not checked, so a failure does
                         ' not stop the loop.
-                        G_objService.DB_ExecUpdateSQL("update WMSOpStkPallet set PalletInCount=" & lPalletInCkeck & " where  LocationStatus=" & lLocationClass & " And  MakingDate='" & (Now.Date.AddDays(-1)) & "' And CustomerNo='" & G_objService.SB_FormatSQLString(strCustNo) & "'", False)
+                        G_objService.DB_ExecUpdateSQL("update WMSOpStkPallet set PalletInCount=" & lPalletInCkeck & " where  LocationStatus=" & lLocationClass & " And  MakingDate='" & (Now.Date.AddDays(-1)) & "' And CustomerNo='" & G_objService.SB_FormatSQLString(strCustNo) & "' And WareHouseNo='" & G_objService.SB_FormatSQLString(strWareHouseNo) & "'", False)
                     End If
                 Else
                     G_objService.Sys_WriteDebug("WMSOpStkPallet", "新增每日托盘库存数失败原因是：" & objOpStkPallet.ErrorMessage)
