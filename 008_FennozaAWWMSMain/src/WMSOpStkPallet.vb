@@ -641,15 +641,13 @@ L0:
                     strSQL = strSQL & "select Count(distinct WMSPalletDtl.PalletID) from WMSPalletDtl,WMSPallet,WMSInItem,WMSInMain,MTLocation where WMSPalletDtl.PalletID=WMSPallet.PalletID "
                     strSQL = strSQL & " And WMSPalletDtl.InItemID=WMSInItem.InItemID And WMSInItem.InItemID=WMSInMain.InItemID And WMSPallet.LocationNo=MTLocation.LocationNo "
                     strSQL = strSQL & " And LocationClass=" & iLocationClass
-                    strSQL = strSQL & " And InCustomerNo='" & G_objService.SB_FormatSQLString(strInCustomerNo) & "' And WMSInMain.WareHouseNo='" & G_objService.SB_FormatSQLString(strWareHouseNo) & "' And WMSPallet.makingdate >'" & Now.Date.AddDays(-1) & "'"
+                    strSQL = strSQL & " And InCustomerNo='" & G_objService.SB_FormatSQLString(strInCustomerNo) & "' And WMSInMain.WareHouseNo='" & G_objService.SB_FormatSQLString(strWareHouseNo) & "' And WMSPallet.makingdate >'" & Format(Now.Date.AddDays(-1), "yyyy-MM-dd HH:mm:ss") & "'"
                     rsData1 = G_objService.DB_ExecSelectSQL(strSQL, False)
                     If Not rsData1.EOF Then
                         iPalletIn = G_objService.SB_MyVal(rsData1.Fields(0).Value)
-                        ' This update matches LocationStatus, MakingDate of yesterday and
-                        ' CustomerNo, but not warehouse. Groups of one customer and class in
-                        ' several warehouses write to the same rows, and the last one processed
-                        ' wins. The result of the update is not checked.
-                        G_objService.DB_ExecUpdateSQL("update WMSOpStkPallet set PalletInCount=" & iPalletIn & " where  LocationStatus=" & iLocationClass & " And  MakingDate='" & Now.Date.AddDays(-1) & "' And CustomerNo='" & G_objService.SB_FormatSQLString(strInCustomerNo) & "'", False)
+                        ' This update matches LocationStatus, MakingDate of yesterday,
+                        ' CustomerNo and warehouse. The result of the update is not checked.
+                        G_objService.DB_ExecUpdateSQL("update WMSOpStkPallet set PalletInCount=" & iPalletIn & " where  LocationStatus=" & iLocationClass & " And  MakingDate='" & Format(Now.Date.AddDays(-1), "yyyy-MM-dd HH:mm:ss") & "' And CustomerNo='" & G_objService.SB_FormatSQLString(strInCustomerNo) & "' And WareHouseNo='" & G_objService.SB_FormatSQLString(strWareHouseNo) & "'", False)
                     End If
                 End If
                 rsData.MoveNext()
