@@ -440,6 +440,7 @@ L1:
         ' ErrorToString() only.
         If rsData.EOF Then
             LoadDataFromDB = False
+            CloseRecordset(rsData)
             Exit Function
         Else
             LoadDataFromDB = True
@@ -462,11 +463,20 @@ L1:
         lOutBoxOverFlag = G_objService.SB_MyVal(rsData.Fields("OutBoxOverFlag").Value)
         dtOutBoxOverDate = G_objService.DB_MyDate(rsData.Fields("OutBoxOverDate").Value)
         strOutBoxOverPersonNo = G_objService.SB_MyTrim(rsData.Fields("OutBoxOverPersonNo").Value)
+        CloseRecordset(rsData)
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        CloseRecordset(rsData)
         Return False
     End Function
+
+    Private Sub CloseRecordset(ByVal rs As ADODB.Recordset)
+        On Error Resume Next
+        If Not rs Is Nothing Then
+            If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
+        End If
+    End Sub
 
     ''' <summary>
     ''' Text values go through SB_FormatSQLString before being quoted. Numbers are concatenated
