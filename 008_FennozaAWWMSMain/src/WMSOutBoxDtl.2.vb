@@ -304,11 +304,20 @@ UnableToLoad:
             Case SysObjStatusConstants.SysObjModified_e
                 Dim strSQL As String
                 strSQL = GetUpdateSQL()
+                Dim clsOldDtl As New WMSOutBoxDtl
+                clsOldDtl.SetService(G_objService)
+                clsOldDtl.LoadFromDB(lOutBoxDtlID)
+                Dim lOldPalletID As Integer = clsOldDtl.OutPalletID
                 If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                     If lOutPalletID > 0 Then
                         Dim clsOutPallet As New WMSOutPallet
                         clsOutPallet.SetService(G_objService)
                         clsOutPallet.CheckTotal(lOutPalletID)
+                    End If
+                    If lOldPalletID > 0 And lOldPalletID <> lOutPalletID Then
+                        Dim clsOldPallet As New WMSOutPallet
+                        clsOldPallet.SetService(G_objService)
+                        clsOldPallet.CheckTotal(lOldPalletID)
                     End If
 
                     lObjStatus = SysObjStatusConstants.SysObjFromDB_e
@@ -406,6 +415,7 @@ CannotDeleteObject:
         ' No matching row returns False without touching the fields. LoadFromDB then clears them.
         If rsRecordset.EOF Then
             LoadDataFromDB = False
+            rsRecordset.Close()
             Exit Function
         End If
 
@@ -421,11 +431,15 @@ CannotDeleteObject:
         dtMakingDate = G_objService.DB_MyDate(rsRecordset.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rsRecordset.Fields("MakingPersonNo").Value)
         strOutCargoNote = G_objService.SB_MyTrim(rsRecordset.Fields("OutCargoNote").Value)
+        rsRecordset.Close()
         Exit Function
 
 ExitErr:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rsRecordset Is Nothing AndAlso rsRecordset.State <> ObjectStateEnum.adStateClosed Then
+            rsRecordset.Close()
+        End If
     End Function
 
 
