@@ -459,6 +459,7 @@ L1:
         objRs = G_objService.DB_ExecSelectSQL("Select * From WMSOutBoxDtl Where OutBoxDtlID = " & lKey, False)
         ' A missing row returns False without adding any message.
         If objRs.EOF Then
+            objRs.Close()
             LoadDataFromDB = False
             Exit Function
         Else
@@ -481,11 +482,13 @@ L1:
         Me.dtMakingDate = G_objService.DB_MyDate(objRs.Fields("MakingDate").Value)
         Me.strMakingPersonNo = G_objService.SB_MyTrim(objRs.Fields("MakingPersonNo").Value)
         Me.strOutCargoNote = G_objService.SB_MyTrim(objRs.Fields("OutCargoNote").Value)
+        objRs.Close()
 
         Exit Function
 
 L0:
         Me.strErrorMsg = Me.strErrorMsg & vbCrLf & Err.Description
+        If objRs IsNot Nothing AndAlso objRs.State = ADODB.ObjectStateEnum.adStateOpen Then objRs.Close()
         Return False
     End Function
 
