@@ -903,7 +903,7 @@ L1:
         rsData = G_objService.DB_ExecSelectSQL("Select * From WMSOutItem Where OutItemID = " & lKey, False)
 
         ' No matching row returns False without touching any field.
-        If rsData.EOF Then Return False
+        If rsData.EOF Then rsData.Close() : Return False
         ' The result is set to True before the fields are read. A runtime error while reading any
         ' field jumps to L0 and turns it back to False.
         LoadDataFromDB = True
@@ -941,6 +941,7 @@ L1:
         strOutItemMatch5No = G_objService.SB_MyTrim(rsData.Fields("OutItemMatch5No").Value)
         strOutItemMatch6No = G_objService.SB_MyTrim(rsData.Fields("OutItemMatch6No").Value)
         strOutItemMatch7No = G_objService.SB_MyTrim(rsData.Fields("OutItemMatch7No").Value)
+        lOutItemMatch1Type = G_objService.SB_MyVal(rsData.Fields("OutItemMatch1Type").Value)
         lOutItemMatch2Type = G_objService.SB_MyVal(rsData.Fields("OutItemMatch2Type").Value)
         lOutPreItemDtlID = G_objService.SB_MyVal(rsData.Fields("OutPreItemDtlID").Value)
         strPackageName = G_objService.SB_MyTrim(rsData.Fields("PackageName").Value)
@@ -955,8 +956,10 @@ L1:
         cOutItemTolVol = G_objService.SB_MyVal(rsData.Fields("OutItemTolVol").Value)
         cOutItemTolNetWt = G_objService.SB_MyVal(rsData.Fields("OutItemTolNetWt").Value)
         strOutItemNote = G_objService.SB_MyTrim(rsData.Fields("OutItemNote").Value)
+        rsData.Close()
         Exit Function
 L0:
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
         strErrorMsg = strErrorMsg + ErrorToString()
         Return False
     End Function
