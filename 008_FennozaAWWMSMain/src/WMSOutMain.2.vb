@@ -1436,6 +1436,7 @@ Private Function SubCheckDelete(lKey As Int32) As Boolean
     rs = G_objService.DB_ExecSelectSQL("Select SvcOrderFee.OrderFeeID From SvcOrderFee Where OutMainID=" & lKey, False)            
     If rs.EOF=False Then
         strErrorMsg="此出库信息有费用记录,不能删除!"
+        rs.Close
         Return False
     End If
     rs.Close
@@ -1589,7 +1590,7 @@ Public Function MakeToInPreMain(lOutMainID As Int32,Optional lCvtType As Int32=0
                     rs.MoveNext
                 Loop        
             End If
-            Return objInItem.InPreMainID
+            Return objInPre.InPreMainID
         End If                
     End If
     Return -1
@@ -1693,7 +1694,7 @@ Private Sub SubMakeStkFeeMakePri(oMakeItem As AWSvcMain.FunFeeItem, oFeeRule As 
             ' The remaining stretch, from the current start to the outbound date, lies entirely
             ' inside this band and is charged at this band's price.
             If lTmpBegin>=oFeeRule.Rows(lTmpI).Item("StkFromDayCount") And lTmpBegin<=oFeeRule.Rows(lTmpI).Item("StkToDayCount") And lTmpEnd>=oFeeRule.Rows(lTmpI).Item("StkFromDayCount") And lTmpEnd<=oFeeRule.Rows(lTmpI).Item("StkToDayCount") Then
-                lTmpDay= DateDiff(DateInterval.Day, DateAdd(DateInterval.Day,lTmpDay2-1,dtTakeDate), dtEndDate) +1
+                lTmpDay= DateDiff(DateInterval.Day, DateAdd(DateInterval.Day,lTmpDay2,dtTakeDate), dtEndDate) +1
                 cTmpPri=G_objService.SB_MyVal(oFeeRule.Rows(lTmpI).Item("UnitPrice"))
                 cTolPri=cTolPri+cTmpPri*cTmpQty*lTmpDay
 
