@@ -1642,9 +1642,9 @@ EH:
 
 
                 End If
-                ' The id is read from the item object, which receives the new header id only once
-                ' an item row has been copied.
-                Return objInPreItem.InPreMainID
+                ' The id is read from the saved pre-order header, so it is returned even when no
+                ' item row was copied.
+                Return objOutPreItemMain.InPreMainID
             End If
 
         End If
