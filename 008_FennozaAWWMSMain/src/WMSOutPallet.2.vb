@@ -802,7 +802,9 @@ L0:
                      " Where WMSOutPallet.OutPalletID=" & CStr(lKeyID)
             ' The piece count is the sum of OutCargoQty over this pallet's box lines, or 0 when it
             ' has none. The item lists built above replace the stored ones.
-            G_objService.DB_ExecUpdateSQL(strSQL, False)
+            If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then
+                strErrorMsg = strErrorMsg & "更新出库托板汇总错误!"
+            End If
 
             '更新出库预发布
             If G_objService.SB_MyVal(G_objService.DB_GetSystemValue(21063)) > 0 Then '工作底稿级别,根据箱子信息生成
@@ -814,7 +816,9 @@ L0:
                 strSQL = "Update WMSOutPreItem " & _
                          "Set OutPreItemOutQty=(Select ISNULL(SUM(OutCargoQty),0) From WMSOutBoxDtl,WMSOutPallet Where WMSOutBoxDtl.OutPalletID=WMSOutPallet.OutPalletID And OutCargoNo=WMSOutPreItem.OutPreItemCargoNo And WMSOutPallet.OutPreMainID=" & CStr(objWMSOutPallet.OutPreMainID) & ")" & _
                          " Where OutPreMainID=" & CStr(objWMSOutPallet.OutPreMainID)
-                G_objService.DB_ExecUpdateSQL(strSQL, False)
+                If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then
+                    strErrorMsg = strErrorMsg & "更新出库预发布汇总错误!"
+                End If
 
             End If
 
@@ -876,10 +880,16 @@ L0:
                     objWMSOutBoxDtl.OutCargoQty = G_objService.SB_MyVal(rsMakeItem.Fields("RestQty").Value)
                     objWMSOutBoxDtl.MakingDate = Now
                     objWMSOutBoxDtl.MakingPersonNo = G_objService.LG_GetParaStr(101)
-                    objWMSOutBoxDtl.SaveToDB()
+                    If Not objWMSOutBoxDtl.SaveToDB() Then
+                        strErrorMsg = "保存WMSOutBoxDtl错误!" & objWMSOutBoxDtl.ErrorMessage
+                        Return False
+                    End If
 
                     rsMakeItem.MoveNext()
                 Loop
+            Else
+                strErrorMsg = objWMSOutPallet.ErrorMessage
+                Return False
             End If
 
             '更新托板汇总
