@@ -773,9 +773,15 @@ L0:         strErrorMsg = strErrorMsg + ErrorToString()
                         objOutBoxDtl.OutCargoQty = G_objService.SB_MyVal(objRs.Fields("RestQty").Value)
                         objOutBoxDtl.MakingDate = Now()
                         objOutBoxDtl.MakingPersonNo = G_objService.LG_GetParaStr(SysConst.LogParaTypeConstants.UserNo)
-                        objOutBoxDtl.SaveToDB()
+                        If Not objOutBoxDtl.SaveToDB() Then
+                            strErrorMsg = "新增WMSOutBoxDtl错误!" & objOutBoxDtl.ErrorMessage
+                            Return False
+                        End If
                         objRs.MoveNext()
                     End While
+                Else
+                    strErrorMsg = objOutPallet.ErrorMessage
+                    Return False
                 End If
                 ' Totals are computed after all box lines are inserted, so the quantity and
                 ' cargo lists include them.
