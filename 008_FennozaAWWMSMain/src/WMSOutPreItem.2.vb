@@ -1779,6 +1779,10 @@ L0:
                 ' Rows are read again from the start, in the same PalletDtlID order, so the inner
                 ' loop consumes exactly the rows counted into each group. The static cursor opened
                 ' above is what lets the recordset move back to the first row.
+                If lPltMax = 0 Then
+                    strErrorMsg = "没有找到可配货的条码!"
+                    Return False
+                End If
                 rsTmp.MoveFirst()
 
                 For lPosI = 0 To lPltMax - 1
@@ -2158,9 +2162,9 @@ L0:
             strSQL = "Select WMSOutPreMain.OutMainID from WMSOutPreItem,WMSOutPreMain Where WMSOutPreItem.OutPreMainID=WMSOutPreMain.OutPreMainID And WMSOutPreItem.OutPreItemID=" & lMyOutPreItemID
             rsTmp = G_objService.DB_ExecSelectSQL(strSQL, False)
             If rsTmp.EOF = False Then
-                ' Only an OutMainID above 1 blocks here. A line with no matching plan row is
+                ' Only an OutMainID above 0 blocks here. A line with no matching plan row is
                 ' cancelled anyway.
-                If G_objService.SB_MyVal(rsTmp.Fields("OutMainID").Value) > 1 Then '已经生成了出库
+                If G_objService.SB_MyVal(rsTmp.Fields("OutMainID").Value) > 0 Then '已经生成了出库
                     strErrorMsg = "对应出库计划已经实际出库，不可取消配货！"
                     MakeItemAllocateCancel = False
                     Exit Function
@@ -2266,7 +2270,7 @@ L0:
 
         strLogContent = strLogContent & " 出库PCS=" & oOutPreItem.OutPreItemQty & ",已配PCS=" & oOutPreItem.ReadyItemQty & ",货物型号=" & oOutPreItem.OutPreItemStyleNo & ",货物批号=" & oOutPreItem.OutPreItemCodeNo & "|"
 
-        Call G_MakeLogWMS(G_objService, SysLogType.Log_WMS_OutPreMain, strLogContent, lOrderBillID, -1, -1, lOutPreMainID, -1, -1, -1, -1, -1, -1, -1, "", "", "")
+        Call G_MakeLogWMS(G_objService, SysLogType.Log_WMS_OutPreMain, strLogContent, oOutPreItem.OrderBillID, -1, -1, oOutPreItem.OutPreMainID, -1, -1, -1, -1, -1, -1, -1, "", "", "")
 
     End Sub
 
@@ -2345,6 +2349,7 @@ L0:
                 cOutPreItemAmount = cOutPreItemPri * cOutPreItemQty
                 cOutPreItemTolWt = cOutPreItemWeight * cOutPreItemQty
                 cOutPreItemTolVol = OutPreItemVolumn * cOutPreItemQty
+                MakeDefFromMaterial = True
             End If
         End If
 
