@@ -1532,6 +1532,7 @@ L0:
                 strInItemSQL = strInItemSQL & " Order By WMSInItemDtl.PalletDtlID,WMSInItemDtl.DtlBarCode"
                 orsStock = New ADODB.Recordset
                 g_objService.DB_GetRecordSet(orsStock, strInItemSQL, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly, -1)
+                ReDim lStockSession(Math.Max(orsStock.RecordCount - 1, 199), 1)
                 Do While Not orsStock.EOF
                     If g_objService.SB_MyVal(orsStock.Fields("DtlQty").Value) - g_objService.SB_MyVal(orsStock.Fields("DtlAllocateQty").Value) <= 0 Then
                         strErrorMsg = strErrorMsg & "条码" & g_objService.SB_MyTrim(orsStock.Fields("DtlBarCode").Value) & "已无可配库存!<BR>"
@@ -1575,6 +1576,10 @@ L0:
                 Dim lSAOutPreItemDtlID As Integer = -1
                 Dim strOPIDSQL As String = ""
 
+                If lStockRow = 0 Then
+                    strErrorMsg = "不能匹配对应的托盘货物，不可配货!"
+                    Return False
+                End If
                 orsStock.MoveFirst()
                 lMyPkgQty = 0
                 'Allocate for each PalletDtlID
@@ -1584,6 +1589,9 @@ L0:
                         If oOP.MakeItemAllocatePalletDtl(lMyOutPreItemID, CInt(lStockSession(i, 0)), lStockSession(i, 1), -1, lSAOutPreItemDtlID, False) Then
                             orsStock.MoveFirst()
                             Call SubAllocInItemDtl(lSAOutPreItemDtlID, lStockSession(i, 0), lStockSession(i, 1), strDtlSQL)
+                            If strErrorMsg.Length > 0 Then
+                                Return False
+                            End If
 
                             lToDo = lToDo - lStockSession(i, 1)
                         Else
@@ -1594,6 +1602,9 @@ L0:
                         If oOP.MakeItemAllocatePalletDtl(lMyOutPreItemID, CInt(lStockSession(i, 0)), lToDo, -1, lSAOutPreItemDtlID, False) Then
                             orsStock.MoveFirst()
                             Call SubAllocInItemDtl(lSAOutPreItemDtlID, lStockSession(i, 0), lToDo, strDtlSQL)
+                            If strErrorMsg.Length > 0 Then
+                                Return False
+                            End If
 
                             lToDo = lToDo - lToDo
                         Else
@@ -1648,6 +1659,9 @@ L0:
                         oOPD.MakeFromType = 0
                         If oOPD.SaveToDB() Then
 
+                        Else
+                            strErrorMsg = "条码配货保存错误!" & oOPD.ErrorMessage
+                            Exit Sub
                         End If
                     Else
                         oOPD.ClearData(0)
@@ -1657,6 +1671,9 @@ L0:
                         oOPD.MakeFromType = 0
                         If oOPD.SaveToDB() Then
 
+                        Else
+                            strErrorMsg = "条码配货保存错误!" & oOPD.ErrorMessage
+                            Exit Sub
                         End If
                     End If
                     lAllocQty = lAllocQty - oOPD.DtlBarCodeQty
@@ -2104,7 +2121,7 @@ L0:
                                 Return True
                             End If
                         Else
-                            strErrorMsg = "WMSPalletDtl配货错误！" & oPltDtl.ErrorMessage
+                            strErrorMsg = "WMSPalletDtl配货错误！" & strErrorMsg
                             Return False
                         End If
                     Else
@@ -2168,7 +2185,7 @@ L0:
             strOPDSQL = "Select WMSOutPreMain.OutMainID from WMSOutPreItem,WMSOutPreMain Where WMSOutPreItem.OutPreMainID=WMSOutPreMain.OutPreMainID And WMSOutPreItem.OutPreItemID=" & lMyOutPreItemID
             orsOPD = g_objService.DB_ExecSelectSQL(strOPDSQL, False)
             If Not orsOPD.EOF Then
-                If g_objService.SB_MyVal(orsOPD.Fields("OutMainID").Value) > 1 Then
+                If g_objService.SB_MyVal(orsOPD.Fields("OutMainID").Value) > 0 Then
                     strErrorMsg = "对应出库计划已经实际出库，不可取消配货！"
                     Return False
                 End If
@@ -2177,8 +2194,8 @@ L0:
             '>>>OutPreItemDtl
             oOPD = New WMSOutPreItemDtl
             oOPD.SetService(g_objService)
-            strOPDSQL = "Select OutPreItemDtlID,InItemBarCodeQty from WMSOutPreItemDtl,WMSPalletDtl,WMSInItem Where (WMSOutPreItemDtl.OutPreItemID=" & lMyOutPreItemID
-            strOPDSQL = strOPDSQL & ") And WMSOutPreItemDtl.PrePalletDtlID =WMSPalletDtl.PalletDtlID And WMSPalletDtl.InItemID=WMSInItem.InItemID "
+            strOPDSQL = "Select OutPreItemDtlID,InItemBarCodeQty from WMSOutPreItemDtl Left Join WMSPalletDtl On WMSOutPreItemDtl.PrePalletDtlID =WMSPalletDtl.PalletDtlID Left Join WMSInItem On WMSPalletDtl.InItemID=WMSInItem.InItemID Where (WMSOutPreItemDtl.OutPreItemID=" & lMyOutPreItemID
+            strOPDSQL = strOPDSQL & ") "
             orsOPD = g_objService.DB_ExecSelectSQL(strOPDSQL, False)
             Do While Not orsOPD.EOF
                 oOPD.ClearData(0)
@@ -2272,7 +2289,7 @@ L0:
         strLog = "删除出库计划货物明细(Delete WMSOutPreItem) -- ID=" & Trim(oOutPreItem.OutPreItemID) & "|"
         strLog = strLog & " 货物名称=" & Trim(oOutPreItem.OutPreItemCargoNo) & "," & Trim(oOutPreItem.OutPreItemCargoName) & "|"
         strLog = strLog & " 出库PCS=" & oOutPreItem.OutPreItemQty & ",已配PCS=" & oOutPreItem.ReadyItemQty & ",货物型号=" & oOutPreItem.OutPreItemStyleNo & ",货物批号=" & oOutPreItem.OutPreItemCodeNo & "|"
-        G_MakeLogWMS(g_objService, SysLogType.Log_WMS_OutPreMain, strLog, lOrderBillID, -1, -1, lOutPreMainID, -1, -1, -1, -1, -1, -1, -1, "", "", "")
+        G_MakeLogWMS(g_objService, SysLogType.Log_WMS_OutPreMain, strLog, oOutPreItem.OrderBillID, -1, -1, oOutPreItem.OutPreMainID, -1, -1, -1, -1, -1, -1, -1, "", "", "")
     End Sub
 
     Private Sub SubCheckTotal(ByVal lMyOutPreMainID As Integer, ByVal lMyOrderBillID As Integer)
@@ -2336,15 +2353,17 @@ L0:
                 cOutPreItemPri = oMTM.Obj_Package.UnitPrice
 
 
-                If cOutPrePackageQty <= 0 Then
+                If cOutPrePackageQty <= 0 And cOutPreQtyPerPackage > 0 Then
                     OutPrePackageQty = CDec(Math.Ceiling(cOutPreItemQty / cOutPreQtyPerPackage))
                 End If
 
                 cOutPreItemAmount = cOutPreItemPri * cOutPreItemQty
                 cOutPreItemTolWt = cOutPreItemWeight * cOutPreItemQty
                 cOutPreItemTolVol = OutPreItemVolumn * cOutPreItemQty
+                Return True
             End If
         End If
+        Return False
     End Function
 
     Public Function MakeFromInItem(ByVal lMyInItemID As Integer, ByVal lQty As Decimal, ByVal lMyOrderBillID As Integer, ByVal lMyOutPreMainID As Integer) As Boolean
@@ -2504,7 +2523,10 @@ L0:
             oOP.OutPreItemTolVol = oIN.InItemVolumn * oOP.OutPreItemQty
             oOP.OutPreItemTolWt = oIN.InItemWeight * oOP.OutPreItemQty
             If oOP.SaveToDB() Then
-                oOP.MakeItemAllocateAuto(0, oOP.OutPreItemID, " And (WMSPalletDtl.InItemID=" & lMyInItemID & ")", "")
+                If Not oOP.MakeItemAllocateAuto(0, oOP.OutPreItemID, " And (WMSPalletDtl.InItemID=" & lMyInItemID & ")", "") Then
+                    strErrorMsg = oOP.ErrorMessage
+                    Return False
+                End If
 
                 Return True
             Else
@@ -2545,7 +2567,7 @@ L0:
                 lQty = oPL.PalletInCount - oPL.OutPcsQty
                 oOP.OutPreItemQty = oPL.PalletInCount - oPL.OutPcsQty
             Else
-                If lQty > oIN.InItemQty - oIN.InItemAllocateQty Then
+                If lQty > oPL.PalletInCount - oPL.OutPcsQty Then
                     strErrorMsg = "出库数量不能大于可配数量!"
                     Return False
                 End If
