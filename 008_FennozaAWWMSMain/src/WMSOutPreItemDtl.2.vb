@@ -504,6 +504,7 @@ L1:
         ' A missing row returns False without an error message. LoadFromDB then clears the object.
         If objRec.EOF Then
             LoadDataFromDB = False
+            objRec.Close()
             Exit Function
         End If
 
@@ -525,6 +526,7 @@ L1:
         dtPreChkDate = G_objService.DB_MyDate(objRec.Fields("PreChkDate").Value)
         cPreChkQty = G_objService.SB_MyVal(objRec.Fields("PreChkQty").Value)
         cPreItemDtlPkgQty = G_objService.SB_MyVal(objRec.Fields("PreItemDtlPkgQty").Value)
+        objRec.Close()
 
         Return LoadDataFromDB
 
@@ -674,6 +676,7 @@ L0:
                 Else
                     objSelf.PreItemDtlQty = objSelf.lPreLocationQty
                 End If
+                objRec.Close()
                 ' The setter above marks the row Changed only when the quantity actually differs.
                 ' An unchanged quantity leaves it Exist, and this save then writes nothing and
                 ' does not refresh totals again.
@@ -724,15 +727,15 @@ L0:
                         strErrorMsg = "托盘货物最大可配件数" & CStr(objPalletDtl.PalletInCount - objPalletDtl.AllocateQty) & "小于配货件数" & lAddQty & "，不可配货！"
                         Return False
                     End If
-                Else
-                    strErrorMsg = "InItem装载数据错误！"
-                    Return False
                 End If
                 If bAdd Then
                     ' SaveToDB already refreshes totals when the quantity changes. The call below
                     ' repeats it for the same three IDs.
                     objSelf.PreItemDtlQty = objSelf.PreItemDtlQty + lAddQty
-                    objSelf.SaveToDB()
+                    If Not objSelf.SaveToDB() Then
+                        strErrorMsg = objSelf.ErrorMessage
+                        Return False
+                    End If
                     Call SubCheckTotal(objSelf.InItemID, objSelf.OutPreItemID, objSelf.PrePalletDtlID)
                     Return True
                 Else
@@ -741,7 +744,10 @@ L0:
                         Return False
                     End If
                     objSelf.PreItemDtlQty = objSelf.PreItemDtlQty - lAddQty
-                    objSelf.SaveToDB()
+                    If Not objSelf.SaveToDB() Then
+                        strErrorMsg = objSelf.ErrorMessage
+                        Return False
+                    End If
                     Call SubCheckTotal(objSelf.InItemID, objSelf.OutPreItemID, objSelf.PrePalletDtlID)
                     Return True
                 End If
