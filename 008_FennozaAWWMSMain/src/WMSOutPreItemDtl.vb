@@ -659,12 +659,13 @@ ErrorHand:
                     End If
 
                 Else '取消分配
-                    strErrorMsg = "InItem装载数据错误！"
-                    Return False
                 End If
                 If bAdd Then
                     WPreItemDtl.PreItemDtlQty = WPreItemDtl.PreItemDtlQty + lAddQty
-                    WPreItemDtl.SaveToDB()
+                    If Not WPreItemDtl.SaveToDB() Then
+                        strErrorMsg = WPreItemDtl.ErrorMessage
+                        Return False
+                    End If
                     SubCheckTotal(WPreItemDtl.InItemID, WPreItemDtl.OutPreItemID, WPreItemDtl.PrePalletDtlID)
                     Return True
                 Else
