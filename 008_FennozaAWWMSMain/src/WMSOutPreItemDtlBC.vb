@@ -251,9 +251,9 @@ ERROR_LABEL:
 					dtl = New WMSOutPreItemDtl
 					Call dtl.SetService(G_objService)
 					If dtl.LoadFromDB(lOutPreItemDtlID) Then
-						' Reduce only when strictly greater: 10 - 4 leaves 6, but with 4 and 4 the
-						' line stays at 4.
-						If dtl.PreItemDtlQty > cDtlBarCodeQty Then
+						' Reduce when greater or equal: 10 - 4 leaves 6, and with 4 and 4 the
+						' line drops to 0.
+						If dtl.PreItemDtlQty >= cDtlBarCodeQty Then
 							dtl.PreItemDtlQty = dtl.PreItemDtlQty - cDtlBarCodeQty
 							Call dtl.SaveToDB()
 						End If
@@ -297,6 +297,7 @@ ERROR_LABEL:
 
 		dbSrc = G_objService.DB_ExecSelectSQL(strSQL, False)
 		If dbSrc.EOF Then
+			dbSrc.Close()
 			LoadDataFromDB = False
 			Exit Function
 		End If
@@ -309,11 +310,13 @@ ERROR_LABEL:
 		lInItemDtlID = G_objService.SB_MyVal(dbSrc.Fields.Item("InItemDtlID").Value)
 		cDtlBarCodeQty = G_objService.SB_MyVal(dbSrc.Fields.Item("DtlBarCodeQty").Value)
 		lMakeFromType = G_objService.SB_MyVal(dbSrc.Fields.Item("MakeFromType").Value)
+		dbSrc.Close()
 		Exit Function
 
 ERROR_LABEL:
 		strErrorMsg = strErrorMsg & ErrorToString()
 		LoadDataFromDB = False
+		If Not dbSrc Is Nothing AndAlso dbSrc.State = ObjectStateEnum.adStateOpen Then dbSrc.Close()
 	End Function
 
 	Friend Function GetUpdateSQL() As String
