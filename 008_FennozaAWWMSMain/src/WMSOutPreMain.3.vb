@@ -247,6 +247,7 @@ Partial Public Class WMSOutPreMain
         lWMSInnerType = 0
         cOutPreMainFeeWT = 0
         lOutPreMainPalletCount = 0
+        strOutFeeGrpNo = ""
         lBillCount = 0
         lMaxBillCount = 0
         lSelectBillStatus = 0
@@ -448,6 +449,7 @@ Partial Public Class WMSOutPreMain
             ' The result of the item conversion is kept in bRet, but the function still goes
             ' on to the remaining steps.
             bRet = SubMakeOutPreItemToOutItem(lMyOutPreMainID, objOutMain.OutMainID)
+            If Not bRet Then strErrorMsg = "生成出库明细错误!"
             ' The post-conversion calculation and the script run after item conversion, so
             ' they see the converted items.
             Call SubCacuAftMakeOutMain(lMyOutPreMainID, objOutMain.OutMainID)
@@ -496,7 +498,7 @@ Partial Public Class WMSOutPreMain
             End If
             ' The history record is written last, after fees and the push.
             Call SubMakeB2COutLog(lMyOutPreMainID) 'Add 2018-1-3 B2C数据库历史数据记录生成
-            Return True
+            Return bRet
         Else
             ' A failed header save leaves the plan unlinked, so it can be converted again.
             Return False
