@@ -134,8 +134,6 @@ Partial Public Class WMSOutPreMain
                         ' goes on, so the other lines are still allocated.
                         strErrorMsg = strErrorMsg & objPreItem.ErrorMessage & "<BR>"
                         bOK = False
-                    Else
-                        bOK = True
                     End If
                 Else
                     If objPreItem.MakeItemAllocateAuto(lType, objItemRs.Fields("OutPreItemID").Value, strAttSQL & strTemp, strOrderBy) = False Then
@@ -323,7 +321,7 @@ Partial Public Class WMSOutPreMain
     ''' plan.
     ''' </summary>
     Private Function SubCheckDelete(lKey As Integer) As Boolean
-        If lOutMainID > 1 Then
+        If lOutMainID > 0 Then
             strErrorMsg = "已经生成实际出库，不可删除!"
             Return False
         End If
