@@ -336,7 +336,7 @@ Partial Public Class WMSOutPreMain
             Return 0
         End If
 
-        If lOutMainID > 1 Then
+        If lOutMainID > 0 Then
             strErrorMsg = "此出库计划已实际出库，不可取消出库审核！"
             Return 0
         End If
