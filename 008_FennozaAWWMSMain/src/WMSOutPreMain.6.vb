@@ -185,6 +185,7 @@ Partial Public Class WMSOutPreMain
 
             rsPreDtl.MoveNext()
         Loop
+        rsPreDtl.Close()
         If strCommSQL.Length > 0 Then
             Return G_objService.DB_ExecUpdateSQL(strCommSQL, False)
         End If
@@ -301,7 +302,7 @@ Partial Public Class WMSOutPreMain
             rsCacu.MoveFirst()
             lInMainIDs = SubMakeSingleArrayInt(rsCacu, "InMainID")
             For i = 0 To lInMainIDs.Length - 1
-                If G_objService.SB_MyVal(lInItemIDs(i)) > 0 Then
+                If G_objService.SB_MyVal(lInMainIDs(i)) > 0 Then
                     strUpdate = "Update WMSInMain Set "
                     ' Summed from InItemOutQty, so this must follow the inbound line updates in
                     ' the batch.
@@ -329,6 +330,7 @@ Partial Public Class WMSOutPreMain
             myStkLocation.MakeLocationRelease(lLocationNos, 0)
 
         End If
+        rsCacu.Close()
 
     End Sub
 
