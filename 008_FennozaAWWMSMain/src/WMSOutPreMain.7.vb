@@ -89,7 +89,7 @@ Partial Public Class WMSOutPreMain
             ' AllocBarCodeQty is what each detail already has in WMSOutPreItemDtlBC.
             strSQL = "Select WMSOutPreItemDtl.OutPreItemDtlID,PrePalletDtlID,PreItemDtlQty,(Select SUM(DtlBarCodeQty) From WMSOutPreItemDtlBC Where OutPreItemDtlID=WMSOutPreItemDtl.OutPreItemDtlID) As AllocBarCodeQty,InItemBarCodeQty" &
                         " from WMSOutPreItem,WMSOutPreItemDtl,WMSInItem" &
-                        " Where WMSOutPreItemDtl.InItemID=WMSInItem.InItemID And WMSOutPreItemDtl.PreItemType=0 And InItemBarCodeQty>0 And (WMSOutPreItem.OutPreMainID=" & lMyOutPreMainID & ")"
+                        " Where WMSOutPreItem.OutPreItemID=WMSOutPreItemDtl.OutPreItemID And WMSOutPreItemDtl.InItemID=WMSInItem.InItemID And WMSOutPreItemDtl.PreItemType=0 And InItemBarCodeQty>0 And (WMSOutPreItem.OutPreMainID=" & lMyOutPreMainID & ")"
 
             rsPreItem = G_objService.DB_ExecSelectSQL(strSQL, False)
             Do While rsPreItem.EOF = False
@@ -162,7 +162,7 @@ Partial Public Class WMSOutPreMain
             Return 0
         End If
 
-        If lOutMainID > 0 Then
+        If objPreMain.OutMainID > 0 Then
             strErrorMsg = "该订单已实际出库，不可操作！"
             Return 0
         End If
@@ -181,6 +181,7 @@ Partial Public Class WMSOutPreMain
 
         If rsInItem.EOF = True Then
             strErrorMsg = "该出库计划下没有货物，不可操作！"
+            rsInItem.Close()
             Return 0
         End If
 
@@ -213,6 +214,7 @@ Partial Public Class WMSOutPreMain
 
         If bNeedSeparate = False Then
             strErrorMsg = "此订单库存足够，不需要拆分！"
+            rsInItem.Close()
             Return 0
         End If
 
@@ -290,6 +292,8 @@ Partial Public Class WMSOutPreMain
             Loop
         End If
 
+        rsInItem.Close()
+
         ' Totals are rechecked on the original order after lines were moved or reduced.
         objPreMain.CheckTotal(lMyOutPreMainID)
 
@@ -323,7 +327,7 @@ Partial Public Class WMSOutPreMain
             Return 0
         End If
 
-        If lOutMainID > 0 Then
+        If objPreMain.OutMainID > 0 Then
             strErrorMsg = "该订单已实际出库，不可操作！"
             Return 0
         End If
@@ -349,9 +353,6 @@ Partial Public Class WMSOutPreMain
         If rsPreItem.EOF = False Then
             decReadyItemQty = G_objService.SB_MyVal(rsPreItem.Fields("ReadyItemQty").Value)
         End If
-
-        '取消所有分配
-        objPreMain.MakeAllocateCancel(lMyOutPreMainID)
 
         '第一步生成子拣货单
         strWhere = ""
@@ -396,6 +397,9 @@ Partial Public Class WMSOutPreMain
                 Return 0
             End If
         Next
+
+        '取消所有分配
+        objPreMain.MakeAllocateCancel(lMyOutPreMainID)
 
         objPreMain.ObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_Init
         objPreMain.MakingDate = Now
@@ -483,7 +487,7 @@ Partial Public Class WMSOutPreMain
 
         lRow = 0
         Do While rs.EOF = False
-            If SubIsInArrayInt(avarItem, G_objService.SB_MyVal(rs.Fields(strFieldName).Value)) = False Then
+            If Array.IndexOf(avarItem, CInt(G_objService.SB_MyVal(rs.Fields(strFieldName).Value)), 0, lRow) < 0 Then
                 avarItem(lRow) = G_objService.SB_MyVal(rs.Fields(strFieldName).Value)
                 lRow = lRow + 1
             End If
