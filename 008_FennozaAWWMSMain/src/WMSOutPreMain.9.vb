@@ -1453,6 +1453,7 @@ L0:
         lWMSInnerType = 0
         cOutPreMainFeeWT = 0
         lOutPreMainPalletCount = 0
+        strOutFeeGrpNo = ""
         lBillCount = 0
         lMaxBillCount = 0
         lSelectBillStatus = 0
@@ -1592,6 +1593,10 @@ L0:
             G_objService.DB_ExecUpdateSQL(strSQL, False)
 
             blnSuccess = SubMakeOutPreItemToOutItem(lMyOutPreMainID, objOutMain.OutMainID)
+            If blnSuccess = False Then
+                strErrorMsg = "生成出库明细错误!"
+                Return False
+            End If
 
             ' These four statements are joined with vbCrLf and sent as one DB_ExecUpdateSQL batch.
             ' Plan lines and order fees get the OutMainID, the plan status becomes 10, and pallets
@@ -1964,7 +1969,7 @@ L0:
     Private Function SubCheckDelete(ByVal lKey As Integer) As Boolean
 
         ' A plan linked to an actual outbound cannot be deleted.
-        If lOutMainID > 1 Then
+        If lOutMainID > 0 Then
             strErrorMsg = "已经生成实际出库，不可删除!"
             Return False
         End If
@@ -2074,7 +2079,7 @@ L0:
                     objOutPreItem.SaveToDB()
                     strSQL = "Delete From WMSOutPreItem Where OutPreItemID=" & G_objService.SB_MyTrim(objRecord.Fields("OutPreItemID").Value) & vbCrLf
                     G_objService.DB_ExecUpdateSQL(strSQL, False)
-                    Call G_MakeLogWMS(G_objService, SysLogType.Log_WMS_OutPreMain, "(WMSOutPreMain)出库计划货物信息(OutPreItem)合并！品名：" & objOutPreItem.OutPreItemCargoNo + " 型号：" + objOutPreItem.OutPreItemStyleNo + " 批号：" + objOutPreItem.OutPreItemStyleNo + " 数量：" & G_objService.SB_MyTrim(objRecord.Fields("OutPreItemQty").Value), -1, -1, -1, lMyOutPreMainID, -1, -1, -1, -1, -1, -1, -1, "", "", "")
+                    Call G_MakeLogWMS(G_objService, SysLogType.Log_WMS_OutPreMain, "(WMSOutPreMain)出库计划货物信息(OutPreItem)合并！品名：" & objOutPreItem.OutPreItemCargoNo + " 型号：" + objOutPreItem.OutPreItemStyleNo + " 批号：" + objOutPreItem.OutPreItemCodeNo + " 数量：" & G_objService.SB_MyTrim(objRecord.Fields("OutPreItemQty").Value), -1, -1, -1, lMyOutPreMainID, -1, -1, -1, -1, -1, -1, -1, "", "", "")
                 Else
                     objOutPreItem.LoadFromDB(objRecord.Fields("OutPreItemID").Value)
                 End If
@@ -2302,7 +2307,7 @@ L0:
             Return False
         End If
 
-        If lOutMainID > 1 Then
+        If lOutMainID > 0 Then
             strErrorMsg = "此出库计划已实际出库，不可取消发货确认！"
             Return False
         End If
@@ -2525,7 +2530,16 @@ L0:
             If objInItem.ObjStatus <> SysObjStatusConstants.DataFromDB Or objInItem.InItemID <> lInItemID Then
                 If objInItem.LoadFromDB(lInItemID) = False Then
                     G_objService.Sys_WriteDebug("严重错误", "MakeToOutItem方法 OutPreItemID=" & lOutPreItemID & " 装载InItem错误！" & objInItem.ErrorMessage)
+                    blnSuccess = False
+                    objRecord.MoveNext()
+                    Continue While
                 End If
+            End If
+            If objOutPreItem.LoadFromDB(lOutPreItemID) = False Then
+                G_objService.Sys_WriteDebug("严重错误", "MakeToOutItem方法 OutPreItemID=" & lOutPreItemID & " 装载OutPreItem错误！" & objOutPreItem.ErrorMessage)
+                blnSuccess = False
+                objRecord.MoveNext()
+                Continue While
             End If
             objOutItem.ClearData(False)
             objOutItem.OutMainID = lMyOutMainID
