@@ -1001,10 +1001,11 @@ ErrorHand:
         If lKey < 0 Then Return False
 
         ' When this object already holds key lKey as a freshly loaded record, it reuses the
-        ' in-memory values and does not query the database again; only the status drops to
-        ' MC_OBJ_NONE. For example, CopyFromDB(25) on an object loaded from row 25 returns True
-        ' without a read.
+        ' in-memory values and does not query the database again; only the key drops to -1 and
+        ' the status to MC_OBJ_NONE. For example, CopyFromDB(25) on an object loaded from row 25
+        ' returns True without a read.
         If lKey = lOutPreMainID And Me.lObjStatus = SysObjStatusConstants.MC_OBJ_LOAD Then
+            lOutPreMainID = -1
             lObjStatus = SysObjStatusConstants.MC_OBJ_NONE
             Return True
         End If
@@ -1076,9 +1077,14 @@ ErrorHand:
             ' whole key list is read before the header row is touched.
             rsData = G_objService.DB_ExecSelectSQL("Select OutPreItemID from WMSOutPreItem Where (WMSOutPreItem.OutPreMainID=" & lKey & ")", False)
             Do While rsData.EOF = False
-                objDetail.Delete(CInt(rsData.Fields("OutPreItemID").Value))
+                If objDetail.Delete(CInt(rsData.Fields("OutPreItemID").Value)) = False Then
+                    rsData.Close()
+                    strErrorMsg = "删除明细数据错误!"
+                    GoTo ErrorHand
+                End If
                 rsData.MoveNext()
             Loop
+            rsData.Close()
 
             ' The header row is deleted only after all its item lines have been processed. A
             ' failure here goes to ErrorHand, and the item deletes already issued are not undone
