@@ -562,8 +562,8 @@ ErrorHandle:
 
     ''' <summary>
     ''' Turns a stored record into an unsaved New one, so the next SaveToDB inserts it as a fresh
-    ''' row. Trace: with row 42 in View, CopyFromDB(42) only flips the state to New and keeps ID 42
-    ''' in memory; CopyFromDB(57) loads row 57, then sets the ID to -1 and the state to New. In both
+    ''' row. Trace: with row 42 in View, CopyFromDB(42) sets the ID to -1 and the state to New
+    ''' without a second read; CopyFromDB(57) loads row 57, then sets the ID to -1 and the state to New. In both
     ''' cases the source row's flow number is kept.
     ''' </summary>
     Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
@@ -585,6 +585,7 @@ ErrorHandle:
         ' else branch reloads from the database, and the edits are replaced by the stored values.
         bReturn = (lKey = lInPreMainID And lObjStatus = SysObjStatusConstants.SysObjViewStatus)
         If bReturn Then
+            lInPreMainID = -1
             lObjStatus = SysObjStatusConstants.SysObjNewStatus
             Return True
         Else
