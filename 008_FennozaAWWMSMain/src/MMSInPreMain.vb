@@ -724,7 +724,7 @@ ErrorHandle:
     ''' message of its own.
     ''' </summary>
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
-        Dim rs As Recordset, bReturn As Boolean, strSQL As String
+        Dim rs As Recordset = Nothing, bReturn As Boolean, strSQL As String
 
         On Error GoTo ErrorHandle
 
@@ -733,6 +733,7 @@ ErrorHandle:
 
         If rs.EOF Then
             bReturn = False
+            rs.Close()
             Return bReturn
         Else
             bReturn = True
@@ -776,11 +777,13 @@ ErrorHandle:
         ' ClearData must all be changed together. A field missing from this list would keep its
         ' previous value in memory after a load.
         lOut3ID = G_objService.SB_MyVal(rs.Fields("Out3ID").Value)
+        rs.Close()
 
         Return bReturn
 
 ErrorHandle:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State = ObjectStateEnum.adStateOpen Then rs.Close()
         Return False
     End Function
 
