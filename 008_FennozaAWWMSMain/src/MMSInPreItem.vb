@@ -322,8 +322,9 @@ L1:
         If lKey < 0 Then Return False
 
         ' If the object already holds this row unchanged, the database is not read again; the row
-        ' ID is kept until SaveToDB replaces it with the new insert ID.
+        ' ID is dropped as after a load, so the copy no longer points at the source row.
         If lKey = lInPreItemID And lObjStatus = SysObjStatusConstants.SYS_OBJ_STATUS_LOADED Then
+            lInPreItemID = -1
             lObjStatus = SysObjStatusConstants.SYS_OBJ_STATUS_NEW
             Return True
         Else
