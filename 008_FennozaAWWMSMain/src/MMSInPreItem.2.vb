@@ -422,12 +422,12 @@ ErrorHandle:
     '该函数按照主键载入数据库的一条记录
     Private Function LoadDataFromDB(ByVal lKey As Int32) As Boolean
         On Error GoTo ErrorHandle
-        Dim objM As ADODB.Recordset
+        Dim objM As ADODB.Recordset = Nothing
         ' The key is an Int32 turned into text, so only digits and a sign reach the SQL.
         objM = G_objService.DB_ExecSelectSQL("Select * From MMSInPreItem Where InPreItemID = " & CStr(lKey), False)
         ' No matching row leaves the fields untouched and returns False, and LoadFromDB then
         ' clears the object.
-        If objM.EOF Then LoadDataFromDB = False : Exit Function
+        If objM.EOF Then LoadDataFromDB = False : objM.Close() : Exit Function
         ' A conversion error on any field below still returns False. The fields already copied
         ' are then cleared by LoadFromDB.
         LoadDataFromDB = True
@@ -446,10 +446,12 @@ ErrorHandle:
         strInPreItemPkgPackge = G_objService.SB_MyTrim(objM.Fields("InPreItemPkgPackge").Value)
         strInPreItemPackge = G_objService.SB_MyTrim(objM.Fields("InPreItemPackge").Value)
 
+        objM.Close()
         Exit Function
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not objM Is Nothing AndAlso objM.State <> ADODB.ObjectStateEnum.adStateClosed Then objM.Close()
     End Function
 
     '----------------------------------------------------------------------
