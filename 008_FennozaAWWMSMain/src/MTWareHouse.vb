@@ -580,9 +580,8 @@ ErrorHandler:
         Delete = False
         If G_objService.DB_IsConnect Then   '数据库已联接
             Dim strSQL As String
-            ' Val takes the leading number of the text, so "007" becomes 7 and "12A" becomes
-            ' 12.
-            strSQL = "Delete From MTWareHouse Where WareHouseNo= " & Val(lKey)
+            ' The number is text and is matched as it stands, so "007" deletes only "007".
+            strSQL = "Delete From MTWareHouse Where WareHouseNo= '" & G_objService.SB_FormatSQLString(lKey) & "'"
 
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                 ' After a delete the object is a blank new record. Calling SaveToDB again
@@ -609,11 +608,11 @@ ErrorHandler:
         Return False
 
     End Function
-    Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
+    Private Function LoadDataFromDB(ByVal lKey As String) As Boolean
         '从数据库装载数据
         On Error GoTo ErrorHandler
         Dim oRS As ADODB.Recordset = Nothing ' 记录集
-        oRS = G_objService.DB_ExecSelectSQL("Select * From MTWareHouse Where WareHouseNo = " & lKey, False)
+        oRS = G_objService.DB_ExecSelectSQL("Select * From MTWareHouse Where WareHouseNo = '" & G_objService.SB_FormatSQLString(lKey) & "'", False)
         ' No matching row returns False without setting a message. LoadFromDB then jumps to
         ' its error handler and clears the object.
         If oRS.EOF Then
@@ -692,7 +691,7 @@ ErrorHandler:
         strSQL = strSQL & "WSObjectNo='" & G_objService.SB_FormatSQLString(strWSObjectNo) & "',"
         strSQL = strSQL & "StandardPalletQty=" & cStandardPalletQty & ""
 
-        strSQL = strSQL & " Where WareHouseNo=" & Val(strWareHouseNo)
+        strSQL = strSQL & " Where WareHouseNo='" & G_objService.SB_FormatSQLString(strWareHouseNo) & "'"
         GetUpdateSQL = strSQL
 
     End Function
