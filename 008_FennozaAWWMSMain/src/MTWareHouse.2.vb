@@ -445,9 +445,9 @@ GetErr:
    
 End Function
 
-Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
-   If lKey < 0 Then lKey = strWareHouseNo
-   If lKey < 0 Then
+Public Function CopyFromDB(Optional ByVal lKey As String = "") As Boolean
+   If lKey = "" Then lKey = strWareHouseNo
+   If lKey = "" Then
       CopyFromDB = False
    ElseIf lKey = strWareHouseNo And lObjStatus = SysObjStatusLoad Then
       lObjStatus = SysObjStatusNew
