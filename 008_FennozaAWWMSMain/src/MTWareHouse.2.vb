@@ -450,6 +450,7 @@ Public Function CopyFromDB(Optional ByVal lKey As String = "") As Boolean
    If lKey = "" Then
       CopyFromDB = False
    ElseIf lKey = strWareHouseNo And lObjStatus = SysObjStatusLoad Then
+      strWareHouseNo = ""
       lObjStatus = SysObjStatusNew
       CopyFromDB = True
    ElseIf LoadFromDB(lKey) Then
