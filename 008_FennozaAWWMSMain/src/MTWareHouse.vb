@@ -441,6 +441,7 @@ Public Class MTWareHouse
     Public Function LoadFromDB(Optional ByVal lKey As String = "") As Boolean
         '根据自己的属性装载对象
         On Error GoTo ErrorHandler
+        strErrorMsg = ""
         If String.IsNullOrEmpty(lKey) Then
             lKey = strWareHouseNo
         End If
@@ -476,8 +477,8 @@ ErrorHandler:
         ' AddNew, so the object never keeps half of a previous record.
         ClearData()
 
-        ' The message is appended, not replaced, and ClearData does not reset it. ErrorMessage
-        ' can therefore hold text from earlier failed calls as well.
+        ' The message is emptied at the start of each load, so ErrorMessage holds only this
+        ' call's failure.
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
@@ -510,6 +511,7 @@ ErrorHandler:
 
     Public Function SaveToDB() As Boolean
         On Error GoTo ErrorHandler
+        strErrorMsg = ""
         If G_objService.DB_IsConnect() Then '数据库已连接
             Dim strSQL As String
             ' The object status alone decides between insert, update or no work. Forcing
@@ -569,6 +571,7 @@ ErrorHandler:
     Public Function Delete(Optional ByVal lKey As String = "") As Boolean
         '删除指明编号的对象
         On Error GoTo ErrorHandler
+        strErrorMsg = ""
         If String.IsNullOrEmpty(lKey) Then
             lKey = strWareHouseNo
         End If
