@@ -580,6 +580,7 @@ L1:
         Else
             CheckKeyExist = True
         End If
+        rs.Close()
 
     End Function
 
