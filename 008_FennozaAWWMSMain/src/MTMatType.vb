@@ -668,7 +668,7 @@ L1:
 
         On Error GoTo L0
 
-        Dim rs As Recordset
+        Dim rs As Recordset = Nothing
         ' Columns are read by name below, so their order in the table does not matter. Each
         ' named column must exist, though, or the error jumps to L0.
         rs = G_objService.DB_ExecSelectSQL("Select * From MTMatType Where MatTypeNo = '" & G_objService.SB_FormatSQLString(strkey) & "'", False)
@@ -676,6 +676,7 @@ L1:
         If rs.EOF Then
 
             LoadDataFromDB = False
+            rs.Close()
 
             Exit Function
 
@@ -698,6 +699,7 @@ L1:
         strMakingPersonNo = G_objService.SB_MyTrim(rs.Fields("MakingPersonNo").Value)
         dtMakingDate = G_objService.DB_MyDate(rs.Fields("MakingDate").Value)
         cMatAmount = CDec(G_objService.SB_MyVal(rs.Fields("MatAmount").Value))
+        rs.Close()
 
 
         Exit Function
@@ -705,6 +707,7 @@ L0:
         ' **** 发生错误，需要处理
 
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State = ObjectStateEnum.adStateOpen Then rs.Close()
         ' No ClearData runs here, so fields assigned before the failing line keep their new
         ' values and the rest keep their old ones; LoadFromDB then returns False.
         Return False
