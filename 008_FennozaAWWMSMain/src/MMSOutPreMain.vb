@@ -1226,9 +1226,11 @@ ErrorHandle:
         rsItems = G_objService.DB_ExecSelectSQL(strSQL, False)
         While Not rsItems.EOF
             objOutPreItem.ClearData(False)
-            ' The result of MakeItemAllocateCancel does not change the outcome, and True is
-            ' returned once every item has been visited.
-            objOutPreItem.MakeItemAllocateCancel(CInt(rsItems.Fields("OutPreItemID").Value))
+            ' A failed item cancel stops here and reports the item's message.
+            If Not objOutPreItem.MakeItemAllocateCancel(CInt(rsItems.Fields("OutPreItemID").Value)) Then
+                strErrorMsg = objOutPreItem.ErrorMessage
+                Return False
+            End If
             rsItems.MoveNext()
         End While
 
