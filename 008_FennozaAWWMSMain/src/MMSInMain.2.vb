@@ -933,12 +933,14 @@ GetData_Err:
             ' The object already holds this record, so it is not read again. The old key stays in
             ' lInMainID, but the insert does not write InMainID, and SaveToDB replaces the key
             ' with the new one.
+            ClearCopyFields()
             lObjStatus = SysConst.SysObjStatusConstants.OBJ_NEW
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
             ' The key is cleared so that the next SaveToDB inserts a new row instead of updating
             ' the source row.
             lInMainID = -1
+            ClearCopyFields()
             lObjStatus = SysConst.SysObjStatusConstants.OBJ_NEW
             CopyFromDB = True
         Else
@@ -1421,6 +1423,17 @@ GetData_Err:
         lOut2ID = -1
         lOut3ID = -1
 
+    End Sub
+
+    Private Sub ClearCopyFields()
+        strInMainFlowNo = ""
+        lOrderBillID = -1
+        lCommitFlag = 0
+        dtCommitDate = CDate("1900-01-01")
+        strCommitPersonNo = ""
+        lConfirmFlag = 0
+        dtConfirmDate = CDate("1900-01-01")
+        strConfirmPersonNo = ""
     End Sub
 
     '**********************************************************************
