@@ -1124,11 +1124,13 @@ UpdateData_Err:
                     G_objService.Sys_WriteDebug("Delete_MMSInMain_DeleteSubItems", _
                                                 "InItemID=" & rsSubItem.Fields("InItemID").Value & "  " & objSubItem.ErrorMessage)
                     Delete = False
+                    rsSubItem.Close()
                     Exit Function
                 End If
 
                 rsSubItem.MoveNext()
             Loop
+            rsSubItem.Close()
 
             ' The receipt row is removed only after all of its item rows have been deleted.
             strSQL = "Delete From MMSInMain Where InMainID= " & lKey
@@ -1171,11 +1173,12 @@ DeleteData_Err:
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
         On Error GoTo GetData_Err
 
-        Dim rsData As Recordset
+        Dim rsData As Recordset = Nothing
 
         rsData = G_objService.DB_ExecSelectSQL("Select * From MMSInMain Where InMainID = " & lKey, False)
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
 
             Exit Function
         Else
@@ -1221,12 +1224,14 @@ DeleteData_Err:
         lOut1ID = G_objService.SB_MyVal(rsData.Fields("Out1ID").Value)
         lOut2ID = G_objService.SB_MyVal(rsData.Fields("Out2ID").Value)
         lOut3ID = G_objService.SB_MyVal(rsData.Fields("Out3ID").Value)
+        rsData.Close()
 
         Exit Function
 
 GetData_Err:
 
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State = ObjectStateEnum.adStateOpen Then rsData.Close()
 
         LoadDataFromDB = False
     End Function
@@ -1506,9 +1511,11 @@ GetData_Err:
         rsData = G_objService.DB_ExecSelectSQL(strSQL, False)
 
         If Not rsData.EOF Then
+            rsData.Close()
             strErrorMsg = "此入库已有出库,不能删除!"
             Return False
         End If
+        rsData.Close()
 
         ' Any fee row for the receipt blocks deletion.
         strSQL = "Select SvcOrderFee.OrderFeeID " & _
@@ -1517,9 +1524,11 @@ GetData_Err:
         rsData = G_objService.DB_ExecSelectSQL(strSQL, False)
 
         If Not rsData.EOF Then
+            rsData.Close()
             strErrorMsg = "此入库信息有费用记录,不能删除!"
             Return False
         End If
+        rsData.Close()
 
         Return True
     End Function
@@ -1625,9 +1634,11 @@ GetData_Err:
         rsData = G_objService.DB_ExecSelectSQL(strSQL, False)
 
         If Not rsData.EOF Then
+            rsData.Close()
             strErrorMsg = "此入库记录有已配货，不可取消入库!"
             Return False
         End If
+        rsData.Close()
 
         '将数据写入DB
 
@@ -1691,9 +1702,11 @@ GetData_Err:
         ' At least one item row must exist. The stored InMainQty is not consulted.
         rsData = G_objService.DB_ExecSelectSQL(strSQL, False)
         If rsData.EOF Then
+            rsData.Close()
             strErrorMsg = "该入库信息下没有货物，不可确认收货！"
             Return False
         End If
+        rsData.Close()
 
         '将数据写入DB
 
