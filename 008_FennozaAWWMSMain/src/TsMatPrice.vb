@@ -65,15 +65,18 @@ Public Class TsMatPrice
 
     Private lTsMatCustomerID As Integer
     ''' <summary>
-    ''' This setter and the TsMatPriceID setter skip ChangeObjStatus. Changing only the customer
-    ''' ID leaves a loaded object unchanged, and SaveToDB then writes nothing.
+    ''' Unlike the TsMatPriceID setter, this setter calls ChangeObjStatus when the value
+    ''' changes, so a loaded object becomes modified and SaveToDB writes the new customer ID.
     ''' </summary>
     Public Property TsMatCustomerID() As Integer
         Get
             TsMatCustomerID = lTsMatCustomerID
         End Get
         Set(ByVal Value As Integer)
-            lTsMatCustomerID = Value
+            If lTsMatCustomerID <> Value Then
+                lTsMatCustomerID = Value
+                ChangeObjStatus()
+            End If
         End Set
     End Property
 
@@ -450,6 +453,7 @@ L1:
         ' No matching row gives a plain False with no message.
         If rec.EOF Then
             LoadDataFromDB = False
+            CloseRecordset(rec)
             Exit Function
         End If
 
@@ -475,10 +479,12 @@ L1:
         lConfirmFlag = G_objService.SB_MyVal(rec.Fields("ConfirmFlag").Value)
         dtConfirmDate = G_objService.DB_MyDate(rec.Fields("ConfirmDate").Value)
         strConfirmPersonNo = G_objService.SB_MyTrim(rec.Fields("ConfirmPersonNo").Value)
+        CloseRecordset(rec)
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        CloseRecordset(rec)
         LoadDataFromDB = False
     End Function
 
@@ -683,12 +689,20 @@ L0:
 
             If G_objService.SB_MyVal(rec.Fields("ConfirmFlag").Value) > 0 Then
                 strErrorMsg = "此数据已审核，不可删除!"
+                CloseRecordset(rec)
                 Return False
             End If
 
         End If
 
+        CloseRecordset(rec)
         Return True
     End Function
+
+    Private Sub CloseRecordset(ByVal rec As Recordset)
+        If Not rec Is Nothing Then
+            If (rec.State And ObjectStateEnum.adStateOpen) <> 0 Then rec.Close()
+        End If
+    End Sub
 
 End Class
