@@ -494,6 +494,7 @@ L1:
     Return bRet
 
 L0:
+    If bRet Then ClearData()
     strErrorMsg = strErrorMsg + ErrorToString()
     If Not rsTmp Is Nothing AndAlso rsTmp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTmp.Close()
     Return False
