@@ -268,9 +268,10 @@ L1:
             Return False
         End If
 
-        ' The record is already loaded under this key, so there is no reload. Switching the status
-        ' alone makes the next SaveToDB insert a new row with the same field values.
+        ' The record is already loaded under this key, so there is no reload. Dropping the ID and
+        ' switching the status makes the next SaveToDB insert a new row with the same field values.
         If lKey = Me.lTsObjCreditID And Me.lObjStatus = SysObjStatusConstants.SYS_IS_NEW_EXIST Then
+            Me.lTsObjCreditID = -1
             Me.lObjStatus = SysObjStatusConstants.SYS_IS_NEW_Duplicate
             Return True
         End If
