@@ -248,15 +248,16 @@ L1:
     End Function
 
     ''' <summary>
-    ''' Either way the object ends up StatusNew, and the next SaveToDB inserts a new row. For
-    ''' example, with row 42 loaded and unchanged, CopyFromDB(42) only flips the status and leaves
-    ''' the ID at 42. CopyFromDB(57) loads row 57 and then sets the ID to -1.
+    ''' Either way the object ends up StatusNew with ID -1, and the next SaveToDB inserts a new
+    ''' row. For example, with row 42 loaded and unchanged, CopyFromDB(42) flips the status and
+    ''' sets the ID to -1 without a read. CopyFromDB(57) loads row 57 and then sets the ID to -1.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lTsObjCreditID
         If lKey < 0 Then
             Return False
         ElseIf lKey = lTsObjCreditID And lObjStatus = SysConst.SysObjStatusConstants.StatusSelect Then
+            lTsObjCreditID = -1
             lObjStatus = SysConst.SysObjStatusConstants.StatusNew
             Return True
         ElseIf LoadFromDB(lKey) Then
