@@ -378,7 +378,10 @@ L1:
 
         objRst = G_objService.DB_ExecSelectSQL(strSQL, False)
         ' A missing row returns False without adding a message of its own.
-        If objRst.EOF Then Return False
+        If objRst.EOF Then
+            objRst.Close()
+            Return False
+        End If
 
         With objRst
             lTsObjCreditID = G_objService.SB_MyVal(.Fields("TsObjCreditID").Value)
@@ -395,9 +398,11 @@ L1:
             strLatestPersonNo = G_objService.SB_MyTrim(.Fields("LatestPersonNo").Value)
             strConfirmPersonNo = G_objService.SB_MyTrim(.Fields("ConfirmPersonNo").Value)
         End With
+        objRst.Close()
         Return True
 L0:
         strErrorMsg += ErrorToString()
+        If Not objRst Is Nothing AndAlso objRst.State = ADODB.ObjectStateEnum.adStateOpen Then objRst.Close()
 
         Return False
 
