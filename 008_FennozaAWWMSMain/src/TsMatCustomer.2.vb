@@ -267,10 +267,10 @@ L1:
 		If lKey < 0 Then lKey = lTsMatCustomerID
 		If lKey < 0 Then Return False
 
-		' Same key already loaded: the fields in memory are kept and only the state flips to
-		' UnReady, so the next SaveToDB inserts them as a new row and replaces the ID with the new
-		' one.
+		' Same key already loaded: the fields in memory are kept, the ID drops to -1 and the state
+		' flips to UnReady, so the next SaveToDB inserts them as a new row and takes the new ID.
 		If lKey = lTsMatCustomerID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_Ready Then
+			lTsMatCustomerID = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_UnReady
 			Return True
 		Else
