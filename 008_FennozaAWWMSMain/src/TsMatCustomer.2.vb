@@ -379,7 +379,10 @@ L1:
 
 		Dim rc As ADODB.Recordset
 		rc = G_objService.DB_ExecSelectSQL("Select * From TsMatCustomer Where TsMatCustomerID = " & CStr(lKey), False)
-		If rc.EOF Then Return False
+		If rc.EOF Then
+			rc.Close()
+			Return False
+		End If
 		' This is set before the field reads. An error in any of them jumps to L0, and the
 		' function still returns False.
 		LoadDataFromDB = True
@@ -400,9 +403,11 @@ L1:
 		strMakingPersonNo = G_objService.SB_MyTrim(rc.Fields("MakingPersonNo").Value)
 		dtLatestDate = G_objService.DB_MyDate(rc.Fields("LatestDate").Value)
 		strLatestPersonNo = G_objService.SB_MyTrim(rc.Fields("LatestPersonNo").Value)
+		rc.Close()
 		Exit Function
 L0:
 		strErrorMsg += ErrorToString()
+		If Not rc Is Nothing AndAlso rc.State = CInt(ADODB.ObjectStateEnum.adStateOpen) Then rc.Close()
 		Return False
 	End Function
 
