@@ -326,6 +326,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lTsMatCustomID And lObjStatus = SysObjStatusConstants.ObjLoaded Then
+            lTsMatCustomID = -1
             lObjStatus = SysObjStatusConstants.ObjAdded
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then '若不符,重新读取数据
