@@ -85,15 +85,18 @@ Public Class TsMatCustom
     End Property
 
     ''' <summary>
-    ''' This setter also leaves the status alone, so changing only this field on a loaded object is
-    ''' not written by SaveToDB.
+    ''' Unlike the ID, changing the customer ID marks a loaded object edited, so SaveToDB writes
+    ''' it.
     ''' </summary>
     Public Property TsMatCustomerID() As Integer
         Get
             TsMatCustomerID = lTsMatCustomerID
         End Get
         Set(ByVal value As Integer)
-            lTsMatCustomerID = value
+            If lTsMatCustomerID <> value Then
+                lTsMatCustomerID = value
+                Call ChangeObjStatus()
+            End If
         End Set
     End Property
     ''' <summary>
