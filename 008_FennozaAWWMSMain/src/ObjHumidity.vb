@@ -260,10 +260,11 @@ L1:     '错误处理
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lObjHumidityID
         If lKey < 0 Then Exit Function
-        ' The same loaded row is turned into an unsaved copy just by marking it Empty. The ID is
-        ' kept here, but SaveToDB inserts a new row for an Empty record and replaces the ID with
-        ' the one the database returns.
+        ' The same loaded row is turned into an unsaved copy by dropping the ID to -1 and marking
+        ' it Empty. SaveToDB inserts a new row for an Empty record and takes the ID the database
+        ' returns.
         If lKey = lObjHumidityID And lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusLoaded Then
+            lObjHumidityID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusEmpty
             CopyFromDB = True
         Else
