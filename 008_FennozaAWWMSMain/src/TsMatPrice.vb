@@ -335,9 +335,10 @@ L1:
             Exit Function
         End If
 
-        ' The same record is already loaded, so only the status flips to 0. The ID is kept,
-        ' and SaveToDB replaces it with the ID the insert returns.
+        ' The same record is already loaded, so the ID drops to -1 and the status flips to 0
+        ' without a read. SaveToDB takes the ID the insert returns.
         If lKey = lTsMatPriceID And lObjStatus = 1 Then
+            lTsMatPriceID = -1
             lObjStatus = 0
             Return True
         Else
