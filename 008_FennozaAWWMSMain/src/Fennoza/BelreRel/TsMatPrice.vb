@@ -76,8 +76,8 @@ Public Class TsMatPrice
 	'报价编号
 	Public Property TsMatPriceID() As Integer
 		Get
-			' The ID and customer setters do not call ChangeObjStatus, so changing only these does
-			' not make SaveToDB write anything.
+			' The ID setter does not call ChangeObjStatus, so changing only the ID does not make
+			' SaveToDB write anything.
 			TsMatPriceID = lTsMatPriceID
 		End Get
 		Set(ByVal Value As Integer)
@@ -93,7 +93,10 @@ Public Class TsMatPrice
 		End Get
 		Set(ByVal Value As Integer)
 			'给属性赋值时可进行检查并触发对象事件
-			lTsMatCustomerID = Value
+			If lTsMatCustomerID <> Value Then
+				lTsMatCustomerID = Value
+				Call ChangeObjStatus()
+			End If
 		End Set
 	End Property
 
