@@ -501,6 +501,7 @@ L1:
 		If rsTemp.EOF Then
 			bResult = False
 			LoadDataFromDB = False
+			rsTemp.Close()
 			Exit Function
 		Else
 			bResult = True
@@ -525,6 +526,7 @@ L1:
 		lConfirmFlag = G_objService.SB_MyVal(rsTemp.Fields("ConfirmFlag").Value)
 		dtConfirmDate = G_objService.DB_MyDate(rsTemp.Fields("ConfirmDate").Value)
 		strConfirmPersonNo = G_objService.SB_MyTrim(rsTemp.Fields("ConfirmPersonNo").Value)
+		rsTemp.Close()
 
 
 		LoadDataFromDB = bResult
@@ -533,6 +535,7 @@ L1:
 L0:
 		strErrorMsg = strErrorMsg & ErrorToString()
 		LoadDataFromDB = False
+		If Not rsTemp Is Nothing AndAlso rsTemp.State = ObjectStateEnum.adStateOpen Then rsTemp.Close()
 	End Function
 
 	'根据属性生成更新SQL语句
@@ -741,10 +744,12 @@ L0:
 			' Any positive flag value counts as approved and blocks deletion.
 			If G_objService.SB_MyVal(rs.Fields("ConfirmFlag").Value) > 0 Then
 				strErrorMsg = "此数据已审核，不可删除!"
+				rs.Close()
 				Return (False)
 			End If
 		End If
 
+		rs.Close()
 		Return (True)
 	End Function
 
