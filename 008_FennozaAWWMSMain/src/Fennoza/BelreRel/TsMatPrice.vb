@@ -375,6 +375,7 @@ L1:
 
 		'根据关键字读入对象以前已经从数据库中读过
 		If lKey = lTsMatPriceID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_UNCHANGE Then
+			lTsMatPriceID = CLng(-1)
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_NEW
 			CopyFromDB = True
 			Exit Function
