@@ -1727,12 +1727,12 @@ L0:
                 ' The duplicate's quantity, package count, weights, volume and amount are added
                 ' onto the kept line in SQL. For example, a kept line with quantity 10 and a
                 ' duplicate with 4 leaves the kept line at 14.
-                strSQL = "Update WMSInPreItem Set InPreItemQty=InPreItemQty+" & G_objService.SB_MyTrim(rsTemp.Fields("InPreItemQty").Value) & _
-                ",InPrePackageQty=InPrePackageQty+" & G_objService.SB_MyTrim(rsTemp.Fields("InPrePackageQty").Value) & _
-                ",InPreItemTolWt=InPreItemTolWt+" & G_objService.SB_MyTrim(rsTemp.Fields("InPreItemTolWt").Value) & _
-                ",InPreItemTolVol=InPreItemTolVol+" & G_objService.SB_MyTrim(rsTemp.Fields("InPreItemTolVol").Value) & _
-                ",InPreItemNetWt=InPreItemNetWt+" & G_objService.SB_MyTrim(rsTemp.Fields("InPreItemNetWt").Value) & _
-                ",InPreItemAmount=InPreItemAmount+" & G_objService.SB_MyTrim(rsTemp.Fields("InPreItemAmount").Value) & _
+                strSQL = "Update WMSInPreItem Set InPreItemQty=InPreItemQty+" & G_objService.SB_MyVal(rsTemp.Fields("InPreItemQty").Value) & _
+                ",InPrePackageQty=InPrePackageQty+" & G_objService.SB_MyVal(rsTemp.Fields("InPrePackageQty").Value) & _
+                ",InPreItemTolWt=InPreItemTolWt+" & G_objService.SB_MyVal(rsTemp.Fields("InPreItemTolWt").Value) & _
+                ",InPreItemTolVol=InPreItemTolVol+" & G_objService.SB_MyVal(rsTemp.Fields("InPreItemTolVol").Value) & _
+                ",InPreItemNetWt=InPreItemNetWt+" & G_objService.SB_MyVal(rsTemp.Fields("InPreItemNetWt").Value) & _
+                ",InPreItemAmount=InPreItemAmount+" & G_objService.SB_MyVal(rsTemp.Fields("InPreItemAmount").Value) & _
                 " Where InPreItemID=" & CStr(objAWInPreItem.InPreItemID) & vbCrLf
                 ' The delete is sent in the same batch as the update, so the call that folds the
                 ' duplicate's amounts into the kept line also removes the duplicate.
