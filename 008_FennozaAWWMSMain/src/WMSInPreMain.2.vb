@@ -1722,10 +1722,10 @@ L0:
         strSql = "Select InMainID,OrderBillID From WMSInPreMain where WMSInPreMain.InPreMainID=" & lKeyID
         objRs = G_objService.DB_ExecSelectSQL(strSql)
         If objRs.EOF = False Then
-            ' InMainID greater than 1 counts as already turned into an actual receipt.
-            ' Merging is refused then, so the actual receipt's lines and
+            ' InMainID greater than 0 counts as already turned into an actual receipt, the same
+            ' test MakeToInMain uses. Merging is refused then, so the actual receipt's lines and
             ' the plan's lines stay in step.
-            If G_objService.SB_MyVal(objRs.Fields("InMainID").Value) > 1 Then
+            If G_objService.SB_MyVal(objRs.Fields("InMainID").Value) > 0 Then
                 MakeCombineItem = False
                 strErrorMsg = "此入库计划已实际入库，不可合并货物信息!"
                 Exit Function
