@@ -1643,11 +1643,14 @@ L0:
             lInItemID = orcdInItem.InItemID
             Dim strSQL As String
             ' The link is written with a direct update, not through SaveToDB. So there is no
-            ' ExecProcedure call and no total recalculation for the planned line. The function
-            ' returns True once the inbound line is saved, whatever the outcome of this statement.
+            ' ExecProcedure call and no total recalculation for the planned line. If this statement
+            ' fails, the function returns False, as the link is what stops a second conversion.
             ' lInItemID above is set on this object, not on the copy that was read.
             strSQL = "Update WMSInPreItem Set InItemID= " & orcdInItem.InItemID & " Where InPreItemID=" & lMyInPreItemID
-            G_objService.DB_ExecUpdateSQL(strSQL, False)
+            If G_objService.DB_ExecUpdateSQL(strSQL, False) = False Then
+                strErrorMsg = "更新数据错误!"
+                Return False
+            End If
             Return True
         Else
             strErrorMsg = orcdInItem.ErrorMessage
