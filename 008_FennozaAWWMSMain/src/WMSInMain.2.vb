@@ -684,6 +684,7 @@ Partial Public Class WMSInMain
             If strCustomerCode <> Value Then
                 strCustomerCode = Value
                 Call ChangeObjStatus()
+                bContentChange = True 'CustomerCode
             End If
         End Set
     End Property
