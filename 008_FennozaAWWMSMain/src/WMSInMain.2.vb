@@ -1526,12 +1526,13 @@ ErrorHandler:
 
     '确认入库提交
     Public Function MakeInCommit(ByVal lKeyID As Integer) As Boolean
-        ' Loads straight into this object's fields without touching lInMainID or lObjStatus, so
-        ' any unsaved edits on this object are replaced by the stored row.
+        ' Loads straight into this object's fields without touching lObjStatus, so any unsaved
+        ' edits on this object are replaced by the stored row; lInMainID is set to the key.
         If LoadDataFromDB(lKeyID) = False Then
             strErrorMsg = "装载数据错误！"
             Return False
         End If
+        lInMainID = lKeyID
 
         If strWareHouseNo.Length = 0 Or strInCustomerNo.Length = 0 Then
             strErrorMsg = "入库客户和仓库信息不能为空，请检查！"
