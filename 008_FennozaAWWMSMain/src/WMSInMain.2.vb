@@ -1584,6 +1584,8 @@ ErrorHandler:
             G_MakeLogWMS(G_objService, SysLogType.Log_WMS_InMain, "确认收货(CommitFlag) N->Y", lOrderBillID, -1, lInMainID, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
             Return True
         End If
+        strErrorMsg = G_objService.ErrorMessage
+        Return False
 
     End Function
 
