@@ -2025,6 +2025,8 @@ ErrorHandler:
         ' method does not change the header.
         If objItem.SaveToDB() = True Then
             bolSuccess = True
+        Else
+            strErrorMsg = objItem.ErrorMessage
         End If
         Return bolSuccess
 
