@@ -2325,7 +2325,8 @@ L0:
     '根据输入的数量拆分入出库数量
     Public Function MakeInItemSeperate(ByVal lOpType As Integer, ByVal lMyInItemID As Integer, ByVal lSepQty As Decimal, ByVal strNewCargoNo As String, ByVal strNewCodeNo As String, ByVal strNewStyleNo As String, ByVal lNewStatus As Integer, Optional ByVal strNewProductionDate As String = "1900-01-01", Optional ByVal strNewMathch1No As String = "", Optional ByVal strNewHSCode As String = "", Optional ByVal lNewMathch1Type As Integer = 0) As Integer
         ' Splits lSepQty PCS off stored row lMyInItemID and returns the ID of the row that now
-        ' holds them, or -1 if the source row cannot be loaded. When lSepQty equals the full
+        ' holds them, or -1 if the source row cannot be loaded or, when a part is split off, its
+        ' reduced quantity cannot be saved. When lSepQty equals the full
         ' quantity, no new row is made: the changes are applied in place and the source ID is
         ' returned. Otherwise the source keeps the remainder, and a new row whose FromInItemID
         ' points back to it receives lSepQty. An empty string, the date "1900-01-01" or a negative
@@ -2412,7 +2413,10 @@ L0:
                 objOldInItem.InItemTolVol = objOldInItem.InItemVolumn * objOldInItem.InItemQty
                 ' The source is saved first. The new row is then loaded from the just-updated
                 ' source, so every column not set below comes from it.
-                objOldInItem.SaveToDB()
+                If Not objOldInItem.SaveToDB() Then
+                    strErrorMsg = objOldInItem.ErrorMessage
+                    Return -1
+                End If
 
                 '处理新的入仓明细
                 objNewInItem.LoadFromDB(lMyInItemID)
