@@ -2611,6 +2611,7 @@ L0:
                 cInItemAmount = cInItemPri * cInItemQty
                 cInItemTolWt = cInItemWeight * cInItemQty
                 cInItemTolVol = InItemVolumn * cInItemQty
+                Return True
             End If
         End If
 
