@@ -2016,7 +2016,7 @@ L0:
             objNew.SaveToDB()
             strLogInfo = "商品拆分，拆分数量：" & lSepQty & "　　入库数量：" & lItemQty & "  商品：" & objNew.InItemCargoNo
             Call G_MakeLogWMS(G_objService, SysLogType.Log_WMS_InMain, strLogInfo, _
-                                 -1, objNew.InMainID, -1, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
+                                 objNew.OrderBillID, -1, objNew.InMainID, -1, -1, -1, -1, -1, -1, -1, -1, "", "", "")
 
             Return objNew.InItemID
         End If
