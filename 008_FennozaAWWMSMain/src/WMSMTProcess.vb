@@ -354,11 +354,12 @@ L1:
         End If
         If lKey < 0 Then Exit Function
 
-        ' When this row is already loaded, the object is only switched to NEW1. The copy keeps its
-        ' BomCode, so the insert is rejected as a duplicate unless a non-empty code is changed
-        ' first. For example, after loading job 7 with code A1, CopyFromDB then SaveToDB finds row
-        ' 7 and fails.
+        ' When this row is already loaded, the ID is dropped to -1 and the object switched to NEW1
+        ' without rereading. The copy keeps its BomCode, so the insert is rejected as a duplicate
+        ' unless a non-empty code is changed first. For example, after loading job 7 with code A1,
+        ' CopyFromDB then SaveToDB finds row 7 and fails.
         If lKey = lWMSProcessID And lObjStatus = SysObjStatusConstants.BOTH Then
+            lWMSProcessID = -1
             lObjStatus = SysObjStatusConstants.NEW1
             Return True
         End If
