@@ -230,10 +230,10 @@ L1:
         End If
         If lKey < 0 Then Exit Function
 
-        ' When this row is already loaded, the method only switches to NEW1 without rereading and
-        ' keeps the old ID in the field. The next SaveToDB still inserts and then replaces the ID
-        ' with the new one.
+        ' When this row is already loaded, the method only drops the ID to -1 and switches to NEW1
+        ' without rereading. The next SaveToDB inserts and takes the new ID.
         If lKey = lWMSPrcDetailID And lObjStatus = SysObjStatusConstants.BOTH Then
+            lWMSPrcDetailID = -1
             lObjStatus = SysObjStatusConstants.NEW1
             Return True
         End If
