@@ -211,6 +211,7 @@ ErrHandle:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lWMSPrcDetailID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.enuReadFromDB Then
+            lWMSPrcDetailID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.enuNew
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
