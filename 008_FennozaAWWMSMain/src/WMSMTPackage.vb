@@ -447,9 +447,10 @@ L1:
         End If
 
         ' Shortcut for a record already loaded under the same key: it is marked new without
-        ' reading the database again. Unlike the path below, the ID is kept, but the insert SQL
-        ' leaves WMSPackageID out and SaveToDB then replaces it with the new key.
+        ' reading the database again. As in the path below, the ID is dropped to -1; the insert SQL
+        ' leaves WMSPackageID out and SaveToDB then sets the new key.
         If (lKey = lWMSPackageID) And (lObjStatus = SysConst.SysObjStatusConstants.Status_Loaded) Then
+            lWMSPackageID = -1
             lObjStatus = SysConst.SysObjStatusConstants.Status_NewInit
             Return True
         End If
