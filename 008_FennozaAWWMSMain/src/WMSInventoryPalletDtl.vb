@@ -364,10 +364,10 @@ L1:
 		Dim b As Boolean
 		If lKey < 0 Then lKey = lInventoryPalletDtlID
 		If lKey < 0 Then Return False
-		' The object already holds this row unchanged, so nothing is reread and it is only
-		' marked NEW. The ID keeps its value in this branch; SaveToDB replaces it with the one
-		' the insert returns.
+		' The object already holds this row unchanged, so nothing is reread: the ID is dropped
+		' to -1 and it is marked NEW. SaveToDB then takes the ID the insert returns.
 		If lKey = lInventoryPalletDtlID And lObjStatus = SysObjStatusConstants.enSLS_UpToDate Then
+			lInventoryPalletDtlID = -1
 			lObjStatus = SysObjStatusConstants.enSLS_NEW
 			Return True
 		End If
