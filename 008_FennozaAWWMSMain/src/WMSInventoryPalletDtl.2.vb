@@ -361,6 +361,7 @@ errLoad:
 
         ElseIf lKey = lInventoryPalletDtlID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SB_OBJ_LOADED Then
 
+            lInventoryPalletDtlID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SB_OBJ_CREATE
             CopyFromDB = True
 
