@@ -386,10 +386,10 @@ L1:
         If lKey < 0 Then lKey = lInventoryPalletID
         If lKey < 0 Then Return (False)
 
-        ' When this object already holds that row unchanged, only the status is flipped to Failed
-        ' so the next SaveToDB inserts a copy. The ID is kept here, but the insert replaces it
-        ' with the new row's ID.
+        ' When this object already holds that row unchanged, the ID is dropped to -1 and the
+        ' status flipped to Failed so the next SaveToDB inserts a copy and takes the new row's ID.
         If lKey = lInventoryPalletID And lObjStatus = SysObjStatusConstants.Constans_ResultStatus_OK Then
+            lInventoryPalletID = -1
             lObjStatus = SysObjStatusConstants.Constans_ResultStatus_Failed
             Return (True)
         End If
