@@ -262,6 +262,7 @@ MyErrorHandler:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf (lKey = lInventoryPalletID And lObjStatus = SysObjStatusConstants.INIT) Then
+            lInventoryPalletID = -1
             lObjStatus = SysObjStatusConstants.NONE
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) = True Then
