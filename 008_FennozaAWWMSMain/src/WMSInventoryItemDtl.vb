@@ -329,6 +329,7 @@ ErrorHandler:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lInventoryItemDtlID And lObjStatus = SysObjStatusConstants.LNS_OBJ_STATUS_FREE Then
+            lInventoryItemDtlID = -1
             lObjStatus = SysConst.SysObjStatusConstants.LNS_OBJ_STATUS_NEW
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
