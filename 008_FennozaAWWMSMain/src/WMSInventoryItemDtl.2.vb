@@ -271,6 +271,7 @@ ErrorHandler:
             CopyFromDB = False
         ElseIf lKey = lInventoryItemDtlID And lObjStatus = SysObjStatusConstants.SysObjStatusLoading Then
             '已经装入
+            lInventoryItemDtlID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) = True Then
