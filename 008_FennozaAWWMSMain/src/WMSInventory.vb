@@ -1031,9 +1031,10 @@ L1:
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lInventoryID
         If lKey < 0 Then Return False
-        ' When the record is already loaded and unchanged, no reload is needed. The ID is kept
-        ' until SaveToDB replaces it with the inserted ID.
+        ' When the record is already loaded and unchanged, no reload is needed. The ID is dropped
+        ' to -1 until SaveToDB sets the inserted ID.
         If lKey = lInventoryID And lObjStatus = SysObjStatusConstants.ObjectOrigin Then
+            lInventoryID = -1
             lObjStatus = SysObjStatusConstants.ObjectNew
             Return True
         End If
