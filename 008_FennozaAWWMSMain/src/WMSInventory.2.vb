@@ -337,8 +337,8 @@ L1:
 	End Function
 	
 	''' <summary>
-	''' Turns the record into an unsaved copy. If it is already loaded with the same key, only
-	''' the state changes and the old ID stays until the insert in SaveToDB replaces it.
+	''' Turns the record into an unsaved copy. If it is already loaded with the same key, it is
+	''' not reread: the ID is dropped to -1 and the state changes, until the insert in SaveToDB.
 	''' </summary>
 	Public Function CopyFromDB(Optional ByVal lKey As Integer = - 1) As Boolean
 		
@@ -346,6 +346,7 @@ L1:
 		If lKey < 0 Then
 			CopyFromDB = False
 		ElseIf lKey = lInventoryID And lObjStatus = SysObjStatusLoad Then 
+			lInventoryID = - 1
 			lObjStatus = SysObjStatusNew
 			CopyFromDB = True
 		Else
