@@ -361,6 +361,7 @@ L1:
         ' to its clearing failure path.
         If rsTemp.EOF Then
             bFlag = False
+            rsTemp.Close()
             Exit Function
         End If
 
@@ -390,9 +391,11 @@ L1:
         strPrcDetailNote = G_objService.SB_MyTrim(rsTemp.Fields("PrcDetailNote").Value)
 
 
+        rsTemp.Close()
         LoadDataFromDB = bFlag
         Exit Function
 L0:
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
