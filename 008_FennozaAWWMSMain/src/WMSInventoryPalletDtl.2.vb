@@ -503,6 +503,7 @@ errDel:
 
         If rs.EOF Then
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -525,11 +526,13 @@ errDel:
         lPltDtlFromType = G_objService.SB_MyVal(rs.Fields("PltDtlFromType").Value)
         strPltDtlError = G_objService.SB_MyTrim(rs.Fields("PltDtlError").Value)
         lPltDtlErrorType = G_objService.SB_MyVal(rs.Fields("PltDtlErrorType").Value)
+        rs.Close()
 
         Exit Function
 
 errLoad:
         LoadDataFromDB = False
+        If Not rs Is Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Exit Function
     End Function
