@@ -395,6 +395,7 @@ ErrorHandler:
         ' message.
         If rsData.EOF = True Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
 
@@ -416,12 +417,14 @@ ErrorHandler:
         strMakingPersonNo = G_objService.SB_MyTrim(rsData.Fields("MakingPersonNo").Value)
         strInItemDtlRealLoctionNo = G_objService.SB_MyTrim(rsData.Fields("InItemDtlRealLoctionNo").Value)
         lInItemDtlFromType = G_objService.SB_MyVal(rsData.Fields("InItemDtlFromType").Value)
+        rsData.Close()
 
 
 
         Exit Function
 ErrorHandler:
 
+        If Not rsData Is Nothing AndAlso rsData.State <> ADODB.ObjectStateEnum.adStateClosed Then rsData.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
 
     End Function
