@@ -424,6 +424,7 @@ ErrorHandler:
         Exit Function
 ErrorHandler:
 
+        LoadDataFromDB = False
         If Not rsData Is Nothing AndAlso rsData.State <> ADODB.ObjectStateEnum.adStateClosed Then rsData.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
 
