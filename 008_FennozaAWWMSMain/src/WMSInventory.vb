@@ -1158,6 +1158,7 @@ L1:
 
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         End If
 
@@ -1232,10 +1233,12 @@ L1:
         lPicture = G_objService.SB_MyVal(rsTemp.Fields("Picture").Value)
         lLocationWMS = G_objService.SB_MyVal(rsTemp.Fields("LocationWMS").Value)
         strQQ = G_objService.SB_MyTrim(rsTemp.Fields("QQ").Value)
+        rsTemp.Close()
 
 
         Return LoadDataFromDB
 L0:
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
@@ -1603,10 +1606,12 @@ L0:
         ' database rather than from the loaded fields.
         rsMyDtl = G_objService.DB_ExecSelectSQL("Select OverFlag from WMSInventory Where InventoryID=" & lKey, False)
         If Not rsMyDtl.EOF And rsMyDtl.Fields("OverFlag").Value > 0 Then
+            rsMyDtl.Close()
             strErrorMsg = "此盘点已完成,不可删除!!"
             Return False
         End If
 
+        rsMyDtl.Close()
         Return True
     End Function
 
