@@ -488,6 +488,7 @@ L1:
 		
 		If rs.EOF Then
 			LoadDataFromDB = False
+			rs.Close()
 			Exit Function
 		End If
 		
@@ -510,10 +511,12 @@ L1:
            lOutPreMainID = G_objService.SB_MyVal(rs.Fields("OutPreMainID").Value)
            lInventoryType = G_objService.SB_MyVal(rs.Fields("InventoryType").Value)
            strInventoryBarCode = G_objService.SB_MyTrim(rs.Fields("InventoryBarCode").Value)
+		rs.Close()
 		
 		Exit Function
 		
 L0: 
+		If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
            strErrorMsg = strErrorMsg & ErrorToString()
 		LoadDataFromDB = False
 	End Function
@@ -672,10 +675,12 @@ L0:
            rs = G_objService.DB_ExecSelectSQL("Select OverFlag from WMSInventory Where InventoryID=" & lKey, False)
 
            If rs.EOF = False And rs.Fields("OverFlag").Value > 0 Then
+               rs.Close()
                strErrorMsg = "此盘点已完成,不可删除!!"
                Return False
            End If
 
+           rs.Close()
            Return True
 
        End Function
