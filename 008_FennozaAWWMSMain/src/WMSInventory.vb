@@ -1122,6 +1122,11 @@ L1:
         If G_objService.DB_IsConnect Then
             If SubCheckDelete(lKey) = False Then Exit Function
 
+            ' The count rows (item lines, pallet lines, pallets) go before the header.
+            If Not SubParaExec(G_objService, "Delete From WMSInventoryItemDtl Where InventoryID=?" & vbCrLf & "Delete From WMSInventoryPalletDtl Where InventoryID=?" & vbCrLf & "Delete From WMSInventoryPallet Where InventoryID=?", lKey, lKey, lKey) Then
+                strErrorMsg = "删除数据错误!"
+                GoTo L1
+            End If
             strSQL = "Delete From WMSInventory Where InventoryID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                 lObjStatus = SysObjStatusConstants.ObjectNew
