@@ -622,14 +622,14 @@ L0:
                     ' Counts pallets made after midnight of yesterday, for example a run on 5
                     ' March counts those made on 4 and 5 March. Remaining quantity is not checked
                     ' here.
-                    strSQL1 = strSQL1 & " And LocationClass=" & lLocationClass & " And InCustomerNo='" & G_objService.SB_FormatSQLString(strCustNo) & "' And WMSInMain.WareHouseNo='" & G_objService.SB_FormatSQLString(strWareHouseNo) & "' And WMSPallet.makingdate >'" & (Now.Date.AddDays(-1)) & "'"
+                    strSQL1 = strSQL1 & " And LocationClass=" & lLocationClass & " And InCustomerNo='" & G_objService.SB_FormatSQLString(strCustNo) & "' And WMSInMain.WareHouseNo='" & G_objService.SB_FormatSQLString(strWareHouseNo) & "' And WMSPallet.makingdate >'" & Format(Now.Date.AddDays(-1), "yyyy-MM-dd HH:mm:ss") & "'"
                     recPallet1 = G_objService.DB_ExecSelectSQL(strSQL1, False)
                     If recPallet1.EOF = False Then
                         lPalletInCkeck = G_objService.SB_MyVal(recPallet1.Fields(0).Value)
                         ' Yesterday's rows are matched by class, customer, warehouse and
                         ' MakingDate. The result of the update is not checked, so a failure does
                         ' not stop the loop.
-                        G_objService.DB_ExecUpdateSQL("update WMSOpStkPallet set PalletInCount=" & lPalletInCkeck & " where  LocationStatus=" & lLocationClass & " And  MakingDate='" & (Now.Date.AddDays(-1)) & "' And CustomerNo='" & G_objService.SB_FormatSQLString(strCustNo) & "' And WareHouseNo='" & G_objService.SB_FormatSQLString(strWareHouseNo) & "'", False)
+                        G_objService.DB_ExecUpdateSQL("update WMSOpStkPallet set PalletInCount=" & lPalletInCkeck & " where  LocationStatus=" & lLocationClass & " And  MakingDate='" & Format(Now.Date.AddDays(-1), "yyyy-MM-dd HH:mm:ss") & "' And CustomerNo='" & G_objService.SB_FormatSQLString(strCustNo) & "' And WareHouseNo='" & G_objService.SB_FormatSQLString(strWareHouseNo) & "'", False)
                     End If
                 Else
                     G_objService.Sys_WriteDebug("WMSOpStkPallet", "新增每日托盘库存数失败原因是：" & objOpStkPallet.ErrorMessage)
