@@ -18,7 +18,7 @@ Partial Public Class WMSOPStkFeeMakeItem
         ' hold a mix of this row and whatever it held before.
         On Error GoTo ErrorHandle
 
-        Dim objRecord As Recordset
+        Dim objRecord As Recordset = Nothing
         ' Only the current row of the result is read below. If more than one row carried this key,
         ' the others are ignored.
         objRecord = G_objService.DB_ExecSelectSQL("Select * From WMSOPStkFeeMakeItem Where StkFeeMakeItemID = " & lKey & "", False)
@@ -26,7 +26,10 @@ Partial Public Class WMSOPStkFeeMakeItem
         ' without adding to strErrorMsg, so the object keeps its previous values. Both this case
         ' and a failed read return False; a caller that needs to tell them apart has to look at
         ' strErrorMsg.
-        If objRecord.EOF Then Return False '返回
+        If objRecord.EOF Then
+            objRecord.Close()
+            Return False '返回
+        End If
 
         ' The result is set to True before any member is read, so reaching Exit Function means
         ' success. The handler returns False explicitly, which overrides this if a later line
@@ -304,6 +307,7 @@ Partial Public Class WMSOPStkFeeMakeItem
         ' The warehouse area is the only column read through SB_MyTrim; every other column goes
         ' through SB_MyVal.
         strWareHouseNo = G_objService.SB_MyTrim(objRecord.Fields("WareHouseNo").Value)  '仓库库区
+        objRecord.Close()
 
 
         ' Leaving here keeps the success path from falling into ErrorHandle. Without it, every
@@ -316,6 +320,7 @@ ErrorHandle:
         ' failed load until the caller clears it. ErrorToString with no argument gives the message
         ' of the error that brought control here.
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRecord Is Nothing AndAlso objRecord.State = ADODB.ObjectStateEnum.adStateOpen Then objRecord.Close()
         ' This False also replaces the True set before the members were read.
         Return False
 
