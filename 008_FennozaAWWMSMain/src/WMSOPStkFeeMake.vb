@@ -1550,7 +1550,10 @@ L0:
                 strSQL = strSQL & bagMakeFeeItem.GetInsertSQL() & ";"
             Next
             If strSQL.Length > 0 Then
-                G_objService.DB_ExecUpdateSQL(strSQL, False)
+                If G_objService.DB_ExecUpdateSQL(strSQL, False) = False Then
+                    strErrorMsg = "保存费用明细错误!"
+                    Return False
+                End If
             End If
         End If
         Return True
