@@ -1367,10 +1367,10 @@ L0:
                         CallByName(oMakeItem, "FeeTotal" & lDay, CallType.Set, FormatNumber(cUnitPrice * lStkDay * cUnitType, 2))
                     End If
 
-                    ' TotalFee adds price × (stock + out), rounded to 2 places, without cUnitType
-                    ' and whatever bStockOutCacuFee is. It matches the sum of the FeeTotal fields
-                    ' only when cUnitType is 1 and out days are charged.
-                    cItemFee = cItemFee + FormatNumber(cUnitPrice * (lStkDay + lOutDay), 2)
+                    ' TotalFee adds price × (stock + out) × cUnitType, rounded to 2 places,
+                    ' whatever bStockOutCacuFee is. It matches the sum of the FeeTotal fields
+                    ' when out days are charged.
+                    cItemFee = cItemFee + FormatNumber(cUnitPrice * (lStkDay + lOutDay) * cUnitType, 2)
                 End If
             End If
         Next
@@ -1441,9 +1441,8 @@ L0:
             CallByName(oMakeItem, "StkWT" & lDay, CallType.Set, cCurStkWT * cUnitType)
             CallByName(oMakeItem, "UnitPri" & lDay, CallType.Set, cFeePal)
             CallByName(oMakeItem, "FeeTotal" & lDay, CallType.Set, cFeePal * (cCurStkWT + cCurOutWT) * cUnitType)
-            ' As in SubSetFeeMakeItemData, the total leaves out cUnitType while the day fields
-            ' include it.
-            cTotalFee = cTotalFee + cFeePal * (cCurStkWT + cCurOutWT)
+            ' As in SubSetFeeMakeItemData, the total includes cUnitType as the day fields do.
+            cTotalFee = cTotalFee + cFeePal * (cCurStkWT + cCurOutWT) * cUnitType
         Next
         oMakeItem.TotalFee = cTotalFee
     End Sub
