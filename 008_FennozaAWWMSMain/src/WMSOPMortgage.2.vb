@@ -868,8 +868,11 @@ L0:
                 myItemCustom.CustomFlag = 1 '已上账
                 myItemCustom.CustomDate = Now()   '上账日期
                 myItemCustom.CustomPsn = G_objService.LG_GetParaStr(101)   '上账操作人
-                ' The method's result comes only from the UPDATE below, not from this log save.
-                myItemCustom.SaveToDB()
+                ' A failed log save stops the pledge; otherwise the result comes from the UPDATE below.
+                If Not myItemCustom.SaveToDB() Then
+                    strErrorMsg = "InItemCustom新增失败！"
+                    Return False
+                End If
                 Dim sqlText As String = "Update WMSPalletDtl Set MortgageID=" + CStr(lMyMortgageID) + " Where PalletDtlID=" + CStr(lPalletDtlID)
                 Return G_objService.DB_ExecUpdateSQL(sqlText, False)
             Else
