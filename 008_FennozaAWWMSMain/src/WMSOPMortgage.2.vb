@@ -927,6 +927,9 @@ L0:
 
                     Else
                         strErrorMsg = "PalletDtl新增保存错误！" + myPalletDtlNew.ErrorMessage
+                        myPalletDtl.PalletInCount = myPalletDtl.PalletInCount + lQty
+                        myPalletDtl.PackageQty = myPalletDtl.PackageQty + lPkgQty
+                        myPalletDtl.SaveToDB(-1)
                         Return False
                     End If
                 Else
