@@ -1050,7 +1050,10 @@ L0:
                     ' -1 marks the line as unpledged. MakeAddPalletDtl accepts a line again only
                     ' while MortgageID is not above 0.
                     sqlText = "Update WMSPalletDtl Set MortgageID=-1 Where PalletDtlID=" + CStr(lPalletDtlID)
-                    G_objService.DB_ExecUpdateSQL(sqlText, False)
+                    If Not G_objService.DB_ExecUpdateSQL(sqlText, False) Then
+                        strErrorMsg = G_objService.ErrorMessage
+                        Return False
+                    End If
                     myItemCustom.PalletDtlID = lPalletDtlID
                     myItemCustom.MortgageID = lMyMortgageID
                     myItemCustom.CustomQty = lQty
