@@ -1017,18 +1017,30 @@ L0:
                     ' brings the source back to 100.
                     myPalletDtlFrom.PalletInCount = myPalletDtlFrom.PalletInCount + lQty
                     myPalletDtlFrom.PackageQty = myPalletDtlFrom.PackageQty + lPkgQty
-                    myPalletDtlFrom.SaveToDB(-1)
+                    If Not myPalletDtlFrom.SaveToDB(-1) Then
+                        strErrorMsg = "PalletDtl保存错误！" + myPalletDtlFrom.ErrorMessage
+                        Return False
+                    End If
                 Else
                     ' Partial release within a split: quantity moves from the pledged line to the
                     ' source line. Example: pledged 50, release 20 leaves 30 pledged and adds 20
                     ' to the source. The log entry names the source line.
                     myPalletDtl.PalletInCount = myPalletDtl.PalletInCount - lQty
                     myPalletDtl.PackageQty = myPalletDtl.PackageQty - lPkgQty
-                    myPalletDtl.SaveToDB(-1)
+                    If Not myPalletDtl.SaveToDB(-1) Then
+                        strErrorMsg = "PalletDtl保存错误！" + myPalletDtl.ErrorMessage
+                        Return False
+                    End If
 
                     myPalletDtlFrom.PalletInCount = myPalletDtlFrom.PalletInCount + lQty
                     myPalletDtlFrom.PackageQty = myPalletDtlFrom.PackageQty + lPkgQty
-                    myPalletDtlFrom.SaveToDB(-1)
+                    If Not myPalletDtlFrom.SaveToDB(-1) Then
+                        strErrorMsg = "PalletDtl保存错误！" + myPalletDtlFrom.ErrorMessage
+                        myPalletDtl.PalletInCount = myPalletDtl.PalletInCount + lQty
+                        myPalletDtl.PackageQty = myPalletDtl.PackageQty + lPkgQty
+                        myPalletDtl.SaveToDB(-1)
+                        Return False
+                    End If
 
                     myItemCustom.PalletDtlID = myPalletDtl.PalletDtlFromID
                     myItemCustom.MortgageID = lMyMortgageID
