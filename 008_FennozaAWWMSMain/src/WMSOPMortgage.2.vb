@@ -1025,6 +1025,10 @@ L0:
                     ' Partial release within a split: quantity moves from the pledged line to the
                     ' source line. Example: pledged 50, release 20 leaves 30 pledged and adds 20
                     ' to the source. The log entry names the source line.
+                    If lQty > myPalletDtl.PalletInCount - myPalletDtl.OutPcsQty Then
+                        strErrorMsg = "解除抵押数量" & CStr(lQty) & "不能大于库存数量" & CStr(myPalletDtl.PalletInCount - myPalletDtl.OutPcsQty)
+                        Return False
+                    End If
                     myPalletDtl.PalletInCount = myPalletDtl.PalletInCount - lQty
                     myPalletDtl.PackageQty = myPalletDtl.PackageQty - lPkgQty
                     If Not myPalletDtl.SaveToDB(-1) Then
