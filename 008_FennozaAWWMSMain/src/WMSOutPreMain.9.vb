@@ -957,6 +957,7 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lOutPreMainID And lObjStatus = SysObjStatusConstants.DataFromDB Then
+            lOutPreMainID = -1
             lObjStatus = SysObjStatusConstants.NoneStatus
             Return True
         Else
