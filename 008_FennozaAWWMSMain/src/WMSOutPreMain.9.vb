@@ -1018,6 +1018,7 @@ L1:
                 objOutPreItem.Delete(objRecord.Fields("OutPreItemID").Value)
                 objRecord.MoveNext()
             End While
+            objRecord.Close()
 
             lstrSQL = "Delete From WMSOutPreMain Where OutPreMainID= " & lKey
             If (G_objService.DB_ExecUpdateSQL(lstrSQL, False) = True) Then
