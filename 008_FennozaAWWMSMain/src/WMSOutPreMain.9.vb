@@ -1015,7 +1015,11 @@ L1:
             ' Lines are deleted one at a time through WMSOutPreItem.Delete, so each line's own
             ' delete handling runs, and they go before the header row.
             While objRecord.EOF = False
-                objOutPreItem.Delete(objRecord.Fields("OutPreItemID").Value)
+                If objOutPreItem.Delete(objRecord.Fields("OutPreItemID").Value) = False Then
+                    objRecord.Close()
+                    strErrorMsg = "删除明细数据错误!"
+                    GoTo L1
+                End If
                 objRecord.MoveNext()
             End While
             objRecord.Close()
