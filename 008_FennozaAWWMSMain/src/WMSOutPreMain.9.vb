@@ -2607,6 +2607,7 @@ L0:
             objRecord.MoveNext()
 
         End While
+        objRecord.Close()
 
         Return blnSuccess
 
