@@ -932,6 +932,7 @@ L1:
         rsTemp = G_objService.DB_ExecSelectSQL("Select * From WMSOutItem Where OutItemID = " & lKey, False)
         ' When no row matches, this returns False with no message of its own.
         If rsTemp.EOF Then
+            rsTemp.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -987,8 +988,10 @@ L1:
         cOutItemTolVol = G_objService.SB_MyVal(rsTemp.Fields("OutItemTolVol").Value)
         cOutItemTolNetWt = G_objService.SB_MyVal(rsTemp.Fields("OutItemTolNetWt").Value)
         strOutItemNote = G_objService.SB_MyTrim(rsTemp.Fields("OutItemNote").Value)
+        rsTemp.Close()
         Exit Function
 L0:
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
