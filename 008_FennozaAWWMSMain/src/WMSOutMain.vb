@@ -1775,7 +1775,7 @@ EH:
                 If OutFeeBeginDay >= oFeeRule.Rows(i)("StkFromDayCount") And OutFeeBeginDay <= oFeeRule.Rows(i)("StkToDayCount") And (OutFeeDbtNowDay >= oFeeRule.Rows(i)("StkFromDayCount") And OutFeeDbtNowDay <= oFeeRule.Rows(i)("StkToDayCount")) Then
 
 
-                    FeeDbtDays = DateDiff(DateInterval.Day, DateAdd(DateInterval.Day, OutFeeBeginDay2 - 1, dtFeeBeginDate), dtOutMainDate) + 1
+                    FeeDbtDays = DateDiff(DateInterval.Day, DateAdd(DateInterval.Day, OutFeeBeginDay2, dtFeeBeginDate), dtOutMainDate) + 1
                     UnitPrice = G_objService.SB_MyVal(oFeeRule.Rows(i)("UnitPrice"))
 
                     ' The charge for a tier is rate × quantity × days.
