@@ -1708,8 +1708,8 @@ L0:
                 End If
 
 
-                ' There is room for at most 200 distinct pallet details. A 201st raises an index
-                ' error, and this function does not catch it.
+                ' Room for 200 distinct pallet details; it is widened below to the number of
+                ' barcodes found, so more pallet details than that still fit.
                 ReDim lPltDtl(199, 1)
                 lPltMax = 0
 
@@ -1722,6 +1722,7 @@ L0:
 
                 rsTmp = New Recordset
                 G_objService.DB_GetRecordSet(rsTmp, strSQL, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly, -1)
+                ReDim lPltDtl(Math.Max(rsTmp.RecordCount - 1, 199), 1)
                 Do Until rsTmp.EOF
                     ' A barcode already linked to an outbound plan line or an outbound item is
                     ' reported, not skipped, and the whole request then fails at the check below.
