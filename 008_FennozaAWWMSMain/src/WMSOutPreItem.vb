@@ -2146,7 +2146,7 @@ L0:
                             End If
                             Return True
                         Else
-                            strErrorMsg = "WMSPalletDtl配货错误！" & oPltDtl.ErrorMessage
+                            strErrorMsg = "WMSPalletDtl配货错误！" & strErrorMsg
                             Return False
                         End If
                     End If
