@@ -2601,7 +2601,10 @@ L0:
             oOP.OutPreItemTolVol = oIN.InItemVolumn * oOP.OutPreItemQty
             oOP.OutPreItemTolWt = oIN.InItemWeight * oOP.OutPreItemQty
             If oOP.SaveToDB() Then
-                oOP.MakeItemAllocateAuto(0, oOP.OutPreItemID, " And (WMSPalletDtl.PalletDtlID=" & lMyPalletDtlID & ")", "")
+                If Not oOP.MakeItemAllocateAuto(0, oOP.OutPreItemID, " And (WMSPalletDtl.PalletDtlID=" & lMyPalletDtlID & ")", "") Then
+                    strErrorMsg = oOP.ErrorMessage
+                    Return False
+                End If
 
                 Return True
             Else
