@@ -463,6 +463,7 @@ ErrorHand:
             bEmpty = .EOF
             If bEmpty Then
                 LoadDataFromDB = False
+                .Close()
                 Exit Function
             End If
 
@@ -482,6 +483,7 @@ ErrorHand:
             dtPreChkDate = G_objService.DB_MyDate(.Fields("PreChkDate").Value)
             cPreChkQty = G_objService.SB_MyVal(.Fields("PreChkQty").Value)
             cPreItemDtlPkgQty = G_objService.SB_MyVal(.Fields("PreItemDtlPkgQty").Value)
+            .Close()
 
         End With
 
