@@ -616,6 +616,7 @@ ErrorHand:
                 Else
                     W.PreItemDtlQty = W.lPreLocationQty
                 End If
+                rstRow.Close()
                 ' W was loaded as SAVED, so this writes only if the quantity changed. A changed
                 ' quantity is saved, and the save rolls the totals up again through SubCheckTotal.
                 W.SaveToDB()
