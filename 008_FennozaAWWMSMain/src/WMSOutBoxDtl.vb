@@ -364,12 +364,21 @@ L1:
 
                 Case CalvoBex.SysConst.SysObjStatusConstants.sysObjStatus_LoadFromDB
                     strSQL = GetUpdateSQL()
+                    Dim objOldDtl As New WMSOutBoxDtl
+                    objOldDtl.SetService(G_objService)
+                    objOldDtl.LoadFromDB(Me.lOutBoxDtlID)
+                    Dim lOldPalletID As Integer = objOldDtl.OutPalletID
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                         '更新装入栈板总数
                         If Me.lOutPalletID > 0 Then
                             Dim objPallet As New WMSOutPallet
                             objPallet.SetService(G_objService)
                             objPallet.CheckTotal(Me.lOutPalletID)
+                        End If
+                        If lOldPalletID > 0 And lOldPalletID <> Me.lOutPalletID Then
+                            Dim objOldPallet As New WMSOutPallet
+                            objOldPallet.SetService(G_objService)
+                            objOldPallet.CheckTotal(lOldPalletID)
                         End If
 
                         Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjStatus_Saved
