@@ -456,6 +456,7 @@ l_Err:
         ' On no match the fields keep their previous values; LoadFromDB then clears them.
         If objRs.EOF Then
             LoadDataFromDB = False
+            objRs.Close()
             Exit Function
         End If
 
@@ -478,10 +479,12 @@ l_Err:
         strOutBoxOverPersonNo = G_objService.SB_MyTrim(objRs.Fields("OutBoxOverPersonNo").Value)
         strOutBoxLocation = G_objService.SB_MyTrim(objRs.Fields("OutBoxLocation").Value)
         strOutBoxPalletBarCode = G_objService.SB_MyTrim(objRs.Fields("OutBoxPalletBarCode").Value)
+        objRs.Close()
         Exit Function
 l_Error:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If objRs IsNot Nothing AndAlso objRs.State = ADODB.ObjectStateEnum.adStateOpen Then objRs.Close()
     End Function
 
     ''' <summary>
