@@ -720,14 +720,18 @@ L0:         strErrorMsg = strErrorMsg + ErrorToString()
             strSQL = strSQL & "OutPalletCargoNos='" & G_objService.SB_FormatSQLString(strCargoNos) & "',"
             strSQL = strSQL & "OutPalletCargoNames='" & G_objService.SB_FormatSQLString(strCargoNames) & "'"
             strSQL = strSQL & " Where WMSOutPallet.OutPalletID=" & lKeyID
-            G_objService.DB_ExecUpdateSQL(strSQL)
+            If Not G_objService.DB_ExecUpdateSQL(strSQL) Then
+                strErrorMsg = strErrorMsg & "更新出库托板汇总错误!"
+            End If
             '更新预出单明细
             If G_objService.SB_MyVal(G_objService.DB_GetSystemValue(SysConst.SysInfoTypeConstants.WMSVersion)) > 0 Then
                 ' Each pre-order item gets the total of box lines with its cargo number across
                 ' all pallets of that pre-order. For example, two pallets each holding 10 of
                 ' cargo X give 20. Items with no matching line become 0.
                 strSQL = "Update WMSOutPreItem Set OutPreItemOutQty=(Select ISNULL(SUM(OutCargoQty),0) From WMSOutBoxDtl,WMSOutPallet Where WMSOutBoxDtl.OutPalletID=WMSOutPallet.OutPalletID And OutCargoNo=WMSOutPreItem.OutPreItemCargoNo And WMSOutPallet.OutPreMainID=" & objPallet.OutPreMainID & ") Where OutPreMainID=" & objPallet.OutPreMainID
-                G_objService.DB_ExecUpdateSQL(strSQL)
+                If Not G_objService.DB_ExecUpdateSQL(strSQL) Then
+                    strErrorMsg = strErrorMsg & "更新出库预发布汇总错误!"
+                End If
             End If
         End If
     End Sub
