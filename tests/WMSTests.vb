@@ -115,4 +115,46 @@ Public Class WMSTests
         Assert.Equal(6, CInt(rs.Fields(0).Value))
         Assert.Equal(6, CInt(rs.Fields(1).Value))
     End Sub
+
+    ' 008 AWWMSMain: a warehouse (MTWareHouse) whose number holds letters loads by that number, as
+    ' 001's MTWareHouse page opens it.
+    <Fact>
+    Public Sub WareHouseWithLetteredNumberLoads()
+        Dim o = TestDB.Service()
+        Dim strNo = "WHL" & (DateTime.Now.Ticks Mod 1000000000L)
+        o.DB_ExecUpdateSQL("INSERT INTO MTWareHouse (WareHouseNo,WareHouseNameC) VALUES ('" & strNo & "','Lettered')", False)
+        Dim oWH As New Fennoza.AWWMSMain.MTWareHouse
+        oWH.SetService(o)
+        Assert.True(oWH.LoadFromDB(strNo), oWH.ErrorMessage)
+        Assert.Equal("Lettered", oWH.WareHouseNameC)
+    End Sub
+
+    ' 008 AWWMSMain: MMSOutPreMain.MakeToOutMain sets each stock row's allocated quantity
+    ' (InItemAllocQty) to what the allocations of every plan take from that row, as
+    ' MMSInItem.CheckTotal does. Plan 1 takes 10 from A, 5 from B and 5 from C (3 in stock, so it
+    ' stops at the stock check); plan 2 takes 20 from A.
+    <Fact>
+    Public Sub MMSOutPlanSetsEachStockRowsAllocation()
+        Dim o = TestDB.Service()
+        Dim lIn = o.DB_GetInsertID("INSERT INTO MMSInMain (WareHouseNo,InCustomerNo) VALUES ('WH-MMS','CUST-MMS')", False)
+        Dim lA = o.DB_GetInsertID("INSERT INTO MMSInItem (InMainID,InItemQty,InItemOutQty,InItemAllocQty) VALUES (" & lIn & ",100,0,0)", False)
+        Dim lB = o.DB_GetInsertID("INSERT INTO MMSInItem (InMainID,InItemQty,InItemOutQty,InItemAllocQty) VALUES (" & lIn & ",100,0,0)", False)
+        Dim lC = o.DB_GetInsertID("INSERT INTO MMSInItem (InMainID,InItemQty,InItemOutQty,InItemAllocQty) VALUES (" & lIn & ",3,0,0)", False)
+        Dim lPlan1 = o.DB_GetInsertID("INSERT INTO MMSOutPreMain (WareHouseNo,OutMainID) VALUES ('WH-MMS',-1)", False)
+        Dim lItem1 = o.DB_GetInsertID("INSERT INTO MMSOutPreItem (OutPreMainID,OutPreItemQty,ReadyItemQty) VALUES (" & lPlan1 & ",20,0)", False)
+        Dim lPlan2 = o.DB_GetInsertID("INSERT INTO MMSOutPreMain (WareHouseNo,OutMainID) VALUES ('WH-MMS',-1)", False)
+        Dim lItem2 = o.DB_GetInsertID("INSERT INTO MMSOutPreItem (OutPreMainID,OutPreItemQty,ReadyItemQty) VALUES (" & lPlan2 & ",20,20)", False)
+        o.DB_ExecUpdateSQL("INSERT INTO MMSOutPreItemDtl (OutPreItemID,InItemID,PreItemDtlQty) VALUES (" & lItem1 & "," & lA & ",10)", False)
+        o.DB_ExecUpdateSQL("INSERT INTO MMSOutPreItemDtl (OutPreItemID,InItemID,PreItemDtlQty) VALUES (" & lItem1 & "," & lB & ",5)", False)
+        o.DB_ExecUpdateSQL("INSERT INTO MMSOutPreItemDtl (OutPreItemID,InItemID,PreItemDtlQty) VALUES (" & lItem1 & "," & lC & ",5)", False)
+        o.DB_ExecUpdateSQL("INSERT INTO MMSOutPreItemDtl (OutPreItemID,InItemID,PreItemDtlQty) VALUES (" & lItem2 & "," & lA & ",20)", False)
+
+        Dim oPlan As New Fennoza.AWWMSMain.MMSOutPreMain
+        oPlan.SetService(o)
+        Assert.False(oPlan.MakeToOutMain(lPlan1))
+        Dim rs = o.DB_ExecSelectSQL("SELECT InItemID,InItemAllocQty FROM MMSInItem WHERE InItemID IN (" & lA & "," & lB & ") ORDER BY InItemID", False)
+        Assert.Equal(30D, CDec(rs.Fields("InItemAllocQty").Value))
+        rs.MoveNext()
+        Assert.Equal(5D, CDec(rs.Fields("InItemAllocQty").Value))
+    End Sub
 End Class
