@@ -157,4 +157,55 @@ Public Class WMSTests
         rs.MoveNext()
         Assert.Equal(5D, CDec(rs.Fields("InItemAllocQty").Value))
     End Sub
+
+    ' 008 AWWMSMain: an approved credit (TsObjCredit.MakeConfirm) is refused by Delete and stays.
+    <Fact>
+    Public Sub ApprovedCreditIsNotDeleted()
+        Dim o = TestDB.Service()
+        Dim oCredit As New Fennoza.AWWMSMain.TsObjCredit
+        Assert.True(oCredit.SetService(o))
+        oCredit.CustomerNo = "CUST-CR"
+        oCredit.CreditAmount = 1000D
+        Assert.True(oCredit.SaveToDB(), oCredit.ErrorMessage)
+        Dim lID = oCredit.TsObjCreditID
+        Assert.True(oCredit.MakeConfirm(lID), oCredit.ErrorMessage)
+        Dim oDel As New Fennoza.AWWMSMain.TsObjCredit
+        oDel.SetService(o)
+        Assert.False(oDel.Delete(lID))
+        Assert.False(o.DB_ExecSelectSQL("SELECT TsObjCreditID FROM TsObjCredit WHERE TsObjCreditID=" & lID, False).EOF)
+    End Sub
+
+    ' 008 AWWMSMain: a loaded quote (TsMatPrice) whose customer ID alone is changed writes it on SaveToDB.
+    <Fact>
+    Public Sub QuoteSavesChangedCustomerID()
+        Dim o = TestDB.Service()
+        Dim oPrice As New Fennoza.AWWMSMain.TsMatPrice
+        Assert.True(oPrice.SetService(o))
+        oPrice.TsMatCustomerID = 3
+        oPrice.PriMaterialNo = "MAT-PR"
+        oPrice.ObjStatus = 0
+        Assert.True(oPrice.SaveToDB(), oPrice.ErrorMessage)
+        Dim oLoad As New Fennoza.AWWMSMain.TsMatPrice
+        oLoad.SetService(o)
+        Assert.True(oLoad.LoadFromDB(oPrice.TsMatPriceID), oLoad.ErrorMessage)
+        oLoad.TsMatCustomerID = 4
+        Assert.True(oLoad.SaveToDB(), oLoad.ErrorMessage)
+        Dim rs = o.DB_ExecSelectSQL("SELECT TsMatCustomerID FROM TsMatPrice WHERE TsMatPriceID=" & oPrice.TsMatPriceID, False)
+        Assert.Equal(4, CInt(rs.Fields(0).Value))
+    End Sub
+
+    ' 008 AWWMSMain: a copy (CopyFromDB) of the loaded work record (TsUseWorker) saves as a new row.
+    <Fact>
+    Public Sub WorkRecordCopySavesAsNewRow()
+        Dim o = TestDB.Service()
+        Dim lID = o.DB_GetInsertID("INSERT INTO TsUseWorker (WorkerGroupNo,WorkPersonNo,WorkHour) VALUES ('GRP-CP','P-CP',8)", False)
+        Dim oWork As New Fennoza.AWWMSMain.TsUseWorker
+        Assert.True(oWork.SetService(o))
+        Assert.True(oWork.LoadFromDB(lID), oWork.ErrorMessage)
+        Assert.True(oWork.CopyFromDB())
+        Assert.True(oWork.SaveToDB(), oWork.ErrorMessage)
+        Assert.True(oWork.UseWorkerID > lID)
+        Dim rs = o.DB_ExecSelectSQL("SELECT WorkerGroupNo FROM TsUseWorker WHERE UseWorkerID=" & oWork.UseWorkerID, False)
+        Assert.Equal("GRP-CP", CStr(rs.Fields(0).Value))
+    End Sub
 End Class
