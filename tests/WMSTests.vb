@@ -208,4 +208,60 @@ Public Class WMSTests
         Dim rs = o.DB_ExecSelectSQL("SELECT WorkerGroupNo FROM TsUseWorker WHERE UseWorkerID=" & oWork.UseWorkerID, False)
         Assert.Equal("GRP-CP", CStr(rs.Fields(0).Value))
     End Sub
+
+    ' 008 AWWMSMain: splitting 4 of 10 PCS off an advance line (WMSInPreItem.MakeSeperate, as
+    ' 001's WMSInPreItemSepRec does) returns the new line's ID, which holds the 4; the source keeps 6.
+    <Fact>
+    Public Sub AdvanceLineSplitReturnsTheNewLine()
+        Dim o = TestDB.Service()
+        Dim oItem As New Fennoza.AWWMSMain.WMSInPreItem
+        oItem.SetService(o)
+        oItem.InPreItemCargoNo = "MAT-SEP"
+        oItem.InPreQtyPerPackage = 1
+        oItem.InPreItemQty = 10
+        Assert.True(oItem.SaveToDB(), oItem.ErrorMessage)
+        Dim lNew = oItem.MakeSeperate(oItem.InPreItemID, "拆分", 4D, "B2", 0D, 0D)
+        Assert.True(lNew > 0 AndAlso lNew <> oItem.InPreItemID, "MakeSeperate returned " & lNew & " " & oItem.ErrorMessage)
+        Dim rs = o.DB_ExecSelectSQL("SELECT InPreItemQty FROM WMSInPreItem WHERE InPreItemID=" & lNew, False)
+        Assert.Equal(4D, CDec(rs.Fields(0).Value))
+        rs = o.DB_ExecSelectSQL("SELECT InPreItemQty FROM WMSInPreItem WHERE InPreItemID=" & oItem.InPreItemID, False)
+        Assert.Equal(6D, CDec(rs.Fields(0).Value))
+    End Sub
+
+    ' 008 AWWMSMain: an inbound item with 4 PCS shipped is not deleted by key through a fresh
+    ' object (WMSInItem.Delete(lKey)), and the refusal names the shipped PCS.
+    <Fact>
+    Public Sub InboundItemWithShippedPcsIsNotDeletedByKey()
+        Dim o = TestDB.Service()
+        Dim oItem As New Fennoza.AWWMSMain.WMSInItem
+        oItem.SetService(o)
+        oItem.InMainID = -1
+        oItem.InItemCargoNo = "MAT-DEL"
+        oItem.InItemQty = 10
+        Assert.True(oItem.SaveToDB(), oItem.ErrorMessage)
+        o.DB_ExecUpdateSQL("UPDATE WMSInItem SET InItemOutQty=4 WHERE InItemID=" & oItem.InItemID, False)
+        Dim oDel As New Fennoza.AWWMSMain.WMSInItem
+        oDel.SetService(o)
+        Assert.False(oDel.Delete(oItem.InItemID))
+        Assert.Contains("4PCS出库", oDel.ErrorMessage)
+        Dim rs = o.DB_ExecSelectSQL("SELECT COUNT(*) FROM WMSInItem WHERE InItemID=" & oItem.InItemID, False)
+        Assert.Equal(1, CInt(rs.Fields(0).Value))
+    End Sub
+
+    ' 008 AWWMSMain: splitting 30 of 100 PCS with 80 on pallets (WMSInItem.MakeInItemSeperate, as
+    ' 001's WMSInItemSepRec does) is refused without adding a line, so the stock stays 100.
+    <Fact>
+    Public Sub InboundItemSplitBelowPalletQtyAddsNoStock()
+        Dim o = TestDB.Service()
+        Dim oSep As New Fennoza.AWWMSMain.WMSInItem
+        oSep.SetService(o)
+        oSep.InMainID = -1
+        oSep.InItemCargoNo = "MAT-SEP"
+        oSep.InItemQty = 100
+        Assert.True(oSep.SaveToDB(), oSep.ErrorMessage)
+        o.DB_ExecUpdateSQL("INSERT INTO WMSPalletDtl (PalletID,InItemID,PalletInCount) VALUES (-1," & oSep.InItemID & ",80)", False)
+        Assert.True(oSep.MakeInItemSeperate(1, oSep.InItemID, 30D, "", "", "", -1) < 0)
+        Dim rs = o.DB_ExecSelectSQL("SELECT SUM(InItemQty) FROM WMSInItem WHERE InItemID=" & oSep.InItemID & " OR FromInItemID=" & oSep.InItemID, False)
+        Assert.Equal(100D, CDec(rs.Fields(0).Value))
+    End Sub
 End Class
