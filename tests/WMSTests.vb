@@ -264,4 +264,45 @@ Public Class WMSTests
         Dim rs = o.DB_ExecSelectSQL("SELECT SUM(InItemQty) FROM WMSInItem WHERE InItemID=" & oSep.InItemID & " OR FromInItemID=" & oSep.InItemID, False)
         Assert.Equal(100D, CDec(rs.Fields(0).Value))
     End Sub
+
+    ' 008 AWWMSMain: a line move (WMSInventory.MakeMovePalletDtl) on a pallet not yet in the
+    ' stocktake creates its count pallet as a line move (PltOpType 1), so a second line of that
+    ' pallet can be moved too.
+    <Fact>
+    Public Sub StocktakeLineMovesOnANewPalletAreRecorded()
+        Dim o = TestDB.Service()
+        Dim lInv = o.DB_GetInsertID("INSERT INTO WMSInventory (InventoryCode,OverFlag) VALUES ('INV-MV',0)", False)
+        Dim lPlt = o.DB_GetInsertID("INSERT INTO WMSPallet (PalletBarCode,LocationNo,PalletPcsQty,OutPcsQty) VALUES ('PLT-MV','LC-A',100,0)", False)
+        Dim lDtl1 = o.DB_GetInsertID("INSERT INTO WMSPalletDtl (PalletID,PalletInCount,OutPcsQty) VALUES (" & lPlt & ",60,0)", False)
+        Dim lDtl2 = o.DB_GetInsertID("INSERT INTO WMSPalletDtl (PalletID,PalletInCount,OutPcsQty) VALUES (" & lPlt & ",40,0)", False)
+        Dim oInv As New Fennoza.AWWMSMain.WMSInventory
+        oInv.SetService(o)
+        Assert.True(oInv.MakeMovePalletDtl(lInv, lDtl1, "LC-B") > 0, oInv.ErrorMessage)
+        Assert.True(oInv.MakeMovePalletDtl(lInv, lDtl2, "LC-B") > 0, oInv.ErrorMessage)
+        Dim rs = o.DB_ExecSelectSQL("SELECT PltOpType FROM WMSInventoryPallet WHERE InventoryID=" & lInv, False)
+        Assert.Equal(1, CInt(rs.Fields(0).Value))
+        rs = o.DB_ExecSelectSQL("SELECT COUNT(*) FROM WMSInventoryPalletDtl WHERE InventoryID=" & lInv, False)
+        Assert.Equal(2, CInt(rs.Fields(0).Value))
+    End Sub
+
+    ' 008 AWWMSMain: a process line's package ID is text (nvarchar): a code such as 007A loads back
+    ' as it is and an update keeps it.
+    <Fact>
+    Public Sub ProcessLineKeepsATextPackageID()
+        Dim o = TestDB.Service()
+        Dim oDtl As New Fennoza.AWWMSMain.WMSMTPrcDetail
+        oDtl.SetService(o)
+        oDtl.WMSProcessID = 1
+        oDtl.SubCargoNo = "MAT-PRC"
+        oDtl.SubPackageID = "007A"
+        Assert.True(oDtl.SaveToDB(), oDtl.ErrorMessage)
+        Dim oLoad As New Fennoza.AWWMSMain.WMSMTPrcDetail
+        oLoad.SetService(o)
+        Assert.True(oLoad.LoadFromDB(oDtl.WMSPrcDetailID), oLoad.ErrorMessage)
+        Assert.Equal("007A", oLoad.SubPackageID)
+        oLoad.PrcDetailNote = "edited"
+        Assert.True(oLoad.SaveToDB(), oLoad.ErrorMessage)
+        Dim rs = o.DB_ExecSelectSQL("SELECT SubPackageID FROM WMSMTPrcDetail WHERE WMSPrcDetailID=" & oDtl.WMSPrcDetailID, False)
+        Assert.Equal("007A", CStr(rs.Fields(0).Value))
+    End Sub
 End Class
