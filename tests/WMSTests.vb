@@ -305,4 +305,55 @@ Public Class WMSTests
         Dim rs = o.DB_ExecSelectSQL("SELECT SubPackageID FROM WMSMTPrcDetail WHERE WMSPrcDetailID=" & oDtl.WMSPrcDetailID, False)
         Assert.Equal("007A", CStr(rs.Fields(0).Value))
     End Sub
+
+    ' 008 AWWMSMain: releasing 30 of a pledged line of 100 with 20 shipped (WMSOPMortgage.MakeRemovePalletDtl)
+    ' leaves 30 released and 50 still pledged: the 80 in stock stay 80.
+    <Fact>
+    Public Sub MortgagePartialReleaseKeepsShippedLineStock()
+        Dim o = TestDB.Service()
+        Dim lMort = o.DB_GetInsertID("INSERT INTO WMSOPMortgage (CustomerNo) VALUES ('CUST-MORT')", False)
+        Dim lPlt = o.DB_GetInsertID("INSERT INTO WMSPallet (InMainID) VALUES (-1)", False)
+        Dim lDtl = o.DB_GetInsertID("INSERT INTO WMSPalletDtl (PalletID,InItemID,PalletInCount,PackageQty,OutPcsQty,OutPkgQty,AllocateQty,MortgageID,PalletDtlFromID,FreezeFlag) VALUES (" & lPlt & ",-1,100,10,20,2,20," & lMort & ",-1,0)", False)
+        Dim lOut = o.DB_GetInsertID("INSERT INTO WMSOutMain (OutMainType) VALUES (0)", False)
+        o.DB_ExecUpdateSQL("INSERT INTO WMSOutItem (OutMainID,PalletDtlID,OutItemQty,OutPackageQty) VALUES (" & lOut & "," & lDtl & ",20,2)", False)
+        Dim lPre = o.DB_GetInsertID("INSERT INTO WMSOutPreMain (OrderBillID) VALUES (-1)", False)
+        Dim lPreItem = o.DB_GetInsertID("INSERT INTO WMSOutPreItem (OutPreMainID) VALUES (" & lPre & ")", False)
+        o.DB_ExecUpdateSQL("INSERT INTO WMSOutPreItemDtl (OutPreItemID,PrePalletDtlID,PreItemDtlQty) VALUES (" & lPreItem & "," & lDtl & ",20)", False)
+
+        Dim oMort As New Fennoza.AWWMSMain.WMSOPMortgage
+        oMort.SetService(o)
+        Assert.True(oMort.MakeRemovePalletDtl(lMort, -1, lDtl, 30, 3), oMort.ErrorMessage)
+        Dim rs = o.DB_ExecSelectSQL("SELECT PalletInCount-OutPcsQty FROM WMSPalletDtl WHERE PalletID=" & lPlt & " ORDER BY PalletDtlID", False)
+        Assert.Equal(30D, CDec(rs.Fields(0).Value))
+        rs.MoveNext()
+        Assert.Equal(50D, CDec(rs.Fields(0).Value))
+    End Sub
+
+    ' 008 AWWMSMain: the daily pallet count (WMSOpStkPallet.MakeStkPallet) of one customer and location class
+    ' in two warehouses writes each warehouse's in-count to that warehouse's row of yesterday.
+    <Fact>
+    Public Sub DailyPalletInCountStaysPerWarehouse()
+        Dim o = TestDB.Service()
+        Dim strCust = "CUST-SP" & (DateTime.Now.Ticks Mod 1000000000L)
+        Dim strYesterday = Format(Now.Date.AddDays(-1), "yyyy-MM-dd HH:mm:ss")
+        For Each strWh In New String() {"WH-SPA", "WH-SPB"}
+            Dim strLoc = "LC-" & strCust & strWh
+            o.DB_ExecUpdateSQL("INSERT INTO MTLocation (LocationNo,WareHouseNo,LocationClass) VALUES ('" & strLoc & "','" & strWh & "',77)", False)
+            For i = 1 To If(strWh = "WH-SPA", 2, 1)
+                Dim lItem = o.DB_GetInsertID("INSERT INTO WMSInItem (InItemQty) VALUES (10)", False)
+                o.DB_ExecUpdateSQL("INSERT INTO WMSInMain (WareHouseNo,InCustomerNo,InItemID) VALUES ('" & strWh & "','" & strCust & "'," & lItem & ")", False)
+                Dim lPlt = o.DB_GetInsertID("INSERT INTO WMSPallet (LocationNo,MakingDate) VALUES ('" & strLoc & "',GETDATE())", False)
+                o.DB_ExecUpdateSQL("INSERT INTO WMSPalletDtl (PalletID,InItemID,PalletInCount,OutPcsQty) VALUES (" & lPlt & "," & lItem & ",10,0)", False)
+            Next
+            o.DB_ExecUpdateSQL("INSERT INTO WMSOpStkPallet (CustomerNo,WareHouseNo,LocationStatus,MakingDate,PalletInCount) VALUES ('" & strCust & "','" & strWh & "',77,'" & strYesterday & "',0)", False)
+        Next
+
+        Dim oStk As New Fennoza.AWWMSMain.WMSOpStkPallet
+        oStk.SetService(o)
+        Assert.True(oStk.MakeStkPallet())
+        Dim rs = o.DB_ExecSelectSQL("SELECT PalletInCount FROM WMSOpStkPallet WHERE CustomerNo='" & strCust & "' AND MakingDate='" & strYesterday & "' ORDER BY WareHouseNo", False)
+        Assert.Equal(2D, CDec(rs.Fields(0).Value))
+        rs.MoveNext()
+        Assert.Equal(1D, CDec(rs.Fields(0).Value))
+    End Sub
 End Class
