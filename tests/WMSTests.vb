@@ -356,4 +356,34 @@ Public Class WMSTests
         rs.MoveNext()
         Assert.Equal(1D, CDec(rs.Fields(0).Value))
     End Sub
+
+    ' 008 AWWMSMain: an outbound plan linked to the actual outbound with ID 1 is shipped, so
+    ' WMSOutPreMain.Delete refuses it and the plan stays.
+    <Fact>
+    Public Sub ShippedOutboundPlanIsNotDeleted()
+        Dim o = TestDB.Service()
+        Dim lPlan = o.DB_GetInsertID("INSERT INTO WMSOutPreMain (WareHouseNo,PreOutCustomerNo,OutMainID) VALUES ('WH-OUT','CUST-OUT',1)", False)
+        Dim oPlan As New Fennoza.AWWMSMain.WMSOutPreMain
+        oPlan.SetService(o)
+        Assert.False(oPlan.Delete(lPlan))
+        Assert.Equal(1, CInt(o.DB_ExecSelectSQL("SELECT COUNT(*) FROM WMSOutPreMain WHERE OutPreMainID=" & lPlan, False).Fields(0).Value))
+    End Sub
+
+    ' 008 AWWMSMain: the storage fee made at outbound (WMSOutMain.MakeFee) for 10 PCS received on
+    ' 2026-01-01 and shipped on 2026-01-10 at 0.5 a PCS a day counts the 10 days, inbound day included.
+    <Fact>
+    Public Sub OutboundStorageFeeCountsTheDaysHeld()
+        Dim o = TestDB.Service()
+        Dim strCust = "CUST-O" & (DateTime.Now.Ticks Mod 1000000000L)
+        o.DB_ExecUpdateSQL("INSERT INTO TsInputFee (FeeTypeNo,FeeGroupNo,InputFeeType,UnitPrice,StkFromDayCount,StkToDayCount,UnitType) VALUES ('STK','" & strCust & "',202,0.5,0,9999,3)", False)
+        Dim lIn = SaveConfirmedInbound(o, strCust, #1/1/2026#, strCust)
+        Dim lInItem = CInt(o.DB_ExecSelectSQL("SELECT MIN(InItemID) FROM WMSInItem WHERE InMainID=" & lIn, False).Fields(0).Value)
+        Dim lOut = o.DB_GetInsertID("INSERT INTO WMSOutMain (WareHouseNo,OutCustomerNo,OutMainDate) VALUES ('WH-IN','" & strCust & "','2026-01-10')", False)
+        o.DB_ExecUpdateSQL("INSERT INTO WMSOutItem (OutMainID,InItemID,OutItemQty) VALUES (" & lOut & "," & lInItem & ",10)", False)
+
+        Dim oOut As New Fennoza.AWWMSMain.WMSOutMain
+        oOut.SetService(o)
+        Assert.True(oOut.MakeFee(lOut, -1, False, False, ""), oOut.ErrorMessage)
+        Assert.Equal(50D, CDec(o.DB_ExecSelectSQL("SELECT FeeAmount FROM SvcOrderFee WHERE OutMainID=" & lOut, False).Fields(0).Value))
+    End Sub
 End Class
