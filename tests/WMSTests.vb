@@ -386,4 +386,50 @@ Public Class WMSTests
         Assert.True(oOut.MakeFee(lOut, -1, False, False, ""), oOut.ErrorMessage)
         Assert.Equal(50D, CDec(o.DB_ExecSelectSQL("SELECT FeeAmount FROM SvcOrderFee WHERE OutMainID=" & lOut, False).Fields(0).Value))
     End Sub
+
+    ' 008 AWWMSMain: an outbound plan line of a material without a package record (per-package
+    ' quantity 0) takes the material's defaults, as WMSOutPreMainRecNew's save asks, without dividing by zero.
+    <Fact>
+    Public Sub PlanLineTakesDefaultsFromMaterialWithoutPackage()
+        Dim o = TestDB.Service()
+        Dim strCargo = "MAT-NP" & (DateTime.Now.Ticks Mod 1000000000L)
+        o.DB_ExecUpdateSQL("INSERT INTO MTMaterial (MaterialNo,MaterialNameC,ValidFlag) VALUES ('" & strCargo & "','无包装货物',1)", False)
+        Dim oItem As New Fennoza.AWWMSMain.WMSOutPreItem
+        oItem.SetService(o)
+        oItem.OutPreItemCargoNo = strCargo
+        oItem.OutPreItemQty = 5
+        Assert.True(oItem.MakeDefFromMaterial())
+        Assert.Equal("无包装货物", oItem.OutPreItemCargoName)
+    End Sub
+
+    ' 008 AWWMSMain: cancelling a plan line's allocation removes its floor-location allocation
+    ' (stored without a pallet line) as well as its pallet allocation.
+    <Fact>
+    Public Sub AllocationCancelRemovesFloorAllocation()
+        Dim o = TestDB.Service()
+        Dim lMain = o.DB_GetInsertID("INSERT INTO WMSOutPreMain (PreOutCustomerNo,WareHouseNo,OutMainID) VALUES ('CUST-FL','WH-FL',-1)", False)
+        Dim lItem = o.DB_GetInsertID("INSERT INTO WMSOutPreItem (OutPreMainID,OutPreItemCargoNo,OutPreItemQty) VALUES (" & lMain & ",'MAT-FL',10)", False)
+        Dim lInItem = o.DB_GetInsertID("INSERT INTO WMSInItem (InMainID,InItemCargoNo,InItemQty) VALUES (-1,'MAT-FL',50)", False)
+        Dim lPltDtl = o.DB_GetInsertID("INSERT INTO WMSPalletDtl (PalletID,InItemID,PalletInCount,AllocateQty,OutPcsQty) VALUES (-1," & lInItem & ",10,3,0)", False)
+        o.DB_ExecUpdateSQL("INSERT INTO WMSOutPreItemDtl (OutPreItemID,InItemID,PreItemDtlQty,PrePalletDtlID,PreItemType) VALUES (" & lItem & "," & lInItem & ",3," & lPltDtl & ",0)", False)
+        o.DB_ExecUpdateSQL("INSERT INTO WMSOutPreItemDtl (OutPreItemID,InItemID,PreItemDtlQty,PrePalletDtlID,PreItemType,PreLocationNo,PreLocationQty) VALUES (" & lItem & "," & lInItem & ",4,-1,1,'LC-FL',4)", False)
+        Dim oItem As New Fennoza.AWWMSMain.WMSOutPreItem
+        oItem.SetService(o)
+        Assert.True(oItem.MakeItemAllocateCancel(lItem), oItem.ErrorMessage)
+        Dim rs = o.DB_ExecSelectSQL("SELECT COUNT(*) FROM WMSOutPreItemDtl WHERE OutPreItemID=" & lItem, False)
+        Assert.Equal(0, CInt(rs.Fields(0).Value))
+    End Sub
+
+    ' 008 AWWMSMain: deleting the barcode allocation that holds all of its line's quantity brings the line to 0.
+    <Fact>
+    Public Sub BarcodeAllocationDeleteClearsItsWholeLine()
+        Dim o = TestDB.Service()
+        Dim lDtl = o.DB_GetInsertID("INSERT INTO WMSOutPreItemDtl (OutPreItemID,InItemID,PreItemDtlQty,PrePalletDtlID,PreItemType) VALUES (-1,-1,4,-1,0)", False)
+        Dim lBC = o.DB_GetInsertID("INSERT INTO WMSOutPreItemDtlBC (OutPreItemDtlID,InItemDtlID,DtlBarCodeQty,MakeFromType) VALUES (" & lDtl & ",-1,4,0)", False)
+        Dim oBC As New Fennoza.AWWMSMain.WMSOutPreItemDtlBC
+        oBC.SetService(o)
+        Assert.True(oBC.Delete(lBC), oBC.ErrorMessage)
+        Dim rs = o.DB_ExecSelectSQL("SELECT PreItemDtlQty FROM WMSOutPreItemDtl WHERE OutPreItemDtlID=" & lDtl, False)
+        Assert.Equal(0D, CDec(rs.Fields(0).Value))
+    End Sub
 End Class
