@@ -93,7 +93,7 @@ Partial Public Class WMSFunHandle
             Case 132 ' 盘点明细
                 Return HandleInventPalletDtl(oDataRecv, oDataRet)
             Case 133 '盘点
-
+                Return HandleInventByInItemDtl(oDataRecv, oDataRet)
             Case 8020 '生成新托盘的检查
                 Return HandleOPCheckNewPalletBarCode(oDataRecv, oDataRet)
             Case 8021 '原托盘的检查
