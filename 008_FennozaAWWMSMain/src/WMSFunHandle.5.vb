@@ -68,7 +68,7 @@ Partial Public Class WMSFunHandle
                 oDataRet.URLShow = oDataRecv.BaseURL & "/WMSHandle/HD_WMS_OutPalletRec.aspx?MainKey=" & lPalletID & "&UID=" & strUID
 
                 oDataRet.ReturnID = lPalletID
-                oDataRet.RetCode = G_objService.SB_MyVal(rsTemp.Fields("OutPalletBoxBarCode").Value)
+                oDataRet.RetCode = G_objService.SB_MyTrim(rsTemp.Fields("OutPalletBoxBarCode").Value)
                 oDataRet.ErrorMessage = "OK!"
                 oDataRet.IsOK = True
 
@@ -144,7 +144,7 @@ Partial Public Class WMSFunHandle
                 End If
 
                 oDataRet.ReturnID = lPalletID
-                oDataRet.RetCode = G_objService.SB_MyVal(rsTemp.Fields("PalletBarCode").Value)
+                oDataRet.RetCode = G_objService.SB_MyTrim(rsTemp.Fields("PalletBarCode").Value)
                 oDataRet.ErrorMessage = "OK!"
                 oDataRet.IsOK = True
 
