@@ -84,8 +84,8 @@ Partial Public Class WMSFunHandle
                     Else
                         '没有提示
                         strErrorMsg = "返回的盘点货物序列号ID值错误，请检查数据!"
-                        ' Serials recorded earlier in the loop stay recorded. The message goes
-                        ' only to the class field strErrorMsg, and oDataRet is not filled.
+                        ' Serials recorded earlier in the loop stay recorded.
+                        SubMakeRetData(oDataRet, False, strErrorMsg, "", "", "", -1)
                         Return False
                     End If
                 Else
