@@ -34,13 +34,13 @@ Partial Public Class WMSFunMain
         End Get
     End Property
     ''' <summary>
-    ''' Free stock = received minus frozen minus the three customer-reserved quantities,
-    ''' counting only unlocked items.
+    ''' Free stock = received minus shipped minus frozen minus the three customer-reserved
+    ''' quantities, counting only unlocked items.
     ''' </summary>
     Public Function QtyMaxRest(ByVal strCargoNo As String, ByVal strStyleNo As String, ByVal strCodeNo As String, ByVal strAttSQL As String, Optional ByVal strCustomerNo As String = "") As Integer
         Dim objRecTemp As ADODB.Recordset
         ' Sum gives NULL when no row matches, and the CASE turns that into 0.
-        Dim strSQL As String = "Select case when Sum(InItemQty-InItemFreezePCS-InItemQtyCus1-InItemQtyCus2-InItemQtyCus3) is null then 0 else Sum(InItemQty-InItemFreezePCS-InItemQtyCus1-InItemQtyCus2-InItemQtyCus3) end from WMSInItem,WMSInMain Where WMSInItem.InMainID=WMSInMain.InMainID And WMSInItem.ItemLock=0   "
+        Dim strSQL As String = "Select case when Sum(InItemQty-InItemOutQty-InItemFreezePCS-InItemQtyCus1-InItemQtyCus2-InItemQtyCus3) is null then 0 else Sum(InItemQty-InItemOutQty-InItemFreezePCS-InItemQtyCus1-InItemQtyCus2-InItemQtyCus3) end from WMSInItem,WMSInMain Where WMSInItem.InMainID=WMSInMain.InMainID And WMSInItem.ItemLock=0   "
         strSQL += " And InItemCargoNo='" & Replace(strCargoNo, "'", "''") & "'"
         ' The style number is matched only when system value 21011 is 1. Otherwise strStyleNo
         ' has no effect.
