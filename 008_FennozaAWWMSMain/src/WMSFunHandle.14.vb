@@ -779,6 +779,7 @@ Public Class WMSFunHandle
             bOK = False
             SubMakeRetData(oDataRet, bOK, "", "", SubGetHTMLRet(strOrderNo, strOPMsg, strErrMsg), "", -1)
         End If
+        Return bOK
     End Function
 
     '按序列号 移位
