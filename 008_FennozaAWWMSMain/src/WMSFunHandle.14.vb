@@ -872,6 +872,7 @@ Public Class WMSFunHandle
             strOPMsg(1) = "目标库位： " & oLocation.LocationNo & "<br/>"
             strOPMsg(2) = "移位数量：" & oDataRecv.BarCode1Array.Length & "<br>"
             SubMakeRetData(oDataRet, True, "", "", SubGetHTMLRet(strOrderNo, strOPMsg, strErrMsg), "", -1)
+            bOK = True
         Else
             SubMakeRetData(oDataRet, False, "条码移位错误!" & oPallet.ErrorMessage, "", "", "", -1)
             Return False
