@@ -1008,7 +1008,7 @@ Public Class WMSFunHandle
         oOutPreItem.SetService(G_objService)
         If (oOutPreItem.MakeItemAllocateInItemDtl(lOutPreItemID, strDtlIDS)) Then
             SubMakeRetData(oDataRet, True, "序列号条码配货成功!", "", "", "", -1)
-            Return False
+            Return True
         Else
             SubMakeRetData(oDataRet, False, oOutPreItem.ErrorMessage, "", "", "", -1)
             Return False
