@@ -1045,6 +1045,7 @@ Public Class WMSFunHandle
         oOutPreMain.SetService(G_objService)
         If (oOutPreMain.MakeAllocatePalletDtlCon(lOutPreMainID, lPltDtlID, decCount, -1)) Then
             SubMakeRetData(oDataRet, True, "装箱配货成功!", "", "", "", -1)
+            bOK = True
         Else
             SubMakeRetData(oDataRet, False, "出库装箱配货失败!", "", "", "", -1)
         End If
