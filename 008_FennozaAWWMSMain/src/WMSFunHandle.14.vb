@@ -1978,7 +1978,7 @@ Public Class WMSFunHandle
             decTotal = 0
             For i = 0 To nCount - 1
                 lOutPreItemID = G_objService.SB_MyVal(arrScan(i, 3))
-                If (lOutPreItemID > 1) Then
+                If (lOutPreItemID > 0) Then
                     oOutPreItem.LoadFromDB(lOutPreItemID)
                     ' OutPreItemOutQty grows by the tallied count. Example: 5 ordered, 2
                     ' already out, 3 scanned leaves 0.
