@@ -2052,6 +2052,7 @@ Public Class WMSFunHandle
             SubMakeRetData(oDataRet, False, "条码不能为空!", "", "", "", -1)
             oDataRet.IsOK = False
         End If
+        Return oDataRet.IsOK
     End Function
 
     '入库托单商品扫描
