@@ -432,4 +432,23 @@ Public Class WMSTests
         Dim rs = o.DB_ExecSelectSQL("SELECT PreItemDtlQty FROM WMSOutPreItemDtl WHERE OutPreItemDtlID=" & lDtl, False)
         Assert.Equal(0D, CDec(rs.Fields(0).Value))
     End Sub
+
+    ' A handheld's serial stock count (scan type 133) reaches its handler: the scanned serial gets
+    ' its stocktake row at the scanned location.
+    <Fact>
+    Public Sub SerialStockCountScanRecordsTheSerial()
+        Dim o = TestDB.Service()
+        o.DB_GetInsertID("Insert Into MTLocation (LocationNo,BarCode,ValidFlag) Values ('L-SC133','LOC133',1)")
+        Dim lInvent = o.DB_GetInsertID("Insert Into WMSInventory (InventoryCode) Values ('INV133')")
+        Dim lInItem = o.DB_GetInsertID("Insert Into WMSInItem (InItemQty,InItemOutQty) Values (1,0)")
+        Dim lDtl = o.DB_GetInsertID("Insert Into WMSInItemDtl (InItemID,DtlBarCode,DtlQty,DtlAllocateQty,OutItemID) Values (" & lInItem & ",'SN133',1,0,-1)")
+        Dim oRecv As New SysPrtTemplet.SysHandle.SysHandleRecv
+        oRecv.SetService(o)
+        Assert.True(oRecv.MakeXMLLoad("<MethodPara><OPType>1</OPType><ScanType Value=""133""/><BarCode1 Value=""SN133""/><BarCode2 Value=""LOC133""/><InventoryID Value=""" & lInvent & """/></MethodPara>"))
+        Dim oSend As New SysPrtTemplet.SysHandle.SysHandleSend
+        Dim oHandle As New Fennoza.AWWMSMain.WMSFunHandle
+        oHandle.SetService(o)
+        Assert.True(oHandle.HandlePrcMain(oRecv, oSend), oSend.ErrorMessage)
+        Assert.Equal("L-SC133", o.DB_ExecSelectSQLTable("Select InItemDtlRealLoctionNo From WMSInventoryItemDtl Where InItemDtlID=" & lDtl).Rows(0)(0).ToString())
+    End Sub
 End Class
