@@ -46,6 +46,33 @@ Public Class WebPlaneOrderReportTests
         Assert.Empty(ItemRows(NewOutSale()))     ' an order with nothing allocated: no item rows
     End Sub
 
+    ' The picking list's detail sheet lists a barcode booked twice once, and no blank row follows the last barcode.
+    <Fact>
+    Public Sub PickingDetailListsABarcodeOnceWithoutBlankRows()
+        m_oSite.Login("admin")
+        Dim o = TestDB.Service()
+        Dim lSale As Integer = NewOutSale()
+        Dim lPreMain As Integer = o.DB_ExecSelectSQLTable("Select OutPreMainID From WMSOPOutSale Where OutSaleID=" & lSale).Rows(0)(0)
+        Dim lOutItem As Integer = o.DB_GetInsertID("Insert Into WMSOutPreItem (OutPreMainID,OutPreItemCargoName) Values (" & lPreMain & ",'CG45')")
+        Dim lInMain As Integer = o.DB_GetInsertID("Insert Into WMSInMain (InMainCode) Values ('IN45')")
+        Dim lInItem As Integer = o.DB_GetInsertID("Insert Into WMSInItem (InMainID,InItemQty,InItemOutQty) Values (" & lInMain & ",10,0)")
+        Dim lPallet As Integer = o.DB_GetInsertID("Insert Into WMSPallet (LocationNo) Values ('L-C3')")
+        Dim lPalletDtl As Integer = o.DB_GetInsertID("Insert Into WMSPalletDtl (PalletID,InItemID,PalletInCount,AllocateQty) Values (" & lPallet & "," & lInItem & ",10,0)")
+        Dim lOutDtl As Integer = o.DB_GetInsertID("Insert Into WMSOutPreItemDtl (OutPreItemID,InItemID,PreItemDtlQty,PrePalletDtlID) Values (" & lOutItem & "," & lInItem & ",3," & lPalletDtl & ")")
+        Dim lDtlA As Integer = o.DB_GetInsertID("Insert Into WMSInItemDtl (InItemID,DtlBarCode,DtlQty,DtlAllocateQty) Values (" & lInItem & ",'BC45A',2,0)")
+        Dim lDtlB As Integer = o.DB_GetInsertID("Insert Into WMSInItemDtl (InItemID,DtlBarCode,DtlQty,DtlAllocateQty) Values (" & lInItem & ",'BC45B',1,0)")
+        For Each lDtl As Integer In {lDtlA, lDtlA, lDtlB}
+            o.DB_GetInsertID("Insert Into WMSOutPreItemDtlBC (OutPreItemDtlID,InItemDtlID,DtlBarCodeQty) Values (" & lOutDtl & "," & lDtl & ",1)")
+        Next
+        Dim oSheet = New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(m_oSite.SendBytes("WMSPlaneOrderDown.aspx?MainKey=" & lSale & "&EDIType=10"))).GetSheetAt(1)
+        ' the rows made from the format row (2), which has a cell for each of its 7 columns
+        Dim lstBarCodes As New List(Of String)
+        For r As Integer = 3 To oSheet.LastRowNum
+            If oSheet.GetRow(r) IsNot Nothing AndAlso oSheet.GetRow(r).LastCellNum >= 7 Then lstBarCodes.Add(oSheet.GetRow(r).GetCell(0).ToString())
+        Next
+        Assert.Equal({"BC45A", "BC45B"}, lstBarCodes)
+    End Sub
+
     ' LockReceiptCost's spreadsheet download is the workbook alone: no script or page markup follows it.
     <Fact>
     Public Sub LockReceiptCostDownloadIsTheWorkbookAlone()
