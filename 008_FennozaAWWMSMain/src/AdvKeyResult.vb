@@ -140,9 +140,10 @@ ErrHandler:
         Dim bolResult As Boolean
         If lKey < 0 Then lKey = lKeyResultID
         If lKey < 0 Then Return False
-        ' The same record is already loaded, so only the status is changed to make it insert as
-        ' new, without reading it again.
+        ' The same record is already loaded, so without reading it again the ID is dropped to -1
+        ' and the status changed to make it insert as new.
         If lKey = lKeyResultID And lObjStatus = SysConst.SysObjStatusConstants.smIsLoad Then
+            lKeyResultID = -1
             lObjStatus = SysConst.SysObjStatusConstants.smIsNull
             Return True
         End If
