@@ -195,10 +195,10 @@ L1:
         If lKey < 0 Then
             Return False
         End If
-        ' Shortcut when the requested row is already the one loaded: only the status flips to
-        ' NEW_INIT and the key is kept; SaveToDB then inserts and replaces the key with the new
-        ' ID.
+        ' Shortcut when the requested row is already the one loaded: the key is dropped to -1 and
+        ' the status flips to NEW_INIT; SaveToDB then inserts and sets the key to the new ID.
         If (lKey = lKeyWord2ID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.READ_LOADED) Then
+            lKeyWord2ID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.NEW_INIT
             Return True
         End If
@@ -595,8 +595,9 @@ L1:
             Return False
         End If
         ' If row lKey is already loaded it is not read again: the status becomes NEW_INIT and the
-        ' key stays until SaveToDB replaces it with the inserted ID.
+        ' key is -1 until SaveToDB sets it to the inserted ID.
         If (lKey = lKeyWord3ID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.READ_LOADED) Then
+            lKeyWord3ID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.NEW_INIT
             Return True
         End If
