@@ -115,6 +115,7 @@ ErrHandler:
         If lKey < 0 Then lKey = lKeyWord1ID
         If lKey < 0 Then Return False
         If lKey = lKeyWord1ID And lObjStatus = SysConst.SysObjStatusConstants.smIsLoad Then
+            lKeyWord1ID = -1
             lObjStatus = SysConst.SysObjStatusConstants.smIsNull
             Return True
         End If
