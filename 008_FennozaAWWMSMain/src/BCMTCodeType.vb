@@ -288,8 +288,9 @@ L1:
         If lKey < 0 Then Exit Function
 
         ' Shortcut for when this object already holds the same row unchanged: there is no reload,
-        ' only the switch to NEW. lCodeTypeID keeps the old key until SaveToDB overwrites it.
+        ' only the switch to NEW. lCodeTypeID is -1 until SaveToDB sets the inserted key.
         If lKey = lCodeTypeID And lObjStatus = SysConst.SysObjStatusConstants.SYS_CARGO_STATUS_CLEAN Then
+            lCodeTypeID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SYS_CARGO_STATUS_NEW
             CopyFromDB = True
             Exit Function
