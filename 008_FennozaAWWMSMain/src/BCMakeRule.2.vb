@@ -313,9 +313,10 @@ ErrorHandle:
         End If
 
         ' The loaded, unedited record is already in memory, so it is reused without a reload. The
-        ' old ID stays, but the insert path in SaveToDB replaces it. An edited object
+        ' ID is set to -1 until the insert path in SaveToDB sets the new one. An edited object
         ' (UpdateStatus) takes the reload below instead and loses its edits.
         If (lKey = lBCMakeRuleID) And (lObjStatus = SysObjStatusConstants.EditStatus) Then
+            lBCMakeRuleID = -1
             lObjStatus = SysObjStatusConstants.NewDataStatus
             CopyFromDB = True
             Exit Function
