@@ -410,9 +410,10 @@ Err3:
         If lKey < 0 Then Return False
 
         ' Shortcut when the key is the record already loaded and unchanged: the fields are kept
-        ' and the status flips to New, so the next SaveToDB inserts a copy. The ID keeps its old
-        ' value until SaveToDB overwrites it with the new insert ID.
+        ' and the status flips to New, so the next SaveToDB inserts a copy. The ID is -1 until
+        ' SaveToDB sets it to the new insert ID.
         If lKey = lBCMakeRuleID And lObjStatus = SysConst.SysObjStatusConstants.SysDataInDB Then
+            lBCMakeRuleID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SysDataNew
             Return True
         End If
