@@ -249,6 +249,7 @@ testerror:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf (lKey = lBCOrderID) And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusLoad) Then
+            lBCOrderID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
