@@ -283,10 +283,11 @@ L1:
       Return False
     End If
     ' Only a fetched object takes this shortcut. An object with unsaved edits is reloaded from the
-    ' database, and those edits are lost. On this path the ID is kept, and SaveToDB's insert path
-    ' replaces it with the new ID.
+    ' database, and those edits are lost. On this path the ID is cleared to -1 too, and SaveToDB's
+    ' insert path sets the new ID.
     If lKey = lBCOrderID And lObjStatus = SysObjStatusConstants.STATUS_FETCHED Then
       '当前实体为所指定装载实体，直接清空标识ID并设为增加
+      lBCOrderID = -1
       lObjStatus = SysObjStatusConstants.STATUS_UNDEFINED
       Return True
     End If
