@@ -507,9 +507,10 @@ L1:
         If lKey < 0 Then lKey = lConMInOutID
         If lKey < 0 Then CopyFromDB = False : Exit Function
         ' When the same row is already loaded and unchanged, it is not read again and only the
-        ' state moves to sosNew. The ID is kept in this branch, but the insert in SaveToDB
-        ' replaces it with the new row's ID.
+        ' state moves to sosNew. The ID is dropped to -1 here too, and the insert in SaveToDB
+        ' sets the new row's ID.
         If lKey = lConMInOutID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sosLoad Then
+            lConMInOutID = -1
             CopyFromDB = True
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sosNew
             Exit Function
