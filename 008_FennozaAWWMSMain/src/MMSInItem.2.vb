@@ -333,8 +333,9 @@ ErrHandle:
             CopyFromDB = False
         Else
             ' This object already holds that row, so it is turned into an unsaved copy without
-            ' reloading it. In this branch lInItemID keeps the old key until SaveToDB replaces it.
+            ' reloading it. In this branch lInItemID is -1 until SaveToDB sets the new key.
             If lKey = lInItemID And lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusOld Then
+                lInItemID = -1
                 lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
                 CopyFromDB = True
             Else '装载数据
