@@ -335,6 +335,7 @@ Load_Err:
         ' The shortcut applies only to an unmodified loaded row. A CHANGED object with the same
         ' key is reloaded instead, and its unsaved edits are lost.
         If lKey = lInItemID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysobjstatusconstants_SELECTED Then
+            lInItemID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysobjstatusconstants_NEW
             CopyFromDB = True
             Exit Function
