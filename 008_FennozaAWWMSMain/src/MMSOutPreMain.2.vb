@@ -522,6 +522,7 @@ L1:
         ElseIf lKey = lOutPreMainID And lObjStatus = SysObjStatusConstants.RetrieveObj Then
             ' No need to reload again
 
+            lOutPreMainID = -1
             lObjStatus = SysObjStatusConstants.NewObj
 
 
