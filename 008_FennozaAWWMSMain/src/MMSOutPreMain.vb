@@ -626,9 +626,11 @@ ErrorHandle:
             Return False
         End If
         ' Reloading is skipped when this exact row is already loaded and unedited. The fields stay
-        ' as they are and only the status flips to New, so the next SaveToDB inserts a new row. A
-        ' Changed object with the same key is reloaded instead, which drops its unsaved edits.
+        ' as they are, the ID drops to -1 and the status flips to New, so the next SaveToDB inserts
+        ' a new row. A Changed object with the same key is reloaded instead, which drops its
+        ' unsaved edits.
         If lKey = lOutPreMainID And lObjStatus = SysConst.SysObjStatusConstants.ObjStatusLoad Then
+            lOutPreMainID = -1
             lObjStatus = SysConst.SysObjStatusConstants.ObjStatusNew
             Return True
         End If
