@@ -391,8 +391,9 @@ L1:
         '1.如果被读对象已调入,则不重复调入
         If lKey = lUnlokingID And lObjStatus = SysConst.SysObjStatusConstants.ObjIsLoad Then
             ' The record is already loaded from this key, so it is not reread. The in-memory
-            ' values are reused, and marking them new makes the next SaveToDB insert them as a
-            ' fresh row.
+            ' values are reused, and ID -1 with the new mark makes the next SaveToDB insert them
+            ' as a fresh row.
+            lUnlokingID = -1
             lObjStatus = SysConst.SysObjStatusConstants.ObjIsNew
             Return True
         End If
