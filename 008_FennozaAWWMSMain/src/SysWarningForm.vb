@@ -446,8 +446,8 @@ L1:
         If bSameKey Then
             '如是，则只考虑将状态从已更新改变为未更新
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_New
-            ' The ID is left at lKey in this branch. That is harmless, because GetInsertSQL omits
-            ' the ID and SaveToDB overwrites it with the new one.
+            ' The ID is set to -1 here too; GetInsertSQL omits it and SaveToDB sets the new one.
+            lWarningFormID = -1
             Return True
         Else
             '如果不是，则从数据库中读取数据（此时的对象状态将发生变化，变得与数据库一致）
