@@ -218,9 +218,10 @@ ErrorHandle:
             Exit Function
         End If
 
-        ' The object already holds this saved row, so nothing is reloaded; switching to ObjNew
-        ' makes the next save insert a copy.
+        ' The object already holds this saved row, so nothing is reloaded; ID -1 and ObjNew
+        ' make the next save insert a copy.
         If lKey = lWarningFormPicID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjSaved Then
+            lWarningFormPicID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjNew
             Return True
         Else
