@@ -248,6 +248,7 @@ L1:
         ' The data already loaded is reused as the copy without reading it again. In any other
         ' state, including Edit, the row is reloaded and unsaved edits are lost.
         If lKey = lTsMatStockID And lObjStatus = SysObjStatusConstants.sysosBrowse Then '相同编号,且不是编辑状态
+            lTsMatStockID = -1                                                          '设 编号=-1
             lObjStatus = SysObjStatusConstants.sysosAddnew                              '设置为  增加
 
             Return True
