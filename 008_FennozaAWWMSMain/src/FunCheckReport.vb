@@ -56,6 +56,7 @@ Public Class FunCheckReport
 		Dim lIdx As Integer
 		Dim oFileStream As FileStream = New FileStream(AppDomain.CurrentDomain.SetupInformation.ApplicationBase.ToString & "SysCSVFile\Exp_HSCheckNote.xls", FileMode.Open, FileAccess.Read)
 		oExcel = New HSSFWorkbook(oFileStream)
+		oFileStream.Close()
 		Dim oCell As ICell
 		Dim oRowSumRange As CellRangeAddress
 
@@ -153,6 +154,7 @@ Public Class FunCheckReport
 		Dim dblStkInNoGBQty As New Decimal
 		Dim oFileStream As FileStream = New FileStream(AppDomain.CurrentDomain.SetupInformation.ApplicationBase.ToString & "SysCSVFile\XLS_StkReport_YDNew.xls", FileMode.Open, FileAccess.Read)
 		oExcel = New HSSFWorkbook(oFileStream)
+		oFileStream.Close()
 		Dim oCell As ICell
 		Dim oFmtRow As IRow
 
