@@ -243,6 +243,7 @@ ErrHandler:
         ' No matching row returns the default False, and LoadFromDB then clears the object.
         If rsData.EOF Then
             bolResult = False
+            rsData.Close()
             Exit Function
         End If
         bolResult = True
@@ -251,9 +252,11 @@ ErrHandler:
         strMakingDate = G_objService.SB_MyTrim(rsData.Fields("MakingDate").Value)
         strKeyWordMstType = G_objService.SB_MyTrim(rsData.Fields("KeyWordMstType").Value)
         strKeyURL = G_objService.SB_MyTrim(rsData.Fields("KeyURL").Value)
+        rsData.Close()
         Return bolResult
 ErrHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
         Return False
     End Function
     Private Function GetUpdateSQL() As String
