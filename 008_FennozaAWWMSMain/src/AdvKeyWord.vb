@@ -333,6 +333,7 @@ L1:
             ' untouched in that case.
             If .EOF Then
                 LoadDataFromDB = False
+                rcdTmp.Close()
                 Exit Function
             Else
                 LoadDataFromDB = True
@@ -349,10 +350,12 @@ L1:
 
         End With
 
+        rcdTmp.Close()
         Exit Function
         '处理错误
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rcdTmp Is Nothing AndAlso rcdTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rcdTmp.Close()
         Exit Function
     End Function
 
@@ -722,6 +725,7 @@ L1:
         With rcdTmp
             If .EOF Then
                 LoadDataFromDB = False
+                rcdTmp.Close()
                 Exit Function
             Else
                 LoadDataFromDB = True
@@ -736,10 +740,12 @@ L1:
 
         End With
 
+        rcdTmp.Close()
         Exit Function
         '处理错误
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rcdTmp Is Nothing AndAlso rcdTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rcdTmp.Close()
         Exit Function
     End Function
 
