@@ -432,6 +432,7 @@ ErrorHandle:
         rs = G_objService.DB_ExecSelectSQL("Select * From BCMakeRule Where BCMakeRuleID = " & lKey, False)
         If rs.EOF Then
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -452,10 +453,12 @@ ErrorHandle:
         strMakeNote = G_objService.SB_MyTrim(rs.Fields("MakeNote").Value)
         dtMakingDate = G_objService.DB_MyDate(rs.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rs.Fields("MakingPersonNo").Value)
+        rs.Close()
         Exit Function
 
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
         LoadDataFromDB = False
 
     End Function
