@@ -357,6 +357,7 @@ testerror:
         ' turns that into a cleared object.
         If rsData.EOF = True Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -375,9 +376,11 @@ testerror:
         lBCOrderOverFlag = G_objService.SB_MyVal(rsData.Fields("BCOrderOverFlag").Value)
         dtBCOrderOverDate = G_objService.DB_MyDate(rsData.Fields("BCOrderOverDate").Value)
         strBCOrderOverPersonNo = G_objService.SB_MyTrim(rsData.Fields("BCOrderOverPersonNo").Value)
+        rsData.Close()
         Exit Function
 testerror:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
         LoadDataFromDB = False
     End Function
     '生成存盘的SQL语句
