@@ -405,6 +405,7 @@ L1:
     ' object.
     If rsData.EOF Then
       LoadDataFromDB = False
+      rsData.Close()
       Return LoadDataFromDB
     End If
     LoadDataFromDB = True
@@ -424,10 +425,12 @@ L1:
     dtBCOrderOverDate = G_objService.DB_MyDate(rsData.Fields("BCOrderOverDate").Value)
     strBCOrderOverPersonNo = G_objService.SB_MyTrim(rsData.Fields("BCOrderOverPersonNo").Value)
 
+    rsData.Close()
     Return LoadDataFromDB
 
 L0:
     strErrorMsg &= ErrorToString()
+    If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
     Return False
   End Function
 
