@@ -498,6 +498,7 @@ ErrHandle:
             ' error.
             If .EOF Then
                 LoadDataFromDB = False
+                resSet.Close()
                 Exit Function
             End If
             LoadDataFromDB = True
@@ -520,9 +521,11 @@ ErrHandle:
             strInItemPackge = G_objService.SB_MyTrim(.Fields("InItemPackge").Value)
             cInItemAllocQty = G_objService.SB_MyVal(.Fields("InItemAllocQty").Value)
         End With
+        resSet.Close()
         Exit Function
 ErrHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not resSet Is Nothing AndAlso resSet.State = ADODB.ObjectStateEnum.adStateOpen Then resSet.Close()
         LoadDataFromDB = False
     End Function
 
@@ -712,9 +715,11 @@ ErrHandle:
         If Not rsTemp.EOF Then
             strErrorMsg = "此入库信息已有部分货物对应出库配货出库,不能删除!"
             DataCheckDelete = False
+            rsTemp.Close()
             Exit Function
         End If
 
+        rsTemp.Close()
         DataCheckDelete = True
     End Function
 
