@@ -518,6 +518,7 @@ Delete_Err:
         If rsTemp.EOF Then
             bOK = False
             LoadDataFromDB = bOK
+            rsTemp.Close()
             Exit Function
         Else
             bOK = True
@@ -541,11 +542,13 @@ Delete_Err:
         strInItemPkgPackge = G_objService.SB_MyTrim(rsTemp.Fields("InItemPkgPackge").Value)
         strInItemPackge = G_objService.SB_MyTrim(rsTemp.Fields("InItemPackge").Value)
         cInItemAllocQty = G_objService.SB_MyVal(rsTemp.Fields("InItemAllocQty").Value)
+        rsTemp.Close()
         Return bOK
 
 Load_Err:
         LoadDataFromDB = False
         strErrorMsg &= ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
         Exit Function
     End Function
     'Function LoadDataFromDB End <-----
@@ -739,9 +742,11 @@ Load_Err:
         rsStatus = G_objService.DB_ExecSelectSQL("Select InItemID from MMSInItem Where FromInItemID=" & lKey.ToString(), False)
         If Not rsStatus.EOF Then
             strErrorMsg = "此入库信息已有部分货物对应出库配货出库,不能删除!"
+            rsStatus.Close()
             Return (False)
         End If
 
+        rsStatus.Close()
         Return (True)
     End Function
 
