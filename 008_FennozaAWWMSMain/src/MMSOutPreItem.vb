@@ -163,6 +163,7 @@ Public Class MMSOutPreItem
         If rs.EOF Then
             ClearData()
             strErrorMsg = strErrorMsg & "未找到出库明细!"
+            rs.Close()
             Return False
         End If
         lOutPreItemID = lKey
@@ -178,6 +179,7 @@ Public Class MMSOutPreItem
         cOutPreQtyPerPackage = G_objService.SB_MyVal(rs.Fields("OutPreQtyPerPackage").Value)
         strOutPreItemPkgPackge = G_objService.SB_MyTrim(rs.Fields("OutPreItemPkgPackge").Value)
         lObjStatus = SysObjStatusConstants.ObjStatusSaved
+        rs.Close()
         Return True
     End Function
 
