@@ -708,6 +708,7 @@ L1:
         ' A missing row returns False without setting any message, so callers add their own text.
         If recTemp.EOF = True Then
             LoadDataFromDB = False
+            recTemp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -748,9 +749,11 @@ L1:
 
         '///////////////////////////////////////////////////////////////
 
+        recTemp.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not recTemp Is Nothing AndAlso recTemp.State = ADODB.ObjectStateEnum.adStateOpen Then recTemp.Close()
 
         LoadDataFromDB = False
     End Function
