@@ -785,6 +785,7 @@ ErrorHandle:
         rsTmp = G_objService.DB_ExecSelectSQL("Select * From MMSOutPreMain Where OutPreMainID = " & CStr(lKey), False)
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -821,9 +822,11 @@ ErrorHandle:
         lOut2ID = G_objService.SB_MyVal(rsTmp.Fields("Out2ID").Value)
         lOut3ID = G_objService.SB_MyVal(rsTmp.Fields("Out3ID").Value)
         lOutMainType = G_objService.SB_MyVal(rsTmp.Fields("OutPreMainType").Value)
+        rsTmp.Close()
         Exit Function
     ErrorHandle:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTmp.Close()
         LoadDataFromDB = False
     End Function
     Friend Function GetUpdateSQL() As String
