@@ -375,6 +375,7 @@ ErrHand:
         rsData = G_objService.DB_ExecSelectSQL("Select * From MTInspection Where InspectionID = " & lKey, False)
         If rsData.EOF = True Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -393,9 +394,11 @@ ErrHand:
             strMakingPersonNo = G_objService.SB_MyTrim(rsData.Fields("MakingPersonNo").Value)       ''建档人员
             dtMakingDate = G_objService.DB_MyDate(rsData.Fields("MakingDate").Value)         ''设档日期
         End If
+        rsData.Close()
         Exit Function
 ErrHand:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
         LoadDataFromDB = False
     End Function
     ''' <summary>
