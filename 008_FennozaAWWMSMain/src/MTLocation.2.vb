@@ -917,6 +917,7 @@ ErrorHandle:
         SPStorage = G_objService.DB_ExecSelectSQL(strMySQL, False)
         If SPStorage.EOF = True Then
             LoadDataFromDB = False
+            SPStorage.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -973,9 +974,11 @@ ErrorHandle:
         lLCTemType = G_objService.SB_MyVal(SPStorage.Fields("LCTemType").Value)
         lCargoType = G_objService.SB_MyVal(SPStorage.Fields("CargoType").Value)
 
+        SPStorage.Close()
         Exit Function
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not SPStorage Is Nothing AndAlso SPStorage.State = ADODB.ObjectStateEnum.adStateOpen Then SPStorage.Close()
         LoadDataFromDB = False
     End Function
 
@@ -1381,11 +1384,14 @@ ErrorHandle:
         If SPStorage.EOF = False Then
             If G_objService.SB_MyVal(SPStorage.Fields("PltQty").Value) > 0 Then
                 strErrorMsg = "此库位已使用，不可删除!"
+                SPStorage.Close()
                 Return False
             Else
+                SPStorage.Close()
                 Return True
             End If
         Else
+            SPStorage.Close()
             Return True
         End If
     End Function
