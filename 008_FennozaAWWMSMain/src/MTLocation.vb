@@ -979,6 +979,7 @@ L1:
         rsTemp = G_objService.DB_ExecSelectSQL(strSQL)
         If rsTemp.EOF = True Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         End If
 
@@ -1037,9 +1038,11 @@ L1:
         lLCTemType = G_objService.SB_MyVal(rsTemp.Fields("LCTemType").Value) '温度管理类型
         lCargoType = G_objService.SB_MyVal(rsTemp.Fields("CargoType").Value) '货物类型(暂不用)
         lLCOwnType = G_objService.SB_MyVal(rsTemp.Fields("LCOwnType").Value) '库位所属性质
+        rsTemp.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
         LoadDataFromDB = False
     End Function
 
@@ -1638,9 +1641,11 @@ L0:
         If rsTemp.EOF = False Then
             If G_objService.SB_MyVal(rsTemp.Fields("PltQty").Value) > 0 Then
                 strErrorMsg = "此库位已使用，不可删除!"
+                rsTemp.Close()
                 Return False
             End If
         End If
+        rsTemp.Close()
         Return True
     End Function
 
