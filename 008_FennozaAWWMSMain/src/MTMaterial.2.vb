@@ -1090,6 +1090,7 @@ L1:
         ' every key in this class.
         rs = G_objService.DB_ExecSelectSQL("Select * From MTMaterial Where MaterialNo = '" & Replace(strKey, "'", "''") & "'", False)
         If rs.EOF Then
+            rs.Close()
             Return False
         Else
             bFound = True
@@ -1173,10 +1174,12 @@ L1:
         cAlertPickMax = G_objService.SB_MyVal(rs("AlertPickMax").Value)
         cAlertPickMin = G_objService.SB_MyVal(rs("AlertPickMin").Value)
         ' bFound is always True at this point, because the no-row case has already returned.
+        rs.Close()
         Return bFound
 
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
         Return False
 
     End Function
@@ -1549,6 +1552,7 @@ L0:
         Else
             CheckKeyExist = True
         End If
+        rs.Close()
     End Function
 
     Private Sub SubMakeWMSPackage()
@@ -1716,8 +1720,10 @@ L0:
         rs = G_objService.DB_ExecSelectSQL(sSql, False)
         If rs.EOF = False Then
             strErrorMsg = "此货物已经有入库记录，不可删除！"
+            rs.Close()
             Return False
         End If
+        rs.Close()
         Return True
     End Function
 
