@@ -1142,6 +1142,7 @@ L1:
         rsTmp = G_objService.DB_ExecSelectSQL("Select * From MTMaterial Where MaterialNo = '" & Replace(strKey, "'", "''") & "'", False)
         If rsTmp.EOF Then
             blnFinished = False
+            rsTmp.Close()
             Exit Function
         End If
         blnFinished = True
@@ -1227,9 +1228,11 @@ L1:
         Me.cAlertPickMax = G_objService.SB_MyVal(rsTmp.Fields("AlertPickMax").Value)
         Me.cAlertPickMin = G_objService.SB_MyVal(rsTmp.Fields("AlertPickMin").Value)
 
+        rsTmp.Close()
         Return blnFinished
 L0:
         Me.strErrorMsg = Me.strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTmp.Close()
         Return False
     End Function
 
@@ -1617,8 +1620,10 @@ L0:
         Dim rsTemp As Recordset
         rsTemp = G_objService.DB_ExecSelectSQL("Select MaterialNo From MTMaterial Where MaterialNo='" & Replace(strNo, "'", "''") & "'", False)
         If rsTemp.EOF Then
+            rsTemp.Close()
             Return False
         Else
+            rsTemp.Close()
             Return True
         End If
     End Function
@@ -1807,8 +1812,10 @@ L0:
         rsTemp = G_objService.DB_ExecSelectSQL(strSql, False)
         If Not rsTemp.EOF Then
             strErrorMsg = "此货物已经有入库记录，不可删除！"
+            rsTemp.Close()
             Return False
         End If
+        rsTemp.Close()
         Return True
     End Function
 
