@@ -465,6 +465,7 @@ L1:
         ' No matching row returns False with no message of its own.
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -486,9 +487,11 @@ L1:
         dtMakingDate = G_objService.DB_MyDate(rsData.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rsData.Fields("MakingPersonNo").Value)
         strClassNo = G_objService.SB_MyTrim(rsData.Fields("ClassNo").Value)
+        rsData.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
         LoadDataFromDB = False
     End Function
 
@@ -618,6 +621,7 @@ L0:
         Else
             CheckKeyExist = True
         End If
+        rsData.Close()
     End Function
 
 End Class
