@@ -475,6 +475,7 @@ Err:
         ' A missing row leaves bolRtnValue at False, and Exit Function returns that default.
         If rstTemp.EOF Then
             bolRtnValue = False
+            rstTemp.Close()
             Exit Function
         End If
 
@@ -497,10 +498,12 @@ Err:
         strMakingPersonNo = G_objService.SB_MyTrim(rstTemp.Fields("MakingPersonNo").Value)
         strClassNo = G_objService.SB_MyTrim(rstTemp.Fields("ClassNo").Value)
 
+        rstTemp.Close()
         Return bolRtnValue
 
 Err:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rstTemp Is Nothing AndAlso rstTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rstTemp.Close()
         Return False
     End Function
 
@@ -634,8 +637,10 @@ Err:
         ' Only the key column is selected. This is used purely as an existence test before insert.
         rstTemp = G_objService.DB_ExecSelectSQL("Select WorkerGroupNo From MTWorkerGroup Where WorkerGroupNo='" & G_objService.SB_FormatSQLString(strNo) & "'", False)
         If rstTemp.EOF Then
+            rstTemp.Close()
             Return False
         Else
+            rstTemp.Close()
             Return True
         End If
     End Function
