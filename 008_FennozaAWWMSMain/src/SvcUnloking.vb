@@ -504,6 +504,7 @@ L1:
         ' A missing row returns False with no message, and LoadFromDB then clears the object.
         If objRsMaster.EOF Then
             LoadDataFromDB = False
+            objRsMaster.Close()
             Exit Function
         End If
 
@@ -535,9 +536,11 @@ L1:
         strLaststPersonNo = G_objService.SB_MyTrim(objRsMaster.Fields("LaststPersonNo").Value)
         dtLaststDate = G_objService.DB_MyDate(objRsMaster.Fields("LaststDate").Value)
 
+        objRsMaster.Close()
         Exit Function
 L0:
         strErrorMsg &= ErrorToString()
+        If Not objRsMaster Is Nothing AndAlso objRsMaster.State = ADODB.ObjectStateEnum.adStateOpen Then objRsMaster.Close()
         Return False
     End Function
     '生成Update 语句
