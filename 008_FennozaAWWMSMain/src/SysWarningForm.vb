@@ -624,6 +624,7 @@ L1:
         ' text.
         If rsData.EOF Then
             bRet = False
+            rsData.Close()
             Exit Function
         End If
 
@@ -652,10 +653,12 @@ L1:
 
         LoadDataFromDB = bRet
 
+        rsData.Close()
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
         Return False
 
     End Function
