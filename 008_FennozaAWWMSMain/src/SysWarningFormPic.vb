@@ -327,6 +327,7 @@ ErrorHandle:
         ' No matching row returns False without setting a message.
         If objRS.EOF Then
             LoadDataFromDB = False
+            objRS.Close()
             Exit Function
         End If
 
@@ -346,9 +347,11 @@ ErrorHandle:
 
         '报警单图片，变量字段对应的赋值语句 7 --------------------变量结束
 
+        objRS.Close()
         Exit Function
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRS Is Nothing AndAlso objRS.State = ADODB.ObjectStateEnum.adStateOpen Then objRS.Close()
         Exit Function
     End Function
     Friend Function GetUpdateSQL() As String
