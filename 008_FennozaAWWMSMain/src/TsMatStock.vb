@@ -374,6 +374,7 @@ L1:
         ' clears them.
         If db_ReadRes.EOF Then
             LoadDataFromDB = False
+            db_ReadRes.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -393,11 +394,13 @@ L1:
             strMakingPersonNo = G_objService.SB_MyTrim(.Fields("MakingPersonNo").Value)
         End With
 
+        db_ReadRes.Close()
         Return True
 
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not db_ReadRes Is Nothing AndAlso db_ReadRes.State = ADODB.ObjectStateEnum.adStateOpen Then db_ReadRes.Close()
         Return False
     End Function
 
