@@ -1656,8 +1656,10 @@ L0:
         rsTemp = G_objService.DB_ExecSelectSQL(strSql, False)
         If Not rsTemp.EOF Then
             strErrorMsg = "此商品已经对应过该客户，不可重复添加!"
+            rsTemp.Close()
             Return False
         End If
+        rsTemp.Close()
 
         objTmp.SetService(G_objService)
         objTmp.MaterialNo = strMyMaterialNo
@@ -1682,8 +1684,10 @@ L0:
         rsTemp = G_objService.DB_ExecSelectSQL(strSql, False)
         If Not rsTemp.EOF Then
             strErrorMsg = "此商品已经对应过该口岸，不可重复添加!"
+            rsTemp.Close()
             Return False
         End If
+        rsTemp.Close()
 
         objTmp.SetService(G_objService)
         objTmp.CusMaterialNo = strMyMaterialNo
