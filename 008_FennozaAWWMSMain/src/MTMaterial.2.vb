@@ -1578,8 +1578,10 @@ L0:
         rs = G_objService.DB_ExecSelectSQL(sSql, False)
         If rs.EOF = False Then
             strErrorMsg = "此商品已经对应过该客户，不可重复添加!"
+            rs.Close()
             Return False
         End If
+        rs.Close()
         oMatCustomer = New TsMatCustomer
         oMatCustomer.SetService(G_objService)
         oMatCustomer.MaterialNo = strMyMaterialNo
@@ -1601,8 +1603,10 @@ L0:
         rs = G_objService.DB_ExecSelectSQL(sSql, False)
         If rs.EOF = False Then
             strErrorMsg = "此商品已经对应过该口岸，不可重复添加!"
+            rs.Close()
             Return False
         End If
+        rs.Close()
         oMatCustom = New TsMatCustom
         oMatCustom.SetService(G_objService)
         oMatCustom.CusMaterialNo = strMyMaterialNo
