@@ -336,6 +336,7 @@ ErrorHand:
 		If lKey < 0 Then
 			Return False
 		ElseIf lKey = Me.lCodeTypeID And lObjStatus = SysConst.SysObjStatusConstants.STATUS_SAVED Then
+			Me.lCodeTypeID = -1
 			Me.lObjStatus = SysConst.SysObjStatusConstants.STATUS_NEW
 			Return True
 		ElseIf LoadFromDB(lKey) Then
