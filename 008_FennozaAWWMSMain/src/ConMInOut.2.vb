@@ -510,6 +510,7 @@ L1:
             CopyFromDB = False
             Exit Function
         ElseIf lKey = lConMInOutID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusRead Then
+            lConMInOutID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
             Exit Function
