@@ -303,9 +303,10 @@ L1:
             Return False
         End If
 
-        ' Reload is skipped only when this exact row is loaded and unedited. The ID is left in
-        ' place here, but the insert does not use it and SaveToDB replaces it with the new key.
+        ' Reload is skipped only when this exact row is loaded and unedited. The ID is dropped to
+        ' -1 here, so the copy no longer points at the source row; SaveToDB sets the new key.
         If lKey = lOutBoxID And lObjStatus = SysObjStatusConstants.sosObjFromDb Then
+            lOutBoxID = -1
             lObjStatus = sosNew
             Return True
         Else
