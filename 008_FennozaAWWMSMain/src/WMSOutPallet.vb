@@ -381,9 +381,10 @@ L1:         ClearData()
         If lKey < 0 Then lKey = lOutPalletID
         If lKey < 0 Then Return False
 
-        ' When this object already holds that saved record, no second query runs. Only the
-        ' status changes, so the next SaveToDB inserts a new row and takes the new ID.
+        ' When this object already holds that saved record, no second query runs. The ID drops to
+        ' -1 and the status changes, so the next SaveToDB inserts a new row and takes the new ID.
         If lKey = lOutPalletID And lObjStatus = SysConst.SysObjStatusConstants.RO Then
+            lOutPalletID = -1
             lObjStatus = SysConst.SysObjStatusConstants.New_Uninitialized
             Return True
         Else
