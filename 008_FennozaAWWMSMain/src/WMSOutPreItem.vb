@@ -831,6 +831,7 @@ L1:
         End If
 
         If lKey = lOutPreItemID And lObjStatus = SysConst.SysObjStatusConstants.vOT_CLEAN Then
+            lOutPreItemID = -1
             lObjStatus = SysConst.SysObjStatusConstants.vOT_NEW
 
             Return True
