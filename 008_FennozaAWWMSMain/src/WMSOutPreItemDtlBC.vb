@@ -147,6 +147,7 @@ ERROR_LABEL:
 		End If
 
 		If lKey = lOutPreItemDtlBCID And lObjStatus = SysConst.SysObjStatusConstants.sbsLoadFromDatabase Then
+			lOutPreItemDtlBCID = -1
 			lObjStatus = SysConst.SysObjStatusConstants.sbsNew
 			CopyFromDB = True
 			Exit Function
