@@ -448,10 +448,11 @@ L1:
         If lKey < 0 Then lKey = lPalletDtlID
         If lKey < 0 Then Return (False)
 
-        ' If the same row is already loaded, its fields are reused and only the status is switched
-        ' to NEW.
+        ' If the same row is already loaded, its fields are reused; the ID drops to -1 and the status
+        ' is switched to NEW.
         If lKey = lPalletDtlID And lObjStatus = SysConst.SysObjStatusConstants.SS_OS_LOADED Then
             '如果已经读出来了就不再重新读
+            lPalletDtlID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SS_OS_NEW
             Return (True)
         End If
