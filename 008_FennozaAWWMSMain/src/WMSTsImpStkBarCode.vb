@@ -151,6 +151,7 @@ L1:
         If lKey < 0 Then Return False '没有主键返回假
         '调数据库中的内容到当前对象
         If lKey = lImpStkBarCodeID And lObjStatus = SysConst.SysObjStatusConstants.Syn Then '对象相同，直接用当前
+            lImpStkBarCodeID = -1
             lObjStatus = SysConst.SysObjStatusConstants.Origin
             Return True
         End If
