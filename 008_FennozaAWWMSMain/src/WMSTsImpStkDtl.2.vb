@@ -651,9 +651,10 @@ L1:
         End If
 
         ' If this object already holds that exact row unchanged, the database read is skipped and
-        ' the object is only detached. A ModiData object is reloaded instead, which replaces its
-        ' unsaved edits with the stored values.
+        ' the object is only detached (key -1). A ModiData object is reloaded instead, which
+        ' replaces its unsaved edits with the stored values.
         If lKey = lImpStkDtlID And lObjStatus = SysObjStatusConstants.FullData Then
+            lImpStkDtlID = -1
             lObjStatus = SysObjStatusConstants.EmptyData
             CopyFromDB = True
             Exit Function
