@@ -792,9 +792,10 @@ L1:
 
         ' A MODIFIED object with the same key skips this shortcut and is reloaded below, so its
         ' unsaved edits are lost. When the shortcut is taken, the fields stay as loaded and
-        ' lImpStkDtlID keeps the source key until SaveToDB replaces it with the new insert ID.
+        ' lImpStkDtlID drops to -1 until SaveToDB sets the new insert ID.
         If lKey = lImpStkDtlID And lObjStatus = SysObjStatusConstants.SB_OBJECT_LOADED Then
 
+            lImpStkDtlID = -1
             lObjStatus = SysObjStatusConstants.SB_OBJECT_NEW
             Return True
         End If
