@@ -318,9 +318,10 @@ LoadMyErr:
 			Exit Function
 		End If
 		
-		' The record is already loaded, so only the status changes. SaveToDB will then insert it
-		' and replace the kept ID with the new one.
+		' The record is already loaded, so no reload: the ID drops to -1 and the status changes.
+		' SaveToDB will then insert it and take the new ID.
 		If lKey = lImpStkMainID And lObjStatus = SysConst.SysObjStatusConstants.Status_Just_Load Then
+			Me.lImpStkMainID = -1
 			lObjStatus = SysConst.SysObjStatusConstants.Status_Just_New
 			CopyFromDB = True
 			Exit Function
