@@ -274,9 +274,10 @@ LoadErr:
         If lKey < 0 Then
             Return False
         Else
-            ' The same row is already loaded and unchanged, so only the status flips to New. The
-            ' key is kept here, and the insert in SaveToDB replaces it with the new ID.
+            ' The same row is already loaded and unchanged, so no reload: the key drops to -1 and
+            ' the status flips to New. The insert in SaveToDB then sets the new ID.
             If lKey = lWMSMaterialID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatus_Validate Then
+                lWMSMaterialID = -1
                 lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatus_New
                 Return True
             Else
