@@ -467,10 +467,11 @@ L1:
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lWorkerID
         If lKey < 0 Then Return False
-        ' When the key is already loaded and unchanged, no reload is done; only the status is
-        ' switched. An ALTERED object with the same key goes through LoadFromDB instead, so its
-        ' unsaved edits are replaced by the stored row.
+        ' When the key is already loaded and unchanged, no reload is done; the id drops to -1 and
+        ' the status is switched. An ALTERED object with the same key goes through LoadFromDB
+        ' instead, so its unsaved edits are replaced by the stored row.
         If lKey = lWorkerID And lObjStatus = SysObjStatusConstants.STATUS_SAVED Then
+            lWorkerID = - 1
             lObjStatus = SysObjStatusConstants.STATUS_NEW
             Return True
         Else
