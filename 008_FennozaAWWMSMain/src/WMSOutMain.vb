@@ -1038,6 +1038,7 @@ EH:
 
         If oRec.EOF Then
             LoadDataFromDB = False
+            oRec.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -1104,9 +1105,11 @@ EH:
         lOutMainPalletCount = G_objService.SB_MyVal(oRec.Fields("OutMainPalletCount").Value)
         strOutFeeGrpNo = G_objService.SB_MyTrim(oRec.Fields("OutFeeGrpNo").Value)
         lOutFeePayType = G_objService.SB_MyVal(oRec.Fields("OutFeePayType").Value)
+        oRec.Close()
         Exit Function
 EH:
         strErrorMsg &= ErrorToString()
+        If Not oRec Is Nothing AndAlso oRec.State = ADODB.ObjectStateEnum.adStateOpen Then oRec.Close()
         Return False
     End Function
 
