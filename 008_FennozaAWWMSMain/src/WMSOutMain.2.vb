@@ -992,6 +992,7 @@ Private Function LoadDataFromDB(lKey As Int32) As Boolean
     rsTmp = G_objService.DB_ExecSelectSQL("Select * From WMSOutMain Where OutMainID = " & lKey,False)
     If rsTmp.EOF=True Then
         LoadDataFromDB = False
+        rsTmp.Close()
         Exit Function
     End If    
     LoadDataFromDB = True
@@ -1059,10 +1060,12 @@ Private Function LoadDataFromDB(lKey As Int32) As Boolean
 	lOutMainPalletCount  = G_objService.SB_MyVal( rsTmp.Fields("OutMainPalletCount").Value )
 	strOutFeeGrpNo         = G_objService.SB_MyTrim( rsTmp.Fields("OutFeeGrpNo").Value )
 	lOutFeePayType        = G_objService.SB_MyVal( rsTmp.Fields("OutFeePayType").Value )
+    rsTmp.Close()
     Return LoadDataFromDB
 
 L0:
     strErrorMsg = strErrorMsg & ErrorToString()
+    If Not rsTmp Is Nothing AndAlso rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTmp.Close()
     Return False
 End Function
 
