@@ -588,6 +588,7 @@ L1:
         If rs.EOF Then
             '没有该对象
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         End If
 
@@ -617,12 +618,14 @@ L1:
         dtMakingDate = G_objService.DB_MyDate(rs.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rs.Fields("MakingPersonNo").Value)
         strOutPalletNote = G_objService.SB_MyTrim(rs.Fields("OutPalletNote").Value)
+        rs.Close()
 
         Exit Function
 
 L0:
 
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
         LoadDataFromDB = False
     End Function
 
