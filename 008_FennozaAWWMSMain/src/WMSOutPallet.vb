@@ -523,6 +523,7 @@ L1:         ClearData()
         ' data.
         If objRs.EOF Then
             LoadDataFromDB = False
+            objRs.Close()
             Exit Function
         End If
         ' The result is set to True before the fields are read. A read that raises jumps to L0
@@ -550,10 +551,12 @@ L1:         ClearData()
         dtMakingDate = G_objService.DB_MyDate(objRs.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(objRs.Fields("MakingPersonNo").Value)
         strOutPalletNote = G_objService.SB_MyTrim(objRs.Fields("OutPalletNote").Value)
+        objRs.Close()
 
         Exit Function
 
 L0:         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not objRs Is Nothing AndAlso objRs.State = ADODB.ObjectStateEnum.adStateOpen Then objRs.Close()
         Return False
     End Function
 
