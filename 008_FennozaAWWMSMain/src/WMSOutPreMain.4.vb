@@ -334,9 +334,11 @@ Partial Public Class WMSOutPreMain
         strsql = "Select SvcOrderFee.OrderFeeID From SvcOrderFee Where (SvcOrderFee.OutPreMainID=" & lKey & ")"
         objRs = G_objService.DB_ExecSelectSQL(strsql, False)
         If objRs.EOF = False Then
+            objRs.Close()
             strErrorMsg = "此出库计划信息有费用记录,不能删除!"
             Return False
         End If
+        objRs.Close()
         Return True
     End Function
 
