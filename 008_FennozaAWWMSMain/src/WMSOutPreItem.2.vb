@@ -1052,6 +1052,7 @@ L1:
 
         If pobjRS.EOF Then
             LoadDataFromDB = False
+            pobjRS.Close()
             Exit Function
         End If
 
@@ -1129,12 +1130,14 @@ L1:
 
         strOutPreItemBarCode = G_objService.SB_MyTrim(pobjRS.Fields("OutPreItemBarCode").Value)
         lMTProcessID = G_objService.SB_MyVal(pobjRS.Fields("MTProcessID").Value)
+        pobjRS.Close()
 
 
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not pobjRS Is Nothing AndAlso pobjRS.State = ADODB.ObjectStateEnum.adStateOpen Then pobjRS.Close()
         LoadDataFromDB = False
 
     End Function
@@ -1485,10 +1488,12 @@ L0:
                                                        " And " & _
                                                  "(" & "WMSOutPreItem.OutPreItemID=" & lKey & ")", False)
         If oRecordset.EOF = False Then
+            oRecordset.Close()
             strErrorMsg = "出库计划已经实际出库，不可删除！"
             Return False
         End If
 
+        oRecordset.Close()
         Return True
     End Function
 
