@@ -977,6 +977,7 @@ L1:
 
         If lRs.EOF Then
             LoadDataFromDB = False
+            lRs.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -1039,10 +1040,12 @@ L1:
         cOutPreItemTolNetWt = g_objService.SB_MyVal(lRs.Fields("OutPreItemTolNetWt").Value)
         strOutPreItemBarCode = g_objService.SB_MyTrim(lRs.Fields("OutPreItemBarCode").Value)
         lMTProcessID = g_objService.SB_MyVal(lRs.Fields("MTProcessID").Value)
+        lRs.Close()
         Return LoadDataFromDB
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not lRs Is Nothing AndAlso lRs.State = ADODB.ObjectStateEnum.adStateOpen Then lRs.Close()
         Return False
     End Function
 
@@ -1336,10 +1339,12 @@ L0:
         orsReturn = g_objService.DB_ExecSelectSQL("Select OutPreItemID From WMSOutPreItem,WMSOutPreMain Where WMSOutPreItem.OutPreMainID=WMSOutPreMain.OutPreMainID And WMSOutPreMain.OutMainID>0 And (WMSOutPreItem.OutPreItemID=" & lKey & ")", False)
 
         If Not orsReturn.EOF Then
+            orsReturn.Close()
             strErrorMsg = "出库计划已经实际出库，不可删除！"
             Return False
         End If
 
+        orsReturn.Close()
         Return True
     End Function
 
