@@ -1072,6 +1072,7 @@ L1:
         ' A missing row returns False without an error message. LoadFromDB then clears the object.
         If objRecord.EOF = True Then
             LoadDataFromDB = False
+            objRecord.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -1151,10 +1152,12 @@ L1:
         strOutPreMainCarNum = G_objService.SB_MyTrim(objRecord.Fields("OutPreMainCarNum").Value)
         strOutPreMainDriverName = G_objService.SB_MyTrim(objRecord.Fields("OutPreMainDriverName").Value)
         strOutPreMainDriverTel = G_objService.SB_MyTrim(objRecord.Fields("OutPreMainDriverTel").Value)
+        objRecord.Close()
 
         Exit Function
 L0:
         strErrorMsg &= ErrorToString()
+        If Not objRecord Is Nothing AndAlso objRecord.State = ADODB.ObjectStateEnum.adStateOpen Then objRecord.Close()
         Return False
     End Function
     ' 生成Update的SQL语句
@@ -1987,10 +1990,12 @@ L0:
         strSQL = "Select SvcOrderFee.OrderFeeID From SvcOrderFee Where (SvcOrderFee.OutPreMainID=" & lKey & ")"
         objRecord = G_objService.DB_ExecSelectSQL(strSQL, False)
         If objRecord.EOF = False Then
+            objRecord.Close()
             strErrorMsg = "此出库计划信息有费用记录,不能删除!"
             Return False
         End If
 
+        objRecord.Close()
         Return True
 
     End Function
