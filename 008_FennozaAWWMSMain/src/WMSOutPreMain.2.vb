@@ -103,6 +103,7 @@ Partial Public Class WMSOutPreMain
                 strOutCostGrpNo = G_objService.SB_MyTrim(.Fields("OutCostGrpNo").Value)
             End If
         End With
+        iRecordset.Close()
 
         ' Keeps the success path out of the handler, which would turn the True result into False.
         Exit Function
@@ -110,6 +111,7 @@ err_LoadDataFromDB:
         ' Messages are appended with no separator, and this method never clears strErrorMsg, so
         ' text from earlier failures stays in front of the new one.
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not iRecordset Is Nothing AndAlso iRecordset.State = ADODB.ObjectStateEnum.adStateOpen Then iRecordset.Close()
         LoadDataFromDB = False
     End Function
 
