@@ -701,6 +701,7 @@ L1:
                                          " Where PalletID = " & CStr(lKey), False)
         If ors.EOF = True Then
             LoadDataFromDB = False
+            ors.Close()
             Exit Function
         End If
 
@@ -741,11 +742,13 @@ L1:
         cPalletVolQty = G_objService.SB_MyVal(ors.Fields("PalletVolQty").Value)
         cPalletOwnWTQty = G_objService.SB_MyVal(ors.Fields("PalletOwnWTQty").Value)
         lPltFreezeFlag = G_objService.SB_MyVal(ors.Fields("PltFreezeFlag").Value)
+        ors.Close()
 
         Exit Function
 
 L0:
         strErrorMsg += ErrorToString()
+        If Not ors Is Nothing AndAlso ors.State = ADODB.ObjectStateEnum.adStateOpen Then ors.Close()
         Return False
     End Function
     ''' <summary>
@@ -2311,19 +2314,23 @@ L0:
         ors = G_objService.DB_ExecSelectSQL(strSQL, False)
         While (ors.EOF = False)
             If G_objService.SB_MyVal(ors.Fields("ConfirmFlag").Value) > 0 Then
+                ors.Close()
                 strErrorMsg = "此托盘货物已入库完成，不可删除!"
                 Return False
             End If
             If G_objService.SB_MyVal(ors.Fields("OutPcsQty").Value) > 0 Then
+                ors.Close()
                 strErrorMsg = "此托盘货物已有出库，不可删除!"
                 Return False
             End If
             If G_objService.SB_MyVal(ors.Fields("AllocateQty").Value) > 0 Then
+                ors.Close()
                 strErrorMsg = "此托盘货物已有配货，不可删除!"
                 Return False
             End If
             ors.MoveNext()
         End While
+        ors.Close()
         Return True ' 检测可否删除
     End Function
     ''' <summary>
