@@ -745,6 +745,7 @@ L1:
 
         If _Rec.EOF Then
             LoadDataFromDB = False
+            _Rec.Close()
             Exit Function
         End If
 
@@ -784,9 +785,11 @@ L1:
         cPalletVolQty = G_objService.SB_MyVal(_Rec.Fields("PalletVolQty").Value)
         cPalletOwnWTQty = G_objService.SB_MyVal(_Rec.Fields("PalletOwnWTQty").Value)
         lPltFreezeFlag = G_objService.SB_MyVal(_Rec.Fields("PltFreezeFlag").Value)
+        _Rec.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not _Rec Is Nothing AndAlso _Rec.State = ADODB.ObjectStateEnum.adStateOpen Then _Rec.Close()
         LoadDataFromDB = False
     End Function
 
@@ -2532,16 +2535,19 @@ L0:
         _Rec = G_objService.DB_ExecSelectSQL(strSQL, False)
         Do While Not _Rec.EOF
             If G_objService.SB_MyVal(_Rec.Fields("ConfirmFlag").Value) > 0 Then
+                _Rec.Close()
                 strErrorMsg = "此托盘货物已入库完成，不可删除!"
                 Return False
             End If
 
             If G_objService.SB_MyVal(_Rec.Fields("OutPcsQty").Value) > 0 Then
+                _Rec.Close()
                 strErrorMsg = "此托盘货物已有出库，不可删除!"
                 Return False
             End If
 
             If G_objService.SB_MyVal(_Rec.Fields("AllocateQty").Value) > 0 Then
+                _Rec.Close()
                 strErrorMsg = "此托盘货物已有配货，不可删除!"
                 Return False
             End If
@@ -2549,6 +2555,7 @@ L0:
             _Rec.MoveNext()
         Loop
 
+        _Rec.Close()
         Return True
 
     End Function
