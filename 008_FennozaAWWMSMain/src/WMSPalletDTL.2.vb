@@ -522,6 +522,7 @@ ErrProc:
         ' No row means False with no message, and the fields keep their previous values.
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Return False
         End If
         LoadDataFromDB = True
@@ -546,11 +547,13 @@ ErrProc:
         lPalletDtlFromID = G_objService.SB_MyVal(rsTemp.Fields("PalletDtlFromID").Value)
         cMortUnitPrice = G_objService.SB_MyVal(rsTemp.Fields("MortUnitPrice").Value)
         cMortRate = G_objService.SB_MyVal(rsTemp.Fields("MortRate").Value)
+        rsTemp.Close()
 
 
         Exit Function
 ErrProc:
         strErrorMsg &= ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
         LoadDataFromDB = False
     End Function
 
@@ -783,17 +786,21 @@ ErrProc:
             "And WMSOutPreItemDtl.PrePalletDtlID=" & lKey
         rsTmp = G_objService.DB_ExecSelectSQL(strSQL, False)
         If rsTmp.EOF = False Then
+            rsTmp.Close()
             strErrorMsg = "此托盘货物已配货，不可删除!"
             Return False
         End If
+        rsTmp.Close()
 
         strSQL = "Select ItemDtlID From WMSInItemDtl Where PalletDtlID=" & lKey
         rsTmp = G_objService.DB_ExecSelectSQL(strSQL, False)
         If rsTmp.EOF = False Then
+            rsTmp.Close()
             strErrorMsg = "此托盘货物下已有条码信息，不可删除!"
             Return False
         End If
 
+        rsTmp.Close()
         Return True
     End Function
 
