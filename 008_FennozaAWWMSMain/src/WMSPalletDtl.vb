@@ -650,6 +650,7 @@ L1:
         ' With no matching row, this returns False without setting an error message. PalletDtlID
         ' is not set here; LoadFromDB sets it.
         If rdRecordSet.EOF Then
+            rdRecordSet.Close()
             Return (False)
         End If
         LoadDataFromDB = True
@@ -680,10 +681,12 @@ L1:
             cMortRate = G_objService.SB_MyVal(.Fields("MortRate").Value)
             strPalletDtlNote = G_objService.SB_MyTrim(.Fields("PalletDtlNote").Value)
         End With
+        rdRecordSet.Close()
 
         Return (LoadDataFromDB)
 L0:
         strErrorMsg += ErrorToString()
+        If Not rdRecordSet Is Nothing AndAlso rdRecordSet.State = ADODB.ObjectStateEnum.adStateOpen Then rdRecordSet.Close()
         Return (False)
     End Function
     ''' <summary>
@@ -920,16 +923,20 @@ L0:
         strSQL = "Select OutPreItemDtlID From WMSOutPreItemDtl,WMSOutPreItem ,WMSOutPreMain where WMSOutPreItemDtl.OutPreItemID =WMSOutPreItem.OutPreItemID and WMSOutPreItem.OutPreMainID=WMSOutPreMain.OutPreMainID And WMSOutPreItemDtl.PrePalletDtlID=" & lKey
         iRs = G_objService.DB_ExecSelectSQL(strSQL)
         If Not iRs.EOF Then
+            iRs.Close()
             strErrorMsg = "此托盘货物已配货，不可删除!"
             Return (False)
         End If
+        iRs.Close()
         ' Any barcode row on this line blocks the delete, including fully shipped ones.
         strSQL = "Select ItemDtlID From WMSInItemDtl Where PalletDtlID=" & lKey
         iRs = G_objService.DB_ExecSelectSQL(strSQL)
         If Not iRs.EOF Then
+            iRs.Close()
             strErrorMsg = "此托盘货物下已有条码信息，不可删除!"
             Return (False)
         End If
+        iRs.Close()
         Return (True)
     End Function
     ''' <summary>
