@@ -620,6 +620,7 @@ L1:
         sSql = "Select * From WMSRailway Where RailwayID= " & lKey
         MyRec = G_objService.DB_ExecSelectSQL(sSql, False)
         If MyRec.EOF Then
+            MyRec.Close()
             Return False
         Else
             LoadDataFromDB = True
@@ -655,9 +656,11 @@ L1:
         cNTWeightCount = G_objService.SB_MyVal(MyRec.Fields("NTWeightCount").Value)
         cDMGWeightCount = G_objService.SB_MyVal(MyRec.Fields("DMGWeightCount").Value)
         strFeeObjectNo = G_objService.SB_MyTrim(MyRec.Fields("FeeObjectNo").Value)
+        MyRec.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not MyRec Is Nothing AndAlso MyRec.State = ADODB.ObjectStateEnum.adStateOpen Then MyRec.Close()
         Return False
     End Function
     ''' <summary>
