@@ -270,6 +270,7 @@ L1:
         rsData = G_objService.DB_ExecSelectSQL("Select * From WMSTsImpStkBarCode Where ImpStkBarCodeID = " & lKey, False)
         If rsData.EOF Then
             bRet = False
+            rsData.Close()
             Exit Function
         End If
 
@@ -279,10 +280,12 @@ L1:
         lItemDtlID = G_objService.SB_MyVal(rsData.Fields("ItemDtlID").Value)
         strDtlBarCode = G_objService.SB_MyTrim(rsData.Fields("DtlBarCode").Value)
         cDtlBarCodeQty = G_objService.SB_MyVal(rsData.Fields("DtlBarCodeQty").Value)
+        rsData.Close()
 
         Return bRet
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
         Return False
     End Function
 
