@@ -792,6 +792,7 @@ L1:
 
         If RdWMSTsImpStkDtl.EOF Then
             LoadDataFromDB = False
+            RdWMSTsImpStkDtl.Close()
             Exit Function
         End If
 
@@ -843,10 +844,12 @@ L1:
         dtProductionDate = G_objService.DB_MyDate(RdWMSTsImpStkDtl.Fields("ProductionDate").Value)
         dtFeeCutDate = G_objService.DB_MyDate(RdWMSTsImpStkDtl.Fields("FeeCutDate").Value)
         strInItemNote = G_objService.SB_MyTrim(RdWMSTsImpStkDtl.Fields("InItemNote").Value)
+        RdWMSTsImpStkDtl.Close()
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not RdWMSTsImpStkDtl Is Nothing AndAlso RdWMSTsImpStkDtl.State = ADODB.ObjectStateEnum.adStateOpen Then RdWMSTsImpStkDtl.Close()
         LoadDataFromDB = False
 
     End Function
