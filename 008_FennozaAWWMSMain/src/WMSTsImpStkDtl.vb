@@ -910,6 +910,7 @@ L1:
         If rstTemp.EOF Then
 
             LoadDataFromDB = False
+            rstTemp.Close()
             Exit Function
         End If
         ' The result is set to True before the fields are read. A runtime error while reading
@@ -971,10 +972,12 @@ L1:
         strInMainPOCode = G_objService.SB_MyTrim(rstTemp.Fields("InMainPOCode").Value)
         strTransportCode = G_objService.SB_MyTrim(rstTemp.Fields("TransportCode").Value)
         strInvoiceCode = G_objService.SB_MyTrim(rstTemp.Fields("InvoiceCode").Value)
+        rstTemp.Close()
 
         Exit Function
 L0:
         strErrorMsg &= ErrorToString
+        If Not rstTemp Is Nothing AndAlso rstTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rstTemp.Close()
         LoadDataFromDB = False
     End Function
 
