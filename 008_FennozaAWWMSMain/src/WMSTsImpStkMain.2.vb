@@ -543,6 +543,7 @@ On Error GoTo L0
 
         If rsMyQuery.EOF Then
             LoadDataFromDB = False
+            rsMyQuery.Close()
             Exit Function
         End If
 
@@ -563,10 +564,12 @@ On Error GoTo L0
         lConfirmFlag = G_objService.SB_MyVal(rsMyQuery.Fields("ConfirmFlag").Value)	
         dtConfirmDate = G_objService.DB_MyDate(rsMyQuery.Fields("ConfirmDate").Value)	
         strConfirmPersonNo = G_objService.SB_MyTrim(rsMyQuery.Fields("ConfirmPersonNo").Value)	
+        rsMyQuery.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsMyQuery Is Nothing AndAlso rsMyQuery.State = ADODB.ObjectStateEnum.adStateOpen Then rsMyQuery.Close()
 
         LoadDataFromDB = False
 
