@@ -475,6 +475,7 @@ DeleteMyErr:
 		' No matching row returns False and leaves the fields unchanged.
 		If RecTmp.EOF Then
 			LoadDataFromDB = False
+			RecTmp.Close()
 			Exit Function
 		End If
 		
@@ -493,10 +494,12 @@ DeleteMyErr:
 		lConfirmFlag = G_objService.SB_MyVal(RecTmp.Fields("ConfirmFlag").Value)
 		dtConfirmDate = G_objService.DB_MyDate(RecTmp.Fields("ConfirmDate").Value)
 		strConfirmPersonNo = G_objService.SB_MyTrim(RecTmp.Fields("ConfirmPersonNo").Value)
+		RecTmp.Close()
 		
 		Exit Function
 LoadMyErr: 
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not RecTmp Is Nothing AndAlso RecTmp.State = ADODB.ObjectStateEnum.adStateOpen Then RecTmp.Close()
 		LoadDataFromDB = False
 		Exit Function
 	End Function
