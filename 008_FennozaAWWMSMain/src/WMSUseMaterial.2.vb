@@ -409,6 +409,7 @@ DeleteErr:
         ' When no row matches, the function returns False without setting a message.
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         End If
 
@@ -426,12 +427,14 @@ DeleteErr:
         strMakingPersonNo = G_objService.SB_MyTrim(rsTemp.Fields("MakingPersonNo").Value)
         strMaterialNote = G_objService.SB_MyTrim(rsTemp.Fields("MaterialNote").Value)
         cUnitPrice = G_objService.SB_MyVal(rsTemp.Fields("UnitPrice").Value)
+        rsTemp.Close()
 
 
         Exit Function
 
 LoadErr:
         strErrorMsg = strErrorMsg & ERR.Description
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
 
         Return False
 
