@@ -412,6 +412,7 @@ L1:
             ' no fields are changed.
             If .EOF = True Then
                 bFound = False
+                .Close()
                 Exit Function
             Else
                 bFound = True
@@ -432,10 +433,12 @@ L1:
             Me.strMaterialNote = G_objService.SB_MyTrim(.Fields("MaterialNote").Value)
             Me.cUnitPrice = G_objService.SB_MyVal(.Fields("UnitPrice").Value)
         End With
+        objRs.Close()
         Return bFound
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRs Is Nothing AndAlso objRs.State = ADODB.ObjectStateEnum.adStateOpen Then objRs.Close()
         Return False
     End Function
 
