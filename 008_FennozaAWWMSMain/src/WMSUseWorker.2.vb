@@ -720,11 +720,13 @@ ErrEnd:
             strDepartmentNo = G_objService.SB_MyTrim(rsTmp.Fields("DepartmentNo").Value)
             cTotalWorkerCount = G_objService.SB_MyVal(rsTmp.Fields("TotalWorkerCount").Value)
         End If
+        rsTmp.Close()
 
         Exit Function
 
 ErrEnd:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTmp.Close()
         LoadDataFromDB = False
         Exit Function
     End Function
