@@ -577,7 +577,10 @@ L1:
         Dim objRecordTmp As Recordset
 
         objRecordTmp = G_objService.DB_ExecSelectSQL("Select * From WMSUseWorker Where WorkerID = " & lKey, False)
-        If objRecordTmp.EOF = True Then Return False
+        If objRecordTmp.EOF = True Then
+            objRecordTmp.Close()
+            Return False
+        End If
         ' Set before the field reads so that Exit Function returns True. An error jumps to L0,
         ' which returns False.
         LoadDataFromDB = True
@@ -615,10 +618,12 @@ L1:
 		strObjectNo = G_objService.SB_MyTrim(objRecordTmp.Fields("ObjectNo").Value)
 		strDepartmentNo = G_objService.SB_MyTrim(objRecordTmp.Fields("DepartmentNo").Value)
 		cTotalWorkerCount = G_objService.SB_MyVal(objRecordTmp.Fields("TotalWorkerCount").Value)
+		objRecordTmp.Close()
 
 		Exit Function
 L0:
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not objRecordTmp Is Nothing AndAlso objRecordTmp.State = ADODB.ObjectStateEnum.adStateOpen Then objRecordTmp.Close()
 		Return False
 	End Function
 	''' <summary>
