@@ -380,6 +380,7 @@ CANT_DELETE:
         ' read.
         If rdsTemp.EOF Then
             LoadDataFromDB = False
+            rdsTemp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -397,12 +398,14 @@ CANT_DELETE:
         strUseWorkerMainFlowNo = G_objService.SB_MyTrim(rdsTemp.Fields("UseWorkerMainFlowNo").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rdsTemp.Fields("MakingPersonNo").Value)
         dtMakingDate = G_objService.DB_MyDate(rdsTemp.Fields("MakingDate").Value)
+        rdsTemp.Close()
 
 
         Exit Function
 
 DATA_LOAD_ERROR:
         strErrorMsg = strErrorMsg & VB.ErrorToString()
+        If Not rdsTemp Is Nothing AndAlso rdsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rdsTemp.Close()
         LoadDataFromDB = False
     End Function
 
