@@ -348,7 +348,10 @@ L1: '出错处理
         On Error GoTo L0 '有错则用自定义函数处理
         Dim rsData As Recordset
         rsData = G_objService.DB_ExecSelectSQL("Select * From WMSUseWorkerMain Where WorkerMainID = " & lKey, False)
-        If rsData.EOF Then Return False
+        If rsData.EOF Then
+            rsData.Close()
+            Return False
+        End If
         lWorkerMainID = CInt(G_objService.SB_MyVal(rsData.Fields("WorkerMainID").Value))
         cWorkerMainCount = CDec(G_objService.SB_MyVal(rsData.Fields("WorkerMainCount").Value))
         lDistributeType = CInt(G_objService.SB_MyVal(rsData.Fields("DistributeType").Value))
@@ -358,9 +361,11 @@ L1: '出错处理
         strUseWorkerMainFlowNo = G_objService.SB_MyTrim(rsData.Fields("UseWorkerMainFlowNo").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rsData.Fields("MakingPersonNo").Value)
         dtMakingDate = G_objService.DB_MyDate(rsData.Fields("MakingDate").Value)
+        rsData.Close()
         Return True
 L0: '出错处理
         strErrorMsg = strErrorMsg & ErrorToString() '增加错误信息
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
         Return False
     End Function
     
