@@ -1488,7 +1488,7 @@ L0:
 
             bSeperate = False
 
-            If _WMSPalletDtl.PalletDtlFromID > 1 Then
+            If _WMSPalletDtl.PalletDtlFromID > 0 Then
                 If _WMSPlt.LoadFromDB(_WMSPalletDtl.PalletDtlFromID) Then
                     If _WMSPlt.PalletID = _WMSPalletDtl.PalletID And _
                     _WMSPlt.InItemID = _WMSPalletDtl.InItemID And _
@@ -1662,7 +1662,7 @@ L0:
 
             bSeperate = False
 
-            If _WMSPalletDtl.PalletDtlFromID > 1 Then
+            If _WMSPalletDtl.PalletDtlFromID > 0 Then
                 If _WMSPlt.LoadFromDB(_WMSPalletDtl.PalletDtlFromID) Then
                     If _WMSPlt.PalletID = _WMSPalletDtl.PalletID And _
                     _WMSPlt.InItemID = _WMSPalletDtl.InItemID And _
@@ -2342,7 +2342,7 @@ L0:
     End Function
 
     ''' <summary>
-    ''' The pallet must exist with an ID above 1 and must not already have a location. The location
+    ''' The pallet must exist with an ID above 0 and must not already have a location. The location
     ''' is marked occupied only after the pallet saves.
     ''' </summary>
     Public Function MakeShelve(ByVal lMyPalletID As Integer, ByVal strLocationNo As String) As Boolean
@@ -2354,7 +2354,7 @@ L0:
             strErrorMsg = "库位号不能为空!"
             Return False
         End If
-        If lMyPalletID <= 1 Then
+        If lMyPalletID <= 0 Then
             strErrorMsg = "PalletID不能为空!"
             Return False
         End If
