@@ -1468,9 +1468,9 @@ L0:
         bAddOld = False
         ' The parent detail is reused only when it is on the same pallet and has the same item,
         ' mortgage and freeze flag. It must also already have the target status. Only a From ID
-        ' above 1 is followed. Reusing the parent keeps repeated status changes from piling up
+        ' above 0 is followed. Reusing the parent keeps repeated status changes from piling up
         ' details.
-        If oPalletDtl.PalletDtlFromID > 1 Then
+        If oPalletDtl.PalletDtlFromID > 0 Then
             If oPalletDtlOld.LoadFromDB(oPalletDtl.PalletDtlFromID) = True Then
                 If (oPalletDtlOld.PalletID = oPalletDtl.PalletID And oPalletDtlOld.InItemID = oPalletDtl.InItemID And oPalletDtlOld.MortgageID = oPalletDtl.MortgageID And oPalletDtlOld.FreezeFlag = oPalletDtl.FreezeFlag) Then
                     If bBad = True Then
@@ -1600,7 +1600,7 @@ L0:
         oPalletDtlNew.SetService(G_objService)
 
         bAddOld = False
-        If oPalletDtl.PalletDtlFromID > 1 Then
+        If oPalletDtl.PalletDtlFromID > 0 Then
             If oPalletDtlOld.LoadFromDB(oPalletDtl.PalletDtlFromID) = True Then
                 ' Here the parent must match on PalletDtlStatus instead of FreezeFlag, and must
                 ' already have the target freeze state.
@@ -2128,7 +2128,7 @@ L0:
 
     ''' <summary>
     ''' Puts a pallet that has no location yet onto strLocationNo and records who cleared and
-    ''' shelved it and when. IDs of 1 or less are rejected.
+    ''' shelved it and when. IDs of 0 or less are rejected.
     ''' </summary>
     Public Function MakeShelve(ByVal lMyPalletID As Integer, ByVal strLocationNo As String) As Boolean
         ClearData()
@@ -2137,7 +2137,7 @@ L0:
             strErrorMsg = "库位号不能为空!"
             Return False
         End If
-        If lMyPalletID <= 1 Then
+        If lMyPalletID <= 0 Then
             strErrorMsg = "PalletID不能为空!"
             Return False
         End If
