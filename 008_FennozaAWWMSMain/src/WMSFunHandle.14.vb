@@ -931,7 +931,7 @@ Public Class WMSFunHandle
                 End If
             Next
             oPallet.CheckTotal(lPltID)
-            If (lPltID > 1) And oPallet.LoadFromDB(lPltID) Then
+            If (lPltID > 0) And oPallet.LoadFromDB(lPltID) Then
                 strOPMsg(0) = "上架库位: " & oPallet.LocationNo
                 strOPMsg(1) = "货物名称: " & oPallet.PalletCargoNames
                 strOPMsg(2) = "托盘数量: " & nGet
