@@ -1388,6 +1388,7 @@ L1:
         ' Only an unchanged object (OBJ_SAVED) takes this shortcut. A LOADED object with edits
         ' falls through and is reloaded from the database, which replaces those edits.
         If lKey = lInItemID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_SAVED Then
+            lInItemID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_NEW
             CopyFromDB = True
             Exit Function
