@@ -720,9 +720,10 @@ LErrorHandle:
 
         If lKey < 0 Then Return False
 
-        ' If this record is already loaded, it is not read again. Switching to EntityNew makes the
-        ' next SaveToDB insert a copy of the current field values.
+        ' If this record is already loaded, it is not read again. The id goes to -1 and EntityNew
+        ' makes the next SaveToDB insert a copy of the current field values.
         If lKey = lItemDtlID And lObjStatus = SysObjStatusConstants.EntityRead Then
+            lItemDtlID = -1
             lObjStatus = SysObjStatusConstants.EntityNew
             Return True
         End If
