@@ -1090,9 +1090,9 @@ ProcError:
     End Function
 
     ''' <summary>
-    ''' Turns a stored receipt into a new, unsaved one. When that key is already loaded, only the
-    ''' status changes and nothing is reloaded. Otherwise the record is loaded and InMainID is set
-    ''' to -1.
+    ''' Turns a stored receipt into a new, unsaved one. When that key is already loaded, InMainID is
+    ''' set to -1 and the status changes, and nothing is reloaded. Otherwise the record is loaded
+    ''' and InMainID is set to -1.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
 
@@ -1104,6 +1104,7 @@ ProcError:
             CopyFromDB = False
         Else
             If lKey = lInMainID And lObjStatus = SysObjStatusConstants.SysObjStatus_Exist Then
+                lInMainID = -1
                 lObjStatus = SysObjStatusConstants.SysObjStatus_New
 
                 CopyFromDB = True
