@@ -907,14 +907,15 @@ L1:
 
     ''' <summary>
     ''' Turns the object into a new, unsaved plan based on a stored one. When the same key is
-    ''' already loaded and unmodified, only the status is switched to New and the database is not
-    ''' read again. Otherwise the plan is loaded and InPreMainID is set to -1, so the copy no longer
-    ''' refers to the source row.
+    ''' already loaded and unmodified, InPreMainID is set to -1 and the status switched to New, and
+    ''' the database is not read again. Otherwise the plan is loaded and InPreMainID is set to -1,
+    ''' so in both cases the copy no longer refers to the source row.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lInPreMainID
         If lKey < 0 Then Return False
         If lKey = lInPreMainID And lObjStatus = SysConst.SysObjStatusConstants.SysObjOriginal Then
+            lInPreMainID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SysObjNew
             Return True
         End If
