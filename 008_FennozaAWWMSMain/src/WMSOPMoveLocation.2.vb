@@ -259,9 +259,10 @@ Load_DB_Error:
             Return False
         End If
         ' When this record is already loaded and unedited, the current fields are reused without
-        ' reading the database again. Switching to New is enough, because the insert in SaveToDB
-        ' replaces the ID.
+        ' reading the database again. The ID goes to -1 and the status to New, so the copy is not
+        ' tied to the source row and the insert in SaveToDB sets the new ID.
         If lKey = lMoveLocationID And lObjStatus = SysConst.SysObjStatusConstants.soscClean Then
+            lMoveLocationID = -1
             lObjStatus = SysConst.SysObjStatusConstants.soscNew
             Return True
         End If
