@@ -312,8 +312,10 @@ L1:
         If lKey < 0 Then Return False
 
         ' Copying the row already held, with no edits, needs no database read: the in-memory
-        ' values are reused and the next SaveToDB inserts them and takes a new ID.
+        ' values are reused, the key is reset to -1, and the next SaveToDB inserts them and takes a
+        ' new ID.
         If lKey = lMoveLocationID And lObjStatus = SysObjStatusConstants.OBJ_STATUS_UNCHANGED Then
+            lMoveLocationID = -1
             lObjStatus = SysObjStatusConstants.OBJ_STATUS_NEW
             Return True
         End If
