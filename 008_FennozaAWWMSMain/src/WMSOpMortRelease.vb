@@ -261,10 +261,11 @@ L1:
         If lKey < 0 Then Return False
 
         ' If this key is already loaded unchanged, the in-memory values match the row, so no
-        ' reload is done. Only the status is flipped to New, which makes the next SaveToDB
+        ' reload is done. The ID goes to -1 and the status to New, which makes the next SaveToDB
         ' insert a new row and take the new ID. An object in Update status is reloaded
         ' instead, and its edits are lost.
         If lKey = lMortReleaseID And lObjStatus = SysConst.SysObjStatusConstants.sysObjStatusLoaded Then
+            lMortReleaseID = -1
             lObjStatus = SysConst.SysObjStatusConstants.sysObjStatusNew
             Return True
 
