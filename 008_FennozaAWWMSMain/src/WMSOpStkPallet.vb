@@ -316,9 +316,10 @@ L1:
 		If lKey < 0 Then
 			Return False
 		End If
-		' Already loaded with this key: only the state is dropped to SB_NULL, with no reload. The
-		' next SaveToDB then inserts a copy under a new key.
+		' Already loaded with this key: the key goes to -1 and the state to SB_NULL, with no reload.
+		' The next SaveToDB then inserts a copy under a new key.
 		If lKey = lStkPalletID And lObjStatus = SysObjStatusConstants.SB_LOADED Then
+			lStkPalletID = -1
 			lObjStatus = SysObjStatusConstants.SB_NULL
 			Return True
 		End If
