@@ -589,6 +589,7 @@ MyErrorHandler:
         rs = G_objService.DB_ExecSelectSQL(strSQL, False)
         If rs.EOF Then
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -626,10 +627,12 @@ MyErrorHandler:
             lMortReleaseID = G_objService.SB_MyVal(.Fields("MortReleaseID").Value)
 
         End With
+        rs.Close()
 
         Exit Function
 
 MyErrorHandler:
+        If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
 
