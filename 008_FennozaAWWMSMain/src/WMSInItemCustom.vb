@@ -597,6 +597,7 @@ L1:
 
         If rsADO.EOF Then
             LoadDataFromDB = False
+            rsADO.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -634,8 +635,10 @@ L1:
         cCustomUnitPrice = G_objService.SB_MyVal(rsADO.Fields("CustomUnitPrice").Value)
         cCustomAmount = G_objService.SB_MyVal(rsADO.Fields("CustomAmount").Value)
 
+        rsADO.Close()
         Exit Function
 L0:
+        If Not rsADO Is Nothing AndAlso rsADO.State = ADODB.ObjectStateEnum.adStateOpen Then rsADO.Close()
         strErrorMsg = strErrorMsg & ErrorToString() '保存错误信息
         Return False
     End Function
