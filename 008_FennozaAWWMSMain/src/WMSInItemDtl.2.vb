@@ -649,6 +649,7 @@ L1:
 
         ' No row with this key. The caller treats the False result as a failed load.
         If recData.EOF Then
+            recData.Close()
             Return Nothing
         End If
 
@@ -692,8 +693,10 @@ L1:
         Me.lDtlOutStatus = G_objService.SB_MyVal(recData.Fields("DtlOutStatus").Value)
         Me.strDtlOutPersonNo = G_objService.SB_MyTrim(recData.Fields("DtlOutPersonNo").Value)
 
+        recData.Close()
         Return True
 L0:
+        If Not recData Is Nothing AndAlso recData.State = ADODB.ObjectStateEnum.adStateOpen Then recData.Close()
 
         Me.strErrorMsg = Me.strErrorMsg & ErrorToString()
         Return Nothing
