@@ -888,6 +888,7 @@ LErrorHandle:
 
         ' No matching row returns False, and LoadFromDB treats that as an error.
         If (RsTemp.EOF) Then
+            RsTemp.Close()
             Return False
         End If
 
@@ -927,8 +928,10 @@ LErrorHandle:
         strDtlOutPersonNo = G_objService.SB_MyTrim(RsTemp.Fields("DtlOutPersonNo").Value)
 
 
+        RsTemp.Close()
         Exit Function
 LErrorHandle:
+        If Not RsTemp Is Nothing AndAlso RsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then RsTemp.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
 
     End Function
