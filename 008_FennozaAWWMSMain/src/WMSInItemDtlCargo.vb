@@ -365,6 +365,7 @@ L1:
         ' object.
         If rsResult.EOF = True Then
             bResult = False
+            rsResult.Close()
             Exit Function
         End If
         bResult = True
@@ -382,8 +383,10 @@ L1:
         strDtlCargoBarCode = G_objService.SB_MyTrim(rsResult.Fields("DtlCargoBarCode").Value)
         dtMakingDate = G_objService.DB_MyDate(rsResult.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rsResult.Fields("MakingPersonNo").Value)
+        rsResult.Close()
         Return bResult
 L0:
+        If Not rsResult Is Nothing AndAlso rsResult.State = ADODB.ObjectStateEnum.adStateOpen Then rsResult.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
