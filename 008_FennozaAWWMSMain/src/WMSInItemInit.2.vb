@@ -1530,6 +1530,7 @@ errHandle:
         ' to whatever text is already present.
         If myRecordset.EOF Then
             '没有找到，失败
+            myRecordset.Close()
             Return False
         End If
         ' This is set early so that reaching Exit Function after the last field returns True.
@@ -1771,8 +1772,10 @@ errHandle:
         lInItemMatch2Type = G_objService.SB_MyVal(myRecordset.Fields("InItemMatch2Type").Value)
 
 
+        myRecordset.Close()
         Exit Function
 ERROR_HANDLE:
+        If Not myRecordset Is Nothing AndAlso myRecordset.State = ADODB.ObjectStateEnum.adStateOpen Then myRecordset.Close()
         ' This appends rather than replaces. LoadFromDB's own handler appends again after this
         ' returns False.
         strErrorMsg = strErrorMsg & ErrorToString()
