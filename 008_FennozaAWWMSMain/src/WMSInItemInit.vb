@@ -1080,7 +1080,7 @@ L1:    '发生错误时
         '装载数据
         Dim rsData As Recordset = G_objService.DB_ExecSelectSQL("Select * From WMSInItemInit Where InItemID = " & lKey, False)
         ' When no row matches, the method returns False without touching any field.
-        If rsData.EOF Then LoadDataFromDB = False : Return LoadDataFromDB
+        If rsData.EOF Then LoadDataFromDB = False : rsData.Close() : Return LoadDataFromDB
         LoadDataFromDB = True
         '将数据库的信息放到应用程序变量
         lInItemID = System.Math.Round(G_objService.SB_MyVal(rsData.Fields!InItemID.Value))
@@ -1167,8 +1167,10 @@ L1:    '发生错误时
         lInItemMatch1Type = System.Math.Round(G_objService.SB_MyVal(rsData.Fields!InItemMatch1Type.Value))
         lInItemMatch2Type = System.Math.Round(G_objService.SB_MyVal(rsData.Fields!InItemMatch2Type.Value))
         ' Exit Function keeps the True set after the EOF check as the result.
+        rsData.Close()
         Exit Function
 L0:
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
         ' Appends the runtime error text and returns False. LoadFromDB answers that by clearing
         ' all fields.
         strErrorMsg = strErrorMsg & ErrorToString()
