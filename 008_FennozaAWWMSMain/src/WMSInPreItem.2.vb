@@ -1166,8 +1166,10 @@ L1:
             lMTProcessID = G_objService.SB_MyVal(rsData("MTProcessID").Value)
 
         End If
+        rsData.Close()
         Exit Function
 L0:
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
