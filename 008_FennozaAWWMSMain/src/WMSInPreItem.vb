@@ -1302,6 +1302,7 @@ L1:
         If rsTemp.EOF Then
             bResult = False
             LoadDataFromDB = bResult
+            rsTemp.Close()
             Exit Function
         Else
             bResult = True
@@ -1390,9 +1391,11 @@ L1:
         dtExpiryDate = G_objService.DB_MyDate(rsTemp.Fields("ExpiryDate").Value)
         lExpressID = G_objService.SB_MyVal(rsTemp.Fields("ExpressID").Value)
         lMTProcessID = G_objService.SB_MyVal(rsTemp.Fields("MTProcessID").Value)
+        rsTemp.Close()
         LoadDataFromDB = bResult
         Exit Function
 L0:
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
