@@ -1048,6 +1048,7 @@ L1:
         objRs = G_objService.DB_ExecSelectSQL("Select * From WMSInPreMain Where InPreMainID = " & lKey)
         If objRs.EOF = True Then
             LoadDataFromDB = False
+            objRs.Close()
             Exit Function
         End If
 
@@ -1121,8 +1122,10 @@ L1:
         strInCostGrpNo = G_objService.SB_MyTrim(objRs.Fields("InCostGrpNo").Value)
         cInPreMainPalletCount = G_objService.SB_MyVal(objRs.Fields("InPreMainPalletCount").Value)
         strInPreMainPOCode = G_objService.SB_MyTrim(objRs.Fields("InPreMainPOCode").Value)
+        objRs.Close()
         Exit Function
 L0:
+        If Not objRs Is Nothing AndAlso objRs.State = ADODB.ObjectStateEnum.adStateOpen Then objRs.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return (False)
     End Function
