@@ -1008,6 +1008,7 @@ L1:
         Dim rsTemp As Recordset : rsTemp = G_objService.DB_ExecSelectSQL("Select * From WMSInPreMain Where InPreMainID = " & CStr(lKey), False)
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -1081,8 +1082,10 @@ L1:
         cInPreMainPalletCount = G_objService.SB_MyVal(rsTemp.Fields("InPreMainPalletCount").Value)
         strInPreMainPOCode = G_objService.SB_MyTrim(rsTemp.Fields("InPreMainPOCode").Value)
 
+        rsTemp.Close()
         Return LoadDataFromDB
 L0:
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
         strErrorMsg &= ErrorToString()
         Return False
     End Function
