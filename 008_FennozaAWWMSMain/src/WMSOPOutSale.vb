@@ -892,6 +892,7 @@ L1:
 
 		' A missing row returns False without setting an error message.
 		If (rsReadData.EOF) Then
+			rsReadData.Close()
 			Return False
 		End If
 
@@ -933,8 +934,10 @@ L1:
 		strOutSaleBarCode = G_objService.SB_MyTrim(rsReadData.Fields("OutSaleBarCode").Value)
 		lPrcInType = G_objService.SB_MyVal(rsReadData.Fields("PrcInType").Value)
 		strOutSaleRef1No = G_objService.SB_MyTrim(rsReadData.Fields("OutSaleRef1No").Value)
+		rsReadData.Close()
 		Exit Function
 L0: 
+		If Not rsReadData Is Nothing AndAlso rsReadData.State = ADODB.ObjectStateEnum.adStateOpen Then rsReadData.Close()
 		strErrorMsg  = strErrorMsg  & ErrorToString()
 		Return False
 	End Function
