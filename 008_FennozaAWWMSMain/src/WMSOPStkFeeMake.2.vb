@@ -486,6 +486,7 @@ L1:
         With oRs
             If .EOF Then
                 LoadDataFromDB = False
+                oRs.Close()
                 Exit Function
             End If
 
@@ -511,10 +512,12 @@ L1:
             lFeeRule2Type = G_objService.SB_MyVal(.Fields("FeeRule2Type").Value)
             lFeeRule3Type = G_objService.SB_MyVal(.Fields("FeeRule3Type").Value)
         End With
+        oRs.Close()
 
         Exit Function
 
 L0:
+        If Not oRs Is Nothing AndAlso oRs.State = ADODB.ObjectStateEnum.adStateOpen Then oRs.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
