@@ -648,6 +648,7 @@ L1:
         rs = G_objService.DB_ExecSelectSQL("Select * From WMSOPStkFeeMake Where StkFeeMakeID = " & lKey, False)
         If rs.EOF Then
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         End If
 
@@ -701,9 +702,11 @@ L1:
         '记帐标志  0，应收帐（发给客户的帐单）   1，应付帐（收供应商的帐单）
         lRecvPayFlag = G_objService.SB_MyVal(rs.Fields("RecvPayFlag").Value)
 
+        rs.Close()
         Exit Function
 
 L0:
+        If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
 
     End Function
