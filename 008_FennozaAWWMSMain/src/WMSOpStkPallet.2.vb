@@ -431,7 +431,7 @@ L1:
 		RecSource = G_objService.DB_ExecSelectSQL(("Select * From WMSOpStkPallet Where StkPalletID = " & lKey), False)
 		With RecSource
             ' No row returns False with no message. The caller then clears the object.
-            If .EOF Then LoadDataFromDB = False : Exit Function
+            If .EOF Then LoadDataFromDB = False : RecSource.Close() : Exit Function
 			LoadDataFromDB = True
 			lStkPalletID = G_objService.SB_MyVal(.Fields("StkPalletID").Value)
 			lPalletID = G_objService.SB_MyVal(.Fields("PalletID").Value)
@@ -449,8 +449,10 @@ L1:
 			strWareHouseNo = G_objService.SB_MyTrim(.Fields("WareHouseNo").Value)
 			lLocationStatus = G_objService.SB_MyVal(.Fields("LocationStatus").Value)
 		End With
+		RecSource.Close()
 		Exit Function
 L0: 
+		If Not RecSource Is Nothing AndAlso RecSource.State = ADODB.ObjectStateEnum.adStateOpen Then RecSource.Close()
 		strErrorMsg = strErrorMsg & ErrorToString()
 		LoadDataFromDB = False
 	End Function
