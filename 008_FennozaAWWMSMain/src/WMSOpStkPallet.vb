@@ -437,6 +437,7 @@ L1:
 
         ' No row for the key returns False without a message. LoadFromDB then clears the object.
         If rsData.EOF Then
+            rsData.Close()
             Return False
         End If
         LoadDataFromDB = True
@@ -457,8 +458,10 @@ L1:
         strWareHouseNo = G_objService.SB_MyTrim(rsData.Fields("WareHouseNo").Value)
         lLocationStatus = G_objService.SB_MyVal(rsData.Fields("LocationStatus").Value)
 
+        rsData.Close()
         Exit Function
 L0:
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
 
