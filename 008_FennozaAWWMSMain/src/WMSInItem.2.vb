@@ -1396,8 +1396,10 @@ L1:
             cInItemBarCodeQty = G_objService.SB_MyVal(RsTemp.Fields("InItemBarCodeQty").Value)
             dtFeeCutDate = G_objService.DB_MyDate(RsTemp.Fields("FeeCutDate").Value)
         End If
+        RsTemp.Close()
         Exit Function
 L0:
+        If Not RsTemp Is Nothing AndAlso RsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then RsTemp.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
@@ -1823,30 +1825,40 @@ L0:
         rsTmp = G_objService.DB_ExecSelectSQL("Select ItemDtlID from WMSInItemDtl Where InItemID=" & lKey.ToString, False)
         If Not rsTmp.EOF Then
             strErrorMsg = "此入库信息已有条形码,请先将条形码删除!"
+            rsTmp.Close()
             Return False
         End If
+        rsTmp.Close()
         ' Joins to the header, so the block applies whenever the header is confirmed, whatever
         ' this line's own flag says.
         rsTmp = G_objService.DB_ExecSelectSQL("Select InItemID From WMSInItem,WMSInMain Where WMSInItem.InMainID=WMSInMain.InMainID And WMSInMain.ConfirmFlag=1 And WMSInItem.InItemID=" & lKey.ToString, False)
         If Not rsTmp.EOF Then
             strErrorMsg = "已经入库完成,不能删除!"
+            rsTmp.Close()
             Return False
         End If
+        rsTmp.Close()
         rsTmp = G_objService.DB_ExecSelectSQL("Select InItemID from WMSOutPreItemDtl Where InItemID=" & lKey.ToString, False)
         If Not rsTmp.EOF Then
             strErrorMsg = "此入库信息已有对应出库配货,不能删除!"
+            rsTmp.Close()
             Return False
         End If
+        rsTmp.Close()
         rsTmp = G_objService.DB_ExecSelectSQL("Select InItemID from WMSInItemCustom Where InItemID=" & lKey.ToString, False)
         If Not rsTmp.EOF Then
             strErrorMsg = "此入库信息已有报关信息,请先将报关信息删除!"
+            rsTmp.Close()
             Return False
         End If
+        rsTmp.Close()
         rsTmp = G_objService.DB_ExecSelectSQL("Select PalletDtlID From WMSPalletDtl Where InItemID=" & lKey.ToString, False)
         If Not rsTmp.EOF Then
             strErrorMsg = "此入库信息已有对应装托上架,不能删除!"
+            rsTmp.Close()
             Return False
         End If
+        rsTmp.Close()
         Return True
     End Function
 
