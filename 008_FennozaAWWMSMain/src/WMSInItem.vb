@@ -1560,6 +1560,7 @@ L1:
 
         If objRs.EOF Then
             LoadDataFromDB = False
+            objRs.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -1673,8 +1674,10 @@ L1:
         strInItemAssayMonad = G_objService.SB_MyTrim(objRs.Fields("InItemAssayMonad").Value)      '检验员 字符  1000 
 
 
+        objRs.Close()
         Exit Function
 L0:
+        If Not objRs Is Nothing AndAlso objRs.State = ADODB.ObjectStateEnum.adStateOpen Then objRs.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
@@ -2197,6 +2200,7 @@ L0:
         If Not objRs.EOF Then
             cStoredOutQty = G_objService.SB_MyVal(objRs.Fields("InItemOutQty").Value)
         End If
+        objRs.Close()
         If cStoredOutQty > 0 Then
             strErrorMsg = "此入库信息已有" & cStoredOutQty.ToString & "PCS出库,不能删除!"
             Return False
@@ -2206,36 +2210,46 @@ L0:
         objRs = G_objService.DB_ExecSelectSQL("Select ItemDtlID from WMSInItemDtl Where InItemID=" & lKey.ToString, False)
         If Not objRs.EOF Then
             strErrorMsg = "此入库信息已有条形码,请先将条形码删除!"
+            objRs.Close()
             Return False
         End If
+        objRs.Close()
 
         '检查是否已确认入库
         objRs = G_objService.DB_ExecSelectSQL("Select InItemID From WMSInItem,WMSInMain Where WMSInItem.InMainID=WMSInMain.InMainID And WMSInMain.ConfirmFlag=1 And WMSInItem.InItemID=" & lKey.ToString, False)
         If Not objRs.EOF Then
             strErrorMsg = "已经入库完成,不能删除!"
+            objRs.Close()
             Return False
         End If
+        objRs.Close()
 
         '检查是否已经生成了出货时的配货明细
         objRs = G_objService.DB_ExecSelectSQL("Select InItemID from WMSOutPreItemDtl Where InItemID=" & lKey.ToString, False)
         If Not objRs.EOF Then
             strErrorMsg = "此入库信息已有对应出库配货,不能删除!"
+            objRs.Close()
             Return False
         End If
+        objRs.Close()
 
         '检查是否已经存在报关信息
         objRs = G_objService.DB_ExecSelectSQL("Select InItemID from WMSInItemCustom Where InItemID=" & lKey.ToString, False)
         If Not objRs.EOF Then
             strErrorMsg = "此入库信息已有报关信息,请先将报关信息删除!"
+            objRs.Close()
             Return False
         End If
+        objRs.Close()
 
         '检查是否已经生成了装托上架记录
         objRs = G_objService.DB_ExecSelectSQL("Select PalletDtlID From WMSPalletDtl Where InItemID=" & lKey.ToString, False)
         If Not objRs.EOF Then
             strErrorMsg = "此入库信息已有对应装托上架,不能删除!"
+            objRs.Close()
             Return False
         End If
+        objRs.Close()
 
         Return True
     End Function
