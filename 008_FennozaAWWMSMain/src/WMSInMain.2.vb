@@ -985,6 +985,7 @@ ErrorHandler:
 
         If rs.EOF = True Then
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -1056,9 +1057,11 @@ ErrorHandler:
         lInFeePayType = G_objService.SB_MyVal(rs.Fields("InFeePayType").Value) '费用收款条件
         strInCostGrpNo = G_objService.SB_MyTrim(rs.Fields("InCostGrpNo").Value) '工本费计算方法
         dtOrderInDate = G_objService.DB_MyDate(rs.Fields("OrderInDate").Value) '预计入库日期
+        rs.Close()
         Exit Function
 
 ErrorHandler:
+        If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
@@ -1507,8 +1510,10 @@ ErrorHandler:
 
         If rs.EOF = False Then
             strErrorMsg = "此入库信息有已出库记录,不能删除!"
+            rs.Close()
             Return False
         End If
+        rs.Close()
 
         '检查订单是否有费用记录
 
@@ -1517,8 +1522,10 @@ ErrorHandler:
 
         If rs.EOF = False Then
             strErrorMsg = "此入库信息有费用记录,不能删除!"
+            rs.Close()
             Return False
         End If
+        rs.Close()
 
         Return True
 
