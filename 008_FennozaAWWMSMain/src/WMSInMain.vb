@@ -1250,6 +1250,7 @@ ProcError:
         objRs = G_objService.DB_ExecSelectSQL("Select * From WMSInMain Where InMainID = " & lKey, False)
         If objRs.EOF Then
             LoadDataFromDB = False
+            objRs.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -1327,9 +1328,11 @@ ProcError:
         strInMainPrtPerson = G_objService.SB_MyTrim(objRs.Fields("InMainPrtPerson").Value)
         strPledgeeObjectNo = G_objService.SB_MyTrim(objRs.Fields("PledgeeObjectNo").Value)
 
+        objRs.Close()
         Exit Function
 
 ProcErr:
+        If Not objRs Is Nothing AndAlso objRs.State = ADODB.ObjectStateEnum.adStateOpen Then objRs.Close()
         LoadDataFromDB = False
         strErrorMsg = strErrorMsg + ErrorToString()
         Exit Function
@@ -1832,16 +1835,20 @@ ProcErr:
         objRsTmp = G_objService.DB_ExecSelectSQL(strSQL, False)
         If Not objRsTmp.EOF Then
             strErrorMsg = "此入库信息有已出库记录,不能删除!"
+            objRsTmp.Close()
             Return False
         End If
+        objRsTmp.Close()
 
         ' Any fee row on the receipt also blocks the delete.
         strSQL = "Select SvcOrderFee.OrderFeeID From SvcOrderFee Where (SvcOrderFee.InMainID=" & lKey & ")"
         objRsTmp = G_objService.DB_ExecSelectSQL(strSQL, False)
         If Not objRsTmp.EOF Then
             strErrorMsg = "此入库信息有费用记录,不能删除!"
+            objRsTmp.Close()
             Return False
         End If
+        objRsTmp.Close()
 
         Return True
     End Function
