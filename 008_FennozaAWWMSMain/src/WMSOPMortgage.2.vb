@@ -580,30 +580,38 @@ L1:
         objRecordset = G_objService.DB_ExecSelectSQL(vbsSql, False)
         If Not objRecordset.EOF Then
             Me.strErrorMsg = "已经审核，不能删除!"
+            objRecordset.Close()
             Return False
         End If
+        objRecordset.Close()
 
         vbsSql = "select * from  WMSPalletDtl where  MortgageID=" + CStr(lKey)
         objRecordset = G_objService.DB_ExecSelectSQL(vbsSql, False)
         If Not objRecordset.EOF Then
             Me.strErrorMsg = "有质押货物，不能删除!"
+            objRecordset.Close()
             Return False
         End If
+        objRecordset.Close()
 
 
         vbsSql = "select * from  WMSOPMORTRELEASE where  MortgageID=" + CStr(lKey)
         objRecordset = G_objService.DB_ExecSelectSQL(vbsSql, False)
         If Not objRecordset.EOF Then
             Me.strErrorMsg = "有解压记录，不能删除!"
+            objRecordset.Close()
             Return False
         End If
+        objRecordset.Close()
 
         vbsSql = "select * from  WMSINITEMCUSTOM where  MortgageID=" + CStr(lKey)
         objRecordset = G_objService.DB_ExecSelectSQL(vbsSql, False)
         If Not objRecordset.EOF Then
             Me.strErrorMsg = "有历史记录，不能删除!"
+            objRecordset.Close()
             Return False
         End If
+        objRecordset.Close()
         Return True
     End Function
 
@@ -618,6 +626,7 @@ L1:
         objRecordset = G_objService.DB_ExecSelectSQL("Select * From WMSOPMortgage Where MortgageID = " + CStr(lKey), False)
 
         If objRecordset.EOF Then
+            objRecordset.Close()
             Return False
         End If
 
@@ -647,9 +656,11 @@ L1:
         Me.lReleaseFlag = G_objService.SB_MyVal(objRecordset.Fields.Item("ReleaseFlag").Value)
 
         ' Returning here keeps the handler below for runtime errors only.
+        objRecordset.Close()
         Return True
 
 L0:
+        If Not objRecordset Is Nothing AndAlso objRecordset.State = ADODB.ObjectStateEnum.adStateOpen Then objRecordset.Close()
         strErrorMsg = strErrorMsg + ErrorToString()
         Return False
     End Function
