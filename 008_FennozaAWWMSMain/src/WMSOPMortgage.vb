@@ -643,29 +643,37 @@ L1:
         recTmp = G_objService.DB_ExecSelectSQL(strMySQL, False)
         If Not recTmp.EOF Then
             strErrorMsg = "已经审核，不能删除!"
+            recTmp.Close()
             Return False
         End If
+        recTmp.Close()
 
         strMySQL = "select * from  WMSPalletDtl where  MortgageID=" + CStr(lKey)
         recTmp = G_objService.DB_ExecSelectSQL(strMySQL, False)
         If Not recTmp.EOF Then
             strErrorMsg = "有质押货物，不能删除!"
+            recTmp.Close()
             Return False
         End If
+        recTmp.Close()
 
         strMySQL = "select * from  WMSOPMORTRELEASE where  MortgageID=" + CStr(lKey)
         recTmp = G_objService.DB_ExecSelectSQL(strMySQL, False)
         If Not recTmp.EOF Then
             strErrorMsg = "有解压记录，不能删除!"
+            recTmp.Close()
             Return False
         End If
+        recTmp.Close()
 
         strMySQL = "select * from  WMSINITEMCUSTOM where  MortgageID=" + CStr(lKey)
         recTmp = G_objService.DB_ExecSelectSQL(strMySQL, False)
         If Not recTmp.EOF Then
             strErrorMsg = "有换单明细，不能删除!"
+            recTmp.Close()
             Return False
         End If
+        recTmp.Close()
         Return True
     End Function
 
@@ -681,6 +689,7 @@ L1:
 
         If recTmp.EOF Then
             LoadDataFromDB = False
+            recTmp.Close()
             Exit Function
         End If
 
@@ -711,8 +720,10 @@ L1:
         lReleaseFlag = G_objService.SB_MyVal(recTmp("ReleaseFlag").Value)
         strOutCustomerCode = G_objService.SB_MyTrim(recTmp("OutCustomerCode").Value)
         strCustomCode = G_objService.SB_MyTrim(recTmp("CustomCode").Value)
+        recTmp.Close()
         Return LoadDataFromDB
 L0:
+        If Not recTmp Is Nothing AndAlso recTmp.State = ADODB.ObjectStateEnum.adStateOpen Then recTmp.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
     End Function
 
