@@ -397,8 +397,10 @@ L1:
         ' Any WMSINITEMCUSTOM row still referring to this release blocks deletion.
         If Not adorst.EOF Then
             strErrorMsg = "有历史记录，不能删除!"
+            adorst.Close()
             Return False
         End If
+        adorst.Close()
         Return True
     End Function
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
@@ -410,6 +412,7 @@ L1:
 
         If adorst.EOF Then
             LoadDataFromDB = False
+            adorst.Close()
             Exit Function
         End If
 
@@ -428,9 +431,11 @@ L1:
         lConfirmFlag = G_objService.SB_MyVal(adorst.Fields("ConfirmFlag").Value)
         dtConfirmDate = G_objService.DB_MyDate(adorst.Fields("ConfirmDate").Value)
         strConfirmPersonNo = G_objService.SB_MyTrim(adorst.Fields("ConfirmPersonNo").Value)
+        adorst.Close()
         Exit Function
 
 L0:
+        If Not adorst Is Nothing AndAlso adorst.State = ADODB.ObjectStateEnum.adStateOpen Then adorst.Close()
         strErrorMsg = strErrorMsg + ErrorToString()
         LoadDataFromDB = False
 
