@@ -410,8 +410,10 @@ L1:
         Dim objRsSale As ADODB.Recordset = G_objService.DB_ExecSelectSQL(strSQL, False)
         If Not objRsSale.EOF Then
             strErrorMsg = "有历史记录，不能删除!"
+            objRsSale.Close()
             Return False
         End If
+        objRsSale.Close()
         Return True
     End Function
     '私有成员
@@ -428,6 +430,7 @@ L1:
         ' LoadFromDB then clears them.
         If myRs.EOF Then
             bRet = False
+            myRs.Close()
             Return bRet
         Else
             bRet = True
@@ -446,9 +449,11 @@ L1:
         dtConfirmDate = G_objService.DB_MyDate(myRs.Fields("ConfirmDate").Value)
         strConfirmPersonNo = G_objService.SB_MyTrim(myRs.Fields("ConfirmPersonNo").Value)
 
+        myRs.Close()
         Return bRet
 
 L0:
+        If Not myRs Is Nothing AndAlso myRs.State = ADODB.ObjectStateEnum.adStateOpen Then myRs.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
 
