@@ -1712,6 +1712,7 @@ L0:
                 cInPreItemAmount = cInPreItemPri * cInPreItemQty
                 cInPreItemTolWt = cInPreItemWeight * cInPreItemQty
                 cInPreItemTolVol = cInPreItemVolumn * cInPreItemQty
+                Return True
             End If
         End If
     End Function
