@@ -2761,9 +2761,9 @@ L0:
         End If
 
         lMyPalletID = -1
-        ' Pallet detail IDs of 1 or below skip the lookup, so the rows carry PalletID -1 with the
+        ' Pallet detail IDs of 0 or below skip the lookup, so the rows carry PalletID -1 with the
         ' given PalletDtlID. An unknown ID also leaves PalletID at -1.
-        If lMyPalletDtlID > 1 Then
+        If lMyPalletDtlID > 0 Then
             strSQL = "Select PalletID From WMSPalletDtl Where PalletDtlID=" & lMyPalletDtlID
             objRs = G_objService.DB_ExecSelectSQL(strSQL, False)
             If Not objRs.EOF Then
