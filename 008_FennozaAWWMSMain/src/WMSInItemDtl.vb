@@ -931,6 +931,7 @@ LErrorHandle:
         RsTemp.Close()
         Exit Function
 LErrorHandle:
+        LoadDataFromDB = False
         If Not RsTemp Is Nothing AndAlso RsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then RsTemp.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
 
