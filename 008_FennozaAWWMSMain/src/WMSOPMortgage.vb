@@ -723,6 +723,7 @@ L1:
         recTmp.Close()
         Return LoadDataFromDB
 L0:
+        LoadDataFromDB = False
         If Not recTmp Is Nothing AndAlso recTmp.State = ADODB.ObjectStateEnum.adStateOpen Then recTmp.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
     End Function
