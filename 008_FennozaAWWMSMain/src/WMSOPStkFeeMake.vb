@@ -706,6 +706,7 @@ L1:
         Exit Function
 
 L0:
+        LoadDataFromDB = False
         If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
 
