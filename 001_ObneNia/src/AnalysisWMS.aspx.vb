@@ -622,7 +622,6 @@ Public Class AnalysisWMS
         Dim dsData As DataTable = New DataTable
         Dim strItemCargoNo As String
         Dim I As Integer
-        Dim nRowIndex As Integer
 
         Dim strDateFromin As Date
         Dim strDateFromout As Date
@@ -735,9 +734,6 @@ Public Class AnalysisWMS
             strMaterialNameC = ""
             strInItemCargoNo = ""
             strDateFromin = CDate("1900-1-1")
-            ' nRowIndex counts records from 1, so the last record can be recognised by comparing
-            ' it with RecordCount.
-            nRowIndex = 1
 
 
             Do While rsData.EOF = False
@@ -950,30 +946,13 @@ Public Class AnalysisWMS
                         ' The record's date is remembered so the next record can tell whether it
                         ' falls on the same day.
                         strDateFromin = CDate(Me.G_objService.SB_MyTrim(rsData.Fields("GYear").Value) & "-" & Me.G_objService.SB_MyTrim(rsData.Fields("GMonth").Value) & "-" & Me.G_objService.SB_MyTrim(rsData.Fields("GDay").Value))
-
-                        ' On the last record, the remaining blank days are filled with the final
-                        ' balance and the row is added to the table.
-                        If nRowIndex = rsData.RecordCount Then
-                            For I = 0 To Me.G_objService.DB_MyDate(strDateTo).Subtract(Me.G_objService.DB_MyDate(strDateFrom)).Days
-                                dDateFrom = DateAdd(DateInterval.Day, I, Me.G_objService.DB_MyDate(strDateFrom))
-                                If Me.G_objService.SB_MyTrim(drAdd(Year(dDateFrom) & "-" & Month(dDateFrom) & "-" & Day(dDateFrom) & "进")) = "" Then
-                                    drAdd(Year(dDateFrom) & "-" & Month(dDateFrom) & "-" & Day(dDateFrom) & "进") = 0
-                                    drAdd(Year(dDateFrom) & "-" & Month(dDateFrom) & "-" & Day(dDateFrom) & "出") = 0
-                                    drAdd(Year(dDateFrom) & "-" & Month(dDateFrom) & "-" & Day(dDateFrom) & "库存") = nKCInventoryQty
-                                Else
-
-                                End If
-                            Next
-                            dsData.Rows.Add(drAdd)
-                        End If
                     End If
                 End If
 
-                nRowIndex = nRowIndex + 1
                 rsData.MoveNext()
             Loop
-            ' A row that is still not in the table, because the final record started a new key
-            ' or was the only record, is filled through the range end and added here.
+            ' After the last record, the row being built has its remaining blank days filled with
+            ' the final balance and is added to the table.
             If drAdd.RowState = DataRowState.Detached Then
                 For I = 0 To Me.G_objService.DB_MyDate(strDateTo).Subtract(Me.G_objService.DB_MyDate(strDateFrom)).Days
                     dDateFrom = DateAdd(DateInterval.Day, I, Me.G_objService.DB_MyDate(strDateFrom))
