@@ -1233,7 +1233,7 @@ L0:
                             If G_objService.SB_MyVal(ors.Fields("InItemBarCodeQty").Value) > 0 Then
                                 ' Only unshipped serial rows (OutItemID=-1) follow the goods to
                                 ' the new pallet.
-                                strSQL = "Update WMSInItemDtl Set PalletID=" & oNewPallet.PalletID & ",PalletDtlID=" & CStr(lPltDtlID) & " Where OutItemID=-1 And PalletID=" & CStr(oPallet.PalletID)
+                                strSQL = "Update WMSInItemDtl Set PalletID=" & oNewPallet.PalletID & ",PalletDtlID=" & CStr(lPltDtlID) & " Where OutItemID=-1 And PalletID=" & CStr(oPallet.PalletID) & " And PalletDtlID=" & CStr(CInt(ors.Fields("PalletDtlID").Value))
                                 G_objService.DB_ExecUpdateSQL(strSQL, False)
                             End If
                             ors.MoveNext()
@@ -1296,7 +1296,7 @@ L0:
                             Return False
                         End If
                         If G_objService.SB_MyVal(ors.Fields("InItemBarCodeQty").Value) > 0 Then
-                            strSQL = "Update WMSInItemDtl Set PalletID=" & CStr(lMergerPalletID) & ",PalletDtlID=" & CStr(lPltDtlID) & " Where OutItemID=-1 And WMSInItemDtl.PalletID=" & CStr(oPallet.PalletID)
+                            strSQL = "Update WMSInItemDtl Set PalletID=" & CStr(lMergerPalletID) & ",PalletDtlID=" & CStr(lPltDtlID) & " Where OutItemID=-1 And WMSInItemDtl.PalletID=" & CStr(oPallet.PalletID) & " And WMSInItemDtl.PalletDtlID=" & CStr(CInt(ors.Fields("PalletDtlID").Value))
                             G_objService.DB_ExecUpdateSQL(strSQL, False)
                         End If
                         ors.MoveNext()
@@ -1387,7 +1387,7 @@ L0:
                         If oItem.InItemCodeNo <> strNewCodeNo Then strLogInfo = strLogInfo & G_objService.DB_GetFieldCaption(EnumFieldCaption.FIELD_CAP_IN_ITEM_INCODENO) & "  " & oItem.InItemCodeNo & " --> " & strNewCodeNo
                         If oItem.InItemStyleNo <> strNewStyleNo Then strLogInfo = strLogInfo & G_objService.DB_GetFieldCaption(EnumFieldCaption.FIELD_CAP_IN_ITEM_INSTYLENO) & "  " & oItem.InItemStyleNo & " --> " & strNewStyleNo
 
-                        G_MakeLogWMS(G_objService, SysLogType.Log_WMS_Pallet, strLogInfo, -1, -1, oNewPallet.InMainID, -1, -1, lPalletID, -1, -1, -1, -1, -1, "", "", "")
+                        G_MakeLogWMS(G_objService, SysLogType.Log_WMS_Pallet, strLogInfo, -1, -1, oItem.InMainID, -1, -1, oPalletDtl.PalletID, -1, -1, -1, -1, -1, "", "", "")
                         Return True
                     Else
                         strErrorMsg = "拆分InItem后上架错误，请检查!" & oNewPallet.ErrorMessage
@@ -1810,8 +1810,9 @@ L0:
                         End If
                     End If
 
-                    ' Only the source pallet's totals are recomputed here.
+                    ' The source and target pallets' totals are recomputed here.
                     oLastPallet.CheckTotal(oPalletDtl.PalletID)
+                    oLastPallet.CheckTotal(lNewPalletID)
 
                     Dim oLoc As MTLocation
                     oLoc = New MTLocation()
@@ -1883,17 +1884,17 @@ L0:
         dd = 0
         ors.MoveFirst()
         While (ors.EOF = False)
-            ' Records arrive ordered by PalletDtlID, so one pass counts barcodes per detail.
-            ' Column 0 holds the PalletDtlID and column 1 the count. A row whose detail differs
-            ' from the previous slot opens a new slot; a repeat adds one to the slot before it.
-            ' Example: rows on details 12, 12 and 12 give one slot (12, 3), so three pieces move.
+            ' Records arrive ordered by PalletDtlID, so one pass sums pieces per detail.
+            ' Column 0 holds the PalletDtlID and column 1 the summed DtlQty. A row whose detail differs
+            ' from the previous slot opens a new slot; a repeat adds its DtlQty to the slot before it.
+            ' Example: one-piece rows on details 12, 12 and 12 give one slot (12, 3), so three pieces move.
             If G_objService.SB_MyVal(ors.Fields("PalletDtlID").Value) <> G_objService.SB_MyVal(sItemDtl(IIf(dd > 0, dd - 1, 0), 0)) Then
                 If dd > 1 Then Exit While
                 sItemDtl(dd, 0) = G_objService.SB_MyTrim(ors.Fields("PalletDtlID").Value)
-                sItemDtl(dd, 1) = "1"
+                sItemDtl(dd, 1) = CStr(G_objService.SB_MyVal(ors.Fields("DtlQty").Value))
                 dd = dd + 1
             Else
-                sItemDtl(dd - 1, 1) = G_objService.SB_MyVal(sItemDtl(dd - 1, 1)) + 1
+                sItemDtl(dd - 1, 1) = G_objService.SB_MyVal(sItemDtl(dd - 1, 1)) + G_objService.SB_MyVal(ors.Fields("DtlQty").Value)
             End If
             ors.MoveNext()
         End While
@@ -1905,17 +1906,16 @@ L0:
         Dim oLastPallet As WMSPallet
         oLastPallet = New WMSPallet()
         oLastPallet.SetService(G_objService)
-        ' The quantity moved is the number of selected rows, not the sum of their DtlQty.
+        ' The quantity moved is the sum of the selected rows' DtlQty.
         ' bMoveItemDtl is False, so MakeMovePalletDtl neither rejects a partial move of a serial
         ' item nor re-points its serial rows. Only the rows selected here are re-pointed below.
         If oLastPallet.MakeMovePalletDtl(G_objService.SB_MyVal(sItemDtl(0, 0)), G_objService.SB_MyVal(sItemDtl(0, 1)), strNewLocationNo, strNewPalletBarCode, strLogNote, False) = True Then
-            ' PalletID and PalletDtlID on oLastPallet are the values MakeMovePalletDtl left there.
-            ' PalletDtlID is the detail created by the split. PalletID is the pallet it created,
-            ' if it created one.
+            ' PalletDtlID on oLastPallet is the value MakeMovePalletDtl left there, the detail
+            ' created by the split. The rows take that detail's pallet.
             If oLastPallet.PalletDtlID > 0 Then
                 ' OutItemID=-1 leaves shipped rows on their pallet even if their ID is in the
                 ' list.
-                strSQL = "Update WMSInItemDtl Set PalletID=" & CStr(oLastPallet.PalletID) & ",PalletDtlID=" & CStr(oLastPallet.PalletDtlID) & " Where OutItemID=-1"
+                strSQL = "Update WMSInItemDtl Set PalletID=(Select PalletID From WMSPalletDtl Where PalletDtlID=" & CStr(oLastPallet.PalletDtlID) & "),PalletDtlID=" & CStr(oLastPallet.PalletDtlID) & " Where OutItemID=-1"
                 strSQL = G_objService.SB_AddSQLString(strSQL, strIDDistinct)
                 G_objService.DB_ExecUpdateSQL(strSQL, False)
             End If
@@ -1988,6 +1988,7 @@ L0:
             oPallet.ChangeDate = Now
             oPallet.LocationNo = strLocationNo
             oPallet.PalletOwnWTQty = dOwnWT
+            oPallet.PalletPcsQty = lQty
             If oItem.InQtyPerPackage > 0 Then
                 ' Packages are rounded up: 25 pieces at 12 per package gives 3. With
                 ' InQtyPerPackage 0, the package count stays 0.
@@ -2111,11 +2112,12 @@ L0:
                     oItemDtl.DtlMKDate = Now
                     oItemDtl.MakingDate = Now
                     oItemDtl.DtlQty = lQtyPerBarCode
-                    ' A serial row that fails to save is written to the debug log and the loop
-                    ' goes on. The function still returns True.
+                    ' A serial row that fails to save is written to the debug log and the
+                    ' function returns False.
                     If oItemDtl.SaveToDB = False Then
                         strErrorMsg = "oInItemDtl保存错误! BarCode=" & oItemDtl.DtlBarCode & " InMainID=" & lInMainID & " InItemID=" & lInItemID & " PalletID=" & lMyPalletID & " PalletDtlID=" & lPalletDtlID & oItemDtl.ErrorMessage
                         G_objService.Sys_WriteDebug("序列号条码保存错误", strErrorMsg)
+                        Return False
                     End If
                 Next
                 Return True
@@ -2348,7 +2350,7 @@ L0:
                     & "| CargoName=" & Trim(strPalletCargoNames) & "|"
 
         strLogInfo = strLogInfo & " Qty=" & CStr(cPalletPcsQty) _
-                            & "| OutQty=" & Trim(CStr(cPalletPcsQty)) & "|"
+                            & "| OutQty=" & Trim(CStr(cOutPcsQty)) & "|"
         strLogInfo = strLogInfo & " ChgDate=" & CStr(dtChangeDate) _
                             & "| AddType=" & Trim(CStr(lAddType)) & "|"
         strLogInfo = strLogInfo & " ChgDate=" & CStr(dtMakingDate) _
