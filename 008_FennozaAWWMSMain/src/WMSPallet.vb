@@ -1569,7 +1569,7 @@ L0:
                 _WMSPlt.SaveToDB(-1)
 
                 If bIsItem Then
-                    strSQL = "Update WMSInItemDtl Set PalletDtlID=" & _WMSPalletDtl.PalletDtlID & " Where PalletDtlID=" & _WMSPlt.PalletDtlID
+                    strSQL = "Update WMSInItemDtl Set PalletDtlID=" & _WMSPlt.PalletDtlID & " Where PalletDtlID=" & _WMSPalletDtl.PalletDtlID
                     G_objService.DB_ExecUpdateSQL(strSQL, False)
                 End If
 
@@ -1750,7 +1750,7 @@ L0:
                                                     _WMSPalletDtl.InItemID)
                 _WMSPlt.SaveToDB(-1)
                 If bIsItem Then
-                    strUpdateSQL = "Update WMSInItemDtl Set PalletDtlID=" & _WMSPalletDtl.PalletDtlID & " Where PalletDtlID=" & _WMSPlt.PalletDtlID
+                    strUpdateSQL = "Update WMSInItemDtl Set PalletDtlID=" & _WMSPlt.PalletDtlID & " Where PalletDtlID=" & _WMSPalletDtl.PalletDtlID
                     G_objService.DB_ExecUpdateSQL(strUpdateSQL, False)
                 End If
 
@@ -2057,12 +2057,13 @@ L0:
                 ' The final False means MakeMovePalletDtl does not move serial rows itself. Its
                 ' partial-move barcode check is also skipped, because this loop moves the listed
                 ' serials below.
+                _Pallet.PalletDtlID = -1
                 If _Pallet.MakeMovePalletDtl(intNewPalletId, G_objService.SB_MyVal(Arr(iPalletDtlID, 1)), strNewLocationNo, strNewPalletBarCode, strLogNote, False, "") Then
                     ' MakeMovePalletDtl records on the object it runs on the detail it created. It
-                    ' records the pallet ID only when it had to create a new pallet, so both are
-                    ' read back here.
+                    ' records the pallet ID only when it had to create a new pallet, so the pallet
+                    ' is read from the created detail here.
                     intNewPalletDtlId = _Pallet.PalletDtlID
-                    iPalletID = _Pallet.PalletID
+                    iPalletID = SubGetPalletIDOfDtl(intNewPalletDtlId)
                     If intNewPalletDtlId > 0 And iPalletID > 0 Then
                         _Rec.MoveFirst()
                         Do While Not _Rec.EOF
@@ -2100,6 +2101,16 @@ L0:
         Next
         Return -1
 
+    End Function
+
+    Private Function SubGetPalletIDOfDtl(ByVal lMyPalletDtlID As Integer) As Integer
+        Dim _RecDtl As ADODB.Recordset
+        If lMyPalletDtlID < 1 Then Return -1
+        _RecDtl = SubParaSQL(G_objService, "Select PalletID From WMSPalletDtl Where PalletDtlID=?", lMyPalletDtlID)
+        If Not _RecDtl.EOF Then
+            Return CInt(G_objService.SB_MyVal(_RecDtl.Fields("PalletID").Value))
+        End If
+        Return -1
     End Function
 
     ''' <summary>
@@ -2387,6 +2398,9 @@ L0:
 
                 If _Pallet.SaveToDB(-1) Then
                     _MTLoc.MakeLocationOccupy(strLocationNo, 0, lMyPalletID)
+                Else
+                    strErrorMsg = "保存托盘数据错误!" & _Pallet.ErrorMessage
+                    Return False
                 End If
 
                 Return True
@@ -2569,7 +2583,7 @@ L0:
         strLogString = strLogString & " 托盘条码=" & strPalletBarCode & "| 托盘流水=" & strPalletFlowCode & "| 库位编号=" & strLocationNo & "|"
         strLogString += " 货物编号=" & strPalletCargoNos & "| 货物名称=" & Trim(strPalletCargoNames) & "|"
 
-        strLogString += " 件数=" & cPalletPcsQty & "| OutQty=" & Trim(cPalletPcsQty) & "|"
+        strLogString += " 件数=" & cPalletPcsQty & "| OutQty=" & Trim(cOutPcsQty) & "|"
 
         strLogString += " 最后操作日期=" & dtChangeDate & "| 来源=" & Trim(lAddType) & "|"
         strLogString += " 制单日期=" & dtMakingDate & "| 制单人=" & Trim(strMakingPersonNo) & "|"
