@@ -1060,7 +1060,10 @@ L0:
             ' 100 leaves 70 on the source.
             oPalletDtlInit.PalletInCount = oPalletDtlInit.PalletInCount - lSepQty
             oPalletDtlInit.PackageQty = oPalletDtlInit.PackageQty - oPalletDtlDest.PackageQty
-            oPalletDtlInit.SaveToDB()
+            If Not (oPalletDtlInit.SaveToDB()) Then
+                strErrorMsg = "PalletDtl修改保存错误！" & oPalletDtlInit.ErrorMessage
+                Return (False)
+            End If
             Return (True)
         Else
             strErrorMsg = "PalletDtl新增保存错误！" & oPalletDtlDest.ErrorMessage
@@ -1109,7 +1112,10 @@ L0:
         If oPalletDtlDest.SaveToDB() Then
             oPalletDtlInit.PalletInCount = oPalletDtlInit.PalletInCount - lSepQty
             oPalletDtlInit.PackageQty = oPalletDtlInit.PackageQty - oPalletDtlDest.PackageQty
-            oPalletDtlInit.SaveToDB()
+            If Not (oPalletDtlInit.SaveToDB()) Then
+                strErrorMsg = "PalletDtl修改保存错误！" & oPalletDtlInit.ErrorMessage
+                Return (False)
+            End If
             Return (True)
         Else
             strErrorMsg = "PalletDtl新增保存错误！" & oPalletDtlDest.ErrorMessage
@@ -1198,7 +1204,10 @@ L0:
                     Else
                         oMyOutPreItemDtl.PreItemDtlPkgQty = Int(oMyOutPreItemDtl.PreItemDtlQty / oMyOutPreItem.OutPreQtyPerPackage) + 1
                     End If
-                    oMyOutPreItemDtl.SaveToDB()
+                    If Not (oMyOutPreItemDtl.SaveToDB()) Then
+                        strErrorMsg = "OutPreItemDtl修改保存错误！" & oMyOutPreItemDtl.ErrorMessage
+                        Return (-1)
+                    End If
                     If bAlloccateInItemDtl Then
                         If Not (SubAllocItemDtl(G_objService, lOutPreItemDtlID, oMyOutPreItemDtl.PrePalletDtlID, lQty, strErrorMsg)) Then
                             Return (0)
