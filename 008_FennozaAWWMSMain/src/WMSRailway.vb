@@ -890,11 +890,11 @@ L0:
                 ' up with fewer lines than IDs given.
                 If objRailway.LoadFromDB(lMyRailwayID) Then
                     ' The remaining balance is TonageCount minus CumInMainWeight minus
-                    ' CumTransWeight. For example, 60 - 20 - 15 leaves 25, so a quantity of 25
-                    ' passes and 25.5 stops the whole call. A failure here returns before
+                    ' CumTransWeight. For example, 60 - 20 - 15 leaves 25, so a quantity of 25000
+                    ' passes and 25500 stops the whole call. A failure here returns before
                     ' anything is saved, because the order and its lines are written only
                     ' after this loop ends.
-                    If cMyQty > objRailway.TonageCount - objRailway.CumInMainWeight - objRailway.CumTransWeight Then
+                    If cMyQty / 1000 > objRailway.TonageCount - objRailway.CumInMainWeight - objRailway.CumTransWeight Then
                         strErrorMsg = "KeyID=" + CStr(lMyRailwayID) + ",输入数量" + CStr(cMyQty) + "不能大于结余数量！"
                         Return False
                     End If
@@ -943,6 +943,9 @@ L0:
                     End If
                 Next
                 Return True
+            Else
+                strErrorMsg = "新增数据错误!"
+                Return False
             End If
         End If
         Return True
