@@ -879,9 +879,9 @@ L1:
             strSQL = "Delete From WMSTsImpStkDtl Where ImpStkDtlID= " & lKey
 
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                ' ClearData below sets NEW again. After a delete, the object can only be saved as
-                ' a new row.
-                lObjStatus = SysObjStatusConstants.SB_OBJECT_NEW
+                ' ClearData below sets NEW again. After deleting the row held here, the object can
+                ' only be saved as a new row.
+                If lKey = lImpStkDtlID Then lObjStatus = SysObjStatusConstants.SB_OBJECT_NEW
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -892,9 +892,9 @@ L1:
             strErrorMsg = "没有数据库联结!"
             GoTo L1
         End If
-        ' ClearData resets every field and the key, even when lKey named a different row from the
-        ' one held in this object.
-        Call ClearData()
+        ' ClearData resets every field and the key, only when lKey named the row held in this
+        ' object.
+        If lKey = lImpStkDtlID Then Call ClearData()
         Exit Function
 L1:
         strErrorMsg &= ErrorToString
@@ -1324,9 +1324,8 @@ L0:
                 Dim rstTemp As ADODB.Recordset
                 rstTemp = G_objService.DB_ExecSelectSQL("Select MaterialNo From MTMaterial Where ValidFlag=1 And MaterialBarCode='" & G_objService.SB_FormatSQLString(strInItemCode) & "'", False)
                 If Not rstTemp.EOF Then
-                    ' This is written to the field directly, so on its own it does not change
-                    ' ObjStatus.
-                    strInItemCargoNo = G_objService.SB_MyTrim(rstTemp.Fields("MaterialNo").Value)
+                    ' This is written through the property, so a LOADED object becomes MODIFIED.
+                    InItemCargoNo = G_objService.SB_MyTrim(rstTemp.Fields("MaterialNo").Value)
                 End If
             End If
         End If
@@ -1337,7 +1336,7 @@ L0:
                 Dim rstTemp As ADODB.Recordset
                 rstTemp = G_objService.DB_ExecSelectSQL("Select MaterialNo From MTMaterial Where ValidFlag=1 And MaterialNameC='" & G_objService.SB_FormatSQLString(strInItemCargoName) & "'", False)
                 If Not rstTemp.EOF Then
-                    strInItemCargoNo = G_objService.SB_MyTrim(rstTemp.Fields("MaterialNo").Value)
+                    InItemCargoNo = G_objService.SB_MyTrim(rstTemp.Fields("MaterialNo").Value)
                 End If
             End If
         End If
@@ -1354,6 +1353,7 @@ L0:
                 InItemCodeNo = objTemp.CargoCodeNo
             End If
         End If
+        Return strInItemCargoNo.Length > 0
 
     End Function
 
