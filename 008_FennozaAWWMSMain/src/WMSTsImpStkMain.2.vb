@@ -373,15 +373,17 @@ L1:
             CopyFromDB = False
         ElseIf (lKey = lImpStkMainID) And _
                 (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_dsGetData) Then
+            strImpStkMainFlowNo = ""
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_dsInit
 
             CopyFromDB = True
         Else
             If LoadFromDB(lKey) Then
 
-                ' The copied flow number is kept, so SaveToDB will not generate a new one for the
+                ' The copied flow number is cleared, so SaveToDB generates a new one for the
                 ' copy.
                 lImpStkMainID = -1
+                strImpStkMainFlowNo = ""
 
                 lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_dsInit
 
@@ -404,8 +406,8 @@ On Error GoTo L2
 
             Select Case lObjStatus
                 Case CalvoBex.SysConst.SysObjStatusConstants.SYS_dsInit
-                    ' A flow number is generated only for an empty one, so a caller-supplied or
-                    ' copied number is inserted as is.
+                    ' A flow number is generated only for an empty one, so a caller-supplied
+                    ' number is inserted as is.
                     If strImpStkMainFlowNo.Length = 0 Then
                         strImpStkMainFlowNo = G_objService.FL_GenerateFlowNo(1027, "")
                     End If
