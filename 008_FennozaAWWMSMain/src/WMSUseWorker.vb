@@ -823,6 +823,7 @@ L0:
 		Dim cWorkerCount As Decimal
 		Dim lWorkerType As Integer
 		Dim i As Integer, lCounts As Integer
+		Dim lWorkerID As Integer
 
 		Dim rs As Recordset
 		Dim rsSum As Recordset
