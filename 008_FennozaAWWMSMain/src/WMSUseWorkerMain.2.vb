@@ -266,6 +266,7 @@ NOT_LOAD_DATA:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lWorkerMainID And lObjStatus = SysObjStatusConstants.SYS_OBJ_READ Then
+            lWorkerMainID = -1
             lObjStatus = SysObjStatusConstants.SYS_OBJ_NEW
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
