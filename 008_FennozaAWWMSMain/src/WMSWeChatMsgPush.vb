@@ -251,7 +251,7 @@ Public Class WMSWeChatMsgPush
 
     '货转预出库完成
     Public Function MakeOutSaleOverPush(ByVal lKeyID As Integer) As Boolean
-        ' Sends in two passes with the same content: first to staff of the transferring-out
+        ' Sends in two passes, each showing that side's customer number: first to staff of the transferring-out
         ' customer, then to staff of the receiving customer. Someone who matches in both passes
         ' gets two notices. Returns False only when the transfer record cannot be loaded.
         Dim objWMSOPOutSale As New WMSOPOutSale
@@ -316,7 +316,7 @@ Public Class WMSWeChatMsgPush
 
                     sbMsgItem = New StringBuilder
                     sbMsgItem.AppendLine("货转单号：" & G_objService.SB_MyTrim(objRec.Fields("OutSaleCode").Value))
-                    sbMsgItem.AppendLine("客户号：" & G_objService.SB_MyTrim(objRec.Fields("OutSaleCode").Value))
+                    sbMsgItem.AppendLine("客户号：" & G_objService.SB_MyTrim(objRec.Fields("CustomerFromNo").Value))
                     sbMsgItem.AppendLine("品名：" & G_objService.SB_MyTrim(objRec.Fields("CargoName").Value))
                     sbMsgItem.AppendLine("本次货转：" & G_objService.SB_MyVal(objRec.Fields("OutPreMainQuantity").Value).ToString("#,##0.00") & " KG")
                     sbMsgItem.AppendLine("转出：" & G_objService.SB_MyTrim(objRec.Fields("CustomerFromName").Value))
@@ -376,7 +376,7 @@ Public Class WMSWeChatMsgPush
 
                     sbMsgItem = New StringBuilder
                     sbMsgItem.AppendLine("货转单号：" & G_objService.SB_MyTrim(objRec.Fields("OutSaleCode").Value))
-                    sbMsgItem.AppendLine("客户号：" & G_objService.SB_MyTrim(objRec.Fields("OutSaleCode").Value))
+                    sbMsgItem.AppendLine("客户号：" & G_objService.SB_MyTrim(objRec.Fields("CustomerToNo").Value))
                     sbMsgItem.AppendLine("品名：" & G_objService.SB_MyTrim(objRec.Fields("CargoName").Value))
                     sbMsgItem.AppendLine("本次货转：" & G_objService.SB_MyVal(objRec.Fields("OutPreMainQuantity").Value).ToString("#,##0.00") & " KG")
                     sbMsgItem.AppendLine("转出：" & G_objService.SB_MyTrim(objRec.Fields("CustomerFromName").Value))
