@@ -115,5 +115,7 @@ Module modAllocItemDtl
             rsTemp.MoveNext()
         Loop
 
+        Return True
+
     End Function
 End Module
