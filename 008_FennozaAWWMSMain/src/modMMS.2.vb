@@ -19,7 +19,7 @@ Partial Module modMMS
         objSysAccLog.WMSOutPreMainID = lMMSOutPreMainID
         objSysAccLog.WMSOutMainID = lMMSOutMainID
         objSysAccLog.InvoiceCode = strOperateCode
-        objSysAccLog.SaveToDB()
+        G_MakeLogMMSOutMain = objSysAccLog.SaveToDB()
     End Function
 
 End Module
