@@ -68,6 +68,7 @@ Module modScript
                         ' A script error is caught and written to the debug log with the InnerIdx.
                         ' It is not passed on to the caller.
                         objScript.Running(G_objService, oPara, args)
+                        SubExecScript = True
                     Catch e2 As Exception
                         '记录出错
                         G_objService.Sys_WriteDebug("SubExecScript", " ExecScript Error! --InnerIdx=" & lInnerIdx & "  " & e2.Message)
