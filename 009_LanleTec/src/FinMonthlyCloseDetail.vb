@@ -751,6 +751,7 @@ ErrHandle:
             ' not read the properties as if they had loaded.
             If .EOF Then
                 LoadDataFromDB = False
+                .Close()
                 Exit Function
             Else
                 LoadDataFromDB = True
@@ -779,6 +780,7 @@ ErrHandle:
             strCloseCostCenter = G_objService.SB_MyTrim(.Fields("CloseCostCenter").Value)
             strCloseObject = G_objService.SB_MyTrim(.Fields("CloseObject").Value)
             lFinItemProjectType = G_objService.SB_MyVal(.Fields("FinItemProjectType").Value)
+            .Close()
         End With
         Exit Function
 
@@ -786,6 +788,7 @@ ErrHandle:
         ' The caller of this function decides whether to clear the object. Delete exits without
         ' clearing, and LoadFromDB clears.
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State = ObjectStateEnum.adStateOpen Then rsData.Close()
         LoadDataFromDB = False
         Exit Function
     End Function
