@@ -203,7 +203,7 @@ Public Class FinTsVoucherMain
 
         If LoadDataFromDB(lKey) = True Then
             lVoucherMainID = lKey
-            lObjStatus = SysObjStatusConstants.SYS_OBJ_Dirty
+            lObjStatus = SysObjStatusConstants.SYS_OBJ_Current
             LoadFromDB = True
         Else
             ' A failed read may have overwritten some fields already, so the object is reset to a
@@ -297,8 +297,8 @@ Public Class FinTsVoucherMain
 
 
         ' The row is read first so that a missing key fails before any delete runs. This also
-        ' overwrites the fields in memory, and they are not cleared if the read or the delete then
-        ' fails.
+        ' overwrites the fields in memory. They are not cleared if the read fails, and the object is
+        ' reset to a blank New record if the delete then fails.
         If LoadDataFromDB(lKey) = False Then
             strErrorMsg = "LoadDataFromDB错误!" : Delete = False
             Exit Function
@@ -314,10 +314,12 @@ Public Class FinTsVoucherMain
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
+                Call ClearData(False)
                 Delete = False
             End If
         Catch ex As Exception
             strErrorMsg = ex.Message
+            Call ClearData(False)
             Delete = False
         End Try
     End Function
