@@ -930,6 +930,7 @@ LProc_Exit:
         ' field untouched.
         If rstData.EOF Then
             LoadDataFromDB = False
+            rstData.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -991,9 +992,11 @@ LProc_Exit:
         lISOtherFlag1 = G_objService.SB_MyVal(rstData.Fields("ISOtherFlag1").Value)
         lISOtherFlag2 = G_objService.SB_MyVal(rstData.Fields("ISOtherFlag2").Value)
 
+        rstData.Close()
         Exit Function
 LProc_Exit:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rstData Is Nothing AndAlso rstData.State <> ADODB.ObjectStateEnum.adStateClosed Then rstData.Close()
         LoadDataFromDB = False
     End Function
 
