@@ -888,6 +888,7 @@ ExitHandle:
         ' No matching row returns False with no message and leaves every field untouched.
         If objRst.EOF = True Then
             bResult = False
+            objRst.Close()
             Return bResult
         End If
         bResult = True
@@ -940,9 +941,13 @@ ExitHandle:
         lVouFromType = G_objService.SB_MyVal(objRst.Fields("VouFromType").Value)
         lFinItemProjectType = G_objService.SB_MyVal(objRst.Fields("FinItemProjectType").Value)
 
+        objRst.Close()
         Return bResult
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRst Is Nothing Then
+            If objRst.State = ObjectStateEnum.adStateOpen Then objRst.Close()
+        End If
         Return False
 
     End Function
