@@ -362,6 +362,7 @@ L1:
         ' When no row matches, this returns False and leaves the fields untouched. LoadFromDB
         ' clears them afterwards; Delete does not.
         If rsRcd.EOF Then
+            rsRcd.Close()
             Return False
         End If
 
@@ -380,8 +381,10 @@ L1:
         dtMakingDate = G_objService.DB_MyDate(rsRcd.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rsRcd.Fields("MakingPersonNo").Value)
 
+        rsRcd.Close()
         Exit Function
 L0:
+        If Not rsRcd Is Nothing AndAlso rsRcd.State = ADODB.ObjectStateEnum.adStateOpen Then rsRcd.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
@@ -774,6 +777,7 @@ L1:
         rsRcd = G_objService.DB_ExecSelectSQL("Select * From MTDSVGroup Where GroupID= " & lKey)
 
         If rsRcd.EOF Then
+            rsRcd.Close()
             Return False
         End If
 
@@ -786,8 +790,10 @@ L1:
         lFartherGroupType = G_objService.SB_MyVal(rsRcd.Fields("FartherGroupType").Value)
         strGroupName = G_objService.SB_MyTrim(rsRcd.Fields("GroupName").Value)
 
+        rsRcd.Close()
         Exit Function
 L0:
+        If Not rsRcd Is Nothing AndAlso rsRcd.State = ADODB.ObjectStateEnum.adStateOpen Then rsRcd.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
