@@ -321,12 +321,13 @@ L1:
             Exit Function
         End If
 
-        ' A key with no row fails here before any delete runs. On success, the current fields are
-        ' overwritten with that row.
+        ' A key with no row fails here before any delete runs. On success, the current fields and
+        ' ID are overwritten with that row.
         If LoadDataFromDB(lKey) = 0 Then
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        lAccountingRateID = lKey
 
         If G_objService.DB_IsConnect Then
             strSQL = "Delete From MTAccountingRate" & " Where AccountingRateID= " & lKey
@@ -362,6 +363,7 @@ L1:
         rs = G_objService.DB_ExecSelectSQL(strSQL, False)
         If rs.EOF Then
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -376,11 +378,12 @@ L1:
         strLastPersonNo = G_objService.SB_MyTrim(rs.Fields("LastPersonNo").Value)
         dtAccountingRateDate = G_objService.DB_MyDate(rs.Fields("AccountingRateDate").Value)
 
-
+        rs.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rs Is Nothing AndAlso rs.State <> 0 Then rs.Close()
     End Function
 
     Public Function GetUpdateSQL() As String
