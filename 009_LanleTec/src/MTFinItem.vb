@@ -466,6 +466,7 @@ L1:
         ' An empty result counts as not found, not as an error, so ErrorMessage is left unchanged.
         If rsMyRst.EOF = True Then
             LoadDataFromDB = False
+            rsMyRst.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -493,8 +494,10 @@ L1:
         lDailyReportFlag = G_objService.SB_MyVal(rsMyRst.Fields("DailyReportFlag").Value)  'DailyReportFlag INT (38) 0 False
         lFinitemexchangeflag = G_objService.SB_MyVal(rsMyRst.Fields("Finitemexchangeflag").Value)  'Finitemexchangeflag INT (38) 0 False
         lDebitCreditFlag = G_objService.SB_MyVal(rsMyRst.Fields("DebitCreditFlag").Value)  'DebitCreditFlag INT (38) 0 False
+        rsMyRst.Close()
         Exit Function
 L0:
+        If rsMyRst IsNot Nothing AndAlso rsMyRst.State = ObjectStateEnum.adStateOpen Then rsMyRst.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
