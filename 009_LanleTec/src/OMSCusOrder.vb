@@ -787,9 +787,10 @@ Public Class OMSCusOrder
 
 
         ' The row is read first so a missing or unreadable key is rejected before any DELETE runs.
-        ' This read overwrites every field of this object with that row, even when lKey is not
-        ' this object's own ID. The key and status are not changed by it.
-        If LoadDataFromDB(lKey) = False Then
+        ' The read goes into a copy of this object, so its own fields, key and status are not
+        ' changed by it.
+        Dim objCheck As OMSCusOrder = CType(Me.MemberwiseClone(), OMSCusOrder)
+        If objCheck.LoadDataFromDB(lKey) = False Then
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
