@@ -2131,7 +2131,7 @@ L1:
         ' An empty result returns False without setting ErrorMessage.
         If rsData.EOF = True Then
             LoadDataFromDB = False
-            Exit Function
+            GoTo ExitLine
         Else
             ' True is set before the fields are read. An error part-way through resets it to False
             ' at L0.
@@ -2283,6 +2283,9 @@ L0:
         strErrorMsg = strErrorMsg + Err.Description
         LoadDataFromDB = False
 ExitLine:
+        If Not rsData Is Nothing Then
+            If (rsData.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then rsData.Close()
+        End If
     End Function
 
     ''' <summary>
