@@ -499,10 +499,9 @@ L1:
         If G_objService.DB_IsConnect Then
             strSQLCmd = "Delete From SvcBillingInfo Where BillingInfoID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQLCmd, False) Then
-                ' Unlike svcApplication, the fields are not cleared after a delete. The object
-                ' still holds the deleted row's data and its old ID, and with status NEW a later
-                ' SaveToDB inserts it again as a new row.
-                lObjStatus = SysObjStatusConstants.SYS_OBJ_STATUS_NEW
+                ' As in svcApplication, the fields are cleared after a delete. The object is left
+                ' empty with status NEW, so a later SaveToDB starts from a blank record.
+                Call ClearData()
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -531,12 +530,13 @@ L1:
     ''' </summary>
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
         On Error GoTo L0
-        Dim rs As ADODB.Recordset
+        Dim rs As ADODB.Recordset = Nothing
 
         ' If this returns Nothing, reading EOF raises and L0 returns False.
         rs = G_objService.DB_ExecSelectSQL("Select * From SvcBillingInfo Where BillingInfoID= " & lKey, False)
         If rs.EOF Then
             LoadDataFromDB = False
+            Call CloseRecordset(rs)
             Exit Function
         End If
 
@@ -558,11 +558,19 @@ L1:
         lpriority = G_objService.SB_MyVal(rs.Fields("priority").Value)
         strBillingInfoNo = G_objService.SB_MyTrim(rs.Fields("BillingInfoNo").Value)
         lValidFlag = G_objService.SB_MyVal(rs.Fields("ValidFlag").Value)
+        Call CloseRecordset(rs)
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        Call CloseRecordset(rs)
     End Function
+
+    Private Sub CloseRecordset(ByVal rs As ADODB.Recordset)
+        If rs IsNot Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then
+            rs.Close()
+        End If
+    End Sub
 
     ''' <summary>
     ''' Strings go through SB_FormatSQLString. priority and ValidFlag are written as bare numbers,
