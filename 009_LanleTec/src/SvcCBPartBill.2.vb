@@ -303,15 +303,18 @@ L1:
                 strErrorMsg = objHBill.ErrorMessage
             End If
         Else
-            objHBill.SaveToDB()
-            Call CheckFeeWT()
-            Call ExecProcedure(G_objService, 51, CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusHasRead, objHBill.HBillID, -1, "", "")
-            '更新订舱单上的‘分单号’,'副单号'
-            Call UpdateOrderBill()
+            If objHBill.SaveToDB = True Then
+                Call CheckFeeWT()
+                Call ExecProcedure(G_objService, 51, CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusHasRead, objHBill.HBillID, -1, "", "")
+                '更新订舱单上的‘分单号’,'副单号'
+                Call UpdateOrderBill()
 
-            SaveToDB = True
+                SaveToDB = True
+            Else
+                strErrorMsg = objHBill.ErrorMessage
+            End If
         End If
-        Return True
+        Exit Function
     End Function
     ''' <summary>
     ''' With no key, the currently loaded house bill is reloaded and turned into a new copy.
@@ -651,8 +654,10 @@ L0:
         ' bills' quantities are added onto whatever that load leaves, and their texts are appended
         ' to it.
         lHBLID = Val(G_objService.SB_SeperateGetItem(strHBLIDs, 1, ","))
-        If lHBLID > 0 Then
-            Call CopyFromDB(lHBLID)
+        If lHBLID < 1 OrElse CopyFromDB(lHBLID) = False Then
+            strErrorMsg &= "分单读取失败!"
+            CombineHBL = False
+            Exit Function
         End If
         For i = 2 To G_objService.SB_SeperateGetCount(strHBLIDs, ",")
             ' Val yields 0 for a blank or non-numeric item, so such items are skipped rather than
@@ -682,6 +687,7 @@ L0:
                 objQuantity.CargoNameC = objQuantity.CargoNameC & " " & G_objService.SB_MyTrim(rsTmp.Fields("CargoNameC").Value)
                 rsTmp.MoveNext()
             Loop
+            rsTmp.Close()
         End If
 
         CombineHBL = True
@@ -726,6 +732,7 @@ L0:
                 strTmp = G_objService.SB_MyTrim(rsTmp.Fields("OrderBillCode").Value) & "-01"
             End If
         End If
+        rsTmp.Close()
 
         Return strTmp
     End Function
@@ -740,6 +747,7 @@ L0:
             If rsTmp.EOF = False Then
                 iImExType = G_objService.SB_MyVal(rsTmp.Fields("AirSeaType").Value)
             End If
+            rsTmp.Close()
         Else
             iImExType = objVslvoyage.AirSeaType
         End If
