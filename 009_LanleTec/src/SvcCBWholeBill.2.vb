@@ -268,7 +268,11 @@ L1:
                     objOrderBill.DRCode = objHBill.MBLCode
                 End If
             End If
-            objOrderBill.SaveToDB()
+            If Not objOrderBill.SaveToDB() Then
+                strErrorMsg = objOrderBill.ErrorMessage
+                SaveToDB = False
+                Exit Function
+            End If
             Call ExecProcedure(G_objService, 50, 1, objOrderBill.OrderBillID, -1, "", "")
             SaveToDB = True
             Exit Function
