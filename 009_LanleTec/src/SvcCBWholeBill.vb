@@ -7,9 +7,9 @@ Imports CalvoBex
 ''' before any load, save or copy, because every database path goes through G_objService. Loading
 ''' reads the master first and then uses the ID fields it carries to fetch each linked record.
 ''' ClearData and the ObjStatus setter apply the same change to all sixteen objects. SaveToDB first
-''' fills in a missing chargeable weight, then saves the master and, for existing bills, the house
-''' bill too. The copy routines load a source bill, mark records as new, blank per-shipment fields,
-''' save, and then copy the source's house bills (and, in one variant, its containers) under the new
+''' fills in a missing chargeable weight, then saves the master, its linked records and, for
+''' existing bills, the house bill too. The copy routines load a source bill, mark records as new,
+''' blank per-shipment fields, save, and then copy the source's house bills (and, in one variant, its containers) under the new
 ''' master ID.
 ''' </summary>
 Public Class SvcCBWholeBill
@@ -265,13 +265,15 @@ L1:
     End Function
     ''' <summary>
     ''' The chargeable weight is completed before either branch saves, so the saved quantity values
-    ''' always include it. An Empty master takes the new-bill branch, where only objOrderBill is
-    ''' saved. Any other status takes the update branch, which saves the house bill or syncs bill
-    ''' codes, then saves the master, then runs the procedure.
+    ''' always include it. An Empty master takes the new-bill branch, where its linked records are
+    ''' inserted first and then objOrderBill is saved. Any other status takes the update branch,
+    ''' which saves the house bill or syncs bill codes, then saves the master and its changed linked
+    ''' records, then runs the procedure.
     ''' </summary>
     Public Function SaveToDB() As Boolean
         Call CheckFeeWT()
         If objOrderBill.ObjStatus = SysConst.SysObjStatusConstants.MO_statusEmpty Then
+            If Not SaveNewChildren() Then Return False
             If objOrderBill.SaveToDB Then
                 ' After the master is saved, its SalesNo is copied into the house bill's
                 ' BLSalesNo, but only when a house bill ID exists and BLSalesNo is still blank. An
@@ -289,13 +291,20 @@ L1:
             ' blank takes the other's value, and if both are blank both stay blank.
             If objOrderBill.HBillID > 0 Then
                 If objOrderBill.SalesNo.Length > 0 And objHBill.BLSalesNo.Length = 0 Then objHBill.BLSalesNo = objOrderBill.SalesNo
-                objHBill.SaveToDB()
+                If Not objHBill.SaveToDB() Then
+                    strErrorMsg = objHBill.ErrorMessage
+                    Return False
+                End If
             Else
                 If objHBill.MBLCode = "" Then objHBill.MBLCode = objOrderBill.DRCode
                 If objOrderBill.DRCode = "" Then objOrderBill.DRCode = objHBill.MBLCode
             End If
 
-            objOrderBill.SaveToDB()
+            If Not objOrderBill.SaveToDB() Then
+                strErrorMsg = objOrderBill.ErrorMessage
+                Return False
+            End If
+            Call SaveChildren()
             ' Runs database procedure 50 with the master's ID. It comes after
             ' objOrderBill.SaveToDB in this branch.
             Call modDBProcedure.ExecProcedure(G_objService, 50, 1, objOrderBill.OrderBillID, -1, "", "")
@@ -632,6 +641,61 @@ L0:
         End If
     End Sub
 
+    ''' <summary>
+    ''' Inserts the linked records of a new bill (an Empty record inserts a new row, so a copy keeps
+    ''' the source's rows untouched) and puts their new IDs on the master before it is written.
+    ''' </summary>
+    Private Function SaveNewChildren() As Boolean
+        If Not objCargoName.SaveToDB() Then strErrorMsg = objCargoName.ErrorMessage : Return False
+        If Not objCustom.SaveToDB() Then strErrorMsg = objCustom.ErrorMessage : Return False
+        If Not objCustomer.SaveToDB() Then strErrorMsg = objCustomer.ErrorMessage : Return False
+        If Not objQuantity.SaveToDB() Then strErrorMsg = objQuantity.ErrorMessage : Return False
+        If Not objSubQty.SaveToDB() Then strErrorMsg = objSubQty.ErrorMessage : Return False
+        If Not objProfit.SaveToDB() Then strErrorMsg = objProfit.ErrorMessage : Return False
+        If Not objShipper.SaveToDB() Then strErrorMsg = objShipper.ErrorMessage : Return False
+        If Not objAir.SaveToDB() Then strErrorMsg = objAir.ErrorMessage : Return False
+        If Not objSea.SaveToDB() Then strErrorMsg = objSea.ErrorMessage : Return False
+        If Not objPort.SaveToDB() Then strErrorMsg = objPort.ErrorMessage : Return False
+        If Not objDanger.SaveToDB() Then strErrorMsg = objDanger.ErrorMessage : Return False
+        If Not objStock.SaveToDB() Then strErrorMsg = objStock.ErrorMessage : Return False
+        If Not objDisVslvoyage.SaveToDB() Then strErrorMsg = objDisVslvoyage.ErrorMessage : Return False
+        objOrderBill.OrderCargoNameID = objCargoName.OrderCargoNameID
+        objOrderBill.OrderCustomID = objCustom.OrderCustomID
+        objOrderBill.OrderCustomerID = objCustomer.OrderCustomerID
+        objOrderBill.OrderQuantityID = objQuantity.OrderQuantityID
+        objOrderBill.OrderSubQtyID = objSubQty.OrderQuantityID
+        objOrderBill.OrderProfitID = objProfit.OrderProfitID
+        objOrderBill.OrderShipperID = objShipper.OrderShipperID
+        objOrderBill.OrderAirID = objAir.OrderAirID
+        objOrderBill.OrderSeaID = objSea.OrderSeaID
+        objOrderBill.OrderPortID = objPort.OrderPortID
+        objOrderBill.OrderDangerID = objDanger.OrderDangerID
+        objOrderBill.OrderStockID = objStock.OrderStockID
+        objOrderBill.OrderDisVslvoyageID = objDisVslvoyage.OrderDisVslvoyageID
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Each stored, not new linked record saves itself; its own status decides whether that
+    ''' writes an update (the records do not share one status numbering).
+    ''' </summary>
+    Private Sub SaveChildren()
+        If objCargoName.OrderCargoNameID > 0 AndAlso objCargoName.ObjStatus <> SysConst.SysObjStatusConstants.MO_statusNew Then objCargoName.SaveToDB()
+        If objCustom.OrderCustomID > 0 AndAlso objCustom.ObjStatus <> SysConst.SysObjStatusConstants.MO_statusNew Then objCustom.SaveToDB()
+        If objCustomer.OrderCustomerID > 0 AndAlso objCustomer.ObjStatus <> SysConst.SysObjStatusConstants.MO_statusNew Then objCustomer.SaveToDB()
+        If objQuantity.OrderQuantityID > 0 AndAlso objQuantity.ObjStatus <> SysConst.SysObjStatusConstants.MO_statusNew Then objQuantity.SaveToDB()
+        If objSubQty.OrderQuantityID > 0 AndAlso objSubQty.ObjStatus <> SysConst.SysObjStatusConstants.MO_statusNew Then objSubQty.SaveToDB()
+        If objProfit.OrderProfitID > 0 AndAlso objProfit.ObjStatus <> SysConst.SysObjStatusConstants.MO_statusNew Then objProfit.SaveToDB()
+        If objShipper.OrderShipperID > 0 AndAlso objShipper.ObjStatus <> SysConst.SysObjStatusConstants.MO_statusNew Then objShipper.SaveToDB()
+        If objAir.OrderAirID > 0 AndAlso objAir.ObjStatus <> SysConst.SysObjStatusConstants.MO_statusNew Then objAir.SaveToDB()
+        If objSea.OrderSeaID > 0 AndAlso objSea.ObjStatus <> SysConst.SysObjStatusConstants.MO_statusNew Then objSea.SaveToDB()
+        If objPort.OrderPortID > 0 AndAlso objPort.ObjStatus <> SysConst.SysObjStatusConstants.MO_statusNew Then objPort.SaveToDB()
+        If objDanger.OrderDangerID > 0 AndAlso objDanger.ObjStatus <> SysConst.SysObjStatusConstants.MO_statusNew Then objDanger.SaveToDB()
+        If objStock.OrderStockID > 0 AndAlso objStock.ObjStatus <> SysConst.SysObjStatusConstants.MO_statusNew Then objStock.SaveToDB()
+        If objDisVslvoyage.OrderDisVslvoyageID > 0 AndAlso objDisVslvoyage.ObjStatus <> SysConst.SysObjStatusConstants.MO_statusNew Then objDisVslvoyage.SaveToDB()
+        If objTruck.TruckBillID > 0 AndAlso objTruck.ObjStatus <> SysConst.SysObjStatusConstants.MO_statusNew Then objTruck.SaveToDB()
+    End Sub
+
 #Region "-------------- （复制提单信息--开始）------------"
     '复制主提单
     Public Function CopyMBLAll(ByVal lOrderBillID As Integer) As Integer
@@ -724,6 +788,7 @@ L0:
                     objCBPartBill.CopyHBLAll(CInt(rlsAll.Fields("HBillID").Value), objOrderBill.OrderBillID)
                     rlsAll.MoveNext()
                 End While
+                rlsAll.Close()
 
                 Return objOrderBill.OrderBillID
             End If
@@ -786,6 +851,7 @@ L0:
                 ' source "OB100" gives "OB100-1". Single quotes in the code are doubled before it
                 ' goes into the SQL text.
                 G_objService.DB_ExecUpdateSQL("Update SvcOrderBill Set OrderBillCode='" & G_objService.SB_MyTrim(rlsOrderBillCode.Fields("OrderBillCode").Value).Replace("'", "''") & "-1' Where OrderBillID=" & objOrderBill.OrderBillID.ToString, False)
+                rlsOrderBillCode.Close()
 
                 Dim rlsAll As Recordset
                 rlsAll = G_objService.DB_ExecSelectSQL("Select HBillID From SvcHBill Where OrderBillID=" & lOrderBillID.ToString, False)
@@ -793,6 +859,7 @@ L0:
                     objCBPartBill.CopyHBLAll(CInt(G_objService.SB_MyVal(rlsAll.Fields("HBillID").Value)), objOrderBill.OrderBillID)
                     rlsAll.MoveNext()
                 End While
+                rlsAll.Close()
 
                 Dim rlsCon As Recordset
                 ' Every container row of the source is copied field by field into one reused
@@ -804,7 +871,7 @@ L0:
                     objConBillTemp.ContainerTypeNo = G_objService.SB_MyTrim(rlsCon.Fields("ContainerTypeNo").Value)
                     objConBillTemp.ContainerCode = G_objService.SB_MyTrim(rlsCon.Fields("ContainerCode").Value)
                     objConBillTemp.SealCode = G_objService.SB_MyTrim(rlsCon.Fields("SealCode").Value)
-                    objConBillTemp.PackingDate = CDate(rlsCon.Fields("PackingDate").Value)
+                    If Not IsDBNull(rlsCon.Fields("PackingDate").Value) Then objConBillTemp.PackingDate = CDate(rlsCon.Fields("PackingDate").Value)
                     objConBillTemp.TruckCode = G_objService.SB_MyTrim(rlsCon.Fields("TruckCode").Value)
                     objConBillTemp.TotalQty = CInt(G_objService.SB_MyVal(rlsCon.Fields("TotalQty").Value))
                     objConBillTemp.TotalWt = CDec(G_objService.SB_MyVal(rlsCon.Fields("TotalWt").Value))
@@ -829,6 +896,7 @@ L0:
                     objConBillTemp.ClearData(False)
                     rlsCon.MoveNext()
                 End While
+                rlsCon.Close()
 
                 Return objOrderBill.OrderBillID
             End If
