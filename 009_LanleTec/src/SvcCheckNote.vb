@@ -897,9 +897,9 @@ Public Class SvcCheckNote
         ' successful read.
         If LoadDataFromDB(lKey) Then
             lCheckNoteID = lKey
-            ' A freshly loaded object is marked ValueChanged, not DBValid, so a SaveToDB straight
-            ' after a load issues a full UPDATE even when no property was touched.
-            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cdoValueChanged
+            ' A freshly loaded object is marked DBValid, so a SaveToDB straight after a load
+            ' sends nothing until a property is changed.
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cdoDBValid
             LoadFromDB = True
         Else
             ' On any failure, including a missing row, the whole object is reset to a blank new
@@ -933,8 +933,8 @@ Public Class SvcCheckNote
 
         ' If the object already holds this row as last saved, the in-memory values are reused with
         ' no database read. Only the status flips to New; the ID is kept until SaveToDB replaces
-        ' it with the new insert ID. After a plain LoadFromDB the status is ValueChanged, so that
-        ' case takes the reload path below instead.
+        ' it with the new insert ID. After a plain LoadFromDB the status is DBValid, so that
+        ' case takes this path too.
         If lKey = lCheckNoteID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cdoDBValid Then
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cdoNew
             CopyFromDB = True
