@@ -278,6 +278,7 @@ L1:
         ' EOF means no row has this ID. False is returned without an error message.
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -289,8 +290,10 @@ L1:
         Me.cExchRate = G_objService.SB_MyVal(rsData.Fields("ExchRate").Value)
         Me.strMakingPersonNo = G_objService.SB_MyTrim(rsData.Fields("MakingPersonNo").Value)
         Me.dtMakingDate = G_objService.DB_MyDate(rsData.Fields("MakingDate").Value)
+        rsData.Close()
         Exit Function
 L0:
+        If Not rsData Is Nothing AndAlso rsData.State = ObjectStateEnum.adStateOpen Then rsData.Close()
         Me.strErrorMsg = Me.strErrorMsg & ErrorToString()
         Return False
     End Function
