@@ -901,6 +901,7 @@ Public Class SvcConBill
 
         '相同主键不再加载,直接返回
         If lKey = lConBillID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjInsert Then
+            lConBillID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjNew
             Return True
         End If
