@@ -373,9 +373,9 @@ Public Class SvcConDetail
 
         If LoadDataFromDB(lKey) = True Then
             lConDetailID = lKey
-            ' Status after a successful load is sysEdited, not sysLoaded, so a SaveToDB right
-            ' after loading runs an UPDATE even when nothing was changed.
-            lObjStatus = SysObjStatusConstants.sysEdited
+            ' Status after a successful load is sysLoaded, so a SaveToDB right after loading
+            ' writes nothing unless a field was changed.
+            lObjStatus = SysObjStatusConstants.sysLoaded
             Return True
         Else
             ' A failed load wipes all fields and sets the object back to sysNew with ID -1.
@@ -392,7 +392,7 @@ Public Class SvcConDetail
         If lKey < 0 Then lKey = lConDetailID
         If lKey < 0 Then Return False
 
-        ' This shortcut is taken only after a SaveToDB, because a load leaves sysEdited. It keeps
+        ' This shortcut is taken after a load or a SaveToDB with no later change. It keeps
         ' the values in memory and does not reset lConDetailID; the insert in SaveToDB replaces
         ' the ID anyway.
         If lKey = lConDetailID And lObjStatus = SysObjStatusConstants.sysLoaded Then
