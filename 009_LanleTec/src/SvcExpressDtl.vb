@@ -232,9 +232,9 @@ Public Class SvcExpressDtl
 
         If LoadDataFromDB(lKey) Then
             lExpressDtlID = lKey
-            ' The row loads as Status_Edit, not Status_Original, so SaveToDB after a load
-            ' always runs an UPDATE, even when no property was changed.
-            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Status_Edit
+            ' The row loads as Status_Original, so SaveToDB after a load only runs an UPDATE
+            ' once a property has been changed.
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Status_Original
             Return True
         Else
             ' A failed load leaves an empty New record rather than partly loaded fields.
