@@ -60,6 +60,7 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lHBillID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjLoaded Then
+            lHBillID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjReady
             Return True
         ElseIf LoadFromDB(lKey) Then
