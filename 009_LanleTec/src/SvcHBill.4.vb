@@ -45,6 +45,7 @@ Partial Public Class SvcHBill
                 ' difference is the only way a caller can tell "record not found" from "record
                 ' could not be read", since both return False.
                 LoadDataFromDB = False
+                .Close()
                 Exit Function
             Else
                 ' True is set before the copying starts. If a later line fails, ErrorHandler
@@ -584,6 +585,7 @@ Partial Public Class SvcHBill
             ' This is the last column copied. A column added to SvcHBill is fetched by Select *
             ' but stays unread until an assignment for it is added to this block.
             lTrkConSDFlag = G_objService.SB_MyVal(.Fields("TrkConSDFlag").Value)
+            .Close()
         End With
         ' This keeps the success path from falling into ErrorHandler. Falling through would append
         ' an empty error message and turn a completed load into a False result.
@@ -594,6 +596,9 @@ ErrorHandler:
         ' something clears it. ErrorToString with no argument gives the message for the error
         ' currently held in Err.
         strErrorMsg += ErrorToString()
+        If Not objRecordSet Is Nothing AndAlso objRecordSet.State = ADODB.ObjectStateEnum.adStateOpen Then
+            objRecordSet.Close()
+        End If
         ' This overrides the True set after the EOF check, so a load that failed partway is never
         ' reported as success.
         Return False
