@@ -1621,6 +1621,7 @@ Delete_Error:
         ' At EOF no field is assigned, so the object keeps whatever it held before.
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -1731,11 +1732,16 @@ Delete_Error:
         strOpNo = G_objService.SB_MyTrim(rsTemp.Fields("OpNo").Value)
         lImExType = G_objService.SB_MyVal(rsTemp.Fields("ImExType").Value)
         lAirSeaType = G_objService.SB_MyVal(rsTemp.Fields("AirSeaType").Value)
+        rsTemp.Close()
         Exit Function
 
 LoadDataFromDB_Error:
 
+        LoadDataFromDB = False
         strErrorMsg = strErrorMsg & Err.Description
+        If Not rsTemp Is Nothing Then
+            If (rsTemp.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then rsTemp.Close()
+        End If
     End Function
 
     ''' <summary>
