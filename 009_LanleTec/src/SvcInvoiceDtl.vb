@@ -466,6 +466,7 @@ L1:
         objRs = G_objService.DB_ExecSelectSQL("Select * From SvcInvoiceDtl Where InvoiceDtlID= " & lKey, False)
         If objRs.EOF Then
             bRet = False
+            objRs.Close()
             Return bRet
         Else
             bRet = True
@@ -488,10 +489,14 @@ L1:
         cTotalTaxAmount = CDec(G_objService.SB_MyVal(objRs.Fields("TotalTaxAmount").Value))  '费用税额
         dtInvoicedate = G_objService.DB_MyDate(objRs.Fields("Invoicedate").Value)  '开票日期
 
+        objRs.Close()
         Return bRet
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRs Is Nothing AndAlso objRs.State <> ADODB.ObjectStateEnum.adStateClosed Then
+            objRs.Close()
+        End If
         Return False
     End Function
 
