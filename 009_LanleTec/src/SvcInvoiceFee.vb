@@ -339,7 +339,7 @@ Public Class SvcInvoiceFee
             '处理对象实例主键等
             Me.lInvoiceFeeID = lKey
             '设置对象实例实例状态
-            Me.lObjStatus = SysObjStatusConstants.N_Change
+            Me.lObjStatus = SysObjStatusConstants.N_Load
             Return True
         Else
             '初始化变量值
