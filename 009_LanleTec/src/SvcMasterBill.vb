@@ -342,6 +342,7 @@ Public Class SvcMasterBill
         End If
         '一定要判断是否读取成功了，因为默认主键值的记录信息读取可能失败！！！
         If (lKey = lMasterBillID) And (lObjStatus = SysObjStatusConstants.SysOS_View) Then
+            lMasterBillID = -1
             lObjStatus = SysObjStatusConstants.SysOS_New         '对象已经是该记录的浏览状态，不需重新读取，直接改为新建状态
             CopyFromDB = True
             Exit Function
@@ -415,6 +416,7 @@ Public Class SvcMasterBill
             Delete = False
             Exit Function
         End If
+        lMasterBillID = lKey
         ' lKey is an Integer, so concatenation yields a plain numeric literal.
         strExec = "Delete From SvcMasterBill Where MasterBillID= " & lKey
         Try
