@@ -591,6 +591,7 @@ ErrHandler:
     ''' </summary>
     Public Function SaveToDB() As Boolean
         Dim bSuccess As Boolean
+        Dim lNewID As Integer
         Dim strSQL As String
 
         On Error GoTo ErrHandler
@@ -602,8 +603,9 @@ ErrHandler:
                     strSQL = GetInsertSQL()
                     ' OrderAirID is not in the insert list. The new key comes back from
                     ' DB_GetInsertID, and only a value above 0 counts as success.
-                    lOrderAirID = G_objService.DB_GetInsertID(strSQL)
-                    If lOrderAirID > 0 Then
+                    lNewID = G_objService.DB_GetInsertID(strSQL)
+                    If lNewID > 0 Then
+                        lOrderAirID = lNewID
                         lObjStatus = SysObjStatusConstants.OBJ_STATUS_INIT
                         bSuccess = True
                     Else
@@ -715,6 +717,7 @@ ErrHandler:
         ' A missing row is not treated as an error: the function returns False and leaves
         ' ErrorMessage unchanged.
         If RS.EOF Then
+            RS.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -755,12 +758,14 @@ ErrHandler:
         lOtherCurrencyType = G_objService.SB_MyVal(RS.Fields("OtherCurrencyType").Value)
         cFreightFeeTotal = G_objService.SB_MyVal(RS.Fields("FreightFeeTotal").Value)
 
+        RS.Close()
         Return bSuccess
 
 ErrHandler:
         ' Fields read before the failure keep their new values; the caller decides whether to
         ' clear them.
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not RS Is Nothing AndAlso RS.State <> ADODB.ObjectStateEnum.adStateClosed Then RS.Close()
 
         Return False
     End Function
