@@ -86,15 +86,17 @@ Public Class SvcOrderBill
 
 
     ''' <summary>
-    ''' This setter has no equality check and never calls ChangeObjStatus. Assigning it alone leaves
-    ''' a loaded object in the loaded state, and SaveToDB will not write the change.
+    ''' Like the other tracked setters, a changed value marks a loaded object as edited through
+    ''' ChangeObjStatus, so SaveToDB writes it.
     ''' </summary>
     Property OMSLSOrderID() As Integer
         Get
             Return lOMSLSOrderID
         End Get
         Set(ByVal value As Integer)
+            If lOMSLSOrderID = value Then Exit Property
             lOMSLSOrderID = value
+            ChangeObjStatus()
         End Set
     End Property
 
@@ -1946,10 +1948,10 @@ Public Class SvcOrderBill
         If lKey < 0 Then Return False
         If LoadDataFromDB(lKey) = True Then
             lOrderBillID = lKey
-            ' After a load the status is the edit state, not the loaded state. A SaveToDB straight
-            ' after LoadFromDB therefore runs a full UPDATE even if no setter was called. It also
-            ' means CopyFromDB right after LoadFromDB takes the reload path, not its shortcut.
-            lObjStatus = SysConst.SysObjStatusConstants.enmObjStatusIsEdit
+            ' After a load the status is the loaded state. A SaveToDB straight after LoadFromDB
+            ' therefore writes nothing unless a setter changed a value. It also means CopyFromDB
+            ' right after LoadFromDB takes its shortcut, not the reload path.
+            lObjStatus = SysConst.SysObjStatusConstants.enmObjStatusIsLoad
             Return True
         Else
             ' A failed read clears the whole object, including setting OrderBillID back to -1 and
@@ -1966,7 +1968,8 @@ Public Class SvcOrderBill
         If lKey < 0 Then lKey = lOrderBillID
         If lKey < 0 Then Return False
         ' This shortcut applies only when the object already holds the requested row in the saved
-        ' state, which SaveToDB sets after a successful insert or update. It skips the database
+        ' state, which LoadFromDB sets after a read and SaveToDB after a successful insert or
+        ' update. It skips the database
         ' read and just flips the status to new, so the next SaveToDB inserts a second row built
         ' from the values in memory. OrderBillID is not reset to -1 on this path, but that does no
         ' harm: the insert statement never writes OrderBillID, and SaveToDB replaces it with the
@@ -1975,7 +1978,7 @@ Public Class SvcOrderBill
             lObjStatus = SysConst.SysObjStatusConstants.enmObjStatusIsNew
             Return True
         Else
-            ' LoadFromDB leaves the status as edit. The next two lines then turn the record into
+            ' LoadFromDB leaves the status as loaded. The next two lines then turn the record into
             ' an unsaved copy, so SaveToDB inserts it instead of updating the source row.
             If LoadFromDB(lKey) = True Then
                 ' -1 marks the copy as having no database row. Delete and LoadFromDB called
