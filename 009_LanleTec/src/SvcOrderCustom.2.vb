@@ -900,10 +900,10 @@ SvcOrderCustom_SaveTo_Err:
             Exit Function
         End If
 
-        ' This reads the row into this object's fields before deleting, even when lKey is not this
-        ' object's own ID. It serves as the existence check: a missing row fails here, before any
-        ' delete is sent. This read happens before the connection check below.
-        If Not LoadDataFromDB(lKey) Then
+        ' This checks that the row exists without reading it into this object's fields. A missing
+        ' row fails here, before any delete is sent. This read happens before the connection check
+        ' below.
+        If Not RecordExists(lKey) Then
             Delete = False
             strErrorMsg = "LoadDataFromDB错误!"
 
@@ -962,6 +962,7 @@ SvcOrderCustom_Delete_Err:
         ' previous values.
         If rs.EOF Then
             LoadDataFromDB = False
+            CloseRecordset(rs)
 
             Exit Function
         End If
@@ -1072,14 +1073,30 @@ SvcOrderCustom_Delete_Err:
         '结果选择
         lCheckResultType = G_objService.SB_MyVal(rs.Fields("CheckResultType").Value)
 
+        CloseRecordset(rs)
         '==========================================
         Exit Function
 
 SvcOrderCustom_LoadData_Err:
         strErrorMsg = strErrorMsg & ErrorToString()
+        LoadDataFromDB = False
+        CloseRecordset(rs)
 
         Exit Function
     End Function
+
+    Private Function RecordExists(ByVal lKey As Integer) As Boolean
+        ' The row is read into a separate object, so this object's fields stay as they are.
+        Dim objCheck As New SvcOrderCustom
+        objCheck.SetService(G_objService)
+        RecordExists = objCheck.LoadDataFromDB(lKey)
+    End Function
+
+    Private Sub CloseRecordset(ByVal rs As Recordset)
+        If Not rs Is Nothing Then
+            If (rs.State And ObjectStateEnum.adStateOpen) <> 0 Then rs.Close()
+        End If
+    End Sub
 
     ''' <summary>
     ''' This builds one Update that sets every column from the current fields, whether or not each
