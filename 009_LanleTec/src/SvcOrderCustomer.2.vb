@@ -700,6 +700,7 @@ ErrProc:
         ' object, and Delete sets its own message.
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -742,11 +743,13 @@ ErrProc:
         strCargoNameC = G_objService.SB_MyTrim(rsTmp.Fields("CargoNameC").Value)
         strMark = G_objService.SB_MyTrim(rsTmp.Fields("Mark").Value)
         dtOrderShippingDate = G_objService.DB_MyDate(rsTmp.Fields("OrderShippingDate").Value)
+        rsTmp.Close()
 
         Exit Function
 
 LoadDataFromDBErr:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State = ObjectStateEnum.adStateOpen Then rsTmp.Close()
         LoadDataFromDB = False
     End Function
     Private Function GetUpdateSQL() As String
