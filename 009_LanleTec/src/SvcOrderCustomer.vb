@@ -934,25 +934,38 @@ Inherits SysBaseCargo   '继承通用基类
             Exit Function
         End If
 
-        ' Loading first overwrites every in-memory field with that row, even when lKey differs
-        ' from this object's own ID. The ID and the status are not touched here. A missing row
-        ' ends the delete without sending the statement.
-        If LoadDataFromDB(lKey) = False Then    '更新所有属性
-            strErrorMsg = "LoadDataFromDB错误!"
-            Delete = False
-            Exit Function
+        ' For this object's own ID, loading first overwrites every in-memory field with that row;
+        ' for another key the row is read into a separate object, only to check it exists. The ID
+        ' and the status are not touched here. A missing row ends the delete without sending the
+        ' statement.
+        If lKey = lOrderCustomerID Then
+            If LoadDataFromDB(lKey) = False Then    '更新所有属性
+                strErrorMsg = "LoadDataFromDB错误!"
+                Delete = False
+                Exit Function
+            End If
+        Else
+            Dim objCheck As New SvcOrderCustomer
+            objCheck.SetService(G_objService)
+            If objCheck.LoadDataFromDB(lKey) = False Then
+                strErrorMsg = "LoadDataFromDB错误!"
+                Delete = False
+                Exit Function
+            End If
         End If
 
         strSQL = "Delete From SvcOrderCustomer Where OrderCustomerID= " & lKey
         Try
             If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
-                ' ClearData also sets New and ID -1, so after a delete the object is an empty new
-                ' record. Filling and saving it again inserts a new row.
-                lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
-                Call ClearData()
+                ' ClearData also sets New and ID -1, so after deleting its own row the object is an
+                ' empty new record. Filling and saving it again inserts a new row.
+                If lKey = lOrderCustomerID Then
+                    lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
+                    Call ClearData()
+                End If
                 Delete = True
             Else
-                ' On this path the fields keep the values just loaded, while the ID and status
+                ' On this path the fields keep their current values, while the ID and status
                 ' stay as they were before the call.
                 strErrorMsg = "删除数据错误!"
                 Delete = False
