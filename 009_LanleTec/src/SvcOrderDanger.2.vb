@@ -513,6 +513,7 @@ ErrorHandler:
 		End If
 		'是否已经载入了，就不需要再次载入
 		If lKey = lOrderDangerID And lObjStatus = SysConst.SysObjStatusConstants.LOADED_CONST Then
+			lOrderDangerID = -1
             lObjStatus = SysConst.SysObjStatusConstants.NEW_CONST
 			CopyFromDB = True
 			Exit Function
