@@ -429,9 +429,9 @@ Public Class SvcOrderDanger
 			'按照关键字装入资料成功
 			'根据装入结果调整对象状态
 			lOrderDangerID  = lKey
-			' After a successful load the status is CHANGED, not READ, so a SaveToDB straight
-			' after a load always runs the UPDATE even if no property was set.
-			lObjStatus = SysConst.SysObjStatusConstants.STATUS_CHANGED
+			' After a successful load the status is READ, so a SaveToDB straight after a load
+			' does nothing unless a property was set.
+			lObjStatus = SysConst.SysObjStatusConstants.STATUS_READ
 			Return True
 		Else 
 			'按照关键字装入数据出现错误
@@ -460,8 +460,8 @@ Public Class SvcOrderDanger
             lObjStatus = SysConst.SysObjStatusConstants.STATUS_NEW
             ' This path skips the reload and keeps lOrderDangerID at the old key. The insert SQL
             ' leaves the ID out and SaveToDB replaces it with the new insert ID, so the copy still
-            ' becomes a new row. READ is set only by a successful SaveToDB, so this path applies
-            ' only after a save.
+            ' becomes a new row. READ is set by a successful LoadFromDB or SaveToDB, so this path
+            ' applies only after a load or a save.
             Return True
         ElseIf LoadFromDB(lKey) Then
             '从数据库装入对象成功,最后设置对象状态
