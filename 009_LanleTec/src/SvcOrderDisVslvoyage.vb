@@ -343,10 +343,11 @@ Public Class SvcOrderDisVslvoyage
             strErrorMsg = "请输入删除编号!"
             Return False
         End If
-        ' This check loads the stored row into this object's fields, replacing any unsaved edits,
-        ' even when lKey names a different record. If the delete then fails, the fields keep the
-        ' loaded row.
-        If Not LoadDataFromDB(lKey) Then
+        ' This check only confirms that the stored row exists; it loads into a second object,
+        ' so this object's fields are left untouched.
+        Dim objChk As New SvcOrderDisVslvoyage
+        objChk.SetService(G_objService)
+        If Not objChk.LoadFromDB(lKey) Then
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
@@ -355,8 +356,10 @@ Public Class SvcOrderDisVslvoyage
 
         Try
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sosDefaultNew
-                ClearData(False)
+                If lKey = lOrderDisVslvoyageID Then
+                    lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sosDefaultNew
+                    ClearData(False)
+                End If
                 Return True
             Else
                 strErrorMsg = "删除数据错误!"
