@@ -1557,7 +1557,7 @@ Public Class SvcOrderFee
 		lOut4ID = -1
 		lOut5ID = -1
 		lFinInterfaceID = -1
-		cTaxAmount = 1000
+		cTaxAmount = 0
 		strPrintFeeName = ""
 		cFeeOverAmount = 0
 		lFeeOverFlag = 0
