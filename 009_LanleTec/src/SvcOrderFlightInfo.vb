@@ -246,9 +246,9 @@ Public Class SvcOrderFlightInfo
         End If
         If LoadDataFromDB(lKey) = True Then
             lFlightInfoID = lKey
-            ' After a load the status is Updated, not Loaded, so the next SaveToDB issues an
-            ' UPDATE even if nothing was changed.
-            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.G_Sys_ObjStatus_Updated
+            ' After a load the status is Loaded, so the next SaveToDB issues no UPDATE unless a
+            ' property was changed.
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.G_Sys_ObjStatus_Loaded
             Return True
         End If
         ' A failed lookup wipes every field and resets the key to -1.
