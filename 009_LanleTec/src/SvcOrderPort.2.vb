@@ -501,6 +501,7 @@ DeleteERR:
         '找到没有?
         If rsTmp.EOF = True Then
             bResult = False
+            rsTmp.Close()
             Return bResult
         Else
             bResult = True
@@ -528,9 +529,11 @@ DeleteERR:
         strOrderLoadingPortNo = G_objService.SB_MyTrim(rsTmp.Fields("OrderLoadingPortNo").Value)
         strOrderDeliveryPortNo = G_objService.SB_MyTrim(rsTmp.Fields("OrderDeliveryPortNo").Value)
         strOrderMiddlePortNo = G_objService.SB_MyTrim(rsTmp.Fields("OrderMiddlePortNo").Value)
+        rsTmp.Close()
         Return bResult
 LoadERR:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State <> ObjectStateEnum.adStateClosed Then rsTmp.Close()
         Return False
     End Function
 
