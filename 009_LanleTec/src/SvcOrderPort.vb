@@ -566,6 +566,7 @@ Public Class SvcOrderPort
         ' object into a new record. A just-loaded record is in STATUS_CHANGE, so it takes the
         ' reload path below.
         If lKey = Me.lOrderPortID And Me.lObjStatus = SysObjStatusConstants.STATUS_UNCHANGE Then
+            Me.lOrderPortID = -1
             Me.lObjStatus = SysObjStatusConstants.STATUS_NEW
             Return True
         End If
