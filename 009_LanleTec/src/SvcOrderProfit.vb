@@ -12,8 +12,8 @@ Public Class SvcOrderProfit
     Inherits SysBaseCargo  '从货物基类中派生
 
     ''' <summary>
-    ''' This status decides what SaveToDB does; only ChangeObjStatus, SaveToDB, CopyFromDB,
-    ''' Delete, ClearData and the ObjStatus setter change it.
+    ''' This status decides what SaveToDB does; only ChangeObjStatus, SaveToDB, LoadFromDB,
+    ''' CopyFromDB, Delete, ClearData and the ObjStatus setter change it.
     ''' </summary>
     Private lObjStatus As SysObjStatusConstants '对象状态
     Private strErrorMsg As String '出错信息
@@ -912,11 +912,12 @@ Public Class SvcOrderProfit
         If lKey < 0 Then lKey = lOrderProfitID
         If lKey < 0 Then Return False
 
-        ' LoadDataFromDB writes the backing fields directly, so a successful load neither
-        ' calls ChangeObjStatus nor changes the status. Set ObjStatus to Saved if later edits
-        ' should be written with an UPDATE.
+        ' LoadDataFromDB writes the backing fields directly, so a successful load does not
+        ' call ChangeObjStatus; it sets the status to Saved so later edits are written with
+        ' an UPDATE.
         If LoadDataFromDB(lKey) = True Then
             lOrderProfitID = lKey
+            lObjStatus = SysObjStatusConstants.sysObjStatusSaved
             Return True
         Else
             ' Any failed load, including a missing row, clears all data, resets the key to -1
