@@ -280,9 +280,9 @@ Public Class SvcOrderProfitMonth
         If lKey < 0 Then Return False
         If LoadDataFromDB(lKey) Then
             lOrderProfitMonthID = lKey
-            ' A successful load leaves the object in Change, not Normal, so the next SaveToDB
-            ' sends a full UPDATE even when no property was touched.
-            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_Change
+            ' A successful load leaves the object Normal, so the next SaveToDB sends nothing
+            ' until a property is changed.
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_Normal
             Return True
         Else
             ' A failed load wipes every field and resets the key to -1 and the status to New, so
