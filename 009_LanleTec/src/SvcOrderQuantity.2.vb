@@ -493,6 +493,7 @@ L1:
         ' No matching row leaves the return value at its default False.
         If rdReader.EOF Then
             bRet = False
+            CloseReader(rdReader)
             Exit Function
         End If
         bRet = True
@@ -509,12 +510,23 @@ L1:
         cNewWtCount = CDec(G_objService.SB_MyVal(rdReader.Fields("NewWtCount").Value))
         lCargoType = CInt(G_objService.SB_MyVal(rdReader.Fields("CargoType").Value))
         ' 返回
+        CloseReader(rdReader)
         LoadDataFromDB = bRet
         Exit Function
 L0:
         strErrorMsg &= ErrorToString()
+        CloseReader(rdReader)
         LoadDataFromDB = False
     End Function
+
+    ' ===============================================
+    '关闭记录集
+    ' ===============================================
+    Private Sub CloseReader(ByVal rdReader As ADODB.Recordset)
+        If rdReader IsNot Nothing AndAlso rdReader.State <> ADODB.ObjectStateEnum.adStateClosed Then
+            rdReader.Close()
+        End If
+    End Sub
 
 #Region "属性:UpdateSQL"
     ' ===============================================
