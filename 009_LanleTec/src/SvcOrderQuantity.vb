@@ -328,9 +328,9 @@ Public Class SvcOrderQuantity
 
         If LoadDataFromDB(lKey) Then
             lOrderQuantityID = lKey
-            ' After a successful load the status is SOS_Change, not SOS_DBData, so a following
-            ' SaveToDB runs an update instead of returning True without touching the database.
-            lObjStatus = SysObjStatusConstants.SOS_Change
+            ' After a successful load the status is SOS_DBData, so a following SaveToDB with no
+            ' change returns True without touching the database.
+            lObjStatus = SysObjStatusConstants.SOS_DBData
             Return True
         Else
             ' A failed load leaves a blank new line (ID -1, Init), not the values held before the
