@@ -415,6 +415,7 @@ ErrorHandler:
 			' the ID nor the status.
 			If .EOF Then
 				LoadDataFromDB = False
+				.Close()
 				Exit Function
 			End If
 			LoadDataFromDB = True
@@ -437,10 +438,14 @@ ErrorHandler:
 			
 		End With
 		
+		rsTmp.Close()
 		Exit Function
 		
 ErrorHandler: 
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not rsTmp Is Nothing Then
+			If rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTmp.Close()
+		End If
 		Return False
 	End Function
 	
