@@ -343,7 +343,10 @@ labErrH:
 
                         ' The new ID is linked into the order given by lFromType and lBillKey.
                         ' This happens only on insert, so later updates never relink.
-                        G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.enuSvcOrderShipperID, lBillKey, lOrderShipperID), False)
+                        If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.enuSvcOrderShipperID, lBillKey, lOrderShipperID), False) Then
+                            strErrorMsg = "关联订单错误!"
+                            GoTo labErrH
+                        End If
 
                     Else
 
@@ -473,7 +476,7 @@ labErrH:
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
         On Error GoTo labErrH
 
-        Dim rstTmp As ADODB.Recordset
+        Dim rstTmp As ADODB.Recordset = Nothing
         Dim strSQL As String
 
         strSQL = "Select * From SvcOrderShipper Where OrderShipperID = " & lKey
@@ -486,6 +489,7 @@ labErrH:
             If .EOF Then
 
                 LoadDataFromDB = False
+                .Close()
                 Exit Function
 
             Else
@@ -518,6 +522,7 @@ labErrH:
 labErrH:
 
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rstTmp Is Nothing AndAlso rstTmp.State <> ADODB.ObjectStateEnum.adStateClosed Then rstTmp.Close()
         Return False
 
     End Function
