@@ -449,7 +449,7 @@ Public Class SvcOrderShipper
         ' The ID is taken over only after a successful read, so on failure ClearData leaves
         ' the object as an empty New record with ID -1.
         lOrderShipperID = lKey
-        lObjStatus = SysConst.SysObjStatusConstants.sysObjStatusChanged
+        lObjStatus = SysConst.SysObjStatusConstants.sysObjStatusNorm
 
         Return True
     End Function
