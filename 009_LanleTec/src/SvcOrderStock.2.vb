@@ -488,6 +488,7 @@ LErrorHandle:
         bEOF = rsData.EOF
         ' No matching row returns False without adding anything to strErrorMsg.
         If bEOF Then
+            rsData.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -518,9 +519,13 @@ LErrorHandle:
         lTruckOptType = G_objService.SB_MyVal(rsData.Fields("TruckOptType").Value)
         strTruckCompanyNo = G_objService.SB_MyTrim(rsData.Fields("TruckCompanyNo").Value)
         strTruckNote = G_objService.SB_MyTrim(rsData.Fields("TruckNote").Value)
+        rsData.Close()
 
         Exit Function
 LErrorHandle:
+        If Not rsData Is Nothing AndAlso rsData.State <> ADODB.ObjectStateEnum.adStateClosed Then
+            rsData.Close()
+        End If
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
