@@ -49,8 +49,8 @@ Public Class SvcOrderVslvoyage
         End Get
         Set(ByVal lStatus As SysConst.SysObjStatusConstants)
             If lObjStatus = lStatus Then Exit Property
-            lObjStatus = lStatus
             ChangeObjStatus()
+            lObjStatus = lStatus
         End Set
     End Property
     Public ReadOnly Property ErrorMessage() As String
@@ -411,6 +411,7 @@ L1:
         ' No row for the key returns False with no message of its own.
         If rsA.EOF() Then
             LoadDataFromDB = False
+            rsA.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -437,6 +438,9 @@ L1:
 
         Exit Function
 L0:
+        If Not rsA Is Nothing Then
+            If rsA.State = ADODB.ObjectStateEnum.adStateOpen Then rsA.Close()
+        End If
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
 
