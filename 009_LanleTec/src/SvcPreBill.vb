@@ -2030,8 +2030,7 @@ L0:
             PreBillStatus = 10
             OrderBillID = objHBLPart.Obj_HBill.OrderBillID
             HBillID = objHBLPart.Obj_HBill.HBillID
-            SaveToDB()
-            bResult = True
+            bResult = SaveToDB()
         End If
 L0:
         Return bResult
@@ -2161,12 +2160,11 @@ L0:
             OrderBillID = objWhole.Obj_OrderBill.OrderBillID
             ' HBillID is taken from Obj_OrderBill here, while MakeToHBL takes it from Obj_HBill.
             HBillID = objWhole.Obj_OrderBill.HBillID
-            SaveToDB()
+            bResult = SaveToDB()
             ' The two codes are read after the child save, when the child objects hold them. They
             ' are not columns of SvcPreBill and are exposed only through MHBLCode.
             strOrderBillCode = objWhole.Obj_OrderBill.OrderBillCode
             strMasterCode = objWhole.Obj_HBill.MasterCode
-            bResult = True
         End If
 L0:
         Return bResult
@@ -2199,6 +2197,7 @@ L0:
             objPreBillCon.SaveToDB()
             adoData.MoveNext()
         Loop
+        adoData.Close()
     End Sub
 
 
