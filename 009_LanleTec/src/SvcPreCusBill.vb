@@ -393,6 +393,9 @@ Public Class SvcPreCusBill
             Delete = False
             Exit Function
         End If
+        ' The key and status follow the loaded row, so the fields always belong to the key held.
+        lPreCusBillID = lKey
+        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysOS_Old
         strSql = "Delete From SvcPreCusBill Where PreCusBillID= " & lKey
         Try
             If G_objService.DB_ExecUpdateSQL(strSql, False) Then
