@@ -2274,8 +2274,9 @@ L1:
             CopyFromDB = False
         ElseIf lKey = lReportID And lObjStatus = SysObjStatusConstants.SysObjStatusCopied Then
             ' Same key, already in sync. The fields are kept and the status flips to New, so the
-            ' next SaveToDB inserts a second row with these values. ReportID still holds the
-            ' source key until that insert replaces it with the new ID.
+            ' next SaveToDB inserts a second row with these values. ReportID is cleared, as after
+            ' a fresh load, until that insert sets the new ID.
+            lReportID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNew
 
             CopyFromDB = True
@@ -2459,6 +2460,7 @@ L1:
         ' case.
         If oRS.EOF Then
             LoadDataFromDB = False
+            oRS.Close()
             Exit Function
         Else
             ' The result is set to True before the columns are read. If a column read fails
@@ -2589,15 +2591,17 @@ L1:
         strNote = G_objService.SB_MyTrim(oRS.Fields("Note").Value)
         dtSubmitInformationDate = G_objService.DB_MyDate(oRS.Fields("SubmitInformationDate").Value)
         dtSubmitInfoDate = G_objService.DB_MyDate(oRS.Fields("SubmitInfoDate").Value)
+        oRS.Close()
         Exit Function
 
-' The handler does not restore fields that were already assigned. It only reports failure and
-' appends the error text.
+' The handler does not restore fields that were already assigned. It reports failure, appends
+' the error text and closes the recordset.
 L0:
 
         ' Appends to the shared message, so the caller's handler may add the same error text a
         ' second time.
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not oRS Is Nothing AndAlso oRS.State = ObjectStateEnum.adStateOpen Then oRS.Close()
         LoadDataFromDB = False
     End Function
 
