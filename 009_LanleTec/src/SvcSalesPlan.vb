@@ -377,12 +377,13 @@ L1:
 
     Private Function LoadDataFromDB(ByVal lKey As Int32) As Boolean
         On Error GoTo L0
-        Dim rdoTmp As Recordset
+        Dim rdoTmp As Recordset = Nothing
         ' lKey is an Int32, so only digits or a minus sign can reach this SQL.
         rdoTmp = G_objService.DB_ExecSelectSQL("Select * From SvcSalesPlan Where SalesPlanID= " & lKey, False)
         ' No matching row returns False without adding any message.
         If rdoTmp.EOF Then
             LoadDataFromDB = False
+            rdoTmp.Close()
             Exit Function
         End If
 
@@ -398,10 +399,12 @@ L1:
         dtSalesPlanLastDate = G_objService.DB_MyDate(rdoTmp.Fields("SalesPlanLastDate").Value)
         lvalidflag = G_objService.SB_MyVal(rdoTmp.Fields("validflag").Value)
         cSalesPlanMarginAcount = G_objService.SB_MyVal(rdoTmp.Fields("SalesPlanMarginAcount").Value)
+        rdoTmp.Close()
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rdoTmp Is Nothing AndAlso rdoTmp.State = ObjectStateEnum.adStateOpen Then rdoTmp.Close()
         Return False
     End Function
 
