@@ -1926,8 +1926,10 @@ Public Class SvcTruckBill
     ''' </summary>
     Public Function Delete(Optional ByVal lKey As Integer = -1) As Boolean
         Dim strSQL As String
+        Dim objChk As New SvcTruckBill
 
         strSQL = String.Empty
+        objChk.SetService(G_objService)
         If lKey < 0 Then
             lKey = lTruckBillID
         End If
@@ -1936,7 +1938,7 @@ Public Class SvcTruckBill
         If lKey < 0 Then
             strErrorMsg = "请输入删除编号!"
             Delete = False
-        ElseIf Not LoadDataFromDB(lKey) Then
+        ElseIf Not objChk.LoadFromDB(lKey) Then
             strErrorMsg = "LoadDataFromDB错误!"
             Delete = False
         Else
