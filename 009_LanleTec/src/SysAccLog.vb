@@ -889,10 +889,11 @@ Public Class SysAccLog
             Return False
         End If
 
-        ' This checks that the row exists before deleting it. The check reads the stored row
-        ' straight into this object's fields but leaves lAccLogID unchanged. If the DELETE then
-        ' fails, the fields keep the loaded values.
-        If Not LoadDataFromDB(lKey) Then
+        ' This checks that the row exists before deleting it. The check reads it into a second
+        ' object, so this object's fields are left as they are.
+        Dim objChk As New SysAccLog
+        objChk.SetService(G_objService)
+        If Not objChk.LoadFromDB(lKey) Then
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
@@ -902,10 +903,12 @@ Public Class SysAccLog
 
         Try
             If G_objService.DB_ExecUpdateSQL(strSql, False) = True Then
-                ' Once the row is gone, the object is reset to a blank new entry. Saving it again
-                ' would insert a new row.
-                lObjStatus = SysObjStatusConstants.None
-                Call ClearData()
+                ' Once this object's own row is gone, the object is reset to a blank new entry.
+                ' Saving it again would insert a new row.
+                If lKey = lAccLogID Then
+                    lObjStatus = SysObjStatusConstants.None
+                    Call ClearData()
+                End If
 
                 Return True
             Else
