@@ -953,10 +953,9 @@ Public Class TrkCarBill
 
         If LoadDataFromDB(lKey) Then
             lTrkCarBillID = lKey
-            ' After a successful load the status becomes sysObjChanged, not sysObjNoChanged. A
-            ' SaveToDB straight after loading therefore runs the full UPDATE even when no property
-            ' was touched, and CopyFromDB's shortcut branch is not taken straight after this call.
-            lObjStatus = SysObjStatusConstants.sysObjChanged
+            ' After a successful load the status becomes sysObjNoChanged. A SaveToDB straight
+            ' after loading therefore writes nothing until a property is changed.
+            lObjStatus = SysObjStatusConstants.sysObjNoChanged
             Return True
 
         Else
@@ -974,9 +973,10 @@ Public Class TrkCarBill
 
         ' Shortcut taken only when the object already holds this key and is sysObjNoChanged, as
         ' after a successful SaveToDB. The fields are then taken to match the stored row, so no
-        ' read is made. Unlike the other branch, lTrkCarBillID keeps the source ID here. SaveToDB
-        ' replaces it with the new ID, and GetInsertSQL never uses it.
+        ' read is made. As in the other branch, lTrkCarBillID becomes -1 here, and SaveToDB
+        ' replaces it with the new ID.
         If lKey = lTrkCarBillID And lObjStatus = SysObjStatusConstants.sysObjNoChanged Then
+            lTrkCarBillID = -1
             lObjStatus = SysObjStatusConstants.sysObjNew
             Return True
 
