@@ -409,7 +409,7 @@ Public Class TsExchRate
         Dim lInsertID As Integer
         Dim strsql As String = "insert into TsExchRate(MakingPersonNo,CurrInit,CurrTo,ExchRate,ExchNote,DepartmentNo,ExchDate)"
 
-        strsql += "select MakingPersonNo,CurrInit,CurrTo,ExchRate,ExchNote,'" & G_objService.SB_FormatSQLString(departmentNO) & "','" & exchdate & "' from TsExchRate where ExchRateID= " & lexcID
+        strsql += "select MakingPersonNo,CurrInit,CurrTo,ExchRate,ExchNote,'" & G_objService.SB_FormatSQLString(departmentNO) & "','" & exchdate.ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "' from TsExchRate where ExchRateID= " & lexcID
         G_objService.Sys_WriteDebug("xzll", strsql)
         ' If lexcID matches no row, the select copies nothing; any insert id of zero or less is
         ' reported as failure.
