@@ -202,9 +202,9 @@ Public Class TsObjDepartment
 
         If LoadDataFromDB(lKey) Then
             lObjDepartmentID = lKey
-            ' Loading marks the object Modified rather than Persistent, so a SaveToDB right after
-            ' loading always issues an UPDATE, even with no field changed.
-            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusModified
+            ' Loading marks the object Persistent, so a SaveToDB right after loading issues no
+            ' UPDATE unless a field has changed.
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusPersistent
             Return True
         Else
             ' A failed load wipes every field, resets the ID to -1 and sets the status to New, so
@@ -219,9 +219,9 @@ Public Class TsObjDepartment
         If lKey < 0 Then lKey = lObjDepartmentID
         If lKey < 0 Then Return False
 
-        ' This shortcut only fires after a successful save, since SaveToDB is the only place shown
-        ' that sets Persistent. A freshly loaded object is Modified and is read again from the
-        ' database.
+        ' This shortcut only fires after a successful save or load with no later edits, since
+        ' SaveToDB and LoadFromDB are the only places shown that set Persistent. An edited object
+        ' is Modified and is read again from the database.
         If (lKey = lObjDepartmentID) And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusPersistent) Then
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
             Return True
