@@ -1263,9 +1263,9 @@ Public Class WMSInItem
         If lKey < 0 Then Return False
         If LoadDataFromDB(lKey) = True Then
             lInItemID = lKey
-            ' A freshly loaded object is marked Modified, not Initialized. A SaveToDB straight
-            ' after loading therefore always sends a full UPDATE, even when no property was set.
-            lObjStatus = SysObjStatusConstants.Modified
+            ' A freshly loaded object is marked Initialized. A SaveToDB straight after loading
+            ' therefore sends nothing unless a property was changed.
+            lObjStatus = SysObjStatusConstants.Initialized
             Return True
         End If
         ' On any load failure, including a missing row, the object is wiped, InItemID becomes -1
@@ -1285,7 +1285,7 @@ Public Class WMSInItem
             lObjStatus = SysObjStatusConstants.Empty
             Return True
         End If
-        ' LoadFromDB sets the status to Modified, and the two lines below override it. If the load
+        ' LoadFromDB sets the status to Initialized, and the two lines below override it. If the load
         ' fails, LoadFromDB has already cleared the object, so a failed copy leaves it empty
         ' rather than unchanged.
         If LoadFromDB(lKey) = True Then
@@ -1937,7 +1937,7 @@ Public Class WMSInItem
     ''' <summary>
     ''' Only Initialized becomes Modified. Empty stays Empty so an unsaved object is still inserted,
     ''' Modified stays Modified, and Error stays Error so SaveToDB keeps refusing. For example,
-    ''' after LoadFromDB the status is already Modified, so setting InItemQty leaves it Modified.
+    ''' after LoadFromDB the status is Initialized, so setting InItemQty makes it Modified.
     ''' </summary>
     Private Sub ChangeObjStatus()
         Select Case lObjStatus
