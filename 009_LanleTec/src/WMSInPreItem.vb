@@ -1398,6 +1398,7 @@ ErrorHandler:
         ' When no row has this key, the method returns False and leaves every field as it was.
         If rs.EOF Then
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -1495,9 +1496,13 @@ ErrorHandler:
         strCargoNameE = G_objService.SB_MyTrim(rs.Fields("CargoNameE").Value)
         strOrderMark = G_objService.SB_MyTrim(rs.Fields("OrderMark").Value)
 
+        rs.Close()
         Exit Function
 ErrorHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing Then
+            If rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
+        End If
         Exit Function
     End Function
 
