@@ -779,6 +779,7 @@ L1:
         ' No matching row returns False without adding any error text.
         If objRec.EOF = True Then
             LoadDataFromDB = False
+            objRec.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -826,16 +827,20 @@ L1:
 		dtCompensateDate = G_objService.DB_MyDate(objRec.Fields("CompensateDate").Value)
 		strCompensatePersonNo = G_objService.SB_MyTrim(objRec.Fields("CompensatePersonNo").Value)
 		strFeeObjectNo = G_objService.SB_MyTrim(objRec.Fields("FeeObjectNo").Value)
+        objRec.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRec Is Nothing Then
+            If objRec.State = ADODB.ObjectStateEnum.adStateOpen Then objRec.Close()
+        End If
         Return False
     End Function
 
     ''' <summary>
     ''' Builds one UPDATE that writes every column, whether edited or not, keyed on the current
-    ''' RailwayID. Numbers are inserted unquoted through CStr, which follows the current culture.
-    ''' The database therefore needs a point as decimal separator: 12.5 must appear as 12.5, not
+    ''' RailwayID. Numbers are inserted unquoted, and decimals are written with a point whatever
+    ''' the current culture, as the database needs: 12.5 must appear as 12.5, not
     ''' 12,5.
     ''' </summary>
     Public Function GetUpdateSQL() As String
@@ -849,8 +854,8 @@ L0:
 		strSQL = strSQL & "SendDate ='" & Format(dtSendDate, "yyyy-MM-dd HH:mm:ss") & "',"
 		strSQL = strSQL & "ContracCode ='" & G_objService.SB_FormatSQLString(strContracCode) & "',"
 		strSQL = strSQL & "CarCode ='" & G_objService.SB_FormatSQLString(strCarCode) & "',"
-		strSQL = strSQL & "QuantityCount =" & CStr(cQuantityCount) & ","
-		strSQL = strSQL & "TonageCount =" & CStr(cTonageCount) & ","
+		strSQL = strSQL & "QuantityCount =" & FormatSQLDecimal(cQuantityCount) & ","
+		strSQL = strSQL & "TonageCount =" & FormatSQLDecimal(cTonageCount) & ","
 		strSQL = strSQL & "DepNo ='" & G_objService.SB_FormatSQLString(strDepNo) & "',"
 		strSQL = strSQL & "ArriveNo ='" & G_objService.SB_FormatSQLString(strArriveNo) & "',"
 		strSQL = strSQL & "StockCustomerNo ='" & G_objService.SB_FormatSQLString(strStockCustomerNo) & "',"
@@ -863,24 +868,24 @@ L0:
 		strSQL = strSQL & "OrderStatus =" & CStr(lOrderStatus) & ","
 		strSQL = strSQL & "WaybillCode ='" & G_objService.SB_FormatSQLString(strWaybillCode) & "',"
 		strSQL = strSQL & "TransType =" & CStr(lTransType) & ","
-		strSQL = strSQL & "CumInMainCount =" & CStr(cCumInMainCount) & ","
-		strSQL = strSQL & "CumInMainWeight =" & CStr(cCumInMainWeight) & ","
-		strSQL = strSQL & "CumTransCount =" & CStr(cCumTransCount) & ","
-		strSQL = strSQL & "CumTransWeight =" & CStr(cCumTransWeight) & ","
-		strSQL = strSQL & "CumCarBillCount =" & CStr(cCumCarBillCount) & ","
-		strSQL = strSQL & "CumCarBillWeight =" & CStr(cCumCarBillWeight) & ","
+		strSQL = strSQL & "CumInMainCount =" & FormatSQLDecimal(cCumInMainCount) & ","
+		strSQL = strSQL & "CumInMainWeight =" & FormatSQLDecimal(cCumInMainWeight) & ","
+		strSQL = strSQL & "CumTransCount =" & FormatSQLDecimal(cCumTransCount) & ","
+		strSQL = strSQL & "CumTransWeight =" & FormatSQLDecimal(cCumTransWeight) & ","
+		strSQL = strSQL & "CumCarBillCount =" & FormatSQLDecimal(cCumCarBillCount) & ","
+		strSQL = strSQL & "CumCarBillWeight =" & FormatSQLDecimal(cCumCarBillWeight) & ","
 		strSQL = strSQL & "AuditStatus =" & CStr(lAuditStatus) & ","
 		strSQL = strSQL & "ReMark ='" & G_objService.SB_FormatSQLString(strReMark) & "',"
-		strSQL = strSQL & "NTWeightCount =" & CStr(cNTWeightCount) & ","
-		strSQL = strSQL & "DMGWeightCount =" & CStr(cDMGWeightCount) & ","
-		strSQL = strSQL & "GoodsTrafficRecordUnit =" & CStr(cGoodsTrafficRecordUnit) & ","
+		strSQL = strSQL & "NTWeightCount =" & FormatSQLDecimal(cNTWeightCount) & ","
+		strSQL = strSQL & "DMGWeightCount =" & FormatSQLDecimal(cDMGWeightCount) & ","
+		strSQL = strSQL & "GoodsTrafficRecordUnit =" & FormatSQLDecimal(cGoodsTrafficRecordUnit) & ","
 		strSQL = strSQL & "GoodsTrafficRecordDate ='" & Format(dtGoodsTrafficRecordDate, "yyyy-MM-dd HH:mm:ss") & "',"
 		strSQL = strSQL & "GoodsTrafficRecordPersonNo ='" & G_objService.SB_FormatSQLString(strGoodsTrafficRecordPersonNo) & "',"
 		strSQL = strSQL & "GoodsTrafficRecordCode ='" & G_objService.SB_FormatSQLString(strGoodsTrafficRecordCode) & "',"
 		strSQL = strSQL & "TraceNote ='" & G_objService.SB_FormatSQLString(strTraceNote) & "',"
 		strSQL = strSQL & "TracePersonNo ='" & G_objService.SB_FormatSQLString(strTracePersonNo) & "',"
 		strSQL = strSQL & "TraceDate ='" & Format(dtTraceDate, "yyyy-MM-dd HH:mm:ss") & "',"
-		strSQL = strSQL & "CompensateCount =" & CStr(cCompensateCount) & ","
+		strSQL = strSQL & "CompensateCount =" & FormatSQLDecimal(cCompensateCount) & ","
 		strSQL = strSQL & "CompensateDate ='" & Format(dtCompensateDate, "yyyy-MM-dd HH:mm:ss") & "',"
 		strSQL = strSQL & "CompensatePersonNo ='" & G_objService.SB_FormatSQLString(strCompensatePersonNo) & "',"
 		strSQL = strSQL & "FeeObjectNo ='" & G_objService.SB_FormatSQLString(strFeeObjectNo) & "'"
@@ -947,8 +952,8 @@ L0:
 		strSQL = strSQL & "'" & Format(dtSendDate, "yyyy-MM-dd HH:mm:ss") & "',"
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strContracCode) & "',"
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strCarCode) & "',"
-		strSQL = strSQL & "" & CStr(cQuantityCount) & ","
-		strSQL = strSQL & "" & CStr(cTonageCount) & ","
+		strSQL = strSQL & "" & FormatSQLDecimal(cQuantityCount) & ","
+		strSQL = strSQL & "" & FormatSQLDecimal(cTonageCount) & ","
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strDepNo) & "',"
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strArriveNo) & "',"
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strStockCustomerNo) & "',"
@@ -961,24 +966,24 @@ L0:
 		strSQL = strSQL & "" & CStr(lOrderStatus) & ","
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strWaybillCode) & "',"
 		strSQL = strSQL & "" & CStr(lTransType) & ","
-		strSQL = strSQL & "" & CStr(cCumInMainCount) & ","
-		strSQL = strSQL & "" & CStr(cCumInMainWeight) & ","
-		strSQL = strSQL & "" & CStr(cCumTransCount) & ","
-		strSQL = strSQL & "" & CStr(cCumTransWeight) & ","
-		strSQL = strSQL & "" & CStr(cCumCarBillCount) & ","
-		strSQL = strSQL & "" & CStr(cCumCarBillWeight) & ","
+		strSQL = strSQL & "" & FormatSQLDecimal(cCumInMainCount) & ","
+		strSQL = strSQL & "" & FormatSQLDecimal(cCumInMainWeight) & ","
+		strSQL = strSQL & "" & FormatSQLDecimal(cCumTransCount) & ","
+		strSQL = strSQL & "" & FormatSQLDecimal(cCumTransWeight) & ","
+		strSQL = strSQL & "" & FormatSQLDecimal(cCumCarBillCount) & ","
+		strSQL = strSQL & "" & FormatSQLDecimal(cCumCarBillWeight) & ","
 		strSQL = strSQL & "" & CStr(lAuditStatus) & ","
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strReMark) & "',"
-		strSQL = strSQL & "" & CStr(cNTWeightCount) & ","
-		strSQL = strSQL & "" & CStr(cDMGWeightCount) & ","
-		strSQL = strSQL & "" & CStr(cGoodsTrafficRecordUnit) & ","
+		strSQL = strSQL & "" & FormatSQLDecimal(cNTWeightCount) & ","
+		strSQL = strSQL & "" & FormatSQLDecimal(cDMGWeightCount) & ","
+		strSQL = strSQL & "" & FormatSQLDecimal(cGoodsTrafficRecordUnit) & ","
 		strSQL = strSQL & "'" & Format(dtGoodsTrafficRecordDate, "yyyy-MM-dd HH:mm:ss") & "',"
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strGoodsTrafficRecordPersonNo) & "',"
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strGoodsTrafficRecordCode) & "',"
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strTraceNote) & "',"
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strTracePersonNo) & "',"
 		strSQL = strSQL & "'" & Format(dtTraceDate, "yyyy-MM-dd HH:mm:ss") & "',"
-		strSQL = strSQL & "" & CStr(cCompensateCount) & ","
+		strSQL = strSQL & "" & FormatSQLDecimal(cCompensateCount) & ","
 		strSQL = strSQL & "'" & Format(dtCompensateDate, "yyyy-MM-dd HH:mm:ss") & "',"
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strCompensatePersonNo) & "',"
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strFeeObjectNo) & "'"
@@ -1043,6 +1048,10 @@ L0:
     Private Sub SetDefaultNew()
         ClearData()
     End Sub
+
+    Private Function FormatSQLDecimal(ByVal cValue As Decimal) As String
+        Return cValue.ToString(System.Globalization.CultureInfo.InvariantCulture)
+    End Function
 
     ''' <summary>
     ''' Status rules: only an unchanged record (SYSOBJ_LOW) becomes SYSOBJ_UPDATE. A new record
