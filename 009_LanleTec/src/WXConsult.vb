@@ -355,6 +355,7 @@ L1:
         objRecord = G_objService.DB_ExecSelectSQL(strSQL, False)
         ' EOF means no row has this key.
         If objRecord.EOF Then
+            objRecord.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -372,10 +373,12 @@ L1:
         lauditflag = G_objService.SB_MyVal(objRecord.Fields("auditflag").Value)
         lConsulttype = G_objService.SB_MyVal(objRecord.Fields("Consulttype").Value)
 
+        objRecord.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not objRecord Is Nothing AndAlso objRecord.State = ObjectStateEnum.adStateOpen Then objRecord.Close()
     End Function
 
     Public Function GetUpdateSQL() As String
