@@ -262,10 +262,9 @@ Public Class svcApplication
         End If
         If LoadDataFromDB(lKey) Then '装入成功
             lApplicationID = lKey
-            ' Loading leaves the status at UPDATE, not INITIAL. A SaveToDB right after a load
-            ' therefore rewrites the row even if no property changed, and the CopyFromDB shortcut
-            ' does not apply until after a save.
-            lObjStatus = SysObjStatusConstants.SYS_OBJ_STATUS_UPDATE
+            ' Loading sets the status to INITIAL. A SaveToDB right after a load writes nothing
+            ' unless a property changed, and the CopyFromDB shortcut applies.
+            lObjStatus = SysObjStatusConstants.SYS_OBJ_STATUS_INITIAL
             LoadFromDB = True
         Else
             ' On failure every field is reset, the ID to -1 and the status to NEW, so a later
