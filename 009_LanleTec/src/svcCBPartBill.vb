@@ -279,14 +279,17 @@ L1:
                 strErrorMsg = objHBill.ErrorMessage
             End If
         Else
-            objHBill.SaveToDB()
-            CheckFeeWT()
-            ExecProcedure(G_objService, SysSvcMainType.SvcMainTypeBLFeeWT, SysCmdType.SysUpdate, objHBill.HBillID, -1, "", "")
-            UpdateOrderBill()
-            SaveToDB = True
+            If objHBill.SaveToDB() = True Then
+                CheckFeeWT()
+                ExecProcedure(G_objService, SysSvcMainType.SvcMainTypeBLFeeWT, SysCmdType.SysUpdate, objHBill.HBillID, -1, "", "")
+                UpdateOrderBill()
+                SaveToDB = True
+            Else
+                strErrorMsg = objHBill.ErrorMessage
+            End If
         End If
 
-        Return True
+        Return SaveToDB
     End Function
     ''' <summary>
     ''' With no key, the current bill is copied. A negative key, given or current, returns
@@ -660,6 +663,8 @@ L0:
         objQuantity.ClearData(True)
         objSubQty.ObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
         objSubQty.ClearData(True)
+        objCusQty.ObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
+        objCusQty.ClearData(True)
         objProfit.ObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
         objProfit.ClearData(True)
 
@@ -701,7 +706,10 @@ L0:
         If lItem > 0 Then
             ' When the first item is not positive, nothing is copied, and the merge builds on
             ' whatever this object already holds.
-            CopyFromDB(lItem)
+            If CopyFromDB(lItem) = False Then
+                strErrorMsg = strErrorMsg & "分单读取失败!"
+                Return False
+            End If
         End If
         lCount = G_objService.SB_SeperateGetCount(strHBLIDs, ",")
         For i = 2 To lCount
@@ -733,6 +741,7 @@ L0:
                 objQuantity.CargoNameC = objQuantity.CargoNameC & " " & G_objService.SB_MyTrim(rsThis.Fields("CargoNameC").Value)
                 rsThis.MoveNext()
             Loop
+            rsThis.Close()
         End If
 
         Return True
@@ -770,6 +779,7 @@ L0:
             End If
         End If
 
+        rsThis.Close()
         Return strNext
     End Function
     Private Sub CheckFeeWT()
@@ -783,6 +793,7 @@ L0:
             If rsTmp.EOF = False Then
                 lAirSeaType = G_objService.SB_MyVal(rsTmp.Fields("AirSeaType").Value)
             End If
+            rsTmp.Close()
         Else
             lAirSeaType = objVslvoyage.AirSeaType
         End If
@@ -843,6 +854,7 @@ L0:
             objCustomer.ObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
             objQuantity.ObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
             objSubQty.ObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
+            objCusQty.ObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
             objProfit.ObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
             ' Profit data is cleared rather than copied, and the stock code is blanked. Every
             ' other part keeps its loaded values but is flagged New.
