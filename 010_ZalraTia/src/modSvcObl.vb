@@ -99,7 +99,7 @@ Module modSvcObl
                 ' The package MinCount gets a fixed unit suffix, e.g. 25 becomes "25 KG/件".
                 Call GetXMLOneField(oXML, oNode, 14, -1, 3, -1, "规格", G_objService.SB_MyVal(odsData.Rows(0).Item("MinCount")) & " KG/件", "", "")
                 Call GetXMLOneField(oXML, oNode, 15, -1, 2, -1, "车皮号", G_objService.SB_MyTrim(odsData.Rows(0).Item("CargoItemCodeNo")), "", "")
-                Call GetXMLOneField(oXML, oNode, 16, -1, 2, -1, "司机姓名", G_objService.SB_MyTrim(odsData.Rows(0).Item("DriverNo")), "", "")
+                Call GetXMLOneField(oXML, oNode, 16, -1, 2, -1, "司机姓名", G_objService.SB_MyTrim(odsData.Rows(0).Item("EmployeeNameC")), "", "")
                 Call GetXMLOneField(oXML, oNode, 17, -1, 2, -1, "司机电话", G_objService.SB_MyTrim(odsData.Rows(0).Item("DriverMobile")), "", "")
                 Call GetXMLOneField(oXML, oNode, 18, -1, 2, -1, "证件号", G_objService.SB_MyTrim(odsData.Rows(0).Item("ReceiptCode")), "", "")
                 Call GetXMLOneField(oXML, oNode, 19, -1, 2, -1, "车牌号", G_objService.SB_MyTrim(odsData.Rows(0).Item("CarCode")), "", "")
