@@ -2,8 +2,8 @@ Module modSysPrtFormList
    
 
     ''' <summary>
-    ''' Wraps one list definition in a grids container whose count is always 1, then appends it
-    ''' under oNode.
+    ''' Wraps one list definition in a grids container whose count is the number of grids written
+    ''' into it, then appends it under oNode.
     ''' </summary>
     Public Function GetXMLDataFormList(ByRef oXML As Xml.XmlDocument, ByRef oNode As Xml.XmlNode, _
                        ByVal lFormListIndex As Integer, ByVal strAttachSQL As String) As Boolean
@@ -13,7 +13,7 @@ Module modSysPrtFormList
         '把表格内容提出来
         Call GetXMLOneFormList(oXML, oGrid, lFormListIndex, strAttachSQL, "List Data")
 
-        Call XMLAttrAdd(oXML, oGrid, conXMLStandarCount, 1)
+        Call XMLAttrAdd(oXML, oGrid, conXMLStandarCount, oGrid.ChildNodes.Count)
         oNode.AppendChild(oGrid)
 
         GetXMLDataFormList = True
@@ -45,9 +45,9 @@ Module modSysPrtFormList
             Call XMLAttrAdd(oXML, oList, conXMLStandarCaption, strCaption)
             '加入列,要判断属性是否含有附加语句
             oRows = oXML.CreateElement(conXMLDataGrdCols)
-            ' The column count comes from the recordset, not from oGrid.FieldCount, so the two can
-            ' differ.
-            Call XMLAttrAdd(oXML, oRows, conXMLStandarCount, rs.Fields.Count)
+            ' The column count comes from oGrid.FieldCount, matching the column items written
+            ' below.
+            Call XMLAttrAdd(oXML, oRows, conXMLStandarCount, oGrid.FieldCount)
             For i = 0 To oGrid.FieldCount - 1
                 Call SaveXMLDataOneDataWithCreate(oXML, oRows, conXMLDataGrdColItem, oGrid.Fields(i).CurrentCaption, i, oGrid.Fields(i).DBFieldIndex)
 
@@ -74,6 +74,7 @@ Module modSysPrtFormList
                 rs.MoveNext()
 
             Loop
+            rs.Close()
             oList.AppendChild(oRows)
             oNode.AppendChild(oList)
         End If
