@@ -47,5 +47,6 @@ Module modSysXML
         Else
             CvtDBFIdxToName = ""
         End If
+        RSTemp.Close()
     End Function
 End Module
