@@ -35,6 +35,7 @@ Module modSysXMLGrid
             ' name suffixes count rows read, not grids appended.
             i = i + 1
         Loop
+        rs.Close()
 
         Call XMLAttrAdd(oXML, oGrids, "StdCnt", CStr(i))
         oNode.AppendChild(oGrids)
@@ -90,6 +91,7 @@ Module modSysXMLGrid
                 rs.MoveNext()
 
             Loop
+            rs.Close()
             oList.AppendChild(oRows)
             oNode.AppendChild(oList)
         End If
