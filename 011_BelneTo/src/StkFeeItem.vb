@@ -210,6 +210,7 @@ L1:
         If lKey < 0 Then Exit Function
 
         If lKey = lFeeItemID And lObjStatus = SysObjStatusConstants.SSC_Saved Then
+            lFeeItemID = -1
             lObjStatus = SysObjStatusConstants.SSC_New
             CopyFromDB = True
             Exit Function
@@ -321,6 +322,7 @@ L1:
 
         If rsMain.EOF Then
             LoadDataFromDB = False
+            rsMain.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -342,9 +344,11 @@ L1:
             Next i
         End If
 
+        rsMain.Close()
         Exit Function
 L0:
         LoadDataFromDB = False
+        If Not rsMain Is Nothing AndAlso rsMain.State = ObjectStateEnum.adStateOpen Then rsMain.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
     End Function
 
