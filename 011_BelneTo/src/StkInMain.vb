@@ -754,8 +754,7 @@ ErrorHandler:
             Select Case lObjStatus
                 ' Order matters here: copy the units, save the fee item, then insert. The fee item
                 ' must be saved first because its ID goes into the StkFeeItemID column of the
-                ' insert. If that save fails, the insert still runs with the previous
-                ' StkFeeItemID, which is -1 after ClearData.
+                ' insert. If that save fails, the insert does not run.
                 Case CalvoBex.SysConst.SysObjStatusConstants.STATUS_NEW
                     '备份单位
                     cStkElseQty = lStkSubQuantity
@@ -768,6 +767,9 @@ ErrorHandler:
                         ' Goes through the property. The status is NEW at this point, so
                         ' ChangeObjStatus leaves it unchanged.
                         StkFeeItemID = objFeeItem.FeeItemID
+                    Else
+                        strErrorMsg = "保存费用项目错误!"
+                        GoTo ErrorHandler
                     End If
                     strSQL = GetInsertSQL()
                     ' DB_GetInsertID returns the new key. Only a value above 0 counts as success.
@@ -804,7 +806,11 @@ ErrorHandler:
             ' not written.
             If lObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.STATUS_NEW And objFeeItem.FeeItemID > 0 Then
                 '如果费用项目ID不为空，则保存之。
-                objFeeItem.SaveToDB()
+                If Not objFeeItem.SaveToDB() Then
+                    SaveToDB = False
+                    strErrorMsg = "保存费用项目错误!"
+                    GoTo ErrorHandler
+                End If
             End If
         Else
             strErrorMsg = "没有数据库联结!"
@@ -950,6 +956,7 @@ ErrorHandler:
 		Exit Function
 		
 ErrorHandler:
+		LoadDataFromDB = False
 		strErrorMsg = strErrorMsg & ErrorToString
 		
 	End Function
