@@ -309,13 +309,12 @@ SAVE_ERR:
             ' The two statements are sent as one batch, separated by CR LF.
             strSQL = strSQL & "Delete StkOutItem Where StkOutItemID= " & lKey
 
-            '记录系统操作
-            ExecProcedure(CalvoBex.SysConst.StkEnum.Eve_SysOperLog_Object_StkOutItem, _
-            CalvoBex.SysConst.SysOperEnum.Eve_SysOper_Delete, lKey, 0, "", "")
-
             If G_objService.DB_ExecUpdateSQL(strSQL) Then
                 lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.EVE_ObjStatus_New
                 Delete = True
+                '记录系统操作
+                ExecProcedure(CalvoBex.SysConst.StkEnum.Eve_SysOperLog_Object_StkOutItem, _
+                CalvoBex.SysConst.SysOperEnum.Eve_SysOper_Delete, lKey, 0, "", "")
             Else
                 strErrorMsg = "删除数据错误!"
                 GoTo DEL_ERR
@@ -340,6 +339,7 @@ DEL_ERR:
         Dim objRST As Recordset
         objRST = G_objService.DB_ExecSelectSQL("Select * From StkOutItem Where StkOutItemID = " & lKey)
         If objRST.EOF Then
+            objRST.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -356,6 +356,7 @@ DEL_ERR:
         cItVolumn = G_objService.SB_MyVal(objRST.Fields("ItVolumn").Value)
         cItNetWt = G_objService.SB_MyVal(objRST.Fields("ItNetWt").Value)
         lStkFeeItemID = G_objService.SB_MyVal(objRST.Fields("StkFeeItemID").Value)
+        objRST.Close()
 
         '加载费用信息
         If lStkFeeItemID > 0 Then
@@ -365,6 +366,7 @@ DEL_ERR:
         Exit Function
 LOAD_ERR:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not objRST Is Nothing AndAlso objRST.State = ObjectStateEnum.adStateOpen Then objRST.Close()
         LoadDataFromDB = False
     End Function
     Private Function GetUpdateSQL() As String
@@ -460,7 +462,10 @@ LOAD_ERR:
 
         Dim objStkOut As New StkOutMain
         objStkOut.SetService(G_objService)
-        objStkOut.LoadFromDB(lStkOutMainID)
+        If Not objStkOut.LoadFromDB(lStkOutMainID) Then
+            strErrorMsg = "LoadFromDB错误!"
+            Return False
+        End If
         ' Takes this line's quantity back off the outbound header. For example, a header of 100
         ' and a line of 30 give 70.
         objStkOut.StkOutQuantity = objStkOut.StkOutQuantity - lItQuantity
@@ -481,7 +486,10 @@ LOAD_ERR:
 
         strSQL = strSQL & "Update StkInItem Set ItElseQty=ItElseQty+" & lItQuantity & _
                     " Where StkInItemID=" & lStkInItemID & vbCr & vbLf
-        G_objService.DB_ExecUpdateSQL(strSQL)
+        If Not G_objService.DB_ExecUpdateSQL(strSQL) Then
+            strErrorMsg = "更新数据错误!"
+            Return bReturn
+        End If
 
         ' Delete also removes the fee record and clears this object, so the result of the whole
         ' cancel is the result of the delete.
