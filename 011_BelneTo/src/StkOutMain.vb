@@ -533,14 +533,17 @@ L1:
             Select Case lObjStatus
                 Case CalvoBex.SysConst.SysObjStatusConstants.sosNew
                     ' The fee item is saved before the main row so that its new FeeItemID can go
-                    ' into the insert. If the fee save fails, the insert still runs with whatever
-                    ' StkFeeItemID was there before, which is -1 after ClearData.
+                    ' into the insert. If the fee save fails, nothing is inserted and SaveToDB
+                    ' returns False.
                     objFeeItem.FeeItemType = 3
                     If objFeeItem.SaveToDB Then
                         ' This goes through the property setter. ChangeObjStatus does nothing
                         ' while the status is sosNew, so the status stays sosNew and the Select
                         ' still takes the insert path.
                         Me.StkFeeItemID = objFeeItem.FeeItemID
+                    Else
+                        strErrorMsg = "新增收费数据错误!"
+                        GoTo L1
                     End If
                     strSQL = GetInsertSQL()
                     ' StkOutMainID is not among the inserted columns. The database assigns it, and
@@ -580,7 +583,10 @@ L1:
                 ' The status is read after the Select, so a successful insert, now sosOLD, also
                 ' reaches this step. The fee item is saved here only when it already has a
                 ' FeeItemID above 0.
-                objFeeItem.SaveToDB()
+                If Not objFeeItem.SaveToDB() Then
+                    strErrorMsg = "更新收费数据错误!"
+                    GoTo L1
+                End If
             End If
         Else
             strErrorMsg = "没有数据库联结!"
@@ -668,6 +674,7 @@ L1:
         ' EOF on a fresh recordset means the key matched no row.
         If rstTemp.EOF Then
             LoadDataFromDB = False
+            rstTemp.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -699,16 +706,22 @@ L1:
         strStkPerDrvNo = G_objService.SB_MyTrim(rstTemp("StkPerDrvNo").Value)
         lConBillID = G_objService.SB_MyVal(rstTemp("ConBillID").Value)
         lStkFeeItemID = G_objService.SB_MyVal(rstTemp("StkFeeItemID").Value)
+        rstTemp.Close()
 
-        ' The fee item is loaded only when the row points at one. Otherwise objFeeItem keeps
-        ' whatever it held before, because ClearData does not reset it.
+        ' The fee item is loaded only when the row points at one. Otherwise objFeeItem is
+        ' replaced by an empty one.
         If lStkFeeItemID > 0 Then
             objFeeItem.LoadFromDB(lStkFeeItemID)
+        Else
+            objFeeItem = New StkFeeItem
         End If
 
         Exit Function
 
 L0:
+        If Not rstTemp Is Nothing AndAlso rstTemp.State = ObjectStateEnum.adStateOpen Then
+            rstTemp.Close()
+        End If
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
@@ -865,6 +878,7 @@ L0:
         strStkPerDrvNo = ""
         lConBillID = -1
         lStkFeeItemID = -1
+        objFeeItem = New StkFeeItem
     End Sub
 
     Private Sub SetDefaultNew()
