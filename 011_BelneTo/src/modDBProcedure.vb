@@ -19,12 +19,12 @@ Module modDBProcedure
 
         Select Case lPrcType
             Case 1
-                ' Cases 1 and 5 pass ODBC call-escape text, while the others pass the bare
-                ' procedure name. All of them run as adCmdStoredProc.
-                strPrc = "{call App_CaculateProfit}"
+                ' Every case passes the bare procedure name.
+                ' All of them run as adCmdStoredProc.
+                strPrc = "App_CaculateProfit"
                 mCMD.Parameters.Append(mCMD.CreateParameter("@lOrderBillID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lKey))
             Case 5
-                strPrc = "{call App_CaculateOBLSea}"
+                strPrc = "App_CaculateOBLSea"
                 mCMD.Parameters.Append(mCMD.CreateParameter("@lOrderBillID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lKey))
             Case 8
                 strPrc = "App_CaculateVslSchedule"
