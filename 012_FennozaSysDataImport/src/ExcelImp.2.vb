@@ -106,7 +106,7 @@ Partial Public Class ExcelImp
             Return True
         Catch ex As Exception
             strErrorMsg = "导入Excel错误!" + ex.Message
-            Return True
+            Return False
         End Try
     End Function
 
@@ -124,7 +124,7 @@ Partial Public Class ExcelImp
                     strFieldName = G_objService.SB_MyTrim(m_FieldTable.Rows(i)("FieldName"))
                     strFieldDefValue = G_objService.SB_MyTrim(m_FieldTable.Rows(i)("FieldDefValue"))
                     For j = 0 To m_oDataInit.Rows.Count - 1
-                        If G_objService.SB_MyTrim(m_oDataInit.Rows(j)(i)).Length = 0 Then
+                        If G_objService.SB_MyTrim(m_oDataInit.Rows(j)(CInt(G_objService.SB_MyVal(m_FieldTable.Rows(i)("MatchColIdx"))))).Length = 0 Then
                             m_oDataInit.Rows(j)("ErrorMsg") = "列" + CType(i + 1, String) + "值不能为空！"
                             bIsDataOK = False
                         End If
@@ -174,7 +174,7 @@ Partial Public Class ExcelImp
         Catch ex As Exception
             strErrorMsg = "检查数据有效性：" + CType(j + lRowStart, String) + " 列：" + CType(i, String) + "的时候发生错误!" + ex.Message
             G_objService.Sys_WriteDebug("EDIImport-CheckDataValid", strErrorMsg + ex.Message)
-            Return bIsDataOK
+            Return False
         End Try
     End Function
 
@@ -190,7 +190,7 @@ Partial Public Class ExcelImp
                 strErrorMsg = "装载SysEDIObject错误!" + oEDIObject.ErrorMessage
                 Return False
             End If
-            SubLoadEDIField(lEDIObjectID)
+            If Not SubLoadEDIField(lEDIObjectID) Then Return False
             If oEDIObject.ObjectName.Length = 0 Or oEDIObject.ObjectClass.Length = 0 Then
                 strErrorMsg = "请设置EDIObject里面的对象类型和名称!"
                 G_objService.Sys_WriteDebug("EDIImport-MakeObjectArray", strErrorMsg + " EDIObjectID=" + CType(oEDIObject.EDIObjectID, String))
@@ -206,7 +206,11 @@ Partial Public Class ExcelImp
         Else
             oData.DefaultView.Sort = oData.Columns(lSortCol).ColumnName & " DESC"
         End If
-        oData = oData.DefaultView.ToTable
+        Dim oSorted As DataTable = oData.DefaultView.ToTable
+        oData.Rows.Clear()
+        For Each oSortRow As DataRow In oSorted.Rows
+            oData.ImportRow(oSortRow)
+        Next
         Return True
     End Function
 
@@ -363,7 +367,7 @@ Partial Public Class ExcelImp
             If strF.Length > 0 Then
                 G_objService.Sys_WriteDebug("RowScript", "Col=" + CType(lCol, String) + "--" + strF)
                 For lRow = 0 To m_oDataInit.Rows.Count - 1
-                    SubExecScriptRow(strF, lRow, lCol, lMatchIdx)
+                    If Not SubExecScriptRow(strF, lRow, lCol, lMatchIdx) Then bIsOK = False
                 Next
             End If
         Next
