@@ -108,7 +108,7 @@ Partial Public Class ExcelImp
             Return True
         Catch ex As Exception
             strErrorMsg = "导入Excel错误!" & ex.Message
-            Return True
+            Return False
         End Try
     End Function
     Public Function MakeCheckValid() As Boolean
@@ -127,7 +127,7 @@ Partial Public Class ExcelImp
                     strFieldName = G_objService.SB_MyTrim(m_FieldTable.Rows(lCol)("FieldName"))
                     strDefValue = G_objService.SB_MyTrim(m_FieldTable.Rows(lCol)("FieldDefValue"))
                     For lRow = 0 To m_oDataInit.Rows.Count - 1
-                        If G_objService.SB_MyTrim(m_oDataInit.Rows(lRow)(lCol)).Length = 0 Then
+                        If G_objService.SB_MyTrim(m_oDataInit.Rows(lRow)(CInt(G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("MatchColIdx"))))).Length = 0 Then
                             m_oDataInit.Rows(lRow)("ErrorMsg") = "列" & lCol + 1 & "值不能为空！"
                             bAllOK = False
                         End If
@@ -182,7 +182,7 @@ Partial Public Class ExcelImp
         Catch ex As Exception
             strErrorMsg = "检查数据有效性：" & lRow + lRowStart & " 列：" & lCol & "的时候发生错误!" & ex.Message
             G_objService.Sys_WriteDebug("EDIImport-CheckDataValid", strErrorMsg & ex.Message)
-            Return bAllOK
+            Return False
         End Try
     End Function
 
@@ -214,7 +214,11 @@ Partial Public Class ExcelImp
         Else
             oData.DefaultView.Sort = oData.Columns(lSortCol).ColumnName & " DESC"
         End If
-        oData = oData.DefaultView.ToTable
+        Dim oSorted As DataTable = oData.DefaultView.ToTable
+        oData.Rows.Clear()
+        For Each drRow As DataRow In oSorted.Rows
+            oData.ImportRow(drRow)
+        Next
         Return True
     End Function
     Public Function MakeSaveToDB(ByVal lEDIRuleIdx As Integer, ByVal oData As DataTable) As Boolean
@@ -652,7 +656,7 @@ Partial Public Class ExcelImp
         Dim od As New DataSet()
         od.Tables.Add(m_oDataInit)
         od.Tables.Add(odt)
-        od.Relations.Add("MyLeftJoin", m_oDataInit.Columns(lMatchCol), odt.Columns(strMatchKey), False)
+        od.Relations.Add("MyLeftJoin", m_oDataInit.Columns(CInt(G_objService.SB_MyVal(m_FieldTable.Rows(lMatchCol)("MatchColIdx")))), odt.Columns(strMatchKey), False)
         Dim drParents As DataRow
         Dim drChilds() As DataRow
         Dim lRow As Integer
