@@ -17,7 +17,7 @@ Public Class Finance
             strPrev = " And (SvcOrderBill.DepartmentNo='" & Replace(G_objService.LG_GetParaStr(100), "'", "''") & "')"
         End If
         If (G_objService.PV_GetPreviligeValue(19) And 32768) = 0 Then
-            strPrev = " And (SvcHBill.BLSalesNo='" & Replace(G_objService.LG_GetParaStr(101), "'", "''") & "')"
+            strPrev = strPrev & " And (SvcHBill.BLSalesNo='" & Replace(G_objService.LG_GetParaStr(101), "'", "''") & "')"
         End If
 
         bWithTotalRow = GetFinTotalRowFlag(lFinanceIdx)
@@ -161,7 +161,7 @@ Err_Proc:
 
         rstr = ""
         rs = G_objService.DB_ExecSelectSQL("Select Caption,CaptionIdx,Width,FieldType from SysMonthDetail Where MonthGrpIdx=" & lFinanceIdx, False)
-        If rs.EOF = False Then
+        Do While rs.EOF = False
             rstr = rstr & G_objService.SB_MyTrim(rs.Fields("Caption").Value)
             rstr = rstr & "[" & G_objService.SB_MyTrim(rs.Fields("Width").Value) & "/"
             Select Case G_objService.SB_MyVal(rs.Fields("FieldType").Value)
@@ -172,7 +172,8 @@ Err_Proc:
                 Case 3
                     rstr = rstr & "1],"
             End Select
-        End If
+            rs.MoveNext()
+        Loop
         If Len(rstr) > 0 Then   ' Remove last ","
             rstr = Left(rstr, Len(rstr) - 1)
         End If
