@@ -65,6 +65,7 @@ Module modAnalysisCredit
       strSQL = G_objService.SB_AddSQLString(strSQL, strAttach)
       rs = G_objService.DBConnection.Execute(strSQL)
       Call modXMLGrid.MakeRsToTable(tbSource, rs, "", 0)
+      rs.Close()
 
       Call modXMLGrid.CvttDataTableConst(tbSource, 2, 1)
       Call modXMLGrid.CvttDataTableConst(tbSource, 3, 10200)
@@ -136,6 +137,7 @@ Module modAnalysisCredit
 
       rs = G_objService.DBConnection.Execute(strSQL)
       Call modXMLGrid.MakeRsToTable(tbSource, rs, "", 0)
+      rs.Close()
 
       Call modXMLGrid.CvttDataTableConst(tbSource, 6, 214)
       Call modXMLGrid.CvttDataTableConst(tbSource, 9, 1)
@@ -257,6 +259,7 @@ Module modAnalysisCredit
       row.Item(0) = ""
       tbData.Rows.Add(row)
 
+      rs.Close()
       blnResult = modXMLGrid.MakeToXML(oXML, tbData, False, -1, -1)
 
       CustomerNoBizMonthly = blnResult
@@ -298,6 +301,7 @@ Module modAnalysisCredit
       Call modXMLGrid.CvttDataTableConst(tbSource, 2, 1)
       Call modXMLGrid.CvttDataTableConst(tbSource, 3, 10200)
       Call modXMLGrid.CvttDataTableConst(tbSource, 4, 25)
+      rs.Close()
 
       '2.	Get Row One
       For i = 0 To tbSource.Rows.Count - 1
@@ -391,6 +395,7 @@ Module modAnalysisCredit
       strSQL = G_objService.SB_AddSQLString(strSQL, strAttach)
       rs = G_objService.DBConnection.Execute(strSQL)
       Call modXMLGrid.MakeRsToTable(tbSource, rs, "", 0)
+      rs.Close()
       Call modXMLGrid.CvttDataTableConst(tbSource, 2, 1)
       Call modXMLGrid.CvttDataTableConst(tbSource, 3, 10200)
       Call modXMLGrid.CvttDataTableConst(tbSource, 4, 25)
@@ -431,6 +436,7 @@ Module modAnalysisCredit
       Else
          GetCreditUse = 0
       End If
+      rsTemp.Close()
    End Function
 
    Private Function GetCreditAvergeAccDay(ByVal strCustomerNo As String) As Integer
@@ -448,6 +454,7 @@ Module modAnalysisCredit
       Else
          GetCreditAvergeAccDay = 0
       End If
+      rsTemp.Close()
    End Function
 
 End Module
