@@ -11,6 +11,7 @@ Module modAnalysisWMS
         Dim dtDateFromBal As Date
 
         dtData = WMSDayInStockTotalQty(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
+        If dtData Is Nothing Then Return Nothing
 
         For i = 0 To dtData.Rows.Count - 1
             For j = 0 To DateDiff("d", dtDateFrom, dtDateTo)
@@ -32,6 +33,7 @@ Module modAnalysisWMS
         Dim dtDateFromBal As Date
 
         dtData = WMSDayInStockTotalQty(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
+        If dtData Is Nothing Then Return Nothing
 
         For i = 0 To dtData.Rows.Count - 1
             For j = 0 To DateDiff("d", dtDateFrom, dtDateTo)
@@ -54,6 +56,7 @@ Module modAnalysisWMS
         Dim dPallet, dTotal As Decimal
 
         dtData = WMSDayInStockTotalQty(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
+        If dtData Is Nothing Then Return Nothing
 
         For i = 0 To dtData.Rows.Count - 1
             For j = 0 To DateDiff("d", dtDateFrom, dtDateTo)
@@ -277,6 +280,7 @@ Module modAnalysisWMS
         Dim dtDateFromBal As Date
 
         dtData = WMSDateInStockItemQty(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
+        If dtData Is Nothing Then Return Nothing
 
         For i = 0 To dtData.Rows.Count - 1
             For j = 0 To DateDiff("d", dtDateFrom, dtDateTo)
@@ -298,6 +302,7 @@ Module modAnalysisWMS
         Dim dtDateFromBal As Date
 
         dtData = WMSDateInStockItemQty(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
+        If dtData Is Nothing Then Return Nothing
 
         For i = 0 To dtData.Rows.Count - 1
             For j = 0 To DateDiff("d", dtDateFrom, dtDateTo)
@@ -320,6 +325,7 @@ Module modAnalysisWMS
         Dim dPallet, dTotal As Decimal
 
         dtData = WMSDateInStockItemQty(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
+        If dtData Is Nothing Then Return Nothing
 
         For i = 0 To dtData.Rows.Count - 1
             For j = 0 To DateDiff("d", dtDateFrom, dtDateTo)
