@@ -7,6 +7,7 @@ Module modAnalysisWMS
         Dim datStockDate As Date
 
         dt = WMSDayInStockTotalQty(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
+        If dt Is Nothing Then Return Nothing
 
         For i = 0 To dt.Rows.Count - 1
             datStockDate = DateAdd(DateInterval.Day, -1, dtDateFrom)
@@ -34,6 +35,7 @@ Module modAnalysisWMS
         Dim datStockDate As Date
 
         dt = WMSDayInStockTotalQty(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
+        If dt Is Nothing Then Return Nothing
 
         For i = 0 To dt.Rows.Count - 1
             datStockDate = DateAdd(DateInterval.Day, -1, dtDateFrom)
@@ -64,6 +66,7 @@ Module modAnalysisWMS
         Dim deAmount As Decimal
         Dim deNewAmount As Decimal
         dt = WMSDayInStockTotalQty(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
+        If dt Is Nothing Then Return Nothing
 
         For i = 0 To dt.Rows.Count - 1
             For k = 0 To DateDiff("d", dtDateFrom, dtDateTo)
@@ -286,7 +289,7 @@ Module modAnalysisWMS
                     strCurCode = strCurCode & G_objService.SB_GetStringFixLength(G_objService.SB_MyTrim(rdoInStock.Fields("InItemStyleNo").Value), 50, True)
                     strCurCode = strCurCode & G_objService.SB_GetStringFixLength(G_objService.SB_MyTrim(rdoInStock.Fields("InItemMatch1No").Value), 50, True)
 
-                    tmpIdx1 = SubBinSearch(dtInStock, "CodeAll", strCurCode, 0, dtInStock.Rows.Count - 1)
+                    tmpIdx1 = SubBinSearch(dtInStock, "CodeAll", strCurCode.ToUpper, 0, dtInStock.Rows.Count - 1)
                     If tmpIdx1 >= 0 Then
                         dtInStock.Rows(tmpIdx1)(G_objService.SB_MyTrim(rdoInStock.Fields("GYear").Value) & "-" & G_objService.SB_MyTrim(rdoInStock.Fields("GMonth").Value) & "-" & G_objService.SB_MyTrim(rdoInStock.Fields("GDay").Value) & "进") = _
                           G_objService.SB_MyVal(dtInStock.Rows(tmpIdx1)(G_objService.SB_MyTrim(rdoInStock.Fields("GYear").Value) & "-" & G_objService.SB_MyTrim(rdoInStock.Fields("GMonth").Value) & "-" & G_objService.SB_MyTrim(rdoInStock.Fields("GDay").Value) & "进")) + _
@@ -402,8 +405,11 @@ Module modAnalysisWMS
         Dim datStockDate As Date
 
         dtInStock = WMSDateInStockItemQty(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
+        If dtInStock Is Nothing Then Return Nothing
 
         For i = 0 To dtInStock.Rows.Count - 1
+            datStockDate = DateAdd(DateInterval.Day, -1, dtDateFrom)
+            dtInStock.Rows(i)(Year(datStockDate) & "-" & Month(datStockDate) & "-" & Day(datStockDate) & "存") = G_objService.SB_MyVal(dtInStock.Rows(i)(Year(datStockDate) & "-" & Month(datStockDate) & "-" & Day(datStockDate) & "存")) * G_objService.SB_MyVal(dtInStock.Rows(i)("InItemWeight")) / 1000
             For k = 0 To DateDiff("d", dtDateFrom, dtDateTo)
                 Dim datOpDate As Date
                 datStockDate = DateAdd(DateInterval.Day, k - 1, dtDateFrom)
@@ -424,8 +430,11 @@ Module modAnalysisWMS
         Dim datStockDate As Date
 
         dtInStock = WMSDateInStockItemQty(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
+        If dtInStock Is Nothing Then Return Nothing
 
         For i = 0 To dtInStock.Rows.Count - 1
+            datStockDate = DateAdd(DateInterval.Day, -1, dtDateFrom)
+            dtInStock.Rows(i)(Year(datStockDate) & "-" & Month(datStockDate) & "-" & Day(datStockDate) & "存") = Math.Round(G_objService.SB_MyVal(dtInStock.Rows(i)(Year(datStockDate) & "-" & Month(datStockDate) & "-" & Day(datStockDate) & "存")) * G_objService.SB_MyVal(dtInStock.Rows(i)("InItemVolumn")), 3)
             For k = 0 To DateDiff("d", dtDateFrom, dtDateTo)
                 Dim datOpDate As Date
                 datStockDate = DateAdd(DateInterval.Day, k - 1, dtDateFrom)
@@ -448,6 +457,7 @@ Module modAnalysisWMS
         Dim deNewAmount As Decimal
 
         dtInStock = WMSDateInStockItemQty(bReCaculate, dtDateFrom, dtDateTo, strAttSQLIn, strAttSQLOut)
+        If dtInStock Is Nothing Then Return Nothing
 
         For i = 0 To dtInStock.Rows.Count - 1
             For k = 0 To DateDiff("d", dtDateFrom, dtDateTo)
