@@ -77,7 +77,7 @@ Module modXMLPrt
             ' XmlNode is narrowed to XmlElement for the ByRef call.
             XMLAttrAdd(oXML, dNode, conXMLStandarCount, lGridIdx + 1)
             oNode.AppendChild(dNode)
-            GetXMLOneGrid(oXML, dNode, oData, 0)
+            GetXMLOneGrid(oXML, dNode, oData, lGridIdx)
         End If
         MakeToXMLPrt = True
     End Function
