@@ -134,14 +134,15 @@ Partial Public Class FinBalanceStatement
         DTtemp2 = DataTableData.Clone() '3. 根据汇总组织的新表结构
         '1 明细表
         If lcurr = 0 Then '1
-            ' The first detail pass writes only rows flagged as opening balances (BeginFlag = 1).
-            ' Period rows (BeginFlag = 0) follow in the loop at 223.
+            ' The first detail pass handles period rows (BeginFlag = 0) and takes the opening
+            ' amounts from the opening row of the same account and currency. Opening-only rows
+            ' (BeginFlag = 1) follow in the loop at 223.
             For i = 0 To dtm_three.Rows.Count - 1
                 Dim dr = DTtemp2.NewRow
-                ' Val treats an empty or NULL flag as 0, so such a row is handled by the second
-                ' pass at 223, not this one.
-                If Microsoft.VisualBasic.Val(dtm_three.Rows(i)("BeginFlag").ToString) = 1 Then
-                    Dim BeginFlag As EnumerableRowCollection(Of DataRow) = DTtemp2.AsEnumerable().Where(Function(ite) (ite.Field(Of Double)("BeginFlag")) = 1)
+                ' Val treats an empty or NULL flag as 0, so such a row is handled by this pass,
+                ' not the second pass at 223.
+                If Microsoft.VisualBasic.Val(dtm_three.Rows(i)("BeginFlag").ToString) = 0 Then
+                    Dim BeginFlag As EnumerableRowCollection(Of DataRow) = dtm_three.AsEnumerable().Where(Function(ite) ite("FinItemNo").ToString = dtm_three.Rows(i)("FinItemNo").ToString And Microsoft.VisualBasic.Val(ite("BeginFlag").ToString) = 1 And ite("Currency").ToString = dtm_three.Rows(i)("Currency").ToString)
                     Dim Initial_Debit_drv As DataTable = New DataTable
 
                     ' Rows(0) is read without a count check, so every account code in the source
@@ -277,12 +278,12 @@ Partial Public Class FinBalanceStatement
                 End If
             Next
 
-            ' The second detail pass handles period rows (BeginFlag = 0).
+            ' The second detail pass handles opening-only rows (BeginFlag = 1).
             For i = 0 To dtm_three.Rows.Count - 1
 
                 Dim dr = DTtemp2.NewRow
-                If Microsoft.VisualBasic.Val(dtm_three.Rows(i)("BeginFlag").ToString) = 0 Then
-                    Dim BeginFlag As EnumerableRowCollection(Of DataRow) = dtm_three.AsEnumerable().Where(Function(ite) (ite.Field(Of Double)("FinItemNo")) = (ite.Field(Of Double)("FinItemNo")) And (ite.Field(Of Double)("BeginFlag")) = 1 And (ite.Field(Of Double)("Currency")) = (ite.Field(Of Double)("Currency")))
+                If Microsoft.VisualBasic.Val(dtm_three.Rows(i)("BeginFlag").ToString) = 1 Then
+                    Dim BeginFlag As EnumerableRowCollection(Of DataRow) = dtm_three.AsEnumerable().Where(Function(ite) ite("FinItemNo").ToString = dtm_three.Rows(i)("FinItemNo").ToString And Microsoft.VisualBasic.Val(ite("BeginFlag").ToString) = 0 And ite("Currency").ToString = dtm_three.Rows(i)("Currency").ToString)
                     If BeginFlag.Count > 0 Then
 
                     Else
@@ -316,11 +317,11 @@ Partial Public Class FinBalanceStatement
                             dr("Initial_Debit_BEN") = Microsoft.VisualBasic.Val(BeginFlag.First().Item("Local_Debit"))
                             dr("Initial_Credit_BEN") = Microsoft.VisualBasic.Val(BeginFlag.First().Item("Local_Credit"))
                         Else
-                            dr("Initial_Debit_BEN") = 0
-                            dr("Initial_Credit_BEN") = 0
+                            dr("Initial_Debit_BEN") = Microsoft.VisualBasic.Val(dtm_three.Rows(i)("Local_Debit").ToString) ' 期初 
+                            dr("Initial_Credit_BEN") = Microsoft.VisualBasic.Val(dtm_three.Rows(i)("Local_Credit").ToString) '期初   
                         End If
-                        dr("Current_Debit_BEN") = Microsoft.VisualBasic.Val(dtm_three.Rows(i)("Local_Debit").ToString) '本期借方
-                        dr("Current_Credit_BEN") = Microsoft.VisualBasic.Val(dtm_three.Rows(i)("Local_Credit").ToString) '本期贷方
+                        dr("Current_Debit_BEN") = 0 '本期借方
+                        dr("Current_Credit_BEN") = 0 '本期贷方
 
 
                         If Initial_Debit_drv.Rows(0)("DebitCreditFlag").ToString = 0 Then
@@ -402,7 +403,7 @@ Partial Public Class FinBalanceStatement
 
             Dim dr = DTtemp3.NewRow
             If Microsoft.VisualBasic.Val(dtm_three_bg.Rows(i)("BeginFlag").ToString) = 0 Then
-                Dim BeginFlag As EnumerableRowCollection(Of DataRow) = dtm_three_bg.AsEnumerable().Where(Function(ite) (ite.Field(Of Double)("FinItemNo")) = (ite.Field(Of Double)("FinItemNo")) And (ite.Field(Of Double)("BeginFlag")) = 1)
+                Dim BeginFlag As EnumerableRowCollection(Of DataRow) = dtm_three_bg.AsEnumerable().Where(Function(ite) ite("FinItemNo").ToString = dtm_three_bg.Rows(i)("FinItemNo").ToString And Microsoft.VisualBasic.Val(ite("BeginFlag").ToString) = 1 And ite("Currency").ToString = dtm_three_bg.Rows(i)("Currency").ToString)
                 Dim Initial_Debit_drv As DataTable = New DataTable
                 Initial_Debit_drv = GET_MTFinItem(New String() {Microsoft.VisualBasic.Val(dtm_three_bg.Rows(i)("FinItemNo").ToString)})
                 dr("FinItemLevel") = Initial_Debit_drv.Rows(0)("FinItemLevel").ToString
@@ -504,7 +505,7 @@ Partial Public Class FinBalanceStatement
 
             Dim dr = DTtemp3.NewRow
             If Microsoft.VisualBasic.Val(dtm_three_bg.Rows(i)("BeginFlag").ToString) = 1 Then
-                Dim BeginFlag As EnumerableRowCollection(Of DataRow) = DTtemp3.AsEnumerable().Where(Function(ite) (ite.Field(Of Double)("FinItemNo")) = (ite.Field(Of Double)("FinItemNo")) And (ite.Field(Of Double)("BeginFlag")) = 1 And (ite.Field(Of Double)("Currency")) = (ite.Field(Of Double)("Currency")))
+                Dim BeginFlag As EnumerableRowCollection(Of DataRow) = dtm_three_bg.AsEnumerable().Where(Function(ite) ite("FinItemNo").ToString = dtm_three_bg.Rows(i)("FinItemNo").ToString And Microsoft.VisualBasic.Val(ite("BeginFlag").ToString) = 0 And ite("Currency").ToString = dtm_three_bg.Rows(i)("Currency").ToString)
                 If BeginFlag.Count > 0 Then
 
                 Else
@@ -609,7 +610,7 @@ Partial Public Class FinBalanceStatement
 
             Dim dr = kmtr1.NewRow
             If Microsoft.VisualBasic.Val(dtm_two.Rows(i)("BeginFlag").ToString) = 0 Then
-                Dim BeginFlag As EnumerableRowCollection(Of DataRow) = dtm_two.AsEnumerable().Where(Function(ite) (ite.Field(Of Double)("FinItemNo")) = (ite.Field(Of Double)("FinItemNo")) And (ite.Field(Of Double)("BeginFlag")) = 1)
+                Dim BeginFlag As EnumerableRowCollection(Of DataRow) = dtm_two.AsEnumerable().Where(Function(ite) ite("FinItemNo").ToString = dtm_two.Rows(i)("FinItemNo").ToString And Microsoft.VisualBasic.Val(ite("BeginFlag").ToString) = 1 And ite("Currency").ToString = dtm_two.Rows(i)("Currency").ToString)
 
                 Dim Initial_Debit_drv As DataTable = New DataTable
                 Initial_Debit_drv = GET_MTFinItem(New String() {Microsoft.VisualBasic.Val(dtm_two.Rows(i)("FinItemNo").ToString)})
@@ -711,7 +712,7 @@ Partial Public Class FinBalanceStatement
             ' Level-two opening-only rows (BeginFlag = 1): local amounts become opening amounts
             ' and period amounts are zero.
             If Microsoft.VisualBasic.Val(dtm_two.Rows(i)("BeginFlag").ToString) = 1 Then
-                Dim BeginFlag As EnumerableRowCollection(Of DataRow) = kmtr1.AsEnumerable().Where(Function(ite) (ite.Field(Of Double)("FinItemNo")) = (ite.Field(Of Double)("FinItemNo")) And (ite.Field(Of Double)("BeginFlag")) = 1 And (ite.Field(Of Double)("Currency")) = (ite.Field(Of Double)("Currency")))
+                Dim BeginFlag As EnumerableRowCollection(Of DataRow) = dtm_two.AsEnumerable().Where(Function(ite) ite("FinItemNo").ToString = dtm_two.Rows(i)("FinItemNo").ToString And Microsoft.VisualBasic.Val(ite("BeginFlag").ToString) = 0 And ite("Currency").ToString = dtm_two.Rows(i)("Currency").ToString)
                 If BeginFlag.Count > 0 Then
 
                 Else
@@ -813,7 +814,7 @@ Partial Public Class FinBalanceStatement
 
             Dim dr = kmtr0.NewRow
             If Microsoft.VisualBasic.Val(dtm_one.Rows(i)("BeginFlag").ToString) = 0 Then
-                Dim BeginFlag As EnumerableRowCollection(Of DataRow) = dtm_one.AsEnumerable().Where(Function(ite) (ite.Field(Of Double)("FinItemNo")) = (ite.Field(Of Double)("FinItemNo")) And (ite.Field(Of Double)("BeginFlag")) = 1)
+                Dim BeginFlag As EnumerableRowCollection(Of DataRow) = dtm_one.AsEnumerable().Where(Function(ite) ite("FinItemNo").ToString = dtm_one.Rows(i)("FinItemNo").ToString And Microsoft.VisualBasic.Val(ite("BeginFlag").ToString) = 1 And ite("Currency").ToString = dtm_one.Rows(i)("Currency").ToString)
 
                 Dim Initial_Debit_drv As DataTable = New DataTable
                 Initial_Debit_drv = GET_MTFinItem(New String() {Microsoft.VisualBasic.Val(dtm_one.Rows(i)("FinItemNo").ToString)})
@@ -912,7 +913,7 @@ Partial Public Class FinBalanceStatement
             Dim dr = kmtr0.NewRow
             ' Level-one opening-only rows follow the same rules as level two at 640.
             If Microsoft.VisualBasic.Val(dtm_one.Rows(i)("BeginFlag").ToString) = 1 Then
-                Dim BeginFlag As EnumerableRowCollection(Of DataRow) = kmtr0.AsEnumerable().Where(Function(ite) (ite.Field(Of Double)("FinItemNo")) = (ite.Field(Of Double)("FinItemNo")) And (ite.Field(Of Double)("BeginFlag")) = 1 And (ite.Field(Of Double)("Currency")) = (ite.Field(Of Double)("Currency")))
+                Dim BeginFlag As EnumerableRowCollection(Of DataRow) = dtm_one.AsEnumerable().Where(Function(ite) ite("FinItemNo").ToString = dtm_one.Rows(i)("FinItemNo").ToString And Microsoft.VisualBasic.Val(ite("BeginFlag").ToString) = 0 And ite("Currency").ToString = dtm_one.Rows(i)("Currency").ToString)
                 If BeginFlag.Count > 0 Then
 
                 Else
@@ -1065,10 +1066,10 @@ Partial Public Class FinBalanceStatement
             ' 931.
             Dim BeginFlag As EnumerableRowCollection(Of DataRow) = DTtemp3.AsEnumerable().Where(Function(ite) ite("FinItemNo").ToString.StartsWith(kmtr0.Rows(i)("FinItemNo").ToString))
             If BeginFlag.Count > 0 Then
-                ' Rows are matched on code text and on the currency text from GetCurr. A second
-                ' level-one row with the same pair, such as an opening-only row following a period
-                ' row, is added into the first instead of becoming a new row.
-                Dim SameRows As EnumerableRowCollection(Of DataRow) = DataTableData.AsEnumerable().Where(Function(ite) ite("FinItemNo").ToString = kmtr0.Rows(i)("FinItemNo").ToString And ite("Currency").ToString = kmtr0.Rows(i)("Currency").ToString)
+                ' Rows are matched on code text, on the currency text from GetCurr and on any
+                ' breakdown names. A second level-one row with the same values is added into the
+                ' first instead of becoming a new row.
+                Dim SameRows As EnumerableRowCollection(Of DataRow) = DataTableData.AsEnumerable().Where(Function(ite) ite("FinItemNo").ToString = kmtr0.Rows(i)("FinItemNo").ToString And ite("Currency").ToString = kmtr0.Rows(i)("Currency").ToString And SameBreakdownCells(ite, kmtr0.Rows(i)))
                 If SameRows.Count > 0 Then
                     If lcurr = 0 Then
                         ' The stored amount is text and the added value is a Double, so VB
@@ -1128,8 +1129,8 @@ Partial Public Class FinBalanceStatement
                             dr("VouProject") = Microsoft.VisualBasic.Trim(kmtr0.Rows(i)("VouProject").ToString)
                         End If
                     End If
-                    ' A level-one row with no earlier row of the same code and currency is added
-                    ' as a new row.
+                    ' A level-one row with no earlier row of the same code, currency and breakdown
+                    ' names is added as a new row.
                     DataTableData.Rows.Add(dr)
                 End If
             End If
@@ -1404,6 +1405,15 @@ Partial Public Class FinBalanceStatement
         Return DataTableData
 
 
+    End Function
+
+    Private Function SameBreakdownCells(ByVal drA As DataRow, ByVal drB As DataRow) As Boolean
+        For Each col As String In New String() {"VouDepartment", "VouSession", "VouUser", "VouCostObject", "VouObject", "VouProject"}
+            If drA.Table.Columns.Contains(col) AndAlso Microsoft.VisualBasic.Trim(drA(col).ToString) <> Microsoft.VisualBasic.Trim(drB(col).ToString) Then
+                Return False
+            End If
+        Next
+        Return True
     End Function
 
 
