@@ -121,7 +121,7 @@ Public Class FinBank
             '不做分摊占用
             G_objService.DB_ExecUpdateSQL(" update FinBankCashDtl " &
                                          " set FeeAmount=0 " &
-                                         " where  BankCashdtlID in (select   top 1 BankCashdtlID  from FinBankCashDtl order by MakingDate desc)", False)
+                                         " where  BankCashdtlID in (select   top 1 BankCashdtlID  from FinBankCashDtl where BankCashID=" & lMyBankCashID & " order by MakingDate desc)", False)
             ErrorMessage = "请注意，已经清空占用金额，您的占用金额已经操作流水最大金额。"
             ' On this path OccupyAmount on the cash record is not changed.
             Return False
@@ -131,7 +131,10 @@ Public Class FinBank
             ' This record's OccupyAmount is set to the detail sum, and the new value goes into the
             ' log.
             OccupyAmount = moneys
-            SaveToDB()
+            If SaveToDB() = False Then
+                ErrorMessage = "数据保存失败！"
+                Return False
+            End If
             FinBancashLog(G_objService, lMyBankCashID, "使用银行流水金额，修改占用为" & moneys)
         Else
             ErrorMessage = "流水单加载失败，请联系管理员！"
