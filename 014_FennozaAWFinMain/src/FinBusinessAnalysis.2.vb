@@ -55,7 +55,7 @@ Partial Public Class FinBusinessAnalysis
 
                 Sql15 = " and finvoucher.voucherdate>='" & beginyear & "-" & beginmonth & "-01 00:00:00.000' and finvoucher.voucherdate<'" & abegandyear & "-" & nowtrtime1 & "-01 00:00:00.000'" & StrAddsql
                 Sql16 = " and finvoucher.voucherdate>='" & beginyear & "-01-01 00:00:00.000' and finvoucher.voucherdate<'" & abegandyear & "-" & nowtrtime1 & "-01 00:00:00.000'" & StrAddsql
-                Sql18 = " and finvoucher.voucherdate>='" & beginyear - 1 & "-01-01 00:00:00.000' and finvoucher.voucherdate<'" & abegandyear - 1 & "-" & nowtrtime1 & "-01 00:00:00.000'"
+                Sql18 = " and finvoucher.voucherdate>='" & beginyear - 1 & "-01-01 00:00:00.000' and finvoucher.voucherdate<'" & abegandyear - 1 & "-" & nowtrtime1 & "-01 00:00:00.000'" & StrAddsql
 
                 Sql19 = " and svcaccount.lockfeedate>='" & beginyear & "-" & beginmonth & "-01 00:00:00.000' and svcaccount.lockfeedate<'" & abegandyear & "-" & nowtrtime1 & "-01 00:00:00.000'"
                 Sql5 = " and svcaccount.lockfeedate>='" & beginyear & "-01-01 00:00:00.000' and svcaccount.lockfeedate<'" & abegandyear & "-" & nowtrtime1 & "-01 00:00:00.000'"
@@ -71,7 +71,7 @@ Partial Public Class FinBusinessAnalysis
                     & " on a.v1=b.v2   order by a.v1"
                 Dim oneTable As DataTable
                 oneTable = G_objService.DB_ExecSelectSQLTable(Sql1)
-                If oneTable.Rows.Count < 0 Then
+                If oneTable.Rows.Count <= 0 Then
                     Eorr = "无数据源，请重新输入数据检索条件"
                     Return False
                 End If
@@ -80,13 +80,13 @@ Partial Public Class FinBusinessAnalysis
                 Sql3 = "select * from (select  Costcenter VouCostCenterNo,SUM(TotalFeeAmount) m1 from SvcAccount,FinVoucher" _
                     & " ,MTProfitCenter" _
                     & " where Costcenter=MTProfitCenter.ProfitCenterNo and  SvcAccount.AccVoucherID =FinVoucher.VoucherID and  CreditDebitType=0 and FeeObjectNo='4429' " & Sql19 & " group by Costcenter)a" _
-                    & " left join (select  Costcenter Costcenter1,SUM(TotalFeeAmount) m2 from SvcAccount,FinVoucher " _
+                    & " right join (select  Costcenter Costcenter1,SUM(TotalFeeAmount) m2 from SvcAccount,FinVoucher " _
                     & "  ,MTProfitCenter where Costcenter=MTProfitCenter.ProfitCenterNo and  SvcAccount.AccVoucherID =FinVoucher.VoucherID and  CreditDebitType=0 and FeeObjectNo='4429' " & Sql5 & "group by Costcenter)b " _
                     & "on a.VouCostCenterNo=b.Costcenter1"
                 Dim twoTable As DataTable
                 twoTable = G_objService.DB_ExecSelectSQLTable(Sql3)
 
-                Sql21 = " and finvoucher.voucherdate>='" & beginyear - 1 & "-" & beginmonth & "-01 00:00:00.000' and finvoucher.voucherdate<'" & abegandyear - 1 & "-" & nowtrtime1 & "-01 00:00:00.000'"
+                Sql21 = " and finvoucher.voucherdate>='" & beginyear - 1 & "-" & beginmonth & "-01 00:00:00.000' and finvoucher.voucherdate<'" & abegandyear - 1 & "-" & nowtrtime1 & "-01 00:00:00.000'" & StrAddsql
                 Sql6 = "select  * from (select  VouCostCenterNo v1,sum(case when FinFeeTypeNo like '%5101%' then VouCreditFee-VouDebitFee else 0 end) zhushounew," _
                     & "sum(case when FinFeeTypeNo like '%5102%' then VouCreditFee-VouDebitFee else 0 end) incomenew,  sum(case when FinFeeTypeNo like '%5401%' then VouDebitFee-VouCreditFee else 0 end) zhuninew," _
                     & "sum(case when FinFeeTypeNo like '%5402%' then VouDebitFee-VouCreditFee else 0 end ) costnew from FinVoucherFee ,FinVoucher   ,MTProfitCenter where VouCostCenterNo=MTProfitCenter.ProfitCenterNo and    FinVoucherFee.VoucherID =FinVoucher.VoucherID  " _
@@ -200,7 +200,7 @@ Partial Public Class FinBusinessAnalysis
 
                 For g = 0 To NHReports.Rows.Count - 1
 
-                    oneDrs = From dr In twoTable Where dr.Item("VouCostCenterNo").ToString = NHReports.Rows(g).Item("Session").ToString Select dr
+                    oneDrs = From dr In twoTable Where dr.Item("Costcenter1").ToString = NHReports.Rows(g).Item("Session").ToString Select dr
                     If oneDrs.ToList.Count > 0 Then
                         NHReports.Rows(g).Item("salesmoney") = Format((Val(NHReports.Rows(g).Item("salesmoney")) + Val(oneDrs.First.Item("m1").ToString)) / 10000, "0.00")
                         NHReports.Rows(g).Item("totalSalesMoney") = Format((Val(NHReports.Rows(g).Item("totalSalesMoney")) + Val(oneDrs.First.Item("m2").ToString)) / 10000, "0.00")
