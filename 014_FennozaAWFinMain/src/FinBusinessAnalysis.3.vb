@@ -67,7 +67,7 @@ Partial Public Class FinBusinessAnalysis
 
         Dim dtsessionplan As DataTable
         dtsessionplan = G_objService.DB_ExecSelectSQLTable(strsqlb, False)
-        If dtsessionplan.Rows.Count < 0 Then
+        If dtsessionplan.Rows.Count = 0 Then
             Eorr = "无数据源，请重新输入数据检索条件"
             Return False
         End If
@@ -200,7 +200,7 @@ Partial Public Class FinBusinessAnalysis
                 dtbusiness.Rows(ac)("totalmarginMoney") = Format(Val(dtbusiness.Rows(ac)("totalmarginMoney")) / 10000, "0.00")
             End If
             Dim rowsheji = From Rs In dtsessiondateweitb Where
-                Rs.Item("v2") = dtbusiness.Rows(ac)("Session") And Rs.Item("d1") = dtbusiness.Rows(ac)("Year") _
+                Rs.Item("v2") = dtbusiness.Rows(ac)("Session") And Rs.Item("d1") = Val(dtbusiness.Rows(ac)("Year")) - 1 _
             And Rs.Item("d2") = dtbusiness.Rows(ac)("Month")
             If rowsheji.ToList.Count > 0 Then
                 If dtbusiness.Rows(ac)("Session").ToString = "044" Then
@@ -212,7 +212,7 @@ Partial Public Class FinBusinessAnalysis
                 End If
             End If
             Dim rowsauc = From Rs In dtsessiondateweitds Where
-                         Rs.Item("VouCostCenterNo") = dtbusiness.Rows(ac)("Session") And Rs.Item("d1") = dtbusiness.Rows(ac)("Year") _
+                         Rs.Item("VouCostCenterNo") = dtbusiness.Rows(ac)("Session") And Rs.Item("d1") = Val(dtbusiness.Rows(ac)("Year")) - 1 _
                        And Rs.Item("d2") = dtbusiness.Rows(ac)("Month")
             If rowsauc.ToList.Count > 0 Then
                 dtbusiness.Rows(ac)("onsalesmoney") = Format((Val(dtbusiness.Rows(ac)("onsalesmoney")) + Val(rowsauc.First.Item("m1").ToString)) / 10000, "0.00")
@@ -229,7 +229,8 @@ Partial Public Class FinBusinessAnalysis
                 dtbusiness.Rows(ac)("totalmarginPlanmoney") = Format(Val(fee.First.Item("SalesPlanMarginAcount").ToString), "0.00")
             End If
             Dim fees = From Rs In dtsessiondateplan _
-                      Where Rs.Item("SalesPlansessionNo") = dtbusiness.Rows(ac)("Session")
+                      Where Rs.Item("SalesPlansessionNo") = dtbusiness.Rows(ac)("Session") _
+                      And Val(Rs.Item("SalesPlanMonth").ToString) = Val(dtbusiness.Rows(ac)("Month"))
             If fees.ToList.Count > 0 Then
                 dtbusiness.Rows(ac)("plansalesmoney") = Format(Val(fees.First.Item("SalesPlanAmount").ToString), "0.00")
                 dtbusiness.Rows(ac)("marginPlanmoney") = Format(Val(fees.First.Item("SalesPlanMarginAcount").ToString), "0.00")
@@ -341,7 +342,7 @@ Partial Public Class FinBusinessAnalysis
                         dt.Rows(26)("amoney" & CStr(abrt) & "") = Format((Val(dt.Rows(24)("amoney" & CStr(abrt) & "")) / IIf(Val(dt.Rows(25)("amoney" & CStr(abrt) & "")) <> 0, Val(dt.Rows(25)("amoney" & CStr(abrt) & "")), 1)) * 100, "0.00")
                         dt.Rows(28)("amoney" & CStr(abrt) & "") = Format(((Val(dt.Rows(24)("amoney" & CStr(abrt) & "")) / IIf(Val(dt.Rows(27)("amoney" & CStr(abrt) & "")) <> 0, Val(dt.Rows(27)("amoney" & CStr(abrt) & "")), 1)) * 100) - 100, "0.00")
                         dt.Rows(31)("amoney" & CStr(abrt) & "") = Format((Val(dt.Rows(29)("amoney" & CStr(abrt) & "")) / IIf(Val(dt.Rows(30)("amoney" & CStr(abrt) & "")) <> 0, Val(dt.Rows(30)("amoney" & CStr(abrt) & "")), 1)) * 100, "0.00")
-                        dt.Rows(33)("amoney" & CStr(abrt) & "") = Format((Val(dt.Rows(29)("amoney" & CStr(abrt) & "")) / IIf(Val(dt.Rows(32)("amoney" & CStr(abrt) & "")) <> 0, Val(dt.Rows(32)("amoney" & CStr(abrt) & "")), 1)) * 100, "0.00")
+                        dt.Rows(33)("amoney" & CStr(abrt) & "") = Format(((Val(dt.Rows(29)("amoney" & CStr(abrt) & "")) / IIf(Val(dt.Rows(32)("amoney" & CStr(abrt) & "")) <> 0, Val(dt.Rows(32)("amoney" & CStr(abrt) & "")), 1)) * 100) - 100, "0.00")
                         dt.Rows(34)("amoney" & CStr(abrt) & "") = Format(Val(dt.Rows(7)("amoney" & CStr(abrt) & "")) - Val(dt.Rows(19)("amoney" & CStr(abrt) & "")) - Val(dt.Rows(24)("amoney" & CStr(abrt) & "")) - Val(dt.Rows(29)("amoney" & CStr(abrt) & "")), "0.00")
                         dt.Rows(35)("amoney" & CStr(abrt) & "") = Format(Val(dt.Rows(8)("amoney" & CStr(abrt) & "")) - Val(dt.Rows(20)("amoney" & CStr(abrt) & "")) - Val(dt.Rows(25)("amoney" & CStr(abrt) & "")) - Val(dt.Rows(30)("amoney" & CStr(abrt) & "")), "0.00")
                         dt.Rows(36)("amoney" & CStr(abrt) & "") = Format((Val(dt.Rows(34)("amoney" & CStr(abrt) & "")) / IIf(Val(dt.Rows(35)("amoney" & CStr(abrt) & "")) <> 0, Val(dt.Rows(35)("amoney" & CStr(abrt) & "")), 1)) * 100, "0.00")
@@ -365,7 +366,7 @@ Partial Public Class FinBusinessAnalysis
                     dt.Rows(26)("totalmoney") = Format((Val(dt.Rows(24)("totalmoney")) / IIf(Val(dt.Rows(25)("totalmoney")) <> 0, Val(dt.Rows(25)("totalmoney")), 1)) * 100, "0.00")
                     dt.Rows(28)("totalmoney") = Format(((Val(dt.Rows(24)("totalmoney")) / IIf(Val(dt.Rows(27)("totalmoney")) <> 0, Val(dt.Rows(27)("totalmoney")), 1)) * 100) - 100, "0.00")
                     dt.Rows(31)("totalmoney") = Format((Val(dt.Rows(29)("totalmoney")) / IIf(Val(dt.Rows(30)("totalmoney")) <> 0, Val(dt.Rows(30)("totalmoney")), 1)) * 100, "0.00")
-                    dt.Rows(33)("totalmoney") = Format((Val(dt.Rows(29)("totalmoney")) / IIf(Val(dt.Rows(32)("totalmoney")) <> 0, Val(dt.Rows(32)("totalmoney")), 1)) * 100, "0.00")
+                    dt.Rows(33)("totalmoney") = Format(((Val(dt.Rows(29)("totalmoney")) / IIf(Val(dt.Rows(32)("totalmoney")) <> 0, Val(dt.Rows(32)("totalmoney")), 1)) * 100) - 100, "0.00")
                     dt.Rows(34)("totalmoney") = Format(Val(dt.Rows(7)("totalmoney")) - Val(dt.Rows(19)("totalmoney")) - Val(dt.Rows(24)("totalmoney")) - Val(dt.Rows(29)("totalmoney")), "0.00")
                     dt.Rows(35)("totalmoney") = Format(Val(dt.Rows(8)("totalmoney")) - Val(dt.Rows(20)("totalmoney")) - Val(dt.Rows(25)("totalmoney")) - Val(dt.Rows(30)("totalmoney")), "0.00")
                     dt.Rows(36)("totalmoney") = Format((Val(dt.Rows(34)("totalmoney")) / IIf(Val(dt.Rows(35)("totalmoney")) <> 0, dt.Rows(35)("totalmoney"), 1)) * 100, "0.00")
