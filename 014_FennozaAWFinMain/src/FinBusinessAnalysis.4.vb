@@ -102,7 +102,7 @@ Partial Public Class FinBusinessAnalysis
         declareTime = declareTime & vbCrLf & " and (left(FinFeeTypeNo,4)='5501' or left(FinFeeTypeNo,4)='5502') "
         declareTime = declareTime & vbCrLf & Sqlwordsmonesprior
         declareTime = declareTime & vbCrLf & " group by year(finvoucher.voucherdate) ,month(finvoucher.voucherdate))b "
-        declareTime = declareTime & vbCrLf & " on a.d1=b.d1 and a.d2=b.d2 "
+        declareTime = declareTime & vbCrLf & " on a.d1=b.d1+1 and a.d2=b.d2 "
         declareTime = declareTime & vbCrLf & " left join (select FeePlanYear d1,FeeFinItemNo,FeePlanMonth d2,SUM(FeePlanAmount) moneysss from FinFeePlan "
         declareTime = declareTime & vbCrLf & "left join MTSection on FinFeePlan.SessionNo=MTSection.SectionNo left join MTProfitCenter on MTSection.ProfitCenterNo=MTProfitCenter.ProfitCenterNo"
         declareTime = declareTime & vbCrLf & "  where FeeFinItemNo <>'55020102' and FeeFinItemNo <>'550221' and FeeFinItemNo <>'550222' and FeeFinItemNo <>'550299' and (left(FeeFinItemNo,4)='5501' or left(FeeFinItemNo,4)='5502')  "
@@ -285,7 +285,7 @@ Partial Public Class FinBusinessAnalysis
             If Dtprilist.Count > 0 Then
                 Dtprilist.ForEach(Sub(itms)
                                       dr("FeeTaxMoney") = Val(itms("m1").ToString)
-                                      dr("PlanFeeTaxMoney") = Val(itms("m3").ToString)
+                                      dr("PlanFeeTaxMoney") += Val(itms("m3").ToString)
                                       dr("onFeeTaxMoney") = Val(itms("m2").ToString)
                                   End Sub)
 
@@ -301,9 +301,11 @@ Partial Public Class FinBusinessAnalysis
             dr("TotalPlanFeeTaxMoney") = 0
             dr("onTotalFeeTaxMoney") = 0
             For t1 = 0 To Dtprior.Rows.Count - 1
-                dr("TotalFeeTaxMoney") += Val(Dtprior.Rows(t1)("moneys").ToString)
+                If (From s In Dtprior.AsEnumerable Where s.Field(Of Integer)("d2") = Dtprior.Rows(t1).Field(Of Integer)("d2")).First Is Dtprior.Rows(t1) Then
+                    dr("TotalFeeTaxMoney") += Val(Dtprior.Rows(t1)("moneys").ToString)
+                    dr("onTotalFeeTaxMoney") += Val(Dtprior.Rows(t1)("moneyss").ToString)
+                End If
                 dr("TotalPlanFeeTaxMoney") += Val(Dtprior.Rows(t1)("moneysss").ToString)
-                dr("onTotalFeeTaxMoney") += Val(Dtprior.Rows(t1)("moneyss").ToString)
 
             Next
             '----
@@ -396,7 +398,7 @@ Partial Public Class FinBusinessAnalysis
         Next
         dt = Dtreport
 
-        Return False
+        Return True
 
     End Function
 End Class
