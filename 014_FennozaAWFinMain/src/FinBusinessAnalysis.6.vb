@@ -173,7 +173,7 @@ Partial Public Class FinBusinessAnalysis
 
         '管理费用分摊
         nrtotal = dt3.NewRow
-        nrtotal("FinFeeTypeName") = "管理费用分摊"
+        nrtotal("FinFeeTypeName") = "管理费用分摊(550222)"
         nrtotal("totalamoney") = 0
         For i = 0 To dt5.Rows.Count - 1
             For im = 0 To mi - 1
