@@ -171,7 +171,7 @@ Partial Public Class FinBusinessAnalysis
         drnewaa("FinFeeTypeName") = "小计"
 
         For ll As Integer = 0 To aa - 1
-            drnewaa("amoney" & Val(strCurMonth) + ll & "") = dtnew.AsEnumerable().Sum(Function(r) CDbl(r("amoney" & Val(strCurMonth) + ll & "") / HunBaiFen))
+            drnewaa("amoney" & Val(strCurMonth) + ll & "") = dtnew.AsEnumerable().Sum(Function(r) Val(r("amoney" & Val(strCurMonth) + ll & "").ToString()))
 
         Next
         drnewaa("totalamoney") = dtnew.AsEnumerable().Sum(Function(r) r("totalamoney"))
@@ -252,7 +252,8 @@ Partial Public Class FinBusinessAnalysis
         dtnew.Rows.Add(drnewaaaaa)
         dtnew.Rows.Add(drnewa)
 
-        Return False
+        dt = dtnew
+        Return True
     End Function
 
 
