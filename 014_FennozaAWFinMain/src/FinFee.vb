@@ -148,6 +148,8 @@ ErrorHandler:
 
             Dim lMyHBillID As Integer = Obj_Acc.HBillID
 
+            If lMyHBillID > 0 Then
+
             Dim strSqlOne = "select * from svchbill where hbillID=" & lMyHBillID
 
             Dim dtSqlOne As DataTable = G_objService.DB_ExecSelectSQLTable(strSqlOne, False)
@@ -169,6 +171,7 @@ ErrorHandler:
                     strErrorMsg = "10月份之前业务数据无法操作"
                     GoTo ErrorHandler
                 End If
+            End If
             End If
 
             ' The account must be saved first so its generated AccountID can be stamped onto the
@@ -381,7 +384,12 @@ ErrorHandler:
             Exit Function
         End If
 
-        If objFee.OrderFeeID > 0 Then Delete = objFee.Delete(objFee.OrderFeeID)
+        If objFee.OrderFeeID > 0 Then
+            If objFee.Delete(objFee.OrderFeeID) = False Then
+                strErrorMsg = objFee.ErrorMessage
+                Return False
+            End If
+        End If
 
         ' When there is no house bill (HBillID <= 0), the log is written against the order bill.
         If iMyHBillID <= 0 Then
@@ -503,10 +511,12 @@ ErrorHandler:
                             Next
                             If iCount = rsuser.RecordCount Then
                                 strErrorMsg = "请联系本部门的经理或费用制单人来进行相关的操作！"
+                                rsuser.Close()
                                 Return False
                             End If
                         End If
                     End If
+                    rsuser.Close()
                 End If
             End If
             '应收分单 对账完成后费用不能取消
@@ -531,7 +541,7 @@ ErrorHandler:
         ' This goes through the existing-record checks, so a fee in any blocked state cannot
         ' change its confirm flag.
         If SaveToDB() = False Then
-            strErrorMsg = objAcc.ErrorMessage
+            If String.IsNullOrEmpty(strErrorMsg) Then strErrorMsg = objAcc.ErrorMessage
             Return False
         End If
         Dim objCustomerbill As DorneZo.SvcCBPartBill
