@@ -68,7 +68,7 @@ Public Class FinMonthlyCloseDetail
                     Me.CloseFinItemName = objres.Rows(iCount).Item("FeeTypeName").ToString
                     Me.CloseFinItemDRType = objres.Rows(iCount).Item("CreditDebitType").ToString
                     Me.CloseCurrency = Val(objres.Rows(iCount).Item("CurrencyType").ToString)
-                    Me.CloseInitOrgAmt = objres.Rows(iCount).Item("CloseFinAmt").ToString
+                    Me.CloseInitOrgAmt = objres.Rows(iCount).Item("CloseFinOrgAmt").ToString
                     Me.CloseInitRate = objres.Rows(iCount).Item("CloseFinRate").ToString
                     Me.CloseInitAmt = objres.Rows(iCount).Item("CloseFinAmt").ToString
                     Me.CloseDRGenOrgAmt = Val(objres.Rows(iCount).Item("lastborrow").ToString)
@@ -81,7 +81,7 @@ Public Class FinMonthlyCloseDetail
                     Me.CloseSession = objres.Rows(iCount).Item("VouSessionNo").ToString
                     Me.CloseUser = objres.Rows(iCount).Item("VouDepartmentNo").ToString
                     Me.CloseCostCenter = objres.Rows(iCount).Item("VouCostCenterNo").ToString
-                    Me.CloseObject = objres.Rows(iCount).Item("VouSessionNo").ToString
+                    Me.CloseObject = objres.Rows(iCount).Item("VouObjectNo").ToString
                     Call Me.SaveToDB()
 
                 Next
@@ -123,7 +123,7 @@ Public Class FinMonthlyCloseDetail
                     Me.CloseSession = objres.Rows(iCount).Item("VouSessionNo").ToString
                     Me.CloseUser = objres.Rows(iCount).Item("VouDepartmentNo").ToString
                     Me.CloseCostCenter = objres.Rows(iCount).Item("VouCostCenterNo").ToString
-                    Me.CloseObject = objres.Rows(iCount).Item("VouSessionNo").ToString
+                    Me.CloseObject = objres.Rows(iCount).Item("VouObjectNo").ToString
                     Call Me.SaveToDB()
                 Next
             End If
@@ -145,10 +145,10 @@ Public Class FinMonthlyCloseDetail
                     Call Me.ClearData(False)
                     Me.CloseYear = strZhangNian
                     Me.CloseMonth = ZhangYue
-                    Me.CloseFinItem = objres.Rows(iCount).Item("FinFeeTypeNo").ToString
-                    Me.CloseFinItemName = objres.Rows(iCount).Item("FeeTypeName").ToString
-                    Me.CloseFinItemDRType = objres.Rows(iCount).Item("CreditDebitType").ToString
-                    Me.CloseCurrency = Val(objres.Rows(iCount).Item("CurrencyType").ToString)
+                    Me.CloseFinItem = objres.Rows(iCount).Item("CloseFinItem").ToString
+                    Me.CloseFinItemName = objres.Rows(iCount).Item("CloseFinItemName").ToString
+                    Me.CloseFinItemDRType = objres.Rows(iCount).Item("CloseFinItemDRType").ToString
+                    Me.CloseCurrency = Val(objres.Rows(iCount).Item("CloseCurrency").ToString)
                     Me.CloseInitOrgAmt = Val(objres.Rows(iCount).Item("CloseFinOrgAmt").ToString)
                     Me.CloseInitRate = Val(objres.Rows(iCount).Item("CloseFinRate").ToString)
                     Me.CloseInitAmt = Val(objres.Rows(iCount).Item("CloseFinAmt").ToString)
@@ -193,7 +193,12 @@ Public Class FinMonthlyCloseDetail
         strZhangYue = Microsoft.VisualBasic.Right(strZhangQi, 2).Replace("'", "''")
         '拼接查询月结需要的源数据
         strFMonth = Val(strZhangYue)
+        Dim strFPrevYear As String = strZhangNian
         strFMonth = strFMonth - 1
+        If strFMonth = 0 Then
+            strFMonth = "12"
+            strFPrevYear = Val(strZhangNian) - 1
+        End If
         If strFMonth >= 10 Then
             strFYear = strFMonth
         Else
@@ -209,7 +214,7 @@ Public Class FinMonthlyCloseDetail
         objres = G_objService.DB_ExecSelectSQLTable(strSql, False)
         ' The constant ltype column marks prior-month rows. It is set to 1 once a voucher group
         ' matches, and rows still at 0 are carried over afterwards.
-        strfsql = "select *,0 as ltype from FinMonthlyCloseDetail where closeYear='" & strZhangNian & "' and CloseMonth='" & strFYear & "'"
+        strfsql = "select *,0 as ltype from FinMonthlyCloseDetail where closeYear='" & strFPrevYear & "' and CloseMonth='" & strFYear & "'"
 
         objres1 = G_objService.DB_ExecSelectSQLTable(strfsql, False)
         '新建一个月结明细实例列表
@@ -248,7 +253,7 @@ Public Class FinMonthlyCloseDetail
                 objCloseDetail.CloseCurrency = Val(item("CurrencyType").ToString)
                 ' Only the first match feeds the opening amounts. Further matches keep ltype 0 and
                 ' are carried over as separate rows by the leftover pass.
-                objCloseDetail.CloseInitOrgAmt = query.First.Field(Of Decimal)("CloseFinAmt")
+                objCloseDetail.CloseInitOrgAmt = query.First.Field(Of Decimal)("CloseFinOrgAmt")
                 objCloseDetail.CloseInitRate = query.First.Field(Of Decimal)("CloseFinRate")
                 objCloseDetail.CloseInitAmt = query.First.Field(Of Decimal)("CloseFinAmt")
                 objCloseDetail.CloseDRGenOrgAmt = Val(item("lastborrow").ToString)
@@ -311,13 +316,13 @@ Public Class FinMonthlyCloseDetail
                          oCloseDetail.CloseFinItemName = oRow("CloseFinItemName").ToString
                          oCloseDetail.CloseFinItemDRType = oRow("CloseFinItemDRType").ToString
                          oCloseDetail.CloseCurrency = Val(oRow("CloseCurrency").ToString)
-                         oCloseDetail.CloseInitOrgAmt = oRow("CloseInitOrgAmt").ToString
-                         oCloseDetail.CloseInitRate = oRow("CloseInitRate").ToString
-                         oCloseDetail.CloseInitAmt = oRow("CloseInitAmt").ToString
-                         oCloseDetail.CloseDRGenOrgAmt = Val(oRow("CloseDRGenOrgAmt").ToString)
-                         oCloseDetail.CloseDRGenAmt = Val(oRow("CloseDRGenAmt").ToString)
-                         oCloseDetail.CloseCRGenOrgAmt = Val(oRow("CloseCRGenOrgAmt").ToString)
-                         oCloseDetail.CloseCRGenAmt = Val(oRow("CloseCRGenAmt").ToString)
+                         oCloseDetail.CloseInitOrgAmt = oRow("CloseFinOrgAmt").ToString
+                         oCloseDetail.CloseInitRate = oRow("CloseFinRate").ToString
+                         oCloseDetail.CloseInitAmt = oRow("CloseFinAmt").ToString
+                         oCloseDetail.CloseDRGenOrgAmt = 0
+                         oCloseDetail.CloseDRGenAmt = 0
+                         oCloseDetail.CloseCRGenOrgAmt = 0
+                         oCloseDetail.CloseCRGenAmt = 0
                          oCloseDetail.CloseFinOrgAmt = Val(oRow("CloseFinOrgAmt").ToString)
                          oCloseDetail.CloseFinRate = 1
                          oCloseDetail.CloseFinAmt = Val(oRow("CloseFinAmt").ToString)
@@ -332,9 +337,14 @@ Public Class FinMonthlyCloseDetail
                      End Sub)
         '将月结明细数据写回数据库
         Dim sbSql As New StringBuilder
-        ' Every row is inserted in one batch of statements built here, and nothing in this method
-        ' writes before it. Rows already stored for the period are not removed first, so a second
-        ' run inserts another set.
+        ' Every row is inserted in one batch of statements built here. Rows already stored for the
+        ' period are deleted just before it, so a second run replaces them.
+        Dim cmdDel As New ADODB.Command
+        cmdDel.ActiveConnection = G_objService.DBConnection
+        cmdDel.CommandText = "delete FinMonthlyCloseDetail where CloseYear=? and CloseMonth=?"
+        cmdDel.Parameters.Append(cmdDel.CreateParameter("CloseYear", ADODB.DataTypeEnum.adVarWChar, ADODB.ParameterDirectionEnum.adParamInput, 200, strZhangNian))
+        cmdDel.Parameters.Append(cmdDel.CreateParameter("CloseMonth", ADODB.DataTypeEnum.adVarWChar, ADODB.ParameterDirectionEnum.adParamInput, 200, strZhangYue))
+        cmdDel.Execute()
         For Each oMonthlyCloseDetail As FinMonthlyCloseDetail In strAList
             sbSql.AppendLine(oMonthlyCloseDetail.GetInsertSQL())
         Next
