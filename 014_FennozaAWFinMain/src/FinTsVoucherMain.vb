@@ -181,7 +181,7 @@ Public Class FinTsVoucherMain
                 For Each r In queryDebit
                     strAccountID = strAccountID & IIf(strAccountID.Length = 0, r("AccountID"), "," & r("AccountID"))
                 Next
-                G_objService.DB_ExecUpdateSQL("Update SvcAccount set AccVoucherID=" & tmpVoucherMain.VoucherID & " from SvcAccount  where SvcAccount.AccountID in (" & strAccountID & ")")
+                G_objService.DB_ExecUpdateSQL("Update SvcAccount set AccVoucherID=" & tmpVoucherMain.VoucherID & ",FinOverFlag=1,FinOverDate='" & Now() & "',FinOverPersonNo='" & G_objService.LG_GetParaStr(101) & "' from SvcAccount  where SvcAccount.AccountID in (" & strAccountID & ")")
                 MakeVoucher(tmpVoucherMain.VoucherID)
             End If
         End If
@@ -219,6 +219,7 @@ Public Class FinTsVoucherMain
                         Return True
                     End If
                     tmpVoucherMain.SetVoucherCreditDebitAmount(lMyVoucherID)
+                    Return False
                 End If
             ElseIf tmpVoucherMain.VoucherType = 1 Then  '生成服务费收入凭证
                 strSQL = "delete FinVoucherFee where VouFromType=1 and VoucherID=" & lMyVoucherID
@@ -370,10 +371,12 @@ Public Class FinTsVoucherMain
         End If
 
         feenotes = ""
-        For Each tmpRow As DataRow In tmpTable1.Rows()
+        If tmpTable1 IsNot Nothing Then
+            For Each tmpRow As DataRow In tmpTable1.Rows()
 
-            SubMakeVoucherFeeByAccountOver(tmpRow, oVoucher, OriRecollection)
-        Next
+                SubMakeVoucherFeeByAccountOver(tmpRow, oVoucher, OriRecollection)
+            Next
+        End If
         oVoucher.VPayMakeAmount = 0
         oVoucher.VPayMakeCreditAmount = 0
         Dim strSQLs As StringBuilder = New StringBuilder
@@ -1858,7 +1861,7 @@ Public Class FinTsVoucherMain
                 Dim exchangeMoney As Decimal = 0
                 finFeeAmount = ss.First.Field(Of Decimal)("kmqmyb")
                 aggregateFee = ss.First.Field(Of Decimal)("kmqmbwb")
-                rate = GetAccountingRate(strZhangQi, GetCurrID(r.Item("CurrencyType")))
+                rate = GetAccountingRate(strZhangQi, GetCurrID(ss.First.Item("CurrencyType")))
                 aggregateFeebzb = rate * finFeeAmount
                 exchangeMoney = aggregateFeebzb - aggregateFee
                 If exchangeMoney > 0 Then
@@ -1873,10 +1876,11 @@ Public Class FinTsVoucherMain
                     finfee.VouCreditFee = exchangeMoney
                     moumjffss = moumjffss + exchangeMoney
                 End If
-                finfee.FinFeeTypeNo = r.Item("FinFeeTypeNo")
-                finfee.FeeTypeName = r.Item("FeTypeNoName")
+                finfee.VoucherID = iVoucherID
+                finfee.FinFeeTypeNo = ss.First.Item("FinFeeTypeNo")
+                finfee.FeeTypeName = ss.First.Item("FeTypeNoName")
                 finfee.FeeNote = "汇兑损益结转"
-                finfee.CurrencyType = GetCurrID(r.Item("CurrencyType"))
+                finfee.CurrencyType = GetCurrID(ss.First.Item("CurrencyType"))
                 finfee.VouFeeAmount = finFeeAmount
                 finfee.MakingDate = Now()
                 finfee.MakingPersonNo = G_objService.LG_GetParaStr(101)
@@ -2046,16 +2050,16 @@ Public Class FinTsVoucherMain
                         finfee.FinItemProjectType = CInt(TmpTable.Rows(i).Item("FinItemProjectType").ToString())
                         If Val(TmpTable.Rows(i).Item("a1").ToString()) > Val(TmpTable.Rows(i).Item("a2").ToString()) Then
                             finfee.CreditDebitType = 0
-                            finfee.VouDebitFee = 0
-                            finfee.VouCreditFee = Val(TmpTable.Rows(i).Item("a1").ToString()) - Val(TmpTable.Rows(i).Item("a2").ToString())
+                            finfee.VouDebitFee = Val(TmpTable.Rows(i).Item("a1").ToString()) - Val(TmpTable.Rows(i).Item("a2").ToString())
+                            finfee.VouCreditFee = 0
                             finfee.FeeAmount = Val(TmpTable.Rows(i).Item("a4").ToString()) - Val(TmpTable.Rows(i).Item("a3").ToString())
-                            Mtnum = Mtnum + finfee.VouCreditFee
+                            Mtnum1 = Mtnum1 + finfee.VouDebitFee
                         Else
                             finfee.CreditDebitType = 1
-                            finfee.VouDebitFee = Val(TmpTable.Rows(i).Item("a2").ToString()) - Val(TmpTable.Rows(i).Item("a1").ToString())
-                            finfee.VouCreditFee = 0
+                            finfee.VouDebitFee = 0
+                            finfee.VouCreditFee = Val(TmpTable.Rows(i).Item("a2").ToString()) - Val(TmpTable.Rows(i).Item("a1").ToString())
                             finfee.FeeAmount = Val(TmpTable.Rows(i).Item("a3").ToString()) - Val(TmpTable.Rows(i).Item("a4").ToString())
-                            Mtnum1 = finfee.VouDebitFee + Mtnum1
+                            Mtnum = finfee.VouCreditFee + Mtnum
                         End If
                         finfee.FeeNote = "损益结转"
                         Collectionxod.Add(finfee)
