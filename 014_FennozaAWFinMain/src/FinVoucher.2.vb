@@ -31,12 +31,13 @@ Public Class FinVoucher : Inherits LanleTec.FinVoucher
             ' same filter, so only these rows get the voucher.
             strSQL = "Select AccountID,AccountObjectNo,CreditDebitType,AccountType,CurrencyType,TotalFeeAmount,InvoiceID,AccExchRate,TotalFeeAmount,CheckAmount From SvcAccount Where InvoiceID<1 " & strSearch
             rsTemp = New ADODB.Recordset : G_objService.DB_GetRecordSet(rsTemp, strSQL, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly, -1)
+            If rsTemp.EOF = True Then strErrorMsg = "未找到符合条件的账单!" : rsTemp.Close() : Return False
             rsTemp.MoveFirst()
-            If rsTemp.EOF = True Then strErrorMsg = "未找到符合条件的账单!" : Return False
             ' One log row is written, for the first matching account, however many accounts are
             ' linked.
             objAccLog.ClearData(False) : objAccLog.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Add
             objAccLog.AccountID = G_objService.SB_MyVal(rsTemp.Fields("AccountID").Value)
+            rsTemp.Close()
             objAccLog.VoucherID = lMyVoucherID : objAccLog.SaveToDB()
             strUpdate &= "Update SvcAccount Set VoucherID=" & lMyVoucherID & " Where InvoiceID<1 " & strSearch
             G_objService.DB_ExecUpdateSQL(strUpdate, False) : Return True
@@ -66,7 +67,7 @@ Public Class FinVoucher : Inherits LanleTec.FinVoucher
             If strSearch.Length > 0 Then strSearch = " And (" & Right(strSearch, strSearch.Length - 3) & ")"
             If strSearch.Length = 0 Then strErrorMsg = "不可没有FeeID值!" : Return False
             Dim strUpdate As String = ""
-            strSQL = "Select SvcOrderFee.OrderFeeID,SvcOrderFee.AccountID,SvcAccount.InvoiceID,SvcOrderFee.OrderBillID From SvcOrderFee,SvcAccount Where SvcOrderFee.AccountID=SvcAccount.AccountID " & strSearch
+            strSQL = "Select SvcOrderFee.OrderFeeID,SvcOrderFee.AccountID,SvcAccount.InvoiceID,SvcOrderFee.OrderBillID From SvcOrderFee Left Join SvcAccount On SvcOrderFee.AccountID=SvcAccount.AccountID Where 1=1 " & strSearch
             Dim rsTemp As ADODB.Recordset = G_objService.DB_ExecSelectSQL(strSQL, False)
             While rsTemp.EOF = False
                 Dim dr As DataRow = dt.NewRow
@@ -82,15 +83,16 @@ Public Class FinVoucher : Inherits LanleTec.FinVoucher
                 End If
                 rsTemp.MoveNext()
             End While
+            rsTemp.Close()
             Dim j1 As Integer : j1 = 0
             Dim strAccIDs As String = ""
             For k1 = 0 To dt.Rows.Count - 1
-                If dt.Rows(k1)("AccountID") > 0 And dt.Rows(k1)("CheckNoteID") < 1 Then
+                If dt.Rows(k1)("AccountID") > 0 And dt.Rows(k1)("InvoiceID") < 1 Then
                     strAccIDs &= dt.Rows(k1)("AccountID") & ","
                     j1 = j1 + 1
                 Else
                     If dt.Rows(k1)("InvoiceID") > 0 Then strErrorMsg &= "第" & k1 & "行已生成过发票!<BR>"
-                    If dt.Rows(k1)("OrderBillID") > 0 Then strErrorMsg &= "第" & k1 & "没有对应托单!<BR>"
+                    If dt.Rows(k1)("OrderBillID") < 1 Then strErrorMsg &= "第" & k1 & "没有对应托单!<BR>"
                 End If
             Next k1
             If strAccIDs.Length > 0 Then
