@@ -1391,7 +1391,7 @@ L0:
                         If _WMSInItem.InItemMatch1No <> strNewMathch1No Then strSQL += G_objService.DB_GetFieldCaption(130013) & "  " & _WMSInItem.InItemMatch1No & " --> " & strNewMathch1No
                         If _WMSInItem.InItemMatch5No <> strNewHSCode Then strSQL += G_objService.DB_GetFieldCaption(130024) & "  " & _WMSInItem.InItemMatch5No & " --> " & strNewHSCode
                         If _WMSInItem.InItemMatch1Type <> lNewMathch1Type Then strSQL += G_objService.DB_GetFieldCaption(130016) & "  " & _WMSInItem.InItemMatch1Type & " --> " & lNewMathch1Type
-                        G_MakeLogWMS(G_objService, SysLogType.Log_WMS_Pallet, strSQL, -1, -1, _WMSPallet.InMainID, -1, -1, lPalletID, -1, -1, -1, -1, -1, "", "", "")
+                        G_MakeLogWMS(G_objService, SysLogType.Log_WMS_Pallet, strSQL, -1, -1, _WMSInItem.InMainID, -1, -1, _WMSPalletDtl.PalletID, -1, -1, -1, -1, -1, "", "", "")
                         Return True
 
                     Else
