@@ -2334,13 +2334,14 @@ L0:
                     _NewItemDtl.DtlMKDate = Now()
                     _NewItemDtl.MakingDate = Now()
                     _NewItemDtl.DtlQty = lQtyPerBarCode
-                    ' A failed serial save is only written to the debug log. The loop continues
-                    ' with the next barcode.
+                    ' A failed serial save is written to the debug log and the function returns
+                    ' False.
                     If _NewItemDtl.SaveToDB() Then
 
                     Else
                         strErrorMsg = "oInItemDtl保存错误! BarCode=" & _NewItemDtl.DtlBarCode & " InMainID=" & lMyInMainID & " InItemID=" & lInItemID & " PalletID=" & lMyPalletID & " PalletDtlID=" & lMyPalletDtlID & _NewItemDtl.ErrorMessage
                         G_objService.Sys_WriteDebug("序列号条码保存错误", strErrorMsg)
+                        Return False
                     End If
                 Next
                 Return True
