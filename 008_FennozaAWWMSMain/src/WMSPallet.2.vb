@@ -2173,10 +2173,13 @@ L0:
                 oPallet.UpLCPersonNo = G_objService.LG_GetParaStr(EnumSysPara.PARA_USER_ID)
                 oPallet.UpLCDate = Now
                 oPallet.ChangeDate = Now
-                ' The location is marked occupied only when the save succeeds; True is returned
-                ' either way.
+                ' The location is marked occupied only when the save succeeds; a failed save
+                ' returns False.
                 If oPallet.SaveToDB() Then
                     oLoc.MakeLocationOccupy(strLocationNo, EnumLocationOccupy.Occupy_Pallet, lMyPalletID)
+                Else
+                    strErrorMsg = "保存托盘数据错误!" & oPallet.ErrorMessage
+                    Return False
                 End If
                 Return True
             Else
