@@ -914,7 +914,10 @@ ErrProc:
             ' The source loses exactly the packages converted for the new line, so the two package
             ' counts still add up to the old total.
             oPalletDtlInit.PackageQty = oPalletDtlInit.PackageQty - oPalletDtlDest.PackageQty
-            oPalletDtlInit.SaveToDB()
+            If oPalletDtlInit.SaveToDB() = False Then
+                strErrorMsg = "PalletDtl修改保存错误！" & oPalletDtlInit.ErrorMessage
+                Return False
+            End If
 
             Return True
         Else
@@ -981,7 +984,10 @@ ErrProc:
                 'Load
                 If objOutPreItemDtl.LoadFromDB(lKeyID) = True Then
                     objOutPreItemDtl.PreItemDtlQty = objOutPreItemDtl.PreItemDtlQty + lQty
-                    objOutPreItemDtl.SaveToDB()
+                    If objOutPreItemDtl.SaveToDB() = False Then
+                        strErrorMsg = "OutPreItemDtl修改保存错误！" & objOutPreItemDtl.ErrorMessage
+                        Return -1
+                    End If
                     If bSetInItemDtl = True Then
                         G_objService.DB_ExecUpdateSQL("Update WMSInItemDtl Set OutPreItemID=" & lMyOutPreItemID & ",OutPreItemDtlID=" & objOutPreItemDtl.OutPreItemDtlID & " Where OutItemID<0 And (PalletDtlID=" & lMyPalletDtlID & ")", False)
                     End If
