@@ -451,4 +451,45 @@ Public Class WMSTests
         Assert.True(oHandle.HandlePrcMain(oRecv, oSend), oSend.ErrorMessage)
         Assert.Equal("L-SC133", o.DB_ExecSelectSQLTable("Select InItemDtlRealLoctionNo From WMSInventoryItemDtl Where InItemDtlID=" & lDtl).Rows(0)(0).ToString())
     End Sub
+
+    ' 008 AWWMSMain: a serial-tracked line turned bad in full merges back onto the bad line it was
+    ' split from (WMSPallet.MakePalletDtlStatus); its serial follows it there.
+    <Fact>
+    Public Sub StatusMergeBackMovesSerialsWithTheStock()
+        Dim o = TestDB.Service()
+        Dim lItem = o.DB_GetInsertID("Insert Into WMSInItem (InItemQty,InItemOutQty,InItemBarCodeQty) Values (8,0,2)", False)
+        Dim lPlt = o.DB_GetInsertID("Insert Into WMSPallet (PalletBarCode,LocationNo) Values ('PLT-ST','')", False)
+        Dim lSrc = o.DB_GetInsertID("Insert Into WMSPalletDtl (PalletID,InItemID,PalletInCount,OutPcsQty,AllocateQty,FreezeFlag,PalletDtlStatus,MortgageID,PalletDtlFromID) Values (" & lPlt & "," & lItem & ",5,0,0,0,1,-1,-1)", False)
+        Dim lDtl = o.DB_GetInsertID("Insert Into WMSPalletDtl (PalletID,InItemID,PalletInCount,OutPcsQty,AllocateQty,FreezeFlag,PalletDtlStatus,MortgageID,PalletDtlFromID) Values (" & lPlt & "," & lItem & ",3,0,0,0,0,-1," & lSrc & ")", False)
+        o.DB_ExecUpdateSQL("Insert Into WMSInItemDtl (InItemID,PalletID,PalletDtlID,DtlBarCode,DtlQty,DtlOutQty,DtlAllocateQty,OutItemID) Values (" & lItem & "," & lPlt & "," & lSrc & ",'SN-ST1',5,0,0,-1)", False)
+        o.DB_ExecUpdateSQL("Insert Into WMSInItemDtl (InItemID,PalletID,PalletDtlID,DtlBarCode,DtlQty,DtlOutQty,DtlAllocateQty,OutItemID) Values (" & lItem & "," & lPlt & "," & lDtl & ",'SN-ST2',3,0,0,-1)", False)
+        Dim oPallet As New Fennoza.AWWMSMain.WMSPallet
+        oPallet.SetService(o)
+        Assert.True(oPallet.MakePalletDtlStatus(lDtl, 3, "", True), oPallet.ErrorMessage)
+        Dim rs = o.DB_ExecSelectSQL("Select Count(*) From WMSInItemDtl Where PalletDtlID=" & lSrc, False)
+        Assert.Equal(2, CInt(rs.Fields(0).Value))
+    End Sub
+
+    ' 008 AWWMSMain: serials moved by barcode (WMSPallet.MakeMoveInItemDtl, the handheld's barcode
+    ' move) onto an existing pallet named by its barcode end up on that pallet.
+    <Fact>
+    Public Sub SerialMoveOntoAnExistingPalletMovesTheSerials()
+        Dim o = TestDB.Service()
+        o.DB_ExecUpdateSQL("Insert Into MTLocation (LocationNo,ValidFlag,MixCargoFlag,MixOrderFlag) Values ('LC-SMA',1,1,1)", False)
+        o.DB_ExecUpdateSQL("Insert Into MTLocation (LocationNo,ValidFlag,MixCargoFlag,MixOrderFlag) Values ('LC-SMB',1,1,1)", False)
+        Dim lItem = o.DB_GetInsertID("Insert Into WMSInItem (InItemQty,InItemOutQty,InItemBarCodeQty) Values (8,0,3)", False)
+        Dim lPlt = o.DB_GetInsertID("Insert Into WMSPallet (PalletBarCode,LocationNo) Values ('PLT-SMA','LC-SMA')", False)
+        Dim lTo = o.DB_GetInsertID("Insert Into WMSPallet (PalletBarCode,LocationNo) Values ('PLT-SMB','LC-SMB')", False)
+        Dim lDtl = o.DB_GetInsertID("Insert Into WMSPalletDtl (PalletID,InItemID,PalletInCount,OutPcsQty,AllocateQty,FreezeFlag) Values (" & lPlt & "," & lItem & ",3,0,0,0)", False)
+        o.DB_ExecUpdateSQL("Insert Into WMSPalletDtl (PalletID,InItemID,PalletInCount,OutPcsQty,AllocateQty,FreezeFlag) Values (" & lPlt & "," & lItem & ",5,0,0,0)", False)
+        Dim lSN(2) As Integer
+        For i = 0 To 2
+            lSN(i) = o.DB_GetInsertID("Insert Into WMSInItemDtl (InItemID,PalletID,PalletDtlID,DtlBarCode,DtlQty,DtlOutQty,DtlAllocateQty,OutItemID) Values (" & lItem & "," & lPlt & "," & lDtl & ",'SN-SM" & i & "',1,0,0,-1)", False)
+        Next
+        Dim oPallet As New Fennoza.AWWMSMain.WMSPallet
+        oPallet.SetService(o)
+        Assert.True(oPallet.MakeMoveInItemDtl(lSN(0) & "," & lSN(1), "LC-SMB", "PLT-SMB", ""), oPallet.ErrorMessage)
+        Dim rs = o.DB_ExecSelectSQL("Select Count(*) From WMSInItemDtl Where PalletID=" & lTo, False)
+        Assert.Equal(2, CInt(rs.Fields(0).Value))
+    End Sub
 End Class
