@@ -715,6 +715,8 @@ LoadMyErr:
 			RecTmp.MoveNext()
 		Loop 
 		
+		RecTmp.Close()
+		
 		' ImpMainStatus becomes 1 only when no row failed; any failure sets it to 0. The header is
 		' not reloaded, so this object's lImpMainStatus keeps its earlier value.
 		If strErrorMsg.Length = 0 Then
