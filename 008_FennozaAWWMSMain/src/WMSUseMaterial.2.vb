@@ -300,6 +300,7 @@ LoadErr:
 
         On Error GoTo SaveErr
 
+        strErrorMsg = ""
         If G_objService.DB_IsConnect Then
             Select Case lObjStatus
                 Case CalvoBex.SysConst.SysObjStatusConstants.ObjStatus_New
