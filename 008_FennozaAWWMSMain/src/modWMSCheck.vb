@@ -169,6 +169,7 @@ Module modWMSCheck
         ' Case-insensitive prefix compare. Left returns the whole code when it is shorter than the
         ' head.
         If UCase(Left(strPalletBarCode, strPBarCodeHead.Length)) <> UCase(strPBarCodeHead) Then
+            strErrMsg = "托盘条码" & strPalletBarCode & "不符合托盘条码头规则! " & "SystemSet" & ":" & CStr(21002)
             Return False
         End If
 
