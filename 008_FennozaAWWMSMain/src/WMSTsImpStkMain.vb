@@ -322,6 +322,7 @@ LoadMyErr:
 		' SaveToDB will then insert it and take the new ID.
 		If lKey = lImpStkMainID And lObjStatus = SysConst.SysObjStatusConstants.Status_Just_Load Then
 			Me.lImpStkMainID = -1
+			strImpStkMainFlowNo = ""
 			lObjStatus = SysConst.SysObjStatusConstants.Status_Just_New
 			CopyFromDB = True
 			Exit Function
@@ -330,6 +331,7 @@ LoadMyErr:
 		If LoadFromDB(lKey) Then
 			' -1 marks the copy as not stored yet. SaveToDB inserts it and takes the new ID.
 			Me.lImpStkMainID = -1
+			strImpStkMainFlowNo = ""
 			lObjStatus = SysConst.SysObjStatusConstants.Status_Just_New
 			CopyFromDB = True
 		Else
@@ -349,8 +351,8 @@ LoadMyErr:
 			'检查数据库联接正常
 			Select Case lObjStatus
 				Case SysConst.SysObjStatusConstants.Status_Just_New
-					' A flow number is generated only for a new record that has none. A copy keeps
-					' its source's flow number, so none is generated for it.
+					' A flow number is generated only for a new record that has none. CopyFromDB
+					' clears the source's flow number, so a copy gets a new one.
 					If strImpStkMainFlowNo.Length = 0 Then
 						strImpStkMainFlowNo = G_objService.FL_GenerateFlowNo(1027, "")
 					End If
