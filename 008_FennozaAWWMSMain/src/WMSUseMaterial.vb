@@ -304,6 +304,7 @@ L1:
         Dim strSQL As String
         On Error GoTo L1
 
+        strErrorMsg = ""
         If G_objService.DB_IsConnect = True Then
             ' The status picks the statement: sysUndefine inserts, sysModified updates by key,
             ' sysReady needs no work, and any other state, such as sysCreating, is reported as an
