@@ -926,6 +926,7 @@ ErrEnd:
         Dim nCountOne As Integer
         Dim nCount As Integer
         Dim JobType As Integer
+        Dim lWorkerID As Integer
 
 
         rsTmp = G_objService.DB_ExecSelectSQL("Select * From WMSUseWorker Where WorkGroup='" & G_objService.SB_FormatSQLString(strWorkGroup) & "' And WKMainID=" & CStr(lWKMainID), False)
@@ -955,9 +956,6 @@ ErrEnd:
             Next
 
             For i = 0 To rsTmp.RecordCount - 1
-                ' This sets the instance field lWorkerID, not a local, so after the loop the
-                ' object's WorkerID is the last row visited. A later SaveToDB or Delete with no
-                ' key then targets that row.
                 lWorkerID = G_objService.SB_MyVal(rsTmp.Fields("WorkerID").Value)
                 cWorkerCount = G_objService.SB_MyVal(rsTmp.Fields("WorkerCount").Value)
                 JobType = G_objService.SB_MyVal(rsTmp.Fields("WorkerType").Value)
