@@ -545,8 +545,8 @@ ErrEnd:
 
     ''' <summary>
     ''' Turns a stored record into an unsaved copy, so the next SaveToDB inserts a new row. If the
-    ''' key is the one already loaded, only the status flips and the data in memory is reused.
-    ''' Otherwise the row is loaded and lWorkerID is set to -1.
+    ''' key is the one already loaded, the data in memory is reused without a reload. Either way
+    ''' lWorkerID is set to -1.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         Dim bRetCode As Boolean
@@ -559,6 +559,7 @@ ErrEnd:
             bRetCode = False
         ElseIf lKey = lWorkerID And _
             lObjStatus = SysObjStatusConstants.sysLoad Then
+            lWorkerID = -1
             lObjStatus = SysObjStatusConstants.sysNew
             bRetCode = True
         ElseIf LoadFromDB(lKey) Then
