@@ -226,9 +226,9 @@ L1: '出错处理
 
     ''' <summary>
     ''' If the key equals the current ID and the record is in normal state, this runs no query: it
-    ''' keeps the values and ID and only marks the record new. For example, with row 12 loaded,
-    ''' CopyFromDB(12) returns True at once, while CopyFromDB(15) loads row 15 and then resets the
-    ''' ID to -1.
+    ''' keeps the values, resets the ID to -1 and marks the record new. For example, with row 12
+    ''' loaded, CopyFromDB(12) returns True at once, while CopyFromDB(15) loads row 15 and then resets
+    ''' the ID to -1.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         '可能不按主键复制，所以直接调用LoadFromDB,在LoadFromDB中赋主键值
@@ -238,6 +238,7 @@ L1: '出错处理
         If bRet Then Return False
         bRet = (lKey = lWorkerMainID And lObjStatus = SysConst.SysObjStatusConstants.osNormal)
         If bRet Then
+            lWorkerMainID = -1
             lObjStatus = SysConst.SysObjStatusConstants.osNew
             Return True
         End If
