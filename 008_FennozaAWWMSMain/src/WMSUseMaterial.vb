@@ -282,8 +282,9 @@ L1:
             Return False
         Else
             ' When the requested row is already loaded and unchanged, the fields are reused
-            ' without a database read and only the status changes.
+            ' without a database read; the key drops to -1 and the status changes.
             If lKey = Me.lWMSMaterialID And Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysReady Then
+                Me.lWMSMaterialID = -1
                 Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysUndefine
                 Return True
             Else
