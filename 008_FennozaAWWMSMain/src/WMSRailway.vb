@@ -495,8 +495,9 @@ L1:
         Else
             BRet = (lKey = lRailwayID) And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOAD)
             ' When the same key is already loaded, the data is reused without a database read.
-            ' RailwayID keeps its old value until SaveToDB replaces it with the inserted ID.
+            ' RailwayID drops to -1, so the copy cannot update or delete the source row.
             If BRet Then
+                lRailwayID = -1
                 lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_NEW
                 Return True
             Else
