@@ -757,7 +757,7 @@ L2:
             If G_objService.DB_ExecUpdateSQL(strSQLCmd, False) Then
                 ' After a delete the status is EmptyData, not DeleData, so a later SaveToDB
                 ' without edits inserts a row again.
-                lObjStatus = SysObjStatusConstants.EmptyData
+                If lKey = lImpStkDtlID Then lObjStatus = SysObjStatusConstants.EmptyData
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -769,8 +769,8 @@ L2:
             GoTo L1
         End If
         ' Reached only after a successful delete. Clearing resets the key to -1, so the deleted
-        ' key cannot be used again by accident.
-        Call ClearData(False)
+        ' key cannot be used again by accident; only when lKey named the row held here.
+        If lKey = lImpStkDtlID Then Call ClearData(False)
         Exit Function
 
 L1:
