@@ -1179,6 +1179,7 @@ L0:
                 Me.InItemCodeNo = lvMTMterail.CargoCodeNo
             End If
         End If
+        Return strInItemCargoNo.Length > 0
 
     End Function
 
