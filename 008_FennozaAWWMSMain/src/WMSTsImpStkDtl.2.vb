@@ -1149,9 +1149,8 @@ L0:
                 Dim rdMT As ADODB.Recordset
                 rdMT = G_objService.DB_ExecSelectSQL("Select MaterialNo From MTMaterial Where ValidFlag=1 And MaterialBarCode='" & G_objService.SB_FormatSQLString(strInItemCode) & "'", False)
                 If Not rdMT.EOF Then
-                    ' This assigns the field directly, without ChangeObjStatus, so finding the
-                    ' cargo number alone does not mark the object as changed.
-                    strInItemCargoNo = G_objService.SB_MyTrim(rdMT.Fields("MaterialNo").Value)
+                    ' This is written through the property, so a FullData object becomes ModiData.
+                    InItemCargoNo = G_objService.SB_MyTrim(rdMT.Fields("MaterialNo").Value)
                 End If
             End If
         End If
@@ -1162,7 +1161,7 @@ L0:
                 Dim rdMT As ADODB.Recordset
                 rdMT = G_objService.DB_ExecSelectSQL("Select MaterialNo From MTMaterial Where ValidFlag=1 And MaterialNameC='" & G_objService.SB_FormatSQLString(strInItemCargoName) & "'", False)
                 If Not rdMT.EOF Then
-                    strInItemCargoNo = G_objService.SB_MyTrim(rdMT.Fields("MaterialNo").Value)
+                    InItemCargoNo = G_objService.SB_MyTrim(rdMT.Fields("MaterialNo").Value)
                 End If
             End If
         End If
