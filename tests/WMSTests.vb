@@ -492,4 +492,33 @@ Public Class WMSTests
         Dim rs = o.DB_ExecSelectSQL("Select Count(*) From WMSInItemDtl Where PalletID=" & lTo, False)
         Assert.Equal(2, CInt(rs.Fields(0).Value))
     End Sub
+
+    ' 008 AWWMSMain: a sale order from a railway row of 60 t (20 t in, 15 t moved) takes 25000 kg,
+    ' the item unit that CheckTotal divides by 1000, and refuses 25500 kg.
+    <Fact>
+    Public Sub RailwaySaleOrderTakesKilogramsWithinTonBalance()
+        Dim o = TestDB.Service()
+        Dim lRail = o.DB_GetInsertID("INSERT INTO WMSRailway (OMSLsOrderID,InPutDate,ContracCode,StockCustomerNo,WarehouseNo,ConsigneeNo,StockCode,TonageCount,CumInMainWeight,CumTransWeight) VALUES (-1,'2026-01-05','C-RW','CUST-RW','WH-RW','CUST-RW2','MAT-RW',60,20,15)", False)
+        Dim oRail As New Fennoza.AWWMSMain.WMSRailway
+        oRail.SetService(o)
+        Dim lSale As Integer = -1
+        Assert.False(oRail.MakeRailwayToWMSOrderOutSale(CStr(lRail), "25500", lSale))
+        Assert.True(oRail.MakeRailwayToWMSOrderOutSale(CStr(lRail), "25000", lSale), oRail.ErrorMessage)
+        Assert.True(lSale > 0)
+    End Sub
+
+    ' 008 AWWMSMain: deleting another import line through an object holding a loaded line leaves
+    ' that line loaded under its own key.
+    <Fact>
+    Public Sub ImportLineDeleteOfAnotherRowKeepsTheLoadedLine()
+        Dim o = TestDB.Service()
+        Dim lA = o.DB_GetInsertID("INSERT INTO WMSTsImpStkDtl (ImpStkMainID,CustomerCode) VALUES (-1,'IMP-A')", False)
+        Dim lB = o.DB_GetInsertID("INSERT INTO WMSTsImpStkDtl (ImpStkMainID,CustomerCode) VALUES (-1,'IMP-B')", False)
+        Dim oDtl As New Fennoza.AWWMSMain.WMSTsImpStkDtl
+        oDtl.SetService(o)
+        Assert.True(oDtl.LoadFromDB(lA), oDtl.ErrorMessage)
+        Assert.True(oDtl.Delete(lB), oDtl.ErrorMessage)
+        Assert.Equal(lA, oDtl.ImpStkDtlID)
+        Assert.Equal("IMP-A", oDtl.CustomerCode)
+    End Sub
 End Class
