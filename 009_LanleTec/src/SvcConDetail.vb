@@ -393,9 +393,10 @@ Public Class SvcConDetail
         If lKey < 0 Then Return False
 
         ' This shortcut is taken after a load or a SaveToDB with no later change. It keeps
-        ' the values in memory and does not reset lConDetailID; the insert in SaveToDB replaces
-        ' the ID anyway.
+        ' the values in memory and resets lConDetailID, so the copy no longer points at the
+        ' source row.
         If lKey = lConDetailID And lObjStatus = SysObjStatusConstants.sysLoaded Then
+            lConDetailID = -1
             lObjStatus = SysObjStatusConstants.sysNew
             Return True
         End If
