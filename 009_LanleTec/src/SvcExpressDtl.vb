@@ -247,10 +247,11 @@ Public Class SvcExpressDtl
         If lKey < 0 Then lKey = lExpressDtlID
         If lKey < 0 Then Return False
 
-        ' Same key already saved and unchanged: the fields in memory match the row, so marking
-        ' the record New is enough. SaveToDB then inserts a duplicate row without re-reading
-        ' it.
+        ' Same key already loaded or saved and unchanged: the fields in memory match the row, so
+        ' dropping the key and marking the record New is enough. SaveToDB then inserts a
+        ' duplicate row without re-reading it.
         If lKey = lExpressDtlID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Status_Original Then
+            lExpressDtlID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Status_New
             Return True
         End If
