@@ -352,10 +352,10 @@ Public Class SvcInvoiceFee
         '检查输入，当没有输入参数时，采用当前对象的主键的属性
         If lKey < 0 Then lKey = Me.lInvoiceFeeID
         If lKey < 0 Then Return False
-        ' After a save the object is N_Load and already holds this row, so only the status changes
-        ' and nothing is reread. The key is kept here, and SaveToDB replaces it with the inserted
-        ' one.
+        ' After a load or a save the object is N_Load and already holds this row, so nothing is
+        ' reread. The key is reset, so the copy no longer points at the source row.
         If lKey = Me.lInvoiceFeeID And Me.lObjStatus = SysObjStatusConstants.N_Load Then
+            Me.lInvoiceFeeID = -1
             Me.lObjStatus = SysObjStatusConstants.N_New
             Return True
         End If
