@@ -1971,10 +1971,10 @@ Public Class SvcOrderBill
         ' state, which LoadFromDB sets after a read and SaveToDB after a successful insert or
         ' update. It skips the database
         ' read and just flips the status to new, so the next SaveToDB inserts a second row built
-        ' from the values in memory. OrderBillID is not reset to -1 on this path, but that does no
-        ' harm: the insert statement never writes OrderBillID, and SaveToDB replaces it with the
-        ' key DB_GetInsertID returns.
+        ' from the values in memory. OrderBillID is reset to -1, as on the reload path, so the copy
+        ' no longer points at the source row.
         If lKey = lOrderBillID And lObjStatus = SysConst.SysObjStatusConstants.enmObjStatusIsLoad Then
+            lOrderBillID = -1
             lObjStatus = SysConst.SysObjStatusConstants.enmObjStatusIsNew
             Return True
         Else
