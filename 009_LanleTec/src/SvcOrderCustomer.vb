@@ -841,10 +841,10 @@ Inherits SysBaseCargo   '继承通用基类
         End If
 
         ' Create is reached only through a successful SaveToDB or the ObjStatus setter, so the
-        ' fields already match the stored row and no reload is done; only the status flips to New.
-        ' The ID is kept in this branch, so OrderCustomerID still holds the source key until
-        ' SaveToDB replaces it with the key returned by the insert.
+        ' fields already match the stored row and no reload is done; the status flips to New and
+        ' the ID is reset, so the copy no longer points at the source row.
         If lKey = lOrderCustomerID And lObjStatus = SysObjStatusConstants.SysObjStatusCreate Then
+            lOrderCustomerID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
             Exit Function
