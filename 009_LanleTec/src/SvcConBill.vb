@@ -875,10 +875,9 @@ Public Class SvcConBill
         '加载
         If LoadDataFromDB(lKey) Then
             lConBillID = lKey
-            '成功后把状态设置为By键
-            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjByKey
-            ' ObjByKey marks a row that exists in the table. Later edits keep this status, so
-            ' SaveToDB issues an UPDATE.
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjInsert
+            ' ObjInsert marks an object in step with its row. A later edit moves it to ObjByKey, so
+            ' SaveToDB issues an UPDATE only then.
             Return True
         Else
             ' LoadDataFromDB assigns fields one at a time, so an exception part way through leaves
@@ -925,9 +924,8 @@ Public Class SvcConBill
         Dim strSQL As String = String.Empty
         Try
             ' The status decides the statement. ObjNew inserts and ObjByKey updates. ObjInsert
-            ' means nothing has changed since the last successful save, so it returns True with no
-            ' database call. Any other status, ObjDelete included, fails with a message. A loaded
-            ' but unedited object is ObjByKey, so saving it still runs a full UPDATE.
+            ' means nothing has changed since the last successful load or save, so it returns True
+            ' with no database call. Any other status, ObjDelete included, fails with a message.
             Select Case lObjStatus
                 Case CalvoBex.SysConst.SysObjStatusConstants.ObjNew
                     strSQL = GetInsertSQL()
