@@ -318,11 +318,11 @@ Public Class SvcMasterBill
             LoadFromDB = False
             Exit Function
         End If
-        ' A successful load sets status to Edit, not View. A SaveToDB straight after loading
-        ' therefore always issues an UPDATE, even if nothing was changed.
+        ' A successful load sets status to View. A SaveToDB straight after loading therefore
+        ' issues no UPDATE unless a field was changed.
         If (LoadDataFromDB(lKey) = True) Then
             lMasterBillID = lKey
-            lObjStatus = SysObjStatusConstants.SysOS_Edit         '数据读取成功后的默认状态是编辑
+            lObjStatus = SysObjStatusConstants.SysOS_View
             LoadFromDB = True
         Else
             ' ClearData also resets status to New and the key to -1. A failed load therefore
