@@ -813,9 +813,9 @@ Inherits SysBaseCargo   '继承通用基类
 
         If LoadDataFromDB(lKey) = True Then
             lOrderCustomerID = lKey
-            ' The status becomes Modify rather than Create. A SaveToDB right after loading
-            ' therefore runs a full update even when no property was changed.
-            lObjStatus = SysObjStatusConstants.SysObjStatusModify
+            ' The status becomes Create, so a SaveToDB right after loading runs no update unless
+            ' a property was changed.
+            lObjStatus = SysObjStatusConstants.SysObjStatusCreate
             LoadFromDB = True
         Else
             ' A failed load clears every field, sets the ID to -1 and the status to New. The
@@ -840,9 +840,9 @@ Inherits SysBaseCargo   '继承通用基类
             Exit Function
         End If
 
-        ' Create is reached only through a successful SaveToDB or the ObjStatus setter, so the
-        ' fields already match the stored row and no reload is done; the status flips to New and
-        ' the ID is reset, so the copy no longer points at the source row.
+        ' Create is reached only through a successful LoadFromDB or SaveToDB or the ObjStatus
+        ' setter, so the fields already match the stored row and no reload is done; the status
+        ' flips to New and the ID is reset, so the copy no longer points at the source row.
         If lKey = lOrderCustomerID And lObjStatus = SysObjStatusConstants.SysObjStatusCreate Then
             lOrderCustomerID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNew
@@ -850,7 +850,7 @@ Inherits SysBaseCargo   '继承通用基类
             Exit Function
         End If
 
-        ' LoadFromDB sets the real key and Modify; both are overwritten just below to turn the
+        ' LoadFromDB sets the real key and Create; both are overwritten just below to turn the
         ' loaded row into a new record.
         If LoadFromDB(lKey) = True Then
             ' Dropping the key and setting New makes the next SaveToDB insert a fresh row instead
