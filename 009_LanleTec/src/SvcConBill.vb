@@ -987,6 +987,7 @@ Public Class SvcConBill
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        lConBillID = lKey
 
         '删除数据
         strSQL = "Delete From SvcConBill Where ConBillID= " & lKey
