@@ -468,11 +468,13 @@ Public Class SvcConDetail
             Return False
         End If
         ' The row is read first so a missing key gives an error and no delete runs. This read
-        ' overwrites the field values in memory even if the delete then fails.
+        ' overwrites the field values in memory, so the key follows them, even if the delete then
+        ' fails.
         If LoadDataFromDB(lKey) = False Then
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        lConDetailID = lKey
 
         strSQL = "Delete From SvcConDetail Where ConDetailID= " & lKey
 
