@@ -330,11 +330,12 @@ Public Class SvcExpressDtl
 
         ' The row is read before deleting, so a key with no row fails here. The read also
         ' overwrites this object's fields with that row, even when lKey differs from the
-        ' current ExpressDtlID.
+        ' current ExpressDtlID, so the key follows them.
         If Not LoadDataFromDB(lKey) Then
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        lExpressDtlID = lKey
 
         strDel = "Delete From SvcExpressDtl Where ExpressDtlID= " & lKey
 
