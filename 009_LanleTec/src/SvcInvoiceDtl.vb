@@ -430,6 +430,7 @@ L1:
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        lInvoiceDtlID = lKey
 
         If G_objService.DB_IsConnect Then
             strSQL = "Delete From SvcInvoiceDtl Where InvoiceDtlID= " & lKey
