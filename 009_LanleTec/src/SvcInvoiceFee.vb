@@ -428,6 +428,7 @@ Public Class SvcInvoiceFee
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        Me.lInvoiceFeeID = lKey
 
         strSQL = "Delete From SvcInvoiceFee Where InvoiceFeeID= " & lKey
         Try
