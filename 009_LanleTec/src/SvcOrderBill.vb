@@ -2065,13 +2065,14 @@ Public Class SvcOrderBill
             Return False
         End If
         ' The row is read before the delete so that a missing key is reported as an error instead
-        ' of deleting nothing. This read overwrites every data field except OrderBillID and the
-        ' status. If lKey differs from the current ID and the delete then fails, the object holds
-        ' the other row's values under its own ID.
+        ' of deleting nothing. This read overwrites every data field except the status, and
+        ' OrderBillID follows them, so after a failed delete the object holds that row under its
+        ' own key.
         If LoadDataFromDB(lKey) = False Then
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        lOrderBillID = lKey
         ' This is a physical delete of one row by key. DeleteFlag, DeleteDate and DeletePersonNo
         ' are neither read nor set here, so marking a record as deleted is left to those
         ' properties and SaveToDB.
