@@ -166,6 +166,7 @@ L1:
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        lHBillID = lKey
         If G_objService.DB_IsConnect() Then
 
             ' lKey is an Integer, so only its decimal digits are joined into the statement.
