@@ -1571,12 +1571,13 @@ SaveToDB_Error:
         End If
 
         ' Reading the row first confirms it exists. It also loads that row's values into this
-        ' object, overwriting every field it held, even when lKey is not this object's own ID. A
-        ' missing row leaves the result False.
+        ' object, overwriting every field it held, even when lKey is not this object's own ID, so
+        ' the key follows them. A missing row leaves the result False.
         If Not LoadDataFromDB(lKey) Then
             strErrorMsg = "LoadDataFromDB错误!"
             Exit Function
         End If
+        lHBillID = lKey
 
         If G_objService.DB_IsConnect Then
             strSQL = "Delete From SvcHBill Where HBillID= " & lKey
