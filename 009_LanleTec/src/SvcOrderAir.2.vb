@@ -667,12 +667,13 @@ ErrHandler:
             Return bSuccess
         End If
 
-        ' Confirms the row exists and loads it into this object. A missing row returns False
-        ' before any delete is run.
+        ' Confirms the row exists and loads it into this object, key included. A missing row
+        ' returns False before any delete is run.
         If Not LoadDataFromDB(lKey) Then
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        lOrderAirID = lKey
 
 
         '----Add delete record
