@@ -653,11 +653,12 @@ ErrProc:
         If Not LoadDataFromDB(lKey) Then
             ' A missing row or a read error ends here before any delete is issued. A successful
             ' read also replaces this object's field values with that row's, even when lKey is not
-            ' this object's own ID.
+            ' this object's own ID, so the key follows them.
             strErrorMsg = "LoadDataFromDB错误!"
 
             Return False
         End If
+        lOrderCustomerID = lKey
 
         If G_objService.DB_IsConnect Then
             strSQL = "Delete From SvcOrderCustomer Where OrderCustomerID= " & lKey
