@@ -616,6 +616,7 @@ ErrorHandler:
 			Delete = False
 			Exit Function
 		End If
+		lOrderDangerID = lKey
 		Dim bResult As Boolean
 		
 		'如果已经连接了数据库，删除
