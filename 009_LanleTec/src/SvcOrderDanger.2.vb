@@ -666,6 +666,7 @@ ErrorHandler:
             ' No matching row returns False without setting ErrorMessage.
             If .EOF Then
                 LoadDataFromDB = False
+                .Close()
                 Exit Function
             End If
 			bResult = True
@@ -697,13 +698,14 @@ ErrorHandler:
 			lDangerDocIndex = G_objService.SB_MyVal(.Fields("DangerDocIndex").Value)
 			lOrderBillID = G_objService.SB_MyVal(.Fields("OrderBillID").Value)
 			lHBillID = G_objService.SB_MyVal(.Fields("HBillID").Value)
-			
+			.Close()
 		End With
 		LoadDataFromDB = bResult
 		Exit Function
 ErrorHandler: 
 		strErrorMsg = strErrorMsg & ErrorToString
         LoadDataFromDB = False
+		If Not rsData Is Nothing AndAlso rsData.State = ObjectStateEnum.adStateOpen Then rsData.Close()
 	End Function
 	
 	Private Function GetUpdateSQL() As String
