@@ -46,4 +46,57 @@ Public Class LanleTecTests
         Assert.Equal(200.5D, oRead.VPayMakeAmount)
         Assert.Equal(200.5D, oRead.VPayMakeCreditAmount)
     End Sub
+
+    <Fact>
+    Public Sub ConBillCopiedAfterASaveNoLongerDeletesItsSource()
+        Dim o = TestDB.Service()
+        Dim oCon As New LanleTec.SvcConBill
+        oCon.SetService(o)
+        oCon.ContainerCode = "CPY-T1"
+        Assert.True(oCon.SaveToDB(), oCon.ErrorMessage)
+        Dim lSource As Integer = oCon.ConBillID
+        Assert.True(oCon.CopyFromDB())
+        oCon.Delete()
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select ConBillID From SvcConBill Where ConBillID=" & lSource).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub OrderBillSavedUnchangedAfterALoadKeepsAnotherUsersChange()
+        Dim o = TestDB.Service()
+        Dim oNew As New LanleTec.SvcOrderBill, oA As New LanleTec.SvcOrderBill, oB As New LanleTec.SvcOrderBill
+        oNew.SetService(o) : oA.SetService(o) : oB.SetService(o)
+        oNew.DRCode = "OBL-T1"
+        Assert.True(oNew.SaveToDB(), oNew.ErrorMessage)
+        Assert.True(oA.LoadFromDB(oNew.OrderBillID) And oB.LoadFromDB(oNew.OrderBillID))
+        oB.DRCode = "OBL-T2"
+        Assert.True(oB.SaveToDB() And oA.SaveToDB())
+        Assert.True(oNew.LoadFromDB())
+        Assert.Equal("OBL-T2", oNew.DRCode)
+    End Sub
+
+    <Fact>
+    Public Sub OrderBillWritesANewOMSLSOrderIDOfASavedBill()
+        Dim o = TestDB.Service()
+        Dim oBill As New LanleTec.SvcOrderBill, oRead As New LanleTec.SvcOrderBill
+        oBill.SetService(o) : oRead.SetService(o)
+        Assert.True(oBill.SaveToDB(), oBill.ErrorMessage)
+        oBill.OMSLSOrderID = 77
+        Assert.True(oBill.SaveToDB())
+        Assert.True(oRead.LoadFromDB(oBill.OrderBillID))
+        Assert.Equal(77, oRead.OMSLSOrderID)
+    End Sub
+
+    <Fact>
+    Public Sub CustomerDeletingAnotherRowKeepsItsOwnEdit()
+        Dim o = TestDB.Service()
+        Dim oOwn As New LanleTec.SvcOrderCustomer, oOther As New LanleTec.SvcOrderCustomer
+        oOwn.SetService(o) : oOther.SetService(o)
+        oOwn.CustomerNo = "DEL-A" : oOther.CustomerNo = "DEL-B"
+        Assert.True(oOwn.SaveToDB() And oOther.SaveToDB())
+        Dim lOwn As Integer = oOwn.OrderCustomerID
+        oOwn.CustomerNo = "DEL-A2"
+        Assert.True(oOwn.Delete(oOther.OrderCustomerID), oOwn.ErrorMessage)
+        Assert.True(oOwn.SaveToDB(), oOwn.ErrorMessage)
+        Assert.Equal("DEL-A2", o.DB_ExecSelectSQLTable("Select CustomerNo From SvcOrderCustomer Where OrderCustomerID=" & lOwn).Rows(0)(0))
+    End Sub
 End Class
