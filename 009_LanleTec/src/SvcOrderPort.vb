@@ -541,9 +541,9 @@ Public Class SvcOrderPort
 
         If LoadDataFromDB(lKey) = True Then
             Me.lOrderPortID = lKey
-            ' A loaded record is marked changed, not unchanged, so SaveToDB sends an UPDATE for it
-            ' even when no property was set afterwards.
-            Me.lObjStatus = SysObjStatusConstants.STATUS_CHANGE
+            ' A loaded record is marked unchanged, so SaveToDB sends no UPDATE for it until a
+            ' property is set.
+            Me.lObjStatus = SysObjStatusConstants.STATUS_UNCHANGE
             Return True
         Else
             ' On a failed load the object is wiped to an empty new record, so any unsaved edits
@@ -563,8 +563,7 @@ Public Class SvcOrderPort
 
         ' When the key is the current one and the object is unchanged since its last save, the
         ' fields in memory already match the row, so the copy skips the reload and only turns the
-        ' object into a new record. A just-loaded record is in STATUS_CHANGE, so it takes the
-        ' reload path below.
+        ' object into a new record. A just-loaded record is in STATUS_UNCHANGE too.
         If lKey = Me.lOrderPortID And Me.lObjStatus = SysObjStatusConstants.STATUS_UNCHANGE Then
             Me.lOrderPortID = -1
             Me.lObjStatus = SysObjStatusConstants.STATUS_NEW
@@ -777,7 +776,7 @@ Public Class SvcOrderPort
         ' on this line.
         strSql += "FinPortName ='" & G_objService.SB_FormatSQLString(strFinPortName) & "'"
         ' The statement targets the row of the current ID. SaveToDB reaches it only in
-        ' STATUS_CHANGE, which LoadFromDB sets together with the loaded key.
+        ' STATUS_CHANGE, which a setter sets on a record loaded with its key.
         strSql += " Where OrderPortID =" & Me.lOrderPortID
 
         Return strSql
