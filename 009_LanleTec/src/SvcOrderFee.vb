@@ -1028,11 +1028,11 @@ Public Class SvcOrderFee
 		If lKey < 0 Then lKey = lOrderFeeID
 		If lKey < 0 Then Return False
 
-		' On success the status is set to Modified, not Original, so the next SaveToDB issues a
-		' full UPDATE even if no property was touched.
+		' On success the status is set to Original, so the next SaveToDB issues no UPDATE until
+		' a property is changed.
 		If LoadDataFromDB(lKey) Then
 			lOrderFeeID = lKey
-			lObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_Modified
+			lObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_Original
 			Return True
 		Else
 			' On failure every field is reset and the key becomes -1, so the object no longer
