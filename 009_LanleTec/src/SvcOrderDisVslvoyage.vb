@@ -253,9 +253,9 @@ Public Class SvcOrderDisVslvoyage
 
         If LoadDataFromDB(lKey) = True Then
             lOrderDisVslvoyageID = lKey
-            ' A freshly loaded record is put in sosData, not sosNew, so saving it issues an update
-            ' even when no setter has run.
-            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sosData
+            ' A freshly loaded record is put in sosNew, so saving it sends no SQL until a setter
+            ' has run.
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sosNew
             Return True
         Else
             ' A failed load wipes all fields and sets the ID to -1, so the earlier data is lost.
