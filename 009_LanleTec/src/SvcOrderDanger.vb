@@ -457,11 +457,11 @@ Public Class SvcOrderDanger
         '正常键值装入操作
         If lKey = lOrderDangerID And lObjStatus = SysConst.SysObjStatusConstants.STATUS_READ Then
             '若装载键值与当前值相同,且已经装载过,并未处于修改状态时才不进行数据库操作
+            lOrderDangerID  = -1
             lObjStatus = SysConst.SysObjStatusConstants.STATUS_NEW
-            ' This path skips the reload and keeps lOrderDangerID at the old key. The insert SQL
-            ' leaves the ID out and SaveToDB replaces it with the new insert ID, so the copy still
-            ' becomes a new row. READ is set by a successful LoadFromDB or SaveToDB, so this path
-            ' applies only after a load or a save.
+            ' This path skips the reload; like the load path it drops the key, and SaveToDB sets
+            ' the new insert ID, so the copy becomes a new row. READ is set by a successful
+            ' LoadFromDB or SaveToDB, so this path applies only after a load or a save.
             Return True
         ElseIf LoadFromDB(lKey) Then
             '从数据库装入对象成功,最后设置对象状态
