@@ -270,6 +270,7 @@ Public Class SvcOrderDisVslvoyage
 
         '如果当前仅仅新增了数据，没有保存，则要复制一笔新增数据是不允许的
         If lKey = lOrderDisVslvoyageID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sosNew Then
+            lOrderDisVslvoyageID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sosDefaultNew
             Return True
         End If
