@@ -1052,9 +1052,10 @@ Public Class SvcOrderFee
 		If lKey < 0 Then lKey = lOrderFeeID
 		If lKey < 0 Then Return False
 
-		' The object already holds an unchanged copy of this row, so no reload is done. Only the
-		' status flips to New; the key is kept until the insert replaces it.
+		' The object already holds an unchanged copy of this row, so no reload is done. The key
+		' is cleared and the status flips to New, as on the load path.
 		If (lKey = lOrderFeeID And lObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_Original) Then
+			lOrderFeeID = -1
 			lObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_New
 			Return True
 		ElseIf LoadFromDB(lKey) Then
