@@ -268,8 +268,9 @@ Public Class SvcOrderFlightInfo
             Return False
         End If
         ' The same key in Loaded state already holds that row's data, so no second read is needed.
-        ' The old FlightInfoID stays until the insert replaces it.
+        ' The old FlightInfoID is cleared as on the load path.
         If lKey = lFlightInfoID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.G_Sys_ObjStatus_Loaded Then
+            lFlightInfoID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.G_Sys_ObjStatus_Created
             Return True
         End If
