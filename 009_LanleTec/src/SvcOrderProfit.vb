@@ -934,6 +934,7 @@ Public Class SvcOrderProfit
 
         '如果关键字相同且当前对象状态为保存状态时不加载
         If lKey = lOrderProfitID And lObjStatus = SysObjStatusConstants.sysObjStatusSaved Then
+            lOrderProfitID = -1
             lObjStatus = SysObjStatusConstants.sysObjStatusNew
             Return True
         End If
