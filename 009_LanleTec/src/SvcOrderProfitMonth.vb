@@ -296,9 +296,10 @@ Public Class SvcOrderProfitMonth
         If lKey < 0 Then lKey = lOrderProfitMonthID
         If lKey < 0 Then Return False
         ' Same key and unchanged data: the fields already match the row, so only the status flips
-        ' to New and no query runs. The key is kept here, and SaveToDB replaces it with the
-        ' inserted ID.
+        ' to New and no query runs. The key is cleared as on the load path, and SaveToDB sets
+        ' the inserted ID.
         If lKey = lOrderProfitMonthID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_Normal Then
+            lOrderProfitMonthID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_New
             Return True
         End If
