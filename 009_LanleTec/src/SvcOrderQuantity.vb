@@ -351,9 +351,10 @@ Public Class SvcOrderQuantity
 
         If lKey < 0 Then Return False
 
-        ' The fields already match this row, so only the status turns Init and the ID is kept. The
-        ' next SaveToDB inserts a new row and replaces the ID with the new one.
+        ' The fields already match this row, so the status turns Init and the ID is cleared. The
+        ' next SaveToDB inserts a new row and sets the new ID.
         If lKey = lOrderQuantityID And lObjStatus = SysObjStatusConstants.SOS_DBData Then
+            lOrderQuantityID = -1
             lObjStatus = SysObjStatusConstants.SOS_Init
             Return True
         End If
