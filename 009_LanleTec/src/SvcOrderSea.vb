@@ -281,8 +281,9 @@ ErrorHandler:
 			Return False
 		End If
 		' When this key is already loaded, the fields in memory are reused without reading the
-		' database again. Unlike the load path below, this path keeps OrderSeaID.
+		' database again. Like the load path below, this path drops OrderSeaID.
 		If lKey = lOrderSeaID And lObjStatus = SysObjStatusConstants.SO_LOADED Then
+			lOrderSeaID = - 1
 			lObjStatus = 0
 			Return True
 		End If
