@@ -466,6 +466,7 @@ Public Class SvcOrderShipper
         ' row with this ID, so the reload is skipped and the object is only switched to New;
         ' with any other status the row is read again.
         If lKey = lOrderShipperID And lObjStatus = SysConst.SysObjStatusConstants.sysObjStatusNorm Then
+            lOrderShipperID = -1
             lObjStatus = SysConst.SysObjStatusConstants.sysObjStatusNew
             Return True
         End If
