@@ -99,4 +99,47 @@ Public Class LanleTecTests
         Assert.True(oOwn.SaveToDB(), oOwn.ErrorMessage)
         Assert.Equal("DEL-A2", o.DB_ExecSelectSQLTable("Select CustomerNo From SvcOrderCustomer Where OrderCustomerID=" & lOwn).Rows(0)(0))
     End Sub
+
+    <Fact>
+    Public Sub NewFeeWithoutTaxIsStoredWithZeroTax()
+        Dim o = TestDB.Service()
+        Dim oFee As New LanleTec.SvcOrderFee
+        oFee.SetService(o)
+        oFee.FeeTypeNo = "F1" : oFee.FeeAmount = 100D
+        Assert.True(oFee.SaveToDB(), oFee.ErrorMessage)
+        Dim oRead As New LanleTec.SvcOrderFee
+        oRead.SetService(o)
+        Assert.True(oRead.LoadFromDB(oFee.OrderFeeID))
+        Assert.Equal(0D, oRead.TaxAmount)
+    End Sub
+
+    <Fact>
+    Public Sub LoadedProfitIsSavedIntoItsOwnRow()
+        Dim o = TestDB.Service()
+        Dim oProfit As New LanleTec.SvcOrderProfit
+        oProfit.SetService(o)
+        oProfit.IncomeRMB = 500D
+        Assert.True(oProfit.SaveToDB(), oProfit.ErrorMessage)
+        Dim oEdit As New LanleTec.SvcOrderProfit
+        oEdit.SetService(o)
+        Assert.True(oEdit.LoadFromDB(oProfit.OrderProfitID))
+        oEdit.CostRMB = 300D
+        Assert.True(oEdit.SaveToDB(), oEdit.ErrorMessage)
+        Assert.Equal(oProfit.OrderProfitID, oEdit.OrderProfitID)
+        Assert.True(oProfit.LoadFromDB())
+        Assert.Equal(300D, oProfit.CostRMB)
+    End Sub
+
+    <Fact>
+    Public Sub SaveRightAfterLoadKeepsAnotherUsersChange()
+        Dim o = TestDB.Service()
+        Dim lID As Integer = o.DB_GetInsertID("Insert Into SvcOrderQuantity (PackageNo) Values ('PK1')", False)
+        Dim oQty As New LanleTec.SvcOrderQuantity
+        oQty.SetService(o)
+        Assert.True(oQty.LoadFromDB(lID))
+        o.DB_ExecUpdateSQL("Update SvcOrderQuantity Set PackageNo='PK2' Where OrderQuantityID=" & lID, False)
+        Assert.True(oQty.SaveToDB(), oQty.ErrorMessage)
+        Assert.True(oQty.LoadFromDB(lID))
+        Assert.Equal("PK2", oQty.PackageNo)
+    End Sub
 End Class
