@@ -542,10 +542,12 @@ Public Class SvcOrderDanger
             Return False
         End If
 
-        ' The record is loaded first to confirm the key exists. This overwrites the current field
-        ' values. A failed load returns False without touching the database or clearing the
-        ' object.
-        If LoadDataFromDB(lKey) = False Then
+        ' The record is loaded into a second object first to confirm the key exists, so the
+        ' current field values stay. A failed load returns False without touching the database or
+        ' clearing the object.
+        Dim objChk As New SvcOrderDanger
+        objChk.SetService(G_objService)
+        If objChk.LoadFromDB(lKey) = False Then
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
@@ -555,10 +557,12 @@ Public Class SvcOrderDanger
 
         Try
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = SysConst.SysObjStatusConstants.STATUS_NEW
                 ' ClearData resets every field and sets the ID to -1 and the status to NEW, so
-                ' after a delete the object behaves as a fresh record.
-                ClearData()
+                ' after deleting its own row the object behaves as a fresh record.
+                If lKey = lOrderDangerID Then
+                    lObjStatus = SysConst.SysObjStatusConstants.STATUS_NEW
+                    ClearData()
+                End If
                 Return True
             Else
                 strErrorMsg = "删除数据错误!"
