@@ -1136,10 +1136,11 @@ Public Class SvcOrderFee
 			Return False
 		End If
 
-		' The row must exist before the delete runs. This load also overwrites every data field
-		' with that row's values, even when lKey is not this object's own key, and it leaves
-		' lOrderFeeID unchanged.
-		If LoadDataFromDB(lKey) = False Then
+		' The row must exist before the delete runs. It is loaded into a second object, so this
+		' object's data fields stay as they are.
+		Dim objChk As New SvcOrderFee
+		objChk.SetService(G_objService)
+		If objChk.LoadFromDB(lKey) = False Then
 			strErrorMsg = "LoadDataFromDB错误!"
 			Return False
 		End If
@@ -1150,10 +1151,12 @@ Public Class SvcOrderFee
 				strErrorMsg = "删除数据错误!"
 				Return False
 			End If
-			' ClearData also sets New, so after a delete the object behaves like a freshly
-			' constructed one.
-			lObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_New
-			Call ClearData()
+			' ClearData also sets New, so after deleting its own row the object behaves like a
+			' freshly constructed one.
+			If lKey = lOrderFeeID Then
+				lObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_New
+				Call ClearData()
+			End If
 			Return True
 		Catch objError As Exception
 			strErrorMsg = objError.Message
