@@ -335,19 +335,23 @@ Public Class SvcOrderFlightInfo
             strErrorMsg = "请输入删除编号!"
             Return False
         End If
-        ' The row is read before deleting, so a missing key fails here. On success this also
-        ' overwrites the current fields with that row.
-        If LoadDataFromDB(lKey) = False Then
+        ' The row is read into a second object before deleting, so a missing key fails here and
+        ' the current fields stay.
+        Dim objChk As New SvcOrderFlightInfo
+        objChk.SetService(G_objService)
+        If objChk.LoadFromDB(lKey) = False Then
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
         strSQL = "Delete From SvcOrderFlightInfo" & " Where FlightInfoID= " & lKey
         Try
             If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
-                ' After a delete, the object is reset to an empty Created record with FlightInfoID
-                ' -1.
-                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.G_Sys_ObjStatus_Created
-                ClearData(False)
+                ' After deleting its own row, the object is reset to an empty Created record with
+                ' FlightInfoID -1.
+                If lKey = lFlightInfoID Then
+                    lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.G_Sys_ObjStatus_Created
+                    ClearData(False)
+                End If
                 Return True
             Else
                 strErrorMsg = "删除数据错误!"
