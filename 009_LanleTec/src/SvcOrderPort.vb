@@ -644,10 +644,11 @@ Public Class SvcOrderPort
             Return False
         End If
 
-        ' The row is read first so that a missing key is reported before any Delete is sent. A
-        ' successful read overwrites the port fields in memory with the values of row lKey, even
-        ' when lKey differs from the current ID.
-        If LoadDataFromDB(lKey) = False Then
+        ' The row is read into a second object first so that a missing key is reported before any
+        ' Delete is sent; the port fields in memory stay as they are.
+        Dim objChk As New SvcOrderPort
+        objChk.SetService(G_objService)
+        If objChk.LoadFromDB(lKey) = False Then
             Me.strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
@@ -658,10 +659,12 @@ Public Class SvcOrderPort
             Dim bStatus As Boolean
             bStatus = G_objService.DB_ExecUpdateSQL(strSql, False)
             If bStatus = True Then
-                Me.lObjStatus = SysObjStatusConstants.STATUS_NEW
-                ' ClearData also sets STATUS_NEW and ID -1, so after a delete the object is an
-                ' empty new record and a later SaveToDB inserts.
-                ClearData(False)
+                ' ClearData also sets STATUS_NEW and ID -1, so after deleting its own row the object
+                ' is an empty new record and a later SaveToDB inserts.
+                If lKey = Me.lOrderPortID Then
+                    Me.lObjStatus = SysObjStatusConstants.STATUS_NEW
+                    ClearData(False)
+                End If
                 Return True
             Else
                 Me.strErrorMsg = "删除数据错误!"
