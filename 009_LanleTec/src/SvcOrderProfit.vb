@@ -1016,7 +1016,9 @@ Public Class SvcOrderProfit
         End If
 
         '装入对象数据
-        If LoadDataFromDB(lKey) = False Then
+        Dim objChk As New SvcOrderProfit
+        objChk.SetService(G_objService)
+        If objChk.LoadFromDB(lKey) = False Then
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
@@ -1032,11 +1034,13 @@ Public Class SvcOrderProfit
                 Return False
             End If
 
-            lObjStatus = SysObjStatusConstants.sysObjStatusNew
             ' ClearData also sets the key to -1 and the status to New, so saving this object
             ' afterwards inserts a fresh row and leaves the deleted one alone. This clearing
-            ' happens even when another row's key was passed in.
-            Call ClearData()
+            ' happens only when the object's own row was deleted.
+            If lKey = lOrderProfitID Then
+                lObjStatus = SysObjStatusConstants.sysObjStatusNew
+                Call ClearData()
+            End If
 
             Return True
         Catch ex As Exception
