@@ -364,20 +364,23 @@ Public Class SvcOrderProfitMonth
             strErrorMsg = "请输入删除编号!"
             Return False
         End If
-        ' The row is read before deleting, so a missing key fails without running DELETE.
-        ' LoadDataFromDB overwrites every field except the key and status, so if the DELETE then
-        ' fails, the object holds the row for lKey.
-        If LoadDataFromDB(lKey) = False Then
+        ' The row is read into a second object before deleting, so a missing key fails without
+        ' running DELETE and this object's fields stay as they are.
+        Dim objChk As New SvcOrderProfitMonth
+        objChk.SetService(G_objService)
+        If objChk.LoadFromDB(lKey) = False Then
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
         strSQL = "Delete From SvcOrderProfitMonth Where OrderProfitMonthID= " & lKey
         Try
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_New
                 ' ClearData resets the key to -1 and the status to New, leaving a blank record
-                ' that a later SaveToDB would insert.
-                ClearData(False)
+                ' that a later SaveToDB would insert, when the object's own row was deleted.
+                If lKey = lOrderProfitMonthID Then
+                    lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_New
+                    ClearData(False)
+                End If
                 Return True
             Else
                 strErrorMsg = "删除数据错误!"
