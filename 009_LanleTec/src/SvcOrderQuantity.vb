@@ -438,9 +438,11 @@ Public Class SvcOrderQuantity
             Return False
         End If
 
-        ' The row is read again first, so a key with no row returns False before any delete runs.
-        ' This also overwrites the field values in memory with the row's values.
-        If LoadDataFromDB(lKey) = False Then
+        ' The row is read into a second object first, so a key with no row returns False before
+        ' any delete runs, and the field values in memory stay.
+        Dim objChk As New SvcOrderQuantity
+        objChk.SetService(G_objService)
+        If objChk.LoadFromDB(lKey) = False Then
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
@@ -449,10 +451,12 @@ Public Class SvcOrderQuantity
 
         Try
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = SysObjStatusConstants.SOS_Init
-                ' ClearData sets the ID to -1 and the status to Init, so after a delete the object
-                ' is a blank new line and a later SaveToDB inserts it again.
-                ClearData(False)
+                ' ClearData sets the ID to -1 and the status to Init, so after deleting its own row
+                ' the object is a blank new line and a later SaveToDB inserts it again.
+                If lKey = lOrderQuantityID Then
+                    lObjStatus = SysObjStatusConstants.SOS_Init
+                    ClearData(False)
+                End If
                 Return True
             Else
                 strErrorMsg = "删除数据错误!"
