@@ -372,9 +372,11 @@ ErrorHandler:
 			Exit Function
 		End If
 		
-		' The row is read first and this overwrites every field in memory with the stored values.
-		' A missing row returns False before anything is deleted.
-		If LoadDataFromDB(lKey) = False Then
+		' The row is read into a second object first, so the fields in memory stay. A missing row
+		' returns False before anything is deleted.
+		Dim objChk As New SvcOrderSea
+		objChk.SetService(G_objService)
+		If objChk.LoadFromDB(lKey) = False Then
 			strErrorMsg = "LoadDataFromDB错误!"
 			Return False
 		End If
@@ -383,7 +385,7 @@ ErrorHandler:
 			
 			sSql = "Delete From SvcOrderSea Where OrderSeaID= " & CStr(lKey)
 			If G_objService.DB_ExecUpdateSQL(sSql, False) = True Then
-				lObjStatus = 0
+				If lKey = lOrderSeaID Then lObjStatus = 0
 				Delete = True
 			Else
 				strErrorMsg = "删除数据错误!"
@@ -395,8 +397,8 @@ ErrorHandler:
 			GoTo ErrorHandler
 		End If
 		
-		' After a delete the fields go back to defaults, including OrderSeaID = -1.
-		ClearData()
+		' After deleting its own row the fields go back to defaults, including OrderSeaID = -1.
+		If lKey = lOrderSeaID Then ClearData()
 		Exit Function
 		
 ErrorHandler: 
