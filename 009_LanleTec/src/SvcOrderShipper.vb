@@ -554,9 +554,11 @@ Public Class SvcOrderShipper
             strErrorMsg = "请输入删除编号!"
             Return False
         End If
-        ' This existence check copies the stored row into the fields, so unsaved edits are
-        ' replaced; the ID and status are not touched by it.
-        If Not LoadDataFromDB(lKey) Then
+        ' This existence check loads the stored row into a second object, so unsaved edits and
+        ' the ID and status are not touched by it.
+        Dim objChk As New SvcOrderShipper
+        objChk.SetService(G_objService)
+        If Not objChk.LoadFromDB(lKey) Then
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
@@ -565,10 +567,12 @@ Public Class SvcOrderShipper
         strSQL = "Delete From SvcOrderShipper" & " Where OrderShipperID= " & lKey
         Try
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                ' After a successful delete the object is emptied and marked New, so saving it
+                ' After deleting its own row the object is emptied and marked New, so saving it
                 ' again would insert a new row rather than update the deleted one.
-                lObjStatus = SysConst.SysObjStatusConstants.sysObjStatusNew
-                ClearData()
+                If lKey = lOrderShipperID Then
+                    lObjStatus = SysConst.SysObjStatusConstants.sysObjStatusNew
+                    ClearData()
+                End If
                 Return True
             Else
                 strErrorMsg = "删除数据错误!"
