@@ -122,7 +122,7 @@ Partial Public Class FinBusinessAnalysis
         StrPla = StrPla & vbCrLf & " and (left(FinFeeTypeNo,4)='5501' or left(FinFeeTypeNo,4)='5502') "
         StrPla = StrPla & vbCrLf & SqlwordsSecbonus
         StrPla = StrPla & vbCrLf & " group by year(finvoucher.voucherdate) ,month(finvoucher.voucherdate))b "
-        StrPla = StrPla & vbCrLf & " on  a.d1=b.d1 and a.d2=b.d2 "
+        StrPla = StrPla & vbCrLf & " on  a.d1=b.d1+1 and a.d2=b.d2 "
         StrPla = StrPla & vbCrLf & " left join (select FeePlanYear d1,FeeFinItemNo,FeePlanMonth d2,SUM(FeePlanAmount) moneysss from FinFeePlan "
         StrPla = StrPla & vbCrLf & "left join MTSection on FinFeePlan.SessionNo=MTSection.SectionNo left join MTProfitCenter on MTSection.ProfitCenterNo=MTProfitCenter.ProfitCenterNo"
         StrPla = StrPla & vbCrLf & "  where FeeFinItemNo <>'55020102' and FeeFinItemNo <>'550221' and FeeFinItemNo <>'550222' and FeeFinItemNo <>'550299' and (left(FeeFinItemNo,4)='5501' or left(FeeFinItemNo,4)='5502')  "
@@ -144,7 +144,7 @@ Partial Public Class FinBusinessAnalysis
         declareTime = declareTime & vbCrLf & " from  FinVoucherFee  inner join FinVoucher on FinVoucherFee.VoucherID=FinVoucher.VoucherID left join MTSection on FinVoucherFee.VouSessionNo=MTSection.SectionNo left join MTProfitCenter on MTSection.ProfitCenterNo=MTProfitCenter.ProfitCenterNo where  FinFeeTypeNo ='550221' "
         declareTime = declareTime & vbCrLf & Sqlwordsmonesprior
         declareTime = declareTime & vbCrLf & " group by year(finvoucher.voucherdate) ,month(finvoucher.voucherdate)  )b "
-        declareTime = declareTime & vbCrLf & " on a.d1=b.d1 and a.d2=b.d2 "
+        declareTime = declareTime & vbCrLf & " on a.d1=b.d1+1 and a.d2=b.d2 "
         declareTime = declareTime & vbCrLf & " left join (select FeePlanYear d1,FeeFinItemNo,FeePlanMonth d2,SUM(FeePlanAmount) moneysss from FinFeePlan "
         declareTime = declareTime & vbCrLf & " left join MTSection on FinFeePlan.SessionNo=MTSection.SectionNo left join MTProfitCenter on MTSection.ProfitCenterNo=MTProfitCenter.ProfitCenterNo  "
         declareTime = declareTime & vbCrLf & "  where  FeeFinItemNo ='550221' "
@@ -162,7 +162,7 @@ Partial Public Class FinBusinessAnalysis
         StrPla = StrPla & vbCrLf & " left join MTProfitCenter on MTSection.ProfitCenterNo=MTProfitCenter.ProfitCenterNo where  FinFeeTypeNo ='550221' "
         StrPla = StrPla & vbCrLf & SqlwordsSecbonus
         StrPla = StrPla & vbCrLf & " group by year(finvoucher.voucherdate) ,month(finvoucher.voucherdate)  )b "
-        StrPla = StrPla & vbCrLf & " on a.d1=b.d1 and a.d2=b.d2 "
+        StrPla = StrPla & vbCrLf & " on a.d1=b.d1+1 and a.d2=b.d2 "
         StrPla = StrPla & vbCrLf & " left join (select FeePlanYear d1,FeeFinItemNo,FeePlanMonth d2,SUM(FeePlanAmount) moneysss from FinFeePlan "
         StrPla = StrPla & vbCrLf & " left join MTSection on FinFeePlan.SessionNo=MTSection.SectionNo left join MTProfitCenter on MTSection.ProfitCenterNo=MTProfitCenter.ProfitCenterNo  "
         StrPla = StrPla & vbCrLf & "  where  FeeFinItemNo ='550221' "
@@ -186,7 +186,7 @@ Partial Public Class FinBusinessAnalysis
         declareTime = declareTime & vbCrLf & " where  FinFeeTypeNo ='550222' "
         declareTime = declareTime & vbCrLf & Sqlwordsmonesprior
         declareTime = declareTime & vbCrLf & " group by year(finvoucher.voucherdate) ,month(finvoucher.voucherdate)  )b "
-        declareTime = declareTime & vbCrLf & " on  a.d1=b.d1 and a.d2=b.d2 "
+        declareTime = declareTime & vbCrLf & " on  a.d1=b.d1+1 and a.d2=b.d2 "
         declareTime = declareTime & vbCrLf & " left join (select FeePlanYear d1,FeeFinItemNo,FeePlanMonth d2,SUM(FeePlanAmount) moneysss from FinFeePlan "
         declareTime = declareTime & vbCrLf & " left join MTSection on FinFeePlan.SessionNo=MTSection.SectionNo left join MTProfitCenter on MTSection.ProfitCenterNo=MTProfitCenter.ProfitCenterNo  "
         declareTime = declareTime & vbCrLf & " where  FeeFinItemNo ='550222' "
@@ -204,7 +204,7 @@ Partial Public Class FinBusinessAnalysis
         StrPla = StrPla & vbCrLf & " left join MTProfitCenter on MTSection.ProfitCenterNo=MTProfitCenter.ProfitCenterNo where  FinFeeTypeNo ='550222' "
         StrPla = StrPla & vbCrLf & SqlwordsSecbonus
         StrPla = StrPla & vbCrLf & " group by year(finvoucher.voucherdate) ,month(finvoucher.voucherdate)  )b "
-        StrPla = StrPla & vbCrLf & " on  a.d1=b.d1 and a.d2=b.d2 "
+        StrPla = StrPla & vbCrLf & " on  a.d1=b.d1+1 and a.d2=b.d2 "
         StrPla = StrPla & vbCrLf & " left join (select FeePlanYear d1,FeeFinItemNo,FeePlanMonth d2,SUM(FeePlanAmount) moneysss from FinFeePlan "
         StrPla = StrPla & vbCrLf & " left join MTSection on FinFeePlan.SessionNo=MTSection.SectionNo left join MTProfitCenter on MTSection.ProfitCenterNo=MTProfitCenter.ProfitCenterNo "
         StrPla = StrPla & vbCrLf & "   where   FeeFinItemNo ='550222'  "
@@ -222,7 +222,7 @@ Partial Public Class FinBusinessAnalysis
         declareTime = declareTime & vbCrLf & " left join MTProfitCenter on MTSection.ProfitCenterNo=MTProfitCenter.ProfitCenterNo where  FinFeeTypeNo ='55020102' "
         declareTime = declareTime & vbCrLf & Sqlwordsmonesprior
         declareTime = declareTime & vbCrLf & " group by year(finvoucher.voucherdate) ,month(finvoucher.voucherdate)  )b "
-        declareTime = declareTime & vbCrLf & " on  a.d1=b.d1 and a.d2=b.d2 "
+        declareTime = declareTime & vbCrLf & " on  a.d1=b.d1+1 and a.d2=b.d2 "
         Dtall = G_objService.DB_ExecSelectSQLTable(declareTime, False)
 
         StrPla = vbCrLf & "  select *,isnull(moneys,0) m1,isnull(moneyss,0) m2 from (select  year(finvoucher.voucherdate) d1,month(finvoucher.voucherdate) d2, SUM( VouDebitFee) moneys "
@@ -233,7 +233,7 @@ Partial Public Class FinBusinessAnalysis
         StrPla = StrPla & vbCrLf & " from  FinVoucherFee  inner join FinVoucher on FinVoucherFee.VoucherID=FinVoucher.VoucherID left join MTSection on FinVoucherFee.VouSessionNo=MTSection.SectionNo left join MTProfitCenter on MTSection.ProfitCenterNo=MTProfitCenter.ProfitCenterNo where  FinFeeTypeNo ='55020102' "
         StrPla = StrPla & vbCrLf & SqlwordsSecbonus
         StrPla = StrPla & vbCrLf & " group by year(finvoucher.voucherdate) ,month(finvoucher.voucherdate)  )b "
-        StrPla = StrPla & vbCrLf & " on  a.d1=b.d1 and a.d2=b.d2 "
+        StrPla = StrPla & vbCrLf & " on  a.d1=b.d1+1 and a.d2=b.d2 "
         Dtsecbonus = G_objService.DB_ExecSelectSQLTable(StrPla, False)
 
         '------------------------------------------------------------------------
