@@ -106,7 +106,7 @@ Partial Public Class FinBusinessAnalysis
 
                 Sql8 = "select * from (select  Costcenter VouCostCenterNo,SUM(TotalFeeAmount) m1 from SvcAccount,FinVoucher" _
                     & "  ,MTProfitCenter where Costcenter=MTProfitCenter.ProfitCenterNo and  SvcAccount.AccVoucherID =FinVoucher.VoucherID and  CreditDebitType=0 and FeeObjectNo='4429' " & Sql8 & " group by Costcenter)a" _
-                    & " left join (select  Costcenter Costcenter1,SUM(TotalFeeAmount) m2 from SvcAccount,FinVoucher " _
+                    & " right join (select  Costcenter Costcenter1,SUM(TotalFeeAmount) m2 from SvcAccount,FinVoucher " _
                     & "  ,MTProfitCenter where Costcenter=MTProfitCenter.ProfitCenterNo and  SvcAccount.AccVoucherID =FinVoucher.VoucherID and  CreditDebitType=0 and FeeObjectNo='4429' " & Sql7 & "group by Costcenter)b " _
                     & "on a.VouCostCenterNo=b.Costcenter1"
 
@@ -233,7 +233,7 @@ Partial Public Class FinBusinessAnalysis
                     End If
 
 
-                    threeDrs = From dr In fourtable Where dr.Item("VouCostCenterNo").ToString = NHReports.Rows(g).Item("Session").ToString Select dr
+                    threeDrs = From dr In fourtable Where dr.Item("Costcenter1").ToString = NHReports.Rows(g).Item("Session").ToString Select dr
                     If threeDrs.ToList.Count > 0 Then
                         NHReports.Rows(g).Item("onsalesmoney") = Format((Val(NHReports.Rows(g).Item("onsalesmoney")) + Val(threeDrs.First.Item("m1").ToString)) / 10000, "0.00")
                         NHReports.Rows(g).Item("ontotalSalesMoney") = Format((NHReports.Rows(g).Item("ontotalSalesMoney") + Val(threeDrs.First.Item("m2").ToString)) / 10000, "0.00")
