@@ -232,7 +232,7 @@ Partial Public Class FinBusinessAnalysis
 
         Dim drnewaaaaa As DataRow
         drnewaaaaa = dtnew.NewRow
-        drnewaaaaa("FinFeeTypeName") = "管理费用分摊"
+        drnewaaaaa("FinFeeTypeName") = "管理费用分摊(550222)"
         drnewaaaaa("totalamoney") = 0
 
         For l As Integer = 0 To dtTShares.Rows.Count - 1
