@@ -142,4 +142,44 @@ Public Class LanleTecTests
         Assert.True(oQty.LoadFromDB(lID))
         Assert.Equal("PK2", oQty.PackageNo)
     End Sub
+
+    <Fact>
+    Public Sub FeeOfAnOrderBillWithoutHouseBillIsSaved()
+        Dim o = TestDB.Service()
+        Dim oFee As New Fennoza.AWFinMain.FinFee
+        oFee.SetService(o)
+        oFee.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_STATUS_NEW
+        oFee.Obj_Acc.OrderBillID = 7301 : oFee.Obj_Acc.HBillID = 0 : oFee.Obj_Fee.OrderBillID = 7301
+        Assert.True(oFee.SaveToDB(), oFee.ErrorMessage)
+        Assert.True(oFee.Obj_Fee.AccountID > 0)
+    End Sub
+
+    <Fact>
+    Public Sub OverOccupiedBankCashLeavesOtherRecordsDetailAlone()
+        Dim o = TestDB.Service()
+        Dim oCash As New Fennoza.AWFinMain.FinBank, oOther As New Fennoza.AWFinMain.FinBank
+        oCash.SetService(o) : oOther.SetService(o)
+        oCash.BankAmount = 100 : oOther.BankAmount = 100
+        Assert.True(oCash.SaveToDB() And oOther.SaveToDB())
+        o.DB_ExecUpdateSQL("insert into FinBankCashDtl (BankCashID,FeeAmount,MakingDate,VoucherID) values (" & oCash.BankCashID & ",500,'2026-01-01',0)")
+        o.DB_ExecUpdateSQL("insert into FinBankCashDtl (BankCashID,FeeAmount,MakingDate,VoucherID) values (" & oOther.BankCashID & ",50,'" & Now.AddYears(70).ToString("yyyy-MM-dd HH:mm:ss") & "',0)")
+        Assert.False(oCash.ChangeOccany(oCash.BankCashID))
+        Assert.Equal(50D, CDec(o.DB_ExecSelectSQLTable("select FeeAmount from FinBankCashDtl where BankCashID=" & oOther.BankCashID).Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub MonthlyCloseRunTwiceKeepsOneSetOfRows()
+        Dim o = TestDB.Service()
+        Dim oVou As New Fennoza.AWFinMain.FinVoucher, oFee As New LanleTec.FinVoucherFee
+        oVou.SetService(o) : oFee.SetService(o)
+        oVou.VoucherDate = CDate("2031-01-15") : oVou.VoucherCode = "VOU-T8" : oVou.VOverFlag = 1
+        Assert.True(oVou.SaveToDB())
+        oFee.VoucherID = oVou.VoucherID : oFee.FinFeeTypeNo = "1122" : oFee.VouDebitFee = 10
+        Assert.True(oFee.SaveToDB())
+        Dim oClose As New Fennoza.AWFinMain.FinMonthlyCloseDetail
+        oClose.SetService(o)
+        Assert.True(oClose.FinMonthlyClosenewchange("203101"), oClose.ErrorMessage)
+        Assert.True(oClose.FinMonthlyClosenewchange("203101"), oClose.ErrorMessage)
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("select * from FinMonthlyCloseDetail where CloseYear='2031' and CloseMonth='01'").Rows.Count)
+    End Sub
 End Class
