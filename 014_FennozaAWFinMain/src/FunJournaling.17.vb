@@ -67,7 +67,7 @@ Partial Public Class FunJournaling
             & " sum(case when FinFeeTypeNo like '%5401%' then VouDebitFee-VouCreditFee else 0 end)zhuni,sum(case when FinFeeTypeNo like '%5402%' then VouDebitFee-VouCreditFee else 0 end ) cost from FinVoucherFee ,FinVoucher ,MTProfitCenter where VouCostCenterNo=MTProfitCenter.ProfitCenterNo and   FinVoucherFee.VoucherID =FinVoucher.VoucherID  " _
             & "    " & str2 & "   group by VouCostCenterNo)b on a.v1=b.v2   order by a.v1"
         Dim dtstr As DataTable = Me.G_objService.DB_ExecSelectSQLTable(sssss, False)  '计算的
-        If dtstr.Rows.Count < 0 Then
+        If dtstr.Rows.Count <= 0 Then
             Eorr = "无数据源，请重新输入数据检索条件"
             Return False
         End If
