@@ -83,8 +83,8 @@ Partial Public Class FunJournaling
         Dim dtstr2 As DataTable = Me.G_objService.DB_ExecSelectSQLTable(str00, False)          '课辅的
 
         '计算去年的收入
-        str8 = " and finvoucher.voucherdate>='" & yearstr - 1 & "-" & monthstr & "-01 00:00:00.000' and finvoucher.voucherdate<'" & Overmonthstrs - 1 & "-" & monthstrs & "-01 00:00:00.000'"
-        str9 = " and finvoucher.voucherdate>='" & yearstr - 1 & "-01-01 00:00:00.000' and finvoucher.voucherdate<'" & Overmonthstrs - 1 & "-" & monthstrs & "-01 00:00:00.000'"
+        str8 = " and finvoucher.voucherdate>='" & yearstr - 1 & "-" & monthstr & "-01 00:00:00.000' and finvoucher.voucherdate<'" & Overmonthstrs - 1 & "-" & monthstrs & "-01 00:00:00.000'" & StrAddsql
+        str9 = " and finvoucher.voucherdate>='" & yearstr - 1 & "-01-01 00:00:00.000' and finvoucher.voucherdate<'" & Overmonthstrs - 1 & "-" & monthstrs & "-01 00:00:00.000'" & StrAddsql
         Dim sssss11 As String = "select  * from (select  VouCostCenterNo v1,sum(case when FinFeeTypeNo like '%5101%' then VouCreditFee-VouDebitFee else 0 end) zhushounew,sum(case when FinFeeTypeNo like '%5102%' then VouCreditFee-VouDebitFee else 0 end) incomenew," _
             & "  sum(case when FinFeeTypeNo like '%5401%' then VouDebitFee-VouCreditFee else 0 end) zhuninew,sum(case when FinFeeTypeNo like '%5402%' then VouDebitFee-VouCreditFee else 0 end ) costnew from FinVoucherFee ,FinVoucher   ,MTProfitCenter where VouCostCenterNo=MTProfitCenter.ProfitCenterNo and    FinVoucherFee.VoucherID =FinVoucher.VoucherID  " _
             & "  " & str8 & "  group by VouCostCenterNo)a right join (select  VouCostCenterNo v2,sum(case when FinFeeTypeNo like '%5101%' then VouCreditFee-VouDebitFee else 0 end) zhushou,sum(case when FinFeeTypeNo like '%5102%' then VouCreditFee-VouDebitFee else 0 end) income," _
