@@ -102,7 +102,7 @@ Partial Public Class FunJournaling
 
         dtland = G_objService.DB_ExecSelectSQLTable(StrFee2, False)
 
-        If dtland.Rows.Count < 0 Then
+        If dtland.Rows.Count = 0 Then
             Eorr = "无数据源，请重新输入数据检索条件"
             Return False
         Else
