@@ -84,10 +84,10 @@ Partial Public Class FinBusinessAnalysis
         Dim dtsessionaccsvc As DataTable
         dtsessionaccsvc = G_objService.DB_ExecSelectSQLTable(Strsvcl, False)
         ''上年的当期内的累计数以及上年的当期内的费用
-        Dim StrAddsqlsbs() As String = New String() {" and finvoucher.voucherdate>='", yearb - 1, "-", monthb, "-01 00:00:00.000' and finvoucher.voucherdate<'", strmtimeb - 1, "-", strmtime, "-01 00:00:00.000'"}
+        Dim StrAddsqlsbs() As String = New String() {" and finvoucher.voucherdate>='", yearb - 1, "-", monthb, "-01 00:00:00.000' and finvoucher.voucherdate<'", strmtimeb - 1, "-", strmtime, "-01 00:00:00.000'", StrAddsql}
         Dim StrAddsqlyears As String = String.Concat(StrAddsqlsbs)
         Dim Straddsqlzhuals As String
-        Dim StrAddsqlsbls() As String = New String() {" and finvoucher.voucherdate>='", yearb - 1, "-01-01 00:00:00.000' and finvoucher.voucherdate<'", strmtimeb - 1, "-", strmtime, "-01 00:00:00.000'"}
+        Dim StrAddsqlsbls() As String = New String() {" and finvoucher.voucherdate>='", yearb - 1, "-01-01 00:00:00.000' and finvoucher.voucherdate<'", strmtimeb - 1, "-", strmtime, "-01 00:00:00.000'", StrAddsql}
         Straddsqlzhuals = String.Concat(StrAddsqlsbls)
         Dim strsql As String
         strsql = "select  * from (select  VouCostCenterNo v1,year(finvoucher.voucherdate) d1,month(finvoucher.voucherdate) d2,sum(case when FinFeeTypeNo like '%5101%' then VouCreditFee-VouDebitFee else 0 end) zhushounew,sum(case when FinFeeTypeNo like '%5102%' then VouCreditFee-VouDebitFee else 0 end) incomenew,"
