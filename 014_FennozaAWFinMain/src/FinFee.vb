@@ -711,10 +711,12 @@ ErrorHandler:
                     Next
                     If iCount = rsuser.RecordCount Then
                         strErrorMsg = "请联系本部门的经理或费用制单人来进行相关的操作！"
+                        rsuser.Close()
                         Return False
                     End If
                 End If
             End If
+            rsuser.Close()
 
             '应收分单-签收已完成的分单对应的费用不能取消
             If Obj_Acc.HBillID <> -1 Then
