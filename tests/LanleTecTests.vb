@@ -182,4 +182,32 @@ Public Class LanleTecTests
         Assert.True(oClose.FinMonthlyClosenewchange("203101"), oClose.ErrorMessage)
         Assert.Equal(1, o.DB_ExecSelectSQLTable("select * from FinMonthlyCloseDetail where CloseYear='2031' and CloseMonth='01'").Rows.Count)
     End Sub
+
+    <Fact>
+    Public Sub CarBillLoadedAndSavedUnchangedKeepsAnotherUsersEdit()
+        Dim o = TestDB.Service()
+        Dim oCar As New LanleTec.TrkCarBill, oMine As New LanleTec.TrkCarBill, oOther As New LanleTec.TrkCarBill
+        oCar.SetService(o) : oMine.SetService(o) : oOther.SetService(o)
+        oCar.CarCode = "HB10001"
+        Assert.True(oCar.SaveToDB(), oCar.ErrorMessage)
+        Assert.True(oMine.LoadFromDB(oCar.TrkCarBillID) And oOther.LoadFromDB(oCar.TrkCarBillID))
+        oOther.CarBillNote = "REASSIGNED"
+        Assert.True(oOther.SaveToDB(), oOther.ErrorMessage)
+        Assert.True(oMine.SaveToDB(), oMine.ErrorMessage)
+        Assert.True(oCar.LoadFromDB())
+        Assert.Equal("REASSIGNED", oCar.CarBillNote)
+    End Sub
+
+    <Fact>
+    Public Sub CarBillCopyDeletedBeforeSavingLeavesItsSource()
+        Dim o = TestDB.Service()
+        Dim oCar As New LanleTec.TrkCarBill, oRead As New LanleTec.TrkCarBill
+        oCar.SetService(o) : oRead.SetService(o)
+        oCar.CarCode = "HB10002"
+        Assert.True(oCar.SaveToDB(), oCar.ErrorMessage)
+        Dim lSourceID As Integer = oCar.TrkCarBillID
+        Assert.True(oCar.CopyFromDB())
+        oCar.Delete()
+        Assert.True(oRead.LoadFromDB(lSourceID))
+    End Sub
 End Class
