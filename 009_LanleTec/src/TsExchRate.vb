@@ -178,7 +178,7 @@ Public Class TsExchRate
 
         If LoadDataFromDB(lKey) Then
             lExchRateID = lKey
-            lObjStatus = SysObjStatusConstants.sysObjStatusLoad
+            lObjStatus = SysObjStatusConstants.sysObjStatusSaved
             Return (True)
         Else
             ' A failed load blanks the object and sets it to New instead of keeping the previous
