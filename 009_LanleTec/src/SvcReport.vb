@@ -2393,9 +2393,8 @@ L1:
             Exit Function
         End If
 
-        ' This check reads the row into every field directly. It does not change lReportID or
-        ' ObjStatus. When lKey differs from lReportID and a later step fails, the object holds the
-        ' other row's values under its own ID and status.
+        ' This check reads the row into every field directly. The key and status then follow the
+        ' loaded row, so the fields always belong to the key held.
         If LoadDataFromDB(lKey) = False Then
             Delete = False
             ' Messages set on these early exits replace any earlier text. They return without
@@ -2403,6 +2402,8 @@ L1:
             strErrorMsg = "LoadDataFromDB错误!"
             Exit Function
         End If
+        lReportID = lKey
+        lObjStatus = SysObjStatusConstants.SysObjStatusCopied
 
         '---Retrieve data from server
         Delete = False
