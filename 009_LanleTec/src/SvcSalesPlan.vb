@@ -343,6 +343,9 @@ L1:
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        ' The key and status follow the loaded row, so the fields always belong to the key held.
+        lSalesPlanID = lKey
+        lObjStatus = SysObjStatusConstants.stUnchanged
 
 
         If G_objService.DB_IsConnect() Then
