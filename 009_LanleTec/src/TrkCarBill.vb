@@ -1060,13 +1060,14 @@ Public Class TrkCarBill
         End If
 
         ' The row is read first, so a key with no row fails before any DELETE runs. LoadDataFromDB
-        ' overwrites the field values with that row but leaves lTrkCarBillID and lObjStatus alone.
-        ' When lKey differs from this object's ID and the DELETE then fails, the object holds the
-        ' other row's values under its own ID and status.
+        ' overwrites the field values with that row, and the key and status then follow it, so the
+        ' fields always belong to the key held.
         If Not LoadDataFromDB(lKey) Then
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        lTrkCarBillID = lKey
+        lObjStatus = SysObjStatusConstants.sysObjNoChanged
 
         ' lKey is a non-negative Integer here, so only digits are appended, e.g. "Delete From
         ' TrkCarBill Where TrkCarBillID= 42".
