@@ -272,6 +272,9 @@ Public Class TsExchRate
             strErrorMsg = "LoadDataFromDB错误!"
             Return (False)
         End If
+        ' The key and status follow the loaded row, so the fields always belong to the key held.
+        lExchRateID = lKey
+        lObjStatus = SysObjStatusConstants.sysObjStatusSaved
 
         strSQL = "Delete From TsExchRate Where ExchRateID= " & lKey
 
