@@ -292,6 +292,9 @@ Public Class TsObjDepartment
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        ' The key and status follow the loaded row, so the fields always belong to the key held.
+        lObjDepartmentID = lKey
+        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusPersistent
         strSQL = "Delete From TsObjDepartment" & " Where ObjDepartmentID= " & lKey
         Try
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
