@@ -1368,6 +1368,9 @@ Public Class WMSInItem
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        ' The key and status follow the loaded row, so the fields always belong to the key held.
+        lInItemID = lKey
+        lObjStatus = SysObjStatusConstants.Initialized
         ' Deletes by the given key, which may differ from the row this object was holding.
         strSQL = "Delete From WMSInItem Where InItemID= " & lKey
         Try
