@@ -1350,6 +1350,9 @@ ErrorHandler:
             Delete = False
             Exit Function
         End If
+        ' The key and status follow the loaded row, so the fields always belong to the key held.
+        lInPreItemID = lKey
+        lObjStatus = SysObjStatusConstants.STATUS_SAVED
         If G_objService.DB_IsConnect = True Then
             ' Only the WMSInPreItem row with this key is removed; this method issues no statement
             ' for any other table.
