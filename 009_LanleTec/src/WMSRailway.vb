@@ -743,6 +743,9 @@ L1:
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        ' The key and status follow the loaded row, so the fields always belong to the key held.
+        lRailwayID = lKey
+        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYSOBJ_LOW
 
         If G_objService.DB_IsConnect = True Then
             Dim strSQL As String
