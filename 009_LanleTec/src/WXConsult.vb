@@ -319,6 +319,9 @@ L1:
             Delete = False
             Exit Function
         End If
+        ' The key and status follow the loaded row, so the fields always belong to the key held.
+        lConsultID = lKey
+        lObjStatus = SysObjStatusConstants.OBJSTATUS_OK
 
         If G_objService.DB_IsConnect Then
             strSQL = "Delete From WXConsult Where ConsultID= " & lKey
