@@ -358,6 +358,9 @@ Public Class svcApplication
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        ' The key and status follow the loaded row, so the fields always belong to the key held.
+        lApplicationID = lKey
+        lObjStatus = SysObjStatusConstants.SYS_OBJ_STATUS_INITIAL
         strSQLCmd = "Delete From svcApplication Where ApplicationID= " & lKey
         Try
             If G_objService.DB_ExecUpdateSQL(strSQLCmd, False) Then
