@@ -215,9 +215,9 @@ Public Class WXConsult
 
         If LoadDataFromDB(lKey) Then
             lConsultID = lKey
-            ' A successful load marks the object Change, so a following SaveToDB runs an update
-            ' even with no edits.
-            lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusChange
+            ' A successful load marks the object Ready, so a following SaveToDB writes nothing
+            ' until a field is edited.
+            lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusReady
             Return True
         Else
             ' A failed load wipes all fields and resets to New with ID -1, so a later save would
