@@ -315,6 +315,9 @@ Public Class WXConsult
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        ' The key and status follow the loaded row, so the fields always belong to the key held.
+        lConsultID = lKey
+        lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusReady
         strSql = "Delete From WXConsult Where ConsultID= " & CStr(lKey)
 
         Try
