@@ -182,7 +182,7 @@ Public Class svcApplication
         If lKey < 0 Then Return False
         If LoadDataFromDB(lKey) Then
             lApplicationID = lKey
-            lObjStatus = SysObjStatusConstants.sysObjStatusChanged
+            lObjStatus = SysObjStatusConstants.sysObjStatusFetched
             Return True
         Else
             ' On a failed load the object is reset to an empty new record with key -1.
