@@ -270,6 +270,9 @@ Public Class svcApplication
             strErrorMsg = "LoadDataFromDB错误!"
             Return False
         End If
+        ' The key and status follow the loaded row, so the fields always belong to the key held.
+        lApplicationID = lKey
+        lObjStatus = SysObjStatusConstants.sysObjStatusFetched
 
         strSQL = "Delete From svcApplication Where ApplicationID= " & lKey
         Try
