@@ -2392,6 +2392,7 @@ L1:
 			Return False
 		ElseIf (lKey = lReportID) And (lObjStatus = SysConst.SysObjStatusConstants.SYS_OBJSTATUS_LOADED) Then
 			'-- 已经处于需要复制的数据的状态（从另一个一样的对象复制）
+			lReportID = -1
 			lObjStatus = SysConst.SysObjStatusConstants.SYS_OBJSTATUS_NEW
 		ElseIf Me.LoadFromDB(lKey) Then
 			'-- 设置成新增状态，需要重新设置关键数据 *******************
@@ -2402,9 +2403,8 @@ L1:
 			' LoadFromDB has already cleared the object and added to the error text.
 			Return False
 		End If
-		' Both copy paths end here with status NEW, so the next SaveToDB inserts a fresh row. When
-		' no reload happened, lReportID still holds the source key until the insert replaces it.
-		' After a reload it is -1.
+		' Both copy paths end here with status NEW and lReportID -1, so the next SaveToDB inserts a
+		' fresh row and takes its new key.
 		Return True
 	End Function
 	
