@@ -2478,8 +2478,8 @@ L1:
 		' Deletes the row with the given key, or with this object's ReportID when no key is given.
 		' The row is loaded first, so a missing row returns False before any DELETE runs. That
 		' load overwrites this object's fields with the stored row, even when the key belongs to
-		' another record, and they stay that way if the DELETE fails. On success the object is
-		' cleared to an empty NEW record.
+		' another record, and the key and status follow it, so the fields always belong to the key
+		' held if the DELETE fails. On success the object is cleared to an empty NEW record.
 		On Error GoTo L1
 
 		'-- if lKey <0   then lKey = ***   --
@@ -2498,6 +2498,8 @@ L1:
 			strErrorMsg = "LoadDataFromDB错误!"
 			Return False
 		End If
+		lReportID = lKey
+		lObjStatus = SysConst.SysObjStatusConstants.SYS_OBJSTATUS_LOADED
 
 		If G_objService.DB_IsConnect Then
 			Dim strDelSQL As String
