@@ -2541,6 +2541,7 @@ L1:
         ' lKey is an Integer, so the query text gets only digits and an optional minus sign.
         rs_Temp = G_objService.DB_ExecSelectSQL("Select * From SvcReport Where ReportID= " & lKey, False)
 		If (rs_Temp.EOF) Then
+			rs_Temp.Close()
 			Return False
 		End If
 
@@ -2726,10 +2727,12 @@ L1:
 		cCIFFee = G_objService.SB_MyVal(rs_Temp.Fields.Item("CIFFee").Value)
 		cFOBFee = G_objService.SB_MyVal(rs_Temp.Fields.Item("FOBFee").Value)
 
+		rs_Temp.Close()
 		Exit Function
 
 L0:
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not rs_Temp Is Nothing AndAlso rs_Temp.State = ADODB.ObjectStateEnum.adStateOpen Then rs_Temp.Close()
 		Return False
 	End Function
 	
