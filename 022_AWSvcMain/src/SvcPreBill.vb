@@ -1943,11 +1943,9 @@ L0:
 
             OrderBillID = svcHBill.Obj_HBill.OrderBillID
             HBillID = svcHBill.Obj_HBill.HBillID
-            ' Whatever this SaveToDB returns, MakeToHBL still reports True, because the bill
-            ' already exists. Its failure shows only in ErrorMessage and ObjStatus.
-            SaveToDB()
-
-            MakeToHBL = True
+            ' MakeToHBL reports what this SaveToDB returns, so a booking left without the new
+            ' bill's IDs is not reported as done.
+            MakeToHBL = SaveToDB()
         End If
 
     End Function
@@ -2075,16 +2073,13 @@ L0:
             ' The house bill ID comes from Obj_OrderBill, not Obj_HBill, so it is whatever the
             ' saved master bill reports.
             HBillID = svcOBL.Obj_OrderBill.HBillID
-            ' As in MakeToHBL, the bill is already saved at this point. The result of this update
-            ' does not change the return value.
-            SaveToDB()
+            ' As in MakeToHBL, the result of this update is the return value.
+            MakeToMBL = SaveToDB()
 
             ' Both codes are captured only after a successful save. They stay available through
             ' the default MHBLCode property until the next MakeToMBL.
             strOrderBillCode = svcOBL.Obj_OrderBill.OrderBillCode
             strMasterCode = svcOBL.Obj_HBill.MasterCode
-
-            MakeToMBL = True
         End If
 
     End Function
