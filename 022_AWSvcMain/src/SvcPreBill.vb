@@ -2117,6 +2117,7 @@ L0:
             svcBuffer.SaveToDB()
             rdData.MoveNext()
         Loop
+        rdData.Close()
 
     End Sub
 
