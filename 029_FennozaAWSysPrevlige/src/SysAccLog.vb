@@ -800,7 +800,7 @@ Quit:
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                 ' ClearData below sets New_Record again. A failed delete leaves the data and
                 ' status unchanged.
-                lObjStatus = SysObjStatusConstants.New_Record
+                If lKey = lAccLogID Then lObjStatus = SysObjStatusConstants.New_Record
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -811,9 +811,9 @@ Quit:
             strErrorMsg = "没有数据库联结!"
             GoTo Quit
         End If
-        ' ClearData runs after every successful delete, even when lKey named a different row than
-        ' the one this object holds. The object is therefore always left empty and New_Record.
-        ClearData()
+        ' Once this object's own row is gone, the object is reset to a blank New_Record entry. A
+        ' delete of another row leaves it as it was.
+        If lKey = lAccLogID Then ClearData()
         Exit Function
 Quit:
         strErrorMsg = strErrorMsg & ErrorToString()
