@@ -251,7 +251,10 @@ L1:
             Exit Function
         End If
 
-        objHBill.SaveToDB(-1)
+        If objHBill.SaveToDB(-1) = False Then
+            strErrorMsg = objHBill.ErrorMessage
+            Exit Function
+        End If
 
         Call CheckFeeWT()
 
