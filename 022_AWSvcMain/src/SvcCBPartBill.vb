@@ -619,10 +619,15 @@ L0:
             Exit Function
         End If
         ' The first ID is loaded as the base through CopyFromDB, which turns everything into a NEW
-        ' copy. The remaining IDs are folded into it. Non-positive IDs are skipped, and if the
-        ' first one is non-positive the rest append to whatever is already loaded.
+        ' copy; if it can't be read, nothing is merged. The remaining IDs are folded into it.
+        ' Non-positive IDs are skipped, and if the first one is non-positive the rest append to
+        ' whatever is already loaded.
         lHBLKey = Val(G_objService.SB_SeperateGetItem(strHBLIDs, 1, ","))
-        If lHBLKey > 0 Then Call CopyFromDB(lHBLKey)
+        If lHBLKey > 0 AndAlso CopyFromDB(lHBLKey) = False Then
+            strErrorMsg = strErrorMsg & "分单读取失败!"
+            CombineHBL = False
+            Exit Function
+        End If
         For I = 2 To G_objService.SB_SeperateGetCount(strHBLIDs, ",")
             lHBLKey = Val(G_objService.SB_SeperateGetItem(strHBLIDs, I, ","))
             If lHBLKey > 0 Then
