@@ -656,6 +656,7 @@ L0:
                 objQuantity.CargoNameC = objQuantity.CargoNameC & " " & G_objService.SB_MyTrim(rs.Fields("CargoNameC").Value)
                 rs.MoveNext()
             End While
+            rs.Close()
         End If
 
         CombineHBL = True
@@ -694,6 +695,7 @@ L0:
                 GetNextMasterCode = G_objService.SB_MyTrim(rs.Fields("OrderBillCode").Value) & "-01"
             End If
         End If
+        rs.Close()
     End Function
 
     ''' <summary>
@@ -709,6 +711,7 @@ L0:
             If rs.EOF = False Then
                 iTransportType = G_objService.SB_MyVal(rs.Fields("AirSeaType").Value)
             End If
+            rs.Close()
         Else
             iTransportType = objVslvoyage.AirSeaType
         End If
