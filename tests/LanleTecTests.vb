@@ -210,4 +210,36 @@ Public Class LanleTecTests
         oCar.Delete()
         Assert.True(oRead.LoadFromDB(lSourceID))
     End Sub
+
+    <Fact>
+    Public Sub WholeBillNewSavesItsLinkedRecords()
+        Dim o = TestDB.Service()
+        Dim oNew As New LanleTec.SvcCBWholeBill
+        oNew.SetService(o)
+        oNew.Obj_Port.LoadingPortNo = "CNSHA" : oNew.Obj_Customer.CustomerNo = "C7301"
+        Assert.True(oNew.SaveToDB(), oNew.ErrorMessage)
+        Dim oRead As New LanleTec.SvcCBWholeBill
+        oRead.SetService(o)
+        Assert.True(oRead.LoadFromDB(oNew.Obj_OrderBill.OrderBillID))
+        Assert.Equal("CNSHA", oRead.Obj_Port.LoadingPortNo)
+        Assert.Equal("C7301", oRead.Obj_Customer.CustomerNo)
+    End Sub
+
+    <Fact>
+    Public Sub WholeBillSaveWritesAnEditedLinkedRecord()
+        Dim o = TestDB.Service()
+        Dim oName As New LanleTec.SvcOrderCargoName, oBill As New LanleTec.SvcOrderBill
+        oName.SetService(o) : oBill.SetService(o)
+        oName.CargoName = "SPARE PARTS"
+        Assert.True(oName.SaveToDB())
+        oBill.OrderCargoNameID = oName.OrderCargoNameID
+        Assert.True(oBill.SaveToDB(), oBill.ErrorMessage)
+        Dim oWhole As New LanleTec.SvcCBWholeBill
+        oWhole.SetService(o)
+        Assert.True(oWhole.LoadFromDB(oBill.OrderBillID))
+        oWhole.Obj_CargoName.CargoName = "MACHINE PARTS"
+        Assert.True(oWhole.SaveToDB(), oWhole.ErrorMessage)
+        Assert.True(oName.LoadFromDB(oName.OrderCargoNameID))
+        Assert.Equal("MACHINE PARTS", oName.CargoName)
+    End Sub
 End Class
