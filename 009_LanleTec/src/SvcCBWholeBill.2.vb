@@ -718,7 +718,7 @@ L0:
                     objConBill.ContainerTypeNo = G_objService.SB_MyTrim(rsCon("ContainerTypeNo").Value)
                     objConBill.ContainerCode = G_objService.SB_MyTrim(rsCon("ContainerCode").Value)
                     objConBill.SealCode = G_objService.SB_MyTrim(rsCon("SealCode").Value)
-                    objConBill.PackingDate = CDate(rsCon("PackingDate").Value)
+                    If Not IsDBNull(rsCon("PackingDate").Value) Then objConBill.PackingDate = CDate(rsCon("PackingDate").Value)
                     objConBill.TruckCode = G_objService.SB_MyTrim(rsCon("TruckCode").Value)
                     objConBill.TotalQty = CInt(G_objService.SB_MyVal(rsCon("TotalQty").Value))
                     objConBill.TotalWt = CDec(G_objService.SB_MyVal(rsCon("TotalWt").Value))
