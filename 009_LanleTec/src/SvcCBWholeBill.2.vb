@@ -256,7 +256,11 @@ L1:
                 If objOrderBill.SalesNo.Length > 0 And objHBill.BLSalesNo.Length = 0 Then
                     objHBill.BLSalesNo = objOrderBill.SalesNo
                 End If
-                objHBill.SaveToDB()
+                If Not objHBill.SaveToDB() Then
+                    strErrorMsg = objHBill.ErrorMessage
+                    SaveToDB = False
+                    Exit Function
+                End If
             Else
                 ' With no house bill, the master bill code and DR code fill each other: whichever
                 ' is empty takes the other's value. If both are empty both stay empty, and if both
