@@ -949,9 +949,11 @@ ErrorHandler:
 		cStkElseVol = G_objService.SB_MyVal(rsTmp.Fields("StkElseVol").Value)
 		lStkFeeItemID = G_objService.SB_MyVal(rsTmp.Fields("StkFeeItemID").Value)
 		' The fee item is loaded only when the row points to one (ID above 0). Otherwise
-		' objFeeItem keeps whatever it held before.
+		' objFeeItem is replaced by an empty one.
 		If lStkFeeItemID > 0 Then
 			objFeeItem.LoadFromDB(lStkFeeItemID)
+		Else
+			objFeeItem = New StkFeeItem
 		End If
 		Exit Function
 		
@@ -1131,8 +1133,8 @@ ErrorHandler:
 	
 	''' <summary>
 	''' Resets to a blank NEW record. For the ID fields, -1 means none, and 1900-01-01 is the empty
-	''' date; that date is written as is if the object is saved. objFeeItem and strErrorMsg are not
-	''' touched. The fields are assigned directly, so no status rule applies.
+	''' date; that date is written as is if the object is saved. objFeeItem is replaced by an empty one;
+	''' strErrorMsg is not touched. The fields are assigned directly, so no status rule applies.
 	''' </summary>
 	Public Sub ClearData(Optional ByRef bCopy As Boolean = False)
 		
@@ -1184,6 +1186,7 @@ ErrorHandler:
 		cStkElseWht = 0
 		cStkElseVol = 0
 		lStkFeeItemID = -1
+		objFeeItem = New StkFeeItem
 
 	End Sub
 	
