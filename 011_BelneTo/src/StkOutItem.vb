@@ -360,8 +360,9 @@ DEL_ERR:
 
         '加载费用信息
         If lStkFeeItemID > 0 Then
-            ' With no linked fee ID, the fee object keeps whatever it held before.
             objFeeItem.LoadFromDB(lStkFeeItemID)
+        Else
+            objFeeItem = New StkFeeItem
         End If
         Exit Function
 LOAD_ERR:
@@ -410,7 +411,7 @@ LOAD_ERR:
         GetInsertSQL = GetInsertSQL & ")"
     End Function
     ''' <summary>
-    ''' IDs use -1 for none and measures use 0. The fee object is not reset here.
+    ''' IDs use -1 for none and measures use 0. The fee object is replaced by an empty one.
     ''' </summary>
     Public Sub ClearData(Optional ByRef bCopy As Boolean = False)
         lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.EVE_ObjStatus_New
@@ -425,6 +426,7 @@ LOAD_ERR:
         cItVolumn = 0
         cItNetWt = 0
         lStkFeeItemID = (-1)
+        objFeeItem = New StkFeeItem
     End Sub
     Private Sub SetDefaultNew()
         ClearData()
