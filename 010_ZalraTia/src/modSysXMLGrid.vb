@@ -66,8 +66,9 @@ Module modSysXMLGrid
             Call XMLAttrAdd(oXML, oList, conXMLStandarCaption, strCaption)
             '加入列,要判断属性是否含有附加语句
             oRows = oXML.CreateElement(conXMLDataGrdCols)
-            ' The column count is taken from the recordset, not from oGrid.FieldCount.
-            Call XMLAttrAdd(oXML, oRows, conXMLStandarCount, rs.Fields.Count)
+            ' The column count comes from oGrid.FieldCount, matching the column items written
+            ' below.
+            Call XMLAttrAdd(oXML, oRows, conXMLStandarCount, oGrid.FieldCount)
             For i = 0 To oGrid.FieldCount - 1
                 Call SaveXMLDataOneDataWithCreate(oXML, oRows, conXMLDataGrdColItem, oGrid.Fields(i).CurrentCaption, i, oGrid.Fields(i).DBFieldIndex)
 
