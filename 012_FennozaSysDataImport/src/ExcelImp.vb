@@ -137,12 +137,12 @@ Partial Public Class ExcelImp
                 If G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("DuplicateType")) > 0 Then
                     Select Case G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("DuplicateType"))
                         Case 1, 21 '源数据重复检查
-                            If SubMakeChkDuplicateDT(m_oDataInit, lCol, False) Then
+                            If SubMakeChkDuplicateDT(m_oDataInit, CInt(G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("MatchColIdx"))), False) Then
                                 bAllOK = False
 
                             End If
                         Case 2, 22 '检查源数据重复:忽略空值
-                            If SubMakeChkDuplicateDT(m_oDataInit, lCol, True) Then
+                            If SubMakeChkDuplicateDT(m_oDataInit, CInt(G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("MatchColIdx"))), True) Then
                                 bAllOK = False
                             End If
                     End Select
