@@ -248,7 +248,7 @@ Module modAnalysisWMS
                     strCurCode = strCurCode & G_objService.SB_GetStringFixLength(G_objService.SB_MyTrim(rdoInStock.Fields("InItemStyleNo").Value), 50, True)
                     strCurCode = strCurCode & G_objService.SB_GetStringFixLength(G_objService.SB_MyTrim(rdoInStock.Fields("InItemMatch1No").Value), 50, True)
 
-                    tmpIdx1 = SubBinSearch(dtInStock, "CodeAll", strCurCode, 0, tmpMax)
+                    tmpIdx1 = SubBinSearch(dtInStock, "CodeAll", strCurCode.ToUpper, 0, tmpMax)
                     If tmpIdx1 < 0 Then
                         ''不是期初存货
                         drInStock = dtInStock.NewRow
