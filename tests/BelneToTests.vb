@@ -40,4 +40,18 @@ Public Class BelneToTests
         Assert.Equal(12, CInt(dt.Rows(0)("StkSubQuantity")))
         Assert.Equal(18D, CDec(dt.Rows(0)("StkSubWeight")))
     End Sub
+
+    <Fact>
+    Public Sub StockOutClearedForANewRecordGetsItsOwnFeeItem()
+        Dim o = TestDB.Service()
+        Dim oOut As New BelneTo.StkOutMain
+        Assert.True(oOut.SetService(o))
+        oOut.StkOutQuantity = 5
+        Assert.True(oOut.SaveToDB(), oOut.ErrorMessage)
+        Dim lFirstFee As Integer = oOut.StkFeeItemID
+        oOut.ClearData()
+        oOut.StkOutQuantity = 3
+        Assert.True(oOut.SaveToDB(), oOut.ErrorMessage)
+        Assert.NotEqual(lFirstFee, oOut.StkFeeItemID)
+    End Sub
 End Class

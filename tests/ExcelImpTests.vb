@@ -30,4 +30,40 @@ Public Class ExcelImpTests
         Assert.Equal(1, dt.Rows.Count)
         Assert.Equal("纸箱", dt.Rows(0)("PackageNameC"))
     End Sub
+
+    <Fact>
+    Public Sub DataSortOrdersTheCallersTable()
+        Dim dt As New DataTable
+        dt.Columns.Add("B2CTraceCode")
+        For Each strCode In {"T2", "T1", "T2"}
+            dt.Rows.Add(strCode)
+        Next
+        Assert.True(New Fennoza.SysDataImport.ExcelImp().MakeDataSort(dt, 0, True))
+        Assert.Equal("T1", dt.Rows(0)(0))
+        Assert.Equal("T2", dt.Rows(1)(0))
+    End Sub
+
+    <Fact>
+    Public Sub CheckValidReadsEachFieldsOwnColumn()
+        Dim o = TestDB.Service()
+        Dim lRuleIdx As Integer = 8000 + New Random().Next(999)
+        Dim lObjID = o.DB_GetInsertID("Insert Into SysEDIObject (EDIRuleIdx,EDIType,RowStart,SheetIdx,ValidFlag,ObjectName,ObjectClass) Values (" & lRuleIdx & ",0,1,0,1,'WMSMTPackage','Fennoza.AWWMSMain.WMSMTPackage')")
+        For Each a In {({"0", "PackageNo", "0"}), ({"2", "PackageNameC", "1"})}   ' the name, in the 3rd column, is required and unique
+            o.DB_ExecUpdateSQL("Insert Into SysEDIObjField (ValidFlag,EDIObjectID,MatchColIdx,DataType,MustFlag,ObjPropertyName,FieldName,DuplicateType,OverWriteFlag) Values (1," & lObjID & "," & a(0) & ",2," & a(2) & ",'" & a(1) & "','" & a(1) & "'," & a(2) & ",0)")
+        Next
+        Dim oBook As New NPOI.HSSF.UserModel.HSSFWorkbook()
+        Dim oSheet = oBook.CreateSheet("S1")
+        oSheet.CreateRow(0).CreateCell(0).SetCellValue("包装编号")
+        For r = 1 To 2
+            oSheet.CreateRow(r).CreateCell(0).SetCellValue("PK" & lRuleIdx & r)
+            oSheet.GetRow(r).CreateCell(2).SetCellValue("纸箱" & r)
+        Next
+        Dim oStream As New IO.MemoryStream()
+        oBook.Write(oStream)
+        oStream.Position = 0
+        Dim oExcel As New Fennoza.SysDataImport.ExcelImp()
+        Assert.True(oExcel.SetService(o))
+        Assert.True(oExcel.MakeLoadFile(0, lRuleIdx, oStream), oExcel.ErrorMessage)
+        Assert.True(oExcel.MakeCheckValid(), oExcel.ErrorMessage)
+    End Sub
 End Class
