@@ -198,7 +198,7 @@ Partial Public Class ExcelImp
                 strErrorMsg = "装载SysEDIObject错误!" & oEDIObject.ErrorMessage
                 Return False
             End If
-            SubLoadEDIField(lID)
+            If SubLoadEDIField(lID) = False Then Return False
             If oEDIObject.ObjectName.Length = 0 Or oEDIObject.ObjectClass.Length = 0 Then
                 strErrorMsg = "请设置EDIObject里面的对象类型和名称!"
                 G_objService.Sys_WriteDebug("EDIImport-MakeObjectArray", strErrorMsg & " EDIObjectID=" & oEDIObject.EDIObjectID)
