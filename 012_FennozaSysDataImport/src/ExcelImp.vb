@@ -374,7 +374,7 @@ Partial Public Class ExcelImp
             lMatchColIdx = G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("MatchColIdx"))
             If strScript.Length > 0 Then
                 For lRow = 0 To m_oDataInit.Rows.Count - 1
-                    SubExecScriptRow(strScript, lRow, lCol, lMatchColIdx)
+                    If SubExecScriptRow(strScript, lRow, lCol, lMatchColIdx) = False Then bAllOK = False
                 Next
             Else
                 lDataType = G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("DataType"))
