@@ -238,11 +238,13 @@ LOAD_ERR:
                     objFeeItem.FeeItemType = CalvoBex.SysConst.StkEnum.Eve_StkFeeItem_Type_Out
                     ' The fee record is saved before the insert so its new ID can go into the
                     ' StkFeeItemID column. Setting StkFeeItemID keeps the status New, because
-                    ' ChangeObjStatus only moves Normal to Modify. If the fee save fails, the
-                    ' insert still runs with the previous StkFeeItemID, which is -1 on a fresh
-                    ' object.
+                    ' ChangeObjStatus only moves Normal to Modify. If the fee save fails,
+                    ' nothing is inserted.
                     If objFeeItem.SaveToDB Then
                         StkFeeItemID = objFeeItem.FeeItemID
+                    Else
+                        strErrorMsg = "新增收费数据错误!"
+                        GoTo SAVE_ERR
                     End If
 
                     strSQL = GetInsertSQL()
@@ -278,7 +280,10 @@ LOAD_ERR:
 
             '保存费用信息
             If lObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.EVE_ObjStatus_New And objFeeItem.FeeItemID > 0 Then
-                objFeeItem.SaveToDB()
+                If Not objFeeItem.SaveToDB() Then
+                    strErrorMsg = "更新收费数据错误!"
+                    GoTo SAVE_ERR
+                End If
             End If
         Else
             strErrorMsg = "没有数据库联结!"
