@@ -396,10 +396,12 @@ L1:
 					lItElseQty = lItQuantity
 					objFeeItem.FeeItemType = 2
 					' The fee record is saved first so its ID is in lStkFeeItemID before
-					' GetInsertSQL reads it; if that save fails the line is still inserted, with
-					' whatever fee ID it held (-1 after ClearData).
+					' GetInsertSQL reads it; if that save fails the line is not inserted.
 					If objFeeItem.SaveToDB() = True Then
 						StkFeeItemID = objFeeItem.FeeItemID
+					Else
+						strErrorMsg = "保存费用项目错误!"
+						GoTo L1
 					End If
 					strSQL = GetInsertSQL()
 					' DB_GetInsertID returns the new key; 0 or less is taken as a failed insert.
@@ -435,7 +437,11 @@ L1:
 			' This reads the status after the Select, so it is also reached right after an insert;
 			' the error paths jump past it.
 			If lObjStatus <> SysObjStatusConstants.ObjStatusNew And objFeeItem.FeeItemID > 0 Then
-				objFeeItem.SaveToDB()
+				If Not objFeeItem.SaveToDB() Then
+					SaveToDB = False
+					strErrorMsg = "保存费用项目错误!"
+					GoTo L1
+				End If
 			End If
 		Else
 			strErrorMsg = "没有数据库联结!"
