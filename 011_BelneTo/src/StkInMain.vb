@@ -709,7 +709,7 @@ ErrorHandler:
 	
     ''' <summary>
     ''' Turns the object into a template for a new row. When the key is its own and the object is
-    ''' NORMAL, nothing is reloaded: the current fields are kept and only the status becomes NEW.
+    ''' NORMAL, nothing is reloaded: the current fields are kept, the ID becomes -1 and the status NEW.
     ''' The next SaveToDB then inserts a row and gets a fresh key from the database.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
@@ -723,6 +723,7 @@ ErrorHandler:
             Exit Function
             '传入的KEY与自己原KEY相同，且为正常状态时。设置为新增状态。并改变已装载KEY。
         ElseIf lKey = lStkInMainID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_NORMAL Then
+            lStkInMainID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_NEW
             Return True
             '其他情况，装载数据。
