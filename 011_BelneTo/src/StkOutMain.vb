@@ -499,9 +499,9 @@ L1:
         End If
 
         ' Shortcut for copying the record already loaded and unchanged. It keeps the in-memory
-        ' values and only turns the object into a new one. The old ID stays in the field, but the
-        ' insert never writes that column, and SaveToDB replaces it with the new insert ID.
+        ' values and turns the object into a new one with ID -1; SaveToDB sets the new insert ID.
         If lKey = lStkOutMainID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sosOLD Then
+            lStkOutMainID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sosNew
             CopyFromDB = True
             Exit Function
