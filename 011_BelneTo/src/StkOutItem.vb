@@ -212,8 +212,9 @@ LOAD_ERR:
         If lKey < 0 Then Return False
 
         ' Reuses the data already in memory when it was loaded from this key and not changed. No
-        ' database read happens, and the ID is kept.
+        ' database read happens, and the ID becomes -1.
         If lKey = lStkOutItemID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.EVE_ObjStatus_Normal Then
+            lStkOutItemID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.EVE_ObjStatus_New
             Return True
         End If
