@@ -364,6 +364,7 @@ L1:
 		' An object already loaded under this key is not read again; switching it to New makes the
 		' next SaveToDB insert a copy.
 		If lKey = lStkInItemID And lObjStatus = SysObjStatusConstants.ObjStatusLoad Then
+			lStkInItemID = -1
 			lObjStatus = SysObjStatusConstants.ObjStatusNew
 			Return True
 		End If
