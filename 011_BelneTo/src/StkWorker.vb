@@ -253,6 +253,7 @@ L1:
         ' If the key is already loaded, only the status flips to NEW. The next save inserts a copy
         ' without reading the database again.
         If lKey = lWorkerID And lObjStatus = SysConst.SysObjStatusConstants.OSTATUS_READ Then
+            lWorkerID = -1
             lObjStatus = SysConst.SysObjStatusConstants.OSTATUS_NEW
             Return True
         Else
