@@ -2043,8 +2043,10 @@ L0:
         Dim _Pallet As New WMSPallet, _ItemDtl As New WMSInItemDtl, iPalletDtlID As Integer, iPalletID As Integer
         Dim intNewPalletId As Integer
         Dim intNewPalletDtlId As Integer
+        Dim _NewPalletDtl As New WMSPalletDtl
         _Pallet.SetService(G_objService)
         _ItemDtl.SetService(G_objService)
+        _NewPalletDtl.SetService(G_objService)
         intNewPalletId = -1
         intNewPalletDtlId = -1
         iPalletID = -1
@@ -2063,7 +2065,8 @@ L0:
                     ' records the pallet ID only when it had to create a new pallet, so the pallet
                     ' is read from the created detail here.
                     intNewPalletDtlId = _Pallet.PalletDtlID
-                    iPalletID = SubGetPalletIDOfDtl(intNewPalletDtlId)
+                    _NewPalletDtl.LoadFromDB(intNewPalletDtlId)
+                    iPalletID = _NewPalletDtl.PalletID
                     If intNewPalletDtlId > 0 And iPalletID > 0 Then
                         _Rec.MoveFirst()
                         Do While Not _Rec.EOF
@@ -2101,16 +2104,6 @@ L0:
         Next
         Return -1
 
-    End Function
-
-    Private Function SubGetPalletIDOfDtl(ByVal lMyPalletDtlID As Integer) As Integer
-        Dim _RecDtl As ADODB.Recordset
-        If lMyPalletDtlID < 1 Then Return -1
-        _RecDtl = SubParaSQL(G_objService, "Select PalletID From WMSPalletDtl Where PalletDtlID=?", lMyPalletDtlID)
-        If Not _RecDtl.EOF Then
-            Return CInt(G_objService.SB_MyVal(_RecDtl.Fields("PalletID").Value))
-        End If
-        Return -1
     End Function
 
     ''' <summary>
