@@ -184,9 +184,9 @@ Public Class FinVoucher
             Else
                 LoadAcc.OverFlag = 1
             End If
+            LoadAcc.OverPersonNo = G_objService.LG_GetParaStr(101)
+            LoadAcc.OverDate = Now()
         End If
-        LoadAcc.OverPersonNo = G_objService.LG_GetParaStr(101)
-        LoadAcc.OverDate = Now()
         If Not LoadAcc.SaveToDB Then
             strErrorMsg = LoadAcc.ErrorMessage
             Return False
@@ -301,7 +301,7 @@ Public Class FinVoucher
         strMySql &= " SvcAccount.ExchangeRate,SvcAccount.HBillID  from SvcAccount "
         strMySql &= " inner join SvcHBill on SvcHBill.HBillID =SvcAccount.HBillID and SvcHBill.HBLCloseFlag =1"
         strMySql &= " and SvcAccount.FinCloseFlag =0 and SvcAccount.TotalFeeAmount<>0 and SvcHBill.HBillID >0"
-        strMySql &= " and SvcHBill.HBLCloseDate<='" & Format(dtMyCloseDate, "yyyy-MM-dd hh:mm:ss") & "'"
+        strMySql &= " and SvcHBill.HBLCloseDate<='" & Format(dtMyCloseDate, "yyyy-MM-dd HH:mm:ss") & "'"
 
         datMy = G_objService.DB_ExecSelectSQLTable(strMySql, False)
         If Not datMy Is Nothing Then
@@ -320,7 +320,10 @@ Public Class FinVoucher
                 SvcOrderProfitMonth1.CostRMB = datMy.AsEnumerable.Where(
                         Function(x) x.Field(Of Integer)("HBillID") = HBillID And x.Field(Of Integer)("CreditDebitType") = 0).Sum(
                         Function(x) x.Field(Of Decimal)("TotalFeeAmount") * x.Field(Of Decimal)("ExchangeRate"))
-                SvcOrderProfitMonth1.SaveToDB()
+                If Not SvcOrderProfitMonth1.SaveToDB() Then
+                    strErrorMsg = "利润数据保存失败,请联系管理员 "
+                    Return False
+                End If
             Next
         End If
 
@@ -328,8 +331,11 @@ Public Class FinVoucher
         strMySql1 &= " from SvcAccount "
         strMySql1 &= " inner join SvcHBill on SvcHBill.HBillID =SvcAccount.HBillID and SvcHBill.HBLCloseFlag =1"
         strMySql1 &= " and SvcAccount.FinCloseFlag =0 and SvcAccount.TotalFeeAmount<>0 and SvcHBill.HBillID >0"
-        strMySql1 &= " and SvcHBill.HBLCloseDate<='" & Format(dtMyCloseDate, "yyyy-MM-dd hh:mm:ss") & "'"
-        G_objService.DB_ExecUpdateSQL(strMySql1, False)
+        strMySql1 &= " and SvcHBill.HBLCloseDate<='" & Format(dtMyCloseDate, "yyyy-MM-dd HH:mm:ss") & "'"
+        If Not G_objService.DB_ExecUpdateSQL(strMySql1, False) Then
+            strErrorMsg = "费用更新关帐信息失败,请联系管理员 "
+            Return False
+        End If
 
         Return True
     End Function
@@ -345,7 +351,7 @@ Public Class FinVoucher
         strMySql &= " SvcAccount.ExchangeRate,SvcAccount.HBillID,SvcAccount.AccountType,SvcAccount.InnerFeeType  from SvcAccount "
         strMySql &= " inner join SvcHBill on SvcHBill.HBillID =SvcAccount.HBillID and SvcHBill.MBLCloseFlag =1"
         strMySql &= " and SvcAccount.FinCloseFlag =0 and SvcAccount.TotalFeeAmount<>0 and SvcHBill.HBillID >0 "
-        strMySql &= " and SvcHBill.MBLCloseDate<='" & Format(dtMyCloseDate, "yyyy-MM-dd hh:mm:ss") & "'"
+        strMySql &= " and SvcHBill.MBLCloseDate<='" & Format(dtMyCloseDate, "yyyy-MM-dd HH:mm:ss") & "'"
 
         datMy = G_objService.DB_ExecSelectSQLTable(strMySql, False)
         If Not datMy Is Nothing Then
@@ -365,15 +371,18 @@ Public Class FinVoucher
                 SvcOrderProfitMonth1.CostRMB = datMy.AsEnumerable.Where(
                         Function(x) x.Field(Of Integer)("HBillID") = HBillID And x.Field(Of Integer)("CreditDebitType") = 0 And x.Field(Of Integer)("AccountType") <> 4 And x.Field(Of Integer)("InnerFeeType") <> 2).Sum(
                         Function(x) x.Field(Of Decimal)("TotalFeeAmount") * x.Field(Of Decimal)("ExchangeRate"))
-                SvcOrderProfitMonth1.SaveToDB()
+                If Not SvcOrderProfitMonth1.SaveToDB() Then
+                    strErrorMsg = "利润数据保存失败,请联系管理员 "
+                    Return False
+                End If
             Next
         End If
 
-        strMySql1 = "update SvcAccount set Zhangqi='" & Replace(strMyZhangQi, "'", "''") & "', FinCloseDate ='" & Format(dtMyCloseDate, "yyyy-MM-dd hh:mm:ss") & "' , FinCloseFlag =1 , FinClosePersonNo ='" & G_objService.LG_GetParaStr(101) & "'"
+        strMySql1 = "update SvcAccount set Zhangqi='" & Replace(strMyZhangQi, "'", "''") & "', FinCloseDate ='" & Format(dtMyCloseDate, "yyyy-MM-dd HH:mm:ss") & "' , FinCloseFlag =1 , FinClosePersonNo ='" & G_objService.LG_GetParaStr(101) & "'"
         strMySql1 &= " from SvcAccount "
         strMySql1 &= " inner join SvcHBill on SvcHBill.HBillID =SvcAccount.HBillID and SvcHBill.MBLCloseFlag =1"
         strMySql1 &= " and SvcAccount.FinCloseFlag =0 and SvcAccount.TotalFeeAmount<>0 and SvcHBill.HBillID >0"
-        strMySql1 &= " and SvcHBill.HBLCloseDate<='" & Format(dtMyCloseDate, "yyyy-MM-dd hh:mm:ss") & "'"
+        strMySql1 &= " and SvcHBill.MBLCloseDate<='" & Format(dtMyCloseDate, "yyyy-MM-dd HH:mm:ss") & "'"
         If Not G_objService.DB_ExecUpdateSQL(strMySql1, False) Then
             strErrorMsg = "费用更新关帐信息失败,请联系管理员 "
             G_objService.Sys_WriteDebug("费用更新关帐信息失败:账期" & strMyZhangQi, strMySql1)
@@ -381,7 +390,7 @@ Public Class FinVoucher
         End If
 
         strMySql2 = ""
-        strMySql2 = "Update SystemSet set SetValue='" & Format(dtMyCloseDate, "yyyy-MM-dd hh:mm:ss") & "' where SetIndex=10800"
+        strMySql2 = "Update SystemSet set SetValue='" & Format(dtMyCloseDate, "yyyy-MM-dd HH:mm:ss") & "' where SetIndex=10800"
         strMySql2 &= vbCrLf & "Update SystemSet set SetValue='" & Replace(strMyZhangQi, "'", "''") & "' where SetIndex=10801"
 
         If Not G_objService.DB_ExecUpdateSQL(strMySql2, False) Then
@@ -761,7 +770,7 @@ Public Class FinVoucher
                     " (select  VouObjectNo,FinFeeTypeNo,CurrencyType,SUM(VouDebitFee) borrow, SUM((case when CreditDebitType=0 then FeeAmount else 0 end)) lastborrow,SUM(VouCreditFee) loan ," &
                     "  SUM((case when CreditDebitType=1 then FeeAmount else 0 end)) lastloan  from FinVoucherFee,FinVoucher  where FinVoucher.VoucherID=FinVoucherFee.VoucherID and finvoucher.VOverFlag=1 " &
                     "  and year(VoucherDate)='" & yean & "' and MONTH(VoucherDate)='" & strMonth & "'  and FinFeeTypeNo=2140   and FinVoucherFee.VouObjectNo='" & VoucherObjNo & "' group by FinFeeTypeNo,CurrencyType,VouObjectNo)b on a.closeFinitem =b.FinFeeTypeNo and  a.CloseObject =b.VouObjectNo  and  a.CloseCurrency =b.CurrencyType "
-        Dim datdn As DataTable = G_objService.DB_ExecSelectSQLTable(substr & " and b.FinFeeTypeNo is not null", False)
+        Dim datdn As DataTable = G_objService.DB_ExecSelectSQLTable(substr & " where b.FinFeeTypeNo is not null", False)
         If datdn.Rows.Count > 0 Then
             For v As Integer = 0 To datdn.Rows.Count - 1
                 Dim drnew As DataRow = dtnow.NewRow()
@@ -775,7 +784,7 @@ Public Class FinVoucher
                 dtnow.Rows.Add(drnew)
             Next
         End If
-        datdn = G_objService.DB_ExecSelectSQLTable(substr & " and b.FinFeeTypeNo is  null", False)
+        datdn = G_objService.DB_ExecSelectSQLTable(substr & " where b.FinFeeTypeNo is  null", False)
         If datdn.Rows.Count > 0 Then
             For v As Integer = 0 To datdn.Rows.Count - 1
                 Dim drnew As DataRow = dtnow.NewRow()
@@ -797,7 +806,7 @@ Public Class FinVoucher
                     "  SUM((case when CreditDebitType=1 then FeeAmount else 0 end)) lastloan  from FinVoucherFee,FinVoucher  where FinVoucher.VoucherID=FinVoucherFee.VoucherID and finvoucher.VOverFlag=1 " &
                     "  and year(VoucherDate)='" & yean & "' and MONTH(VoucherDate)='" & strMonth & "'  and FinFeeTypeNo=2140   and FinVoucherFee.VouObjectNo='" & VoucherObjNo & "' group by FinFeeTypeNo,CreditDebitType,CurrencyType,VouObjectNo)b on a.closeFinitem =b.FinFeeTypeNo and  a.CloseObject =b.VouObjectNo  and  a.CloseCurrency =b.CurrencyType " & _
                  " and b.CreditDebitType =a.closefinitemdrtype"
-        datdn = G_objService.DB_ExecSelectSQLTable(substr & " and a.closeFinitem is  null", False)
+        datdn = G_objService.DB_ExecSelectSQLTable(substr & " where a.closeFinitem is  null", False)
         If datdn.Rows.Count > 0 Then
             For v As Integer = 0 To datdn.Rows.Count - 1
                 Dim drnew As DataRow = dtnow.NewRow()
@@ -820,7 +829,7 @@ Public Class FinVoucher
                     "  and year(VoucherDate)='" & yean & "' and MONTH(VoucherDate)='" & strMonth & "'  and FinFeeTypeNo=1136   and FinVoucherFee.VouObjectNo='" & VoucherObjNo & "' group by FinFeeTypeNo,CreditDebitType,CurrencyType,VouObjectNo)b on a.closeFinitem =b.FinFeeTypeNo and  a.CloseObject =b.VouObjectNo  and  a.CloseCurrency =b.CurrencyType " & _
                     " and b.CreditDebitType =a.closefinitemdrtype"
 
-        Dim datdn1 As DataTable = G_objService.DB_ExecSelectSQLTable(substr2 & " and b.FinFeeTypeNo is not null", False)
+        Dim datdn1 As DataTable = G_objService.DB_ExecSelectSQLTable(substr2 & " where b.FinFeeTypeNo is not null", False)
         If datdn1.Rows.Count > 0 Then
             For v As Integer = 0 To datdn1.Rows.Count - 1
                 Dim drnew As DataRow = dtnow.NewRow()
@@ -834,7 +843,7 @@ Public Class FinVoucher
                 dtnow.Rows.Add(drnew)
             Next
         End If
-        datdn1 = G_objService.DB_ExecSelectSQLTable(substr2 & " and b.FinFeeTypeNo is  null", False)
+        datdn1 = G_objService.DB_ExecSelectSQLTable(substr2 & " where b.FinFeeTypeNo is  null", False)
         If datdn1.Rows.Count > 0 Then
             For v As Integer = 0 To datdn1.Rows.Count - 1
                 Dim drnew As DataRow = dtnow.NewRow()
@@ -857,7 +866,7 @@ Public Class FinVoucher
                     "  and year(VoucherDate)='" & yean & "' and MONTH(VoucherDate)='" & strMonth & "'  and FinFeeTypeNo=1136   and FinVoucherFee.VouObjectNo='" & VoucherObjNo & "' group by FinFeeTypeNo,CreditDebitType,CurrencyType,VouObjectNo)b on a.closeFinitem =b.FinFeeTypeNo and  a.CloseObject =b.VouObjectNo  and  a.CloseCurrency =b.CurrencyType " &
                  " and b.CreditDebitType =a.closefinitemdrtype"
 
-        datdn1 = G_objService.DB_ExecSelectSQLTable(substr2 & " and a.closeFinitem is  null", False)
+        datdn1 = G_objService.DB_ExecSelectSQLTable(substr2 & " where a.closeFinitem is  null", False)
         If datdn1.Rows.Count > 0 Then
             For v As Integer = 0 To datdn1.Rows.Count - 1
                 Dim drnew As DataRow = dtnow.NewRow()
@@ -952,12 +961,18 @@ Public Class FinVoucher
             If datMy.Rows.Count > 0 Then
                 For i = 0 To datMy.Rows.Count - 1
                     feead = Val(datMy.Rows(i)("VoucherFeeID").ToString)
-                    FinVoucherFee1.LoadFromDB(feead)
+                    If Not FinVoucherFee1.LoadFromDB(feead) Then
+                        strErrorMsg = "复制分录加载失败"
+                        Return False
+                    End If
                     FinVoucherFee1.ObjStatus = SysObjStatusConstants.Added
                     FinVoucherFee1.VoucherID = lnew
                     FinVoucherFee1.MakingDate = Now
                     FinVoucherFee1.MakingPersonNo = G_objService.LG_GetParaStr(101)
-                    FinVoucherFee1.SaveToDB()
+                    If Not FinVoucherFee1.SaveToDB() Then
+                        strErrorMsg = "复制分录保存失败"
+                        Return False
+                    End If
                 Next
             End If
         End If
@@ -1049,7 +1064,9 @@ Public Class FinVoucher
         datMy = G_objService.DB_ExecSelectSQLTable(strMySql, False) '取假销账的ID，
         If datMy.Rows.Count > 0 Then
             For i = 0 To datMy.Rows.Count - 1
-                DeleteOverItem(datMy.Rows(i).Item("AccOverLogID").ToString) '假销账ID
+                If Not DeleteOverItem(datMy.Rows(i).Item("AccOverLogID").ToString) Then '假销账ID
+                    Return False
+                End If
             Next
         End If
 
@@ -1061,16 +1078,18 @@ Public Class FinVoucher
         End If
         G_objService.DB_ExecUpdateSQL("delete FinBankCashDtl where BankCashID=" & lbankid & " and  voucherID=" & lMyVoucherID, False)
 
-        FinBank1 = New FinBank
-        FinBank1.SetService(G_objService)
-        '更新账户
-        FinBank1.RecalculateBankCash(lbankid)
+        If lbankid > 0 Then
+            FinBank1 = New FinBank
+            FinBank1.SetService(G_objService)
+            '更新账户
+            FinBank1.RecalculateBankCash(lbankid)
 
-        '更新占用状态
-        FinBank1.ChangeOccany(lbankid)
+            '更新占用状态
+            FinBank1.ChangeOccany(lbankid)
 
-        '销账单作废，明细清空，增加流水
-        FinBank1.FinBancashLog(G_objService, lbankid, "销账单作废，明细清空！作废销账流水：" & VoucherCode & "！")
+            '销账单作废，明细清空，增加流水
+            FinBank1.FinBancashLog(G_objService, lbankid, "销账单作废，明细清空！作废销账流水：" & VoucherCode & "！")
+        End If
 
 
         Call FinVouLog(G_objService, lMyVoucherID, "该凭证作废标志改为" & IIf(lTransFlag = 0, "N", "Y") & "！")
