@@ -17,8 +17,8 @@ Partial Public Class FunJournaling
     ''' Builds the foreign-currency trial balance. lSubjectLeve and the bIsVou and
     ''' bIsFinItemProjectType flags are only forwarded to the detail-line builder. bIsSubtotal and
     ''' bIsTotal decide which aggregate rows are added. Every exit returns
-    ''' T_WorkTableForBasicOutData. Early exits skip the final AcceptChanges and the merge, so no
-    ''' rows from the working table reach the caller.
+    ''' T_WorkTableForBasicOutData. Early exits up to the end of the category loop skip the final
+    ''' AcceptChanges and the merge, so no rows from the working table reach the caller.
     ''' </summary>
     Private Function _GETReport_BMS_ForeignCurrency( _
                 ByVal strAttSQL_Before As String, _
@@ -426,9 +426,9 @@ Partial Public Class FunJournaling
                                                            - que3Forerig.Sum(Function(row) CType(row("VouCreditFee_Last"), Decimal))), 0)
 
             Catch ex As Exception
-                ' A failure here returns before the merge, so the category rows already built are
-                ' dropped as well.
+                ' A failure here still merges the category rows already built before returning.
                 G_objService.Sys_WriteDebug("生成含辅助末及科目余额表异常", ex.Message)
+                _GETReport_MatchMT(T_WorkTableForBasicOutData, T_WorkTableForOutDataTempForeign)
                 Return T_WorkTableForBasicOutData
             End Try
 
@@ -510,6 +510,8 @@ Partial Public Class FunJournaling
 
             Catch ex As Exception
                 G_objService.Sys_WriteDebug("生成含辅助末及科目余额表异常", ex.Message)
+                T_WorkTableForBasicOutData.RejectChanges()
+                _GETReport_MatchMT(T_WorkTableForBasicOutData, T_WorkTableForOutDataTempForeign)
                 Return T_WorkTableForBasicOutData
             End Try
 
