@@ -69,8 +69,8 @@ Partial Public Class FunJournaling
                 ' Substring throw, and the Catch logs it and returns False. Groups keep the order
                 ' in which each prefix first appears in dataSource, so lines are not sorted here.
                 Dim Query = From row As DataRow In dataSource
-                            Group By key = New With {.FinItemNo = row("FinItemNo").ToString().Substring(0, lFillLeve),
-                                                 .FinItemCDType = CType(row("FinItemCDType"), Integer)} _
+                            Group By key = New With {Key .FinItemNo = row("FinItemNo").ToString().Substring(0, lFillLeve),
+                                                 Key .FinItemCDType = CType(row("FinItemCDType"), Integer)} _
                                           Into Group
                             Select FinItemNo = key.FinItemNo,
                                FinItemCDType = key.FinItemCDType,
@@ -210,16 +210,16 @@ Partial Public Class FunJournaling
 
             Dim NoSubLeveQuery = From row In dataSource
                                        Group By key = New With {
-                                                    .FinItemNo = If(bIsSubLeve = True, row.Field(Of String)("FinItemNo"), strFinItemNo),
-                                                    .FinItemType = CType(row.Field(Of Object)("FinItemType"), Integer),
-                                                    .FinItemCDType = CType(row.Field(Of Object)("FinItemCDType"), Integer),
-                                                    .CurrencyType = CType(row.Field(Of Object)("CurrencyType"), Integer),
-                                                        .VouDepartmentNo = If(bIsVouDepartmentNo = True, row.Field(Of String)("VouDepartmentNo"), ""),
-                                                    .VouSessionNo = If(bIsVouSessionNo = True, row.Field(Of String)("VouSessionNo"), ""),
-                                                    .VouUserNo = If(bIsVouUserNo = True, row.Field(Of String)("VouUserNo"), ""),
-                                                    .VouCostCenterNo = If(bIsVouCostCenterNo = True, row.Field(Of String)("VouCostCenterNo"), ""),
-                                                    .VouObjectNo = If(bIsVouObjectNo = True, row.Field(Of String)("VouObjectNo"), ""),
-                                                  .FinItemProjectType = If(bIsFinItemProjectType = True, CType(row.Field(Of Object)("FinItemProjectType"), Integer), 0)
+                                                    Key .FinItemNo = If(bIsSubLeve = True, row.Field(Of String)("FinItemNo"), strFinItemNo),
+                                                    Key .FinItemType = CType(row.Field(Of Object)("FinItemType"), Integer),
+                                                    Key .FinItemCDType = CType(row.Field(Of Object)("FinItemCDType"), Integer),
+                                                    Key .CurrencyType = CType(row.Field(Of Object)("CurrencyType"), Integer),
+                                                        Key .VouDepartmentNo = If(bIsVouDepartmentNo = True, row.Field(Of String)("VouDepartmentNo"), ""),
+                                                    Key .VouSessionNo = If(bIsVouSessionNo = True, row.Field(Of String)("VouSessionNo"), ""),
+                                                    Key .VouUserNo = If(bIsVouUserNo = True, row.Field(Of String)("VouUserNo"), ""),
+                                                    Key .VouCostCenterNo = If(bIsVouCostCenterNo = True, row.Field(Of String)("VouCostCenterNo"), ""),
+                                                    Key .VouObjectNo = If(bIsVouObjectNo = True, row.Field(Of String)("VouObjectNo"), ""),
+                                                  Key .FinItemProjectType = If(bIsFinItemProjectType = True, CType(row.Field(Of Object)("FinItemProjectType"), Integer), 0)
                                   } _
                                             Into Group
                                    Select FinItemNo = key.FinItemNo,
