@@ -78,10 +78,10 @@ Partial Public Class FunJournaling
                               On basic_row.Item("FinItemNo").ToString Equals MTFinItem_row.Item("FinItemNo").ToString
                               Into group_MTFinItem_row = Group
                               Group Join AWConst_row As DataRow In dt_AWConst.Rows
-                              On CInt(basic_row.Item("VouCostCenterType_C")) Equals CInt(AWConst_row.Item("ConstMeaning"))
+                              On basic_row.Item("VouCostCenterType_C").ToString Equals AWConst_row.Item("ConstMeaning").ToString
                               Into group_AWConst_row = Group
                               Group Join AWConst_ETrans_row In dt_AWConstagency.AsEnumerable()
-                              On CInt(basic_row.Item("Ext_FillSymbol")) Equals CInt(AWConst_ETrans_row.Item("ConstMeaning"))
+                              On basic_row.Item("Ext_FillSymbol").ToString Equals AWConst_ETrans_row.Item("ConstMeaning").ToString
                               Into group_AWConst_ETrans_row = Group
                               Group Join dept_subject In dt_MTDepartment.AsEnumerable()
                               On basic_row.Item("VouDepartmentNo_C").ToString Equals dept_subject.Item("MTDepartment_DeptNo_S").ToString
@@ -99,7 +99,7 @@ Partial Public Class FunJournaling
                               On basic_row.Item("VouObjectNo_C").ToString Equals kemu_subject.Item("MTSysFinCostType_ObjectNo_S").ToString
                               Into group_kemu_subject = Group
                               Group Join AWConstdgi_row In dt_AWConstdgi.AsEnumerable()
-                              On CInt(basic_row.Item("VouCostAttrType_C")) Equals CInt(AWConstdgi_row.Item("ConstMeaning"))
+                              On basic_row.Item("VouCostAttrType_C").ToString Equals AWConstdgi_row.Item("ConstMeaning").ToString
                               Into group_AWConstdgi_row = Group
                               Select FinItemNo = basic_row.Field(Of String)("FinItemNo"),
                                      FinItemType = group_MTFinItem_row.Select(Function(c) CInt(c.Item("FinItemType"))).FirstOrDefault,
@@ -192,9 +192,9 @@ Partial Public Class FunJournaling
                 r.Item("FinItemProjectType_C") = row.FinItemProjectType_C
             Next
         Catch ex As Exception
-            ' Only the message is logged and nothing is rethrown. The caller cannot tell a failed
-            ' run from a short result.
+            ' The message is logged and the exception is rethrown to the caller.
             G_objService.Sys_WriteDebug("_GETReport_MatchMT", ex.Message)
+            Throw
 
         End Try
 
