@@ -47,7 +47,7 @@ Partial Public Class FunJournaling
         sql = sql & "   and VouCostCenterNo <> '' " & YsqlWhere & "   group by VouCostCenterNo)b on a.v1=b.v2  where v1<>'' order by a.v1"
 
         Dim dsTable As DataTable = G_objService.DB_ExecSelectSQLTable(sql, False)
-        If dsTable.Rows.Count < 0 Then
+        If dsTable.Rows.Count = 0 Then
             Eorr = "无数据源，请重新输入数据检索条件"
             Return False
         End If
@@ -62,8 +62,8 @@ Partial Public Class FunJournaling
         onsql = onsql & "group by Costcenter)b on a.VouCostCenterNo=b.Costcenter1"
         Dim onTable As DataTable = G_objService.DB_ExecSelectSQLTable(onsql, False)
 
-        ThsqlWhere = " and finvoucher.voucherdate>='" & CDbl(Syear) - 1 & "-" & S_month & "-01 00:00:00.000' and finvoucher.voucherdate<'" & CDbl(Beginmonth) - 1 & "-" & overmonth & "-01 00:00:00.000'"
-        ThsqlWhereI = " and finvoucher.voucherdate>='" & CDbl(Syear) - 1 & "-01-01 00:00:00.000' and finvoucher.voucherdate<'" & CDbl(Beginmonth) - 1 & "-" & overmonth & "-01 00:00:00.000'"
+        ThsqlWhere = " and finvoucher.voucherdate>='" & CDbl(Syear) - 1 & "-" & S_month & "-01 00:00:00.000' and finvoucher.voucherdate<'" & CDbl(Beginmonth) - 1 & "-" & overmonth & "-01 00:00:00.000'" & StrAddsql
+        ThsqlWhereI = " and finvoucher.voucherdate>='" & CDbl(Syear) - 1 & "-01-01 00:00:00.000' and finvoucher.voucherdate<'" & CDbl(Beginmonth) - 1 & "-" & overmonth & "-01 00:00:00.000'" & StrAddsql
         strinsert = "select  * from (select  VouCostCenterNo v1,sum(case when FinFeeTypeNo like '%5101%' then VouCreditFee-VouDebitFee else 0 end) zhushounew,sum(case when FinFeeTypeNo like '%5102%' then VouCreditFee-VouDebitFee else 0 end) incomenew,"
         strinsert = strinsert & "  sum(case when FinFeeTypeNo like '%5401%' then VouDebitFee-VouCreditFee else 0 end) zhuninew,sum(case when FinFeeTypeNo like '%5402%' then VouDebitFee-VouCreditFee else 0 end ) costnew from FinVoucherFee ,FinVoucher   ,MTProfitCenter where VouCostCenterNo=MTProfitCenter.ProfitCenterNo and    FinVoucherFee.VoucherID =FinVoucher.VoucherID  "
         strinsert = strinsert & " and VouCostCenterNo <> '' " & ThsqlWhere & "  group by VouCostCenterNo)a left join (select  VouCostCenterNo v2,sum(case when FinFeeTypeNo like '%5101%' then VouCreditFee-VouDebitFee else 0 end) zhushou,sum(case when FinFeeTypeNo like '%5102%' then VouCreditFee-VouDebitFee else 0 end) income,"
