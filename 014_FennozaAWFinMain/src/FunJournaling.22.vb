@@ -362,9 +362,9 @@ Public Class FunMakeFee
             Case SvcTabShareTypeConstants.SvcTabShareHBL
                 ' The return value of the fill call is not used, so True here only means the
                 ' template loaded.
-                LoadOBLWithFeeItem(lMyKey, oFees)
-            Case SvcTabShareTypeConstants.SvcTabSharOBL
                 LoadHBLWithFeeItem(lMyKey, oFees)
+            Case SvcTabShareTypeConstants.SvcTabSharOBL
+                LoadOBLWithFeeItem(lMyKey, oFees)
         End Select
         Return True
     End Function
