@@ -98,7 +98,7 @@ Partial Public Class FunJournaling
                     If getCdt(dtslkmqm.Rows(i)("CreditDebitTypes").ToString) = "借" Then
                         ddtsr("kmqmyb") = (Val(CDbl(dtslkmqm.Rows(i)("a11").ToString) - CDbl(dtslkmqm.Rows(i)("a22").ToString))) + Val(dtslkmqm.Rows(i)("lastborrow").ToString) - Val(dtslkmqm.Rows(i)("lastloan").ToString)
                         ddtsr("kmqmbwb") = (Val(CDbl(dtslkmqm.Rows(i)("a33").ToString) - CDbl(dtslkmqm.Rows(i)("a44").ToString))) + Val(dtslkmqm.Rows(i)("borrow").ToString) - Val(dtslkmqm.Rows(i)("loan").ToString)
-                        If ddtsr("kmqmyb") < 0 Then
+                        If ddtsr("kmqmbwb") < 0 Then
                             ddtsr("kmqmyb") = 0 - ddtsr("kmqmyb")
                             ddtsr("kmqmbwb") = 0 - ddtsr("kmqmbwb")
                             ddtsr("CreditDebitTypes") = "贷"
