@@ -130,7 +130,7 @@ Partial Public Class FunJournaling
         sqlrepayb = sqlrepayb & "MTPROFITCENTER AS VOUCOSTCENTERNO,MTOBJECT AS VOUOBJECTNO,MTDEPARTMENT AS VOUDEPARTMENTNO,MTSECTION AS VOUSESSIONNO,MTEMPLOYEE AS VOUUSERNO where finvoucherfee.VoucherID =FinVoucher.VoucherID "
         sqlrepayb = sqlrepayb & "and MTFinItem.FinItemNo=FinVoucherFee.FinFeeTypeNo and FINVOUCHERFEE.VOUCOSTCENTERNO *= VOUCOSTCENTERNO.PROFITCENTERNO AND FINVOUCHERFEE.VOUOBJECTNO *= VOUOBJECTNO.OBJECTNO"
         sqlrepayb = sqlrepayb & " AND FINVOUCHERFEE.VOUDEPARTMENTNO *= VOUDEPARTMENTNO.DEPARTMENTNO AND FINVOUCHERFEE.VOUSESSIONNO *= VOUSESSIONNO.SECTIONNO AND FINVOUCHERFEE.VOUUSERNO *= VOUUSERNO.EMPLOYEENO    and finvoucher.VOverFlag=1  " & strattsql
-        sqlrepayb = sqlrepayb & "group by year(FinVoucher.VoucherDate),FinFeeTypeNo,CurrencyType,month(FinVoucher.VoucherDate),FinItemCDType"
+        sqlrepayb = sqlrepayb & "group by year(FinVoucher.VoucherDate),FinFeeTypeNo,CurrencyType,month(FinVoucher.VoucherDate),FinItemCDType order by FinFeeTypeNo,CurrencyType,year(FinVoucher.VoucherDate),month(FinVoucher.VoucherDate)"
         Dim DT1 As DataTable = G_objService.DB_ExecSelectSQLTable(sqlrepayb, False)
 
         Dim sqlclose As String
@@ -371,7 +371,7 @@ Partial Public Class FunJournaling
         Next
         Dim Query = From s In dt2 Order By s("FinFeeTypeNo").ToString(), s("CurrencyType").ToString(), s("VoucherDate").ToString(), s("VoucherCode").ToString()
         Dim dtsum1 As DataTable = dt2.Clone
-        Query.ToList.ForEach(Sub(x) dtsum1.Rows.Add(x))
+        Query.ToList.ForEach(Sub(x) dtsum1.ImportRow(x))
         Return dtsum1
 
     End Function
