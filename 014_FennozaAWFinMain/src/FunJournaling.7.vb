@@ -52,28 +52,16 @@ Partial Public Class FunJournaling
             Dim DTVOUCHER As DataTable = G_objService.DB_ExecSelectSQLTable(strVoucherid, False)
 
             Dim linqdetail = From c In DTVOUCHER
-                             Where c("FinFeeTypeN").ToString() = T_VOUCHERFEE.Rows(I)("FinFeeTypeNo").ToString()
+                             Where c("FinFeeTypeN").ToString() <> T_VOUCHERFEE.Rows(I)("FinFeeTypeNo").ToString()
                              Select c
 
             Dim othersubject As String = ""
             If linqdetail.Count > 0 Then
                 linqdetail.ToList().ForEach(Sub(s)
-                                                Dim JCRYes As String = G_objService.SB_MyVal(s("AccountJC"))
-                                                Dim DCRYes As String = G_objService.SB_MyVal(s("AccountDC"))
-                                                If JCRYes = "0" Then
-                                                    If Len(othersubject) <= 0 Then
-                                                        othersubject = s("FinItemNameC")
-                                                    Else
-                                                        othersubject = othersubject + "、" + s("FinItemNameC")
-                                                    End If
-                                                End If
-
-                                                If DCRYes = "0" Then
-                                                    If Len(othersubject) <= 0 Then
-                                                        othersubject = s("FinItemNameC")
-                                                    Else
-                                                        othersubject = othersubject + "、" + s("FinItemNameC")
-                                                    End If
+                                                If Len(othersubject) <= 0 Then
+                                                    othersubject = s("FeeTypeNam")
+                                                Else
+                                                    othersubject = othersubject + "、" + s("FeeTypeNam")
                                                 End If
 
                                             End Sub)
@@ -146,7 +134,7 @@ Partial Public Class FunJournaling
         strsqlBYSQL &= "MTPROFITCENTER AS VOUCOSTCENTERNO,MTOBJECT AS VOUOBJECTNO,MTDEPARTMENT AS VOUDEPARTMENTNO,MTSECTION AS VOUSESSIONNO,MTEMPLOYEE AS VOUUSERNO where finvoucherfee.VoucherID =FinVoucher.VoucherID "
         strsqlBYSQL &= "and MTFinItem.FinItemNo=FinVoucherFee.FinFeeTypeNo and FINVOUCHERFEE.VOUCOSTCENTERNO *= VOUCOSTCENTERNO.PROFITCENTERNO AND FINVOUCHERFEE.VOUOBJECTNO *= VOUOBJECTNO.OBJECTNO"
         strsqlBYSQL &= " AND FINVOUCHERFEE.VOUDEPARTMENTNO *= VOUDEPARTMENTNO.DEPARTMENTNO AND FINVOUCHERFEE.VOUSESSIONNO *= VOUSESSIONNO.SECTIONNO AND FINVOUCHERFEE.VOUUSERNO *= VOUUSERNO.EMPLOYEENO    and finvoucher.VOverFlag=1  " & strattsql
-        strsqlBYSQL &= "group by year(FinVoucher.VoucherDate),FinFeeTypeNo,month(FinVoucher.VoucherDate),FinItemCDType"
+        strsqlBYSQL &= "group by year(FinVoucher.VoucherDate),FinFeeTypeNo,month(FinVoucher.VoucherDate),FinItemCDType order by FinFeeTypeNo,year(FinVoucher.VoucherDate),month(FinVoucher.VoucherDate)"
 
 
         Dim TMONTH As DataTable = G_objService.DB_ExecSelectSQLTable(strsqlBYSQL, False)
