@@ -27,7 +27,7 @@ Partial Public Class FunJournaling
         Dim dt As DataTable
         ls = Left(strtime, 4)
         lm = Right(strtime, 2)
-        strsql = "select   left(CloseFinItem,4),* from FinMonthlyCloseDetail where left(CloseFinItem,4) ='" & Replace(item, "'", "''") & "'  and CloseYear='" & Replace(ls, "'", "''") & "' "
+        strsql = "select   left(CloseFinItem,4),* from FinMonthlyCloseDetail where left(CloseFinItem,4) ='" & Replace(item, "'", "''") & "'  and CloseYear='" & Replace(ls, "'", "''") & "' and CloseMonth='" & Replace(lm, "'", "''") & "' "
         dt = G_objService.DB_ExecSelectSQLTable(strsql, False)
         Return dt
     End Function
