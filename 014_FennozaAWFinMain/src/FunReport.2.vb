@@ -37,8 +37,8 @@ Partial Public Class FunReport
 
 
         ' Any exception stops the loop and leaves only the rows handled so far in the result.
-        ' The rows already imported stay, and some may still hold raw amounts. The clean-up
-        ' after this block runs either way.
+        ' The rows already imported stay, and some may still hold raw amounts. The exception
+        ' is logged and passed on to the caller, so the clean-up after this block is skipped.
         Try
             '科目查询明细内码表[包括匹配]    ====================================================================================
             Dim result = From x As DataRow In dataSource_Basic.Rows _
@@ -221,11 +221,12 @@ Partial Public Class FunReport
         Catch ex As Exception
             ' Only the message is logged; the stack trace is not.
             Me.G_objService.Sys_WriteDebug("_GETReport_MatchMT", ex.Message)
+            Throw
         End Try
 
         ' The imported and edited rows are marked unchanged.
         dataSource_Result.AcceptChanges()
-        ' The caller's source table is always emptied, even after a caught exception. Callers
+        ' The caller's source table is emptied once matching completes. Callers
         ' cannot reuse dataSource_Basic after this call.
         dataSource_Basic.Clear()
         dataSource_Basic.AcceptChanges()
