@@ -290,6 +290,7 @@ Partial Public Class FunReport
                              VouUser = CType(vou("VouUser"), String),
                              VouCostObject = CType(vou("VouCostObject"), String),
                              VouObject = CType(vou("VouObject"), String),
+                             VouProject = CType(vou("VouProject"), String),
                              FinItemType = CType(vou("FinItemType"), Double)
                     Into OnlyVouItem = Group,
                          Original_Debit_Begin = Sum(CType(vou("Original_Debit_Begin"), Double)),
@@ -311,7 +312,7 @@ Partial Public Class FunReport
         ' again.
         Dim query1 = From vou1 In query
                      Select vou1.FinItemNo, vou1.Currency, vou1.ForeignCurrencyExchange, vou1.LocalExchange,
-                            vou1.VouDepartment, vou1.VouSession, vou1.VouUser, vou1.VouCostObject, vou1.VouObject,
+                            vou1.VouDepartment, vou1.VouSession, vou1.VouUser, vou1.VouCostObject, vou1.VouObject, vou1.VouProject,
                             vou1.FinItemType,
                             vou1.Original_Debit_Begin, vou1.Original_Debit_Current, vou1.Original_Debit_End,
                             vou1.Original_Credit_Begin, vou1.Original_Credit_Current, vou1.Original_Credit_End,
