@@ -72,6 +72,12 @@ Partial Public Class FunReport
 
                 dtr("Local_Debit_Balance") = If(G_objService.SB_MyVal(dtrItem("FinItemCDType")) = 0, If(Local_Debit_Balance > 0, Local_Debit_Balance, 0), 0)
                 dtr("Local_Credit_Balance") = If(G_objService.SB_MyVal(dtrItem("FinItemCDType")) = 1, If(Local_Credit_Balance > 0, Local_Credit_Balance, 0), 0)
+
+                ' The carried balance keeps the full net, split by sign, even where the line shows 0.
+                row_Total("Original_Debit_Balance") = If(Original_Debit_Balance > 0, Original_Debit_Balance, 0)
+                row_Total("Original_Credit_Balance") = If(Original_Credit_Balance > 0, Original_Credit_Balance, 0)
+                row_Total("Local_Debit_Balance") = If(Local_Debit_Balance > 0, Local_Debit_Balance, 0)
+                row_Total("Local_Credit_Balance") = If(Local_Credit_Balance > 0, Local_Credit_Balance, 0)
             Else
                 ' The net debit goes to the debit side when positive, and its absolute value goes
                 ' to the credit side when negative. Example: a net of -30 gives debit 0 and credit
@@ -83,13 +89,13 @@ Partial Public Class FunReport
                 Dim Local_Debit_Balance = G_objService.SB_MyVal(dtrItem("Local_Debit")) - G_objService.SB_MyVal(dtrItem("Local_Credit")) + G_objService.SB_MyVal(row_Total("Local_Debit_Balance")) - G_objService.SB_MyVal(row_Total("Local_Credit_Balance"))
                 dtr("Local_Debit_Balance") = If(Local_Debit_Balance > 0, Local_Debit_Balance, 0)
                 dtr("Local_Credit_Balance") = If(Local_Debit_Balance < 0, Math.Abs(Local_Debit_Balance), 0)
-            End If
 
-            '同科目合计行始终等于最后一行。
-            row_Total("Original_Debit_Balance") = dtr("Original_Debit_Balance")
-            row_Total("Original_Credit_Balance") = dtr("Original_Credit_Balance")
-            row_Total("Local_Debit_Balance") = dtr("Local_Debit_Balance")
-            row_Total("Local_Credit_Balance") = dtr("Local_Credit_Balance")
+                '同科目合计行始终等于最后一行。
+                row_Total("Original_Debit_Balance") = dtr("Original_Debit_Balance")
+                row_Total("Original_Credit_Balance") = dtr("Original_Credit_Balance")
+                row_Total("Local_Debit_Balance") = dtr("Local_Debit_Balance")
+                row_Total("Local_Credit_Balance") = dtr("Local_Credit_Balance")
+            End If
         Next
 
         Dim row_SubTotal = dataSource_Result.NewRow()
