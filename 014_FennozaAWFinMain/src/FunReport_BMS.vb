@@ -485,7 +485,6 @@ Partial Public Class FunReport
 
         Dim data_Group = From row As DataRow In DirectCast(dataSource_Data.Rows, IEnumerable)
                          Group By FinItemNo = row("FinItemNo").ToString,
-                                  BeginFlag = CDbl(row("BeginFlag")),
                                   Currency = If(bIsForeignCurrency, Val(row("Currency").ToString), 0),
                                   DebitCreditFliag = CDbl(row("DebitCreditFlag")),
                                   FinItemCDType = CDbl(row("FinItemCDType")),
@@ -496,7 +495,7 @@ Partial Public Class FunReport
                                   VouObject = If(bIsVouObject, row("VouObject").ToString, ""),
                                   VouProject = If(bIsVouProject, Val(row("VouProject").ToString), 0)
                                   Into Group
-                         Order By FinItemNo, BeginFlag
+                         Order By FinItemNo
 
 
         For Each dataItem In data_Group
