@@ -290,6 +290,7 @@ L1:
         rst = G_objService.DB_ExecSelectSQL("Select * From SvcAccInvReal Where AccInvRealID = " & Str(lKey))
         If rst.EOF = True Then
             bolSuccess = False
+            rst.Close()
             Exit Function
         End If
         bolSuccess = True
@@ -300,9 +301,11 @@ L1:
         lInvoiceId = G_objService.SB_MyVal(rst.Fields("InvoiceId").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rst.Fields("MakingPersonNo").Value)
         dtMakingDate = G_objService.DB_MyDate(rst.Fields("MakingDate").Value)
+        rst.Close()
 
         Return bolSuccess
 L0:
+        If Not rst Is Nothing AndAlso rst.State = ADODB.ObjectStateEnum.adStateOpen Then rst.Close()
         strErrorMsg = strErrorMsg + ErrorToString()
         Return False
     End Function
