@@ -44,6 +44,8 @@ Public Class SvcAccount
                     Me.CheckAmount = G_objService.SB_MyVal(recMydata.Fields("Fee").Value)
                 End If
 
+                recMydata.Close()
+
                 If Me.CheckAmount = 0 Then
                     Me.CheckFlag = SvcAccount.CheckType.NoCheck
                     CheckDate = CDate("1900-01-01")
@@ -68,6 +70,8 @@ Public Class SvcAccount
                 If MyBase.SaveToDB() = False Then
                     Me.strErrorMsg = "SvcAccount保存出错 " & MyBase.ErrorMessage
                     G_objService.Sys_WriteDebug("AWFinMain.SvcAccount.MakeReCalculate", strErrorMsg)
+                Else
+                    MakeReCalculateCheckAmount = True
                 End If
 
             Else
@@ -114,7 +118,7 @@ Public Class SvcAccount
 
         strSQL = "select top 1 TsExchRate.ExchRate from TsExchRate "
         strSQL = strSQL & " where TsExchRate.CurrInit=0 and TsExchRate.CurrTo =" & lMyCurrencyType _
-            & " and TsExchRate.ExchDate <='" & Format(dtMyDate, "yyyy-MM-dd hh:mm:ss") & "'"
+            & " and TsExchRate.ExchDate <='" & Format(dtMyDate, "yyyy-MM-dd HH:mm:ss") & "'"
 
         ' The department filter applies only while system value 15000 is 1.
         If G_objService.DB_GetSystemValue(15000) = 1 Then
