@@ -136,8 +136,8 @@ Public Class SvcAccountService
         If (AccCheckItem.OverFlag2 And items) <> 0 AndAlso acc.OverFlag = 2 Then Return True
 
 
-        If (AccCheckItem.RedFlag0 And items) <> 0 Then Return True
-        If (AccCheckItem.RedFlag1 And items) <> 0 Then Return True
+        If (AccCheckItem.RedFlag0 And items) <> 0 AndAlso acc.RedFlag = 0 Then Return True
+        If (AccCheckItem.RedFlag1 And items) <> 0 AndAlso acc.RedFlag = 1 Then Return True
 
         If (AccCheckItem.AccProFlag0 And items) <> 0 Then Return True
         If (AccCheckItem.AccProFlag1 And items) <> 0 Then Return True
