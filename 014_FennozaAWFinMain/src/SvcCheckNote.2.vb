@@ -49,7 +49,7 @@ Public Class SvcCheckNote
 
         strPreCheckNoteFlowCode = "CK" & Format(Now, "yyMMdd")
         ' Numbers run per day under the prefix "CK" plus yyMMdd, starting at "0001".
-        SubMakeFlowNo = G_objService.SB_GetNextIndex("SvcCheckNote", "CheckNoteFlowCode", "substring(CheckNoteFlowCode,1,6)='" & strPreCheckNoteFlowCode & "'and len(CheckNoteFlowCode)=10", "0001")
+        SubMakeFlowNo = G_objService.SB_GetNextIndex("SvcCheckNote", "CheckNoteFlowCode", "substring(CheckNoteFlowCode,1,8)='" & strPreCheckNoteFlowCode & "'and len(CheckNoteFlowCode)=12", "0001")
         ' A result longer than 4 characters is used unchanged; otherwise the date prefix is put in
         ' front of it.
         If SubMakeFlowNo.Length > 4 Then
@@ -163,8 +163,9 @@ Public Class SvcCheckNote
             Dim recSource As New ADODB.Recordset()
             G_objService.DB_GetRecordSet(recSource, strSqlSelect, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly, -1)
 
-            recSource.MoveFirst()
+            Dim strFailCondition As String = ""
             If Not recSource.EOF Then
+                recSource.MoveFirst()
                 Do While Not recSource.EOF
                     oDetail.ClearData(False)
                     oDetail.ObjStatus = 0
@@ -178,16 +179,19 @@ Public Class SvcCheckNote
                     oDetail.MakingDate = Now()
                     oDetail.MakingPersonNo = G_objService.LG_GetParaStr(101)
 
-                    oDetail.SaveToDB()
+                    If Not oDetail.SaveToDB() Then
+                        strErrorMsg = "SvcCheckNoteDetail保存出错！" & oDetail.ErrorMessage
+                        strFailCondition = strFailCondition & " And SvcAccount.AccountID<>" & CStr(oDetail.AccountID)
+                    End If
                     recSource.MoveNext()
                 Loop
-                ' The update uses the same condition as the select, so it links the accounts that
-                ' just got detail lines.
-                strSqlUpdate += "Update SvcAccount Set CheckNoteID=" & CStr(lMyCheckNoteID) & " Where CheckNoteID<1 " & strAccMatchCondition
+                ' The update uses the select's condition, less any account whose line failed to
+                ' save, so it links the accounts that just got detail lines.
+                strSqlUpdate += "Update SvcAccount Set CheckNoteID=" & CStr(lMyCheckNoteID) & " Where CheckNoteID<1 " & strAccMatchCondition & strFailCondition
                 G_objService.DB_ExecUpdateSQL(strSqlUpdate)
                 ' Totals are rebuilt once, after all the lines are in.
                 MakeCheckTotal(lMyCheckNoteID)
-                Return True
+                Return strFailCondition.Length = 0
             Else
                 strErrorMsg = "未找到符合条件的账单!"
                 Return False
@@ -243,7 +247,7 @@ Public Class SvcCheckNote
             End If
 
             Dim strSqlUpdate As String = ""
-            Dim strSqlSelect As String = "Select SvcOrderFee.OrderFeeID,SvcOrderFee.AccountID,SvcAccount.CheckNoteID,SvcOrderFee.OrderBillID From SvcOrderFee,SvcAccount Where SvcOrderFee.AccountID=SvcAccount.AccountID " _
+            Dim strSqlSelect As String = "Select SvcOrderFee.OrderFeeID,SvcOrderFee.AccountID,SvcAccount.CheckNoteID,SvcOrderFee.OrderBillID From SvcOrderFee left join SvcAccount on SvcOrderFee.AccountID=SvcAccount.AccountID Where 1=1 " _
                 & strFeeMatchCondition
             Dim recSource As ADODB.Recordset
             recSource = G_objService.DB_ExecSelectSQL(strSqlSelect)
@@ -254,7 +258,7 @@ Public Class SvcCheckNote
                 oRow("OrderBillID") = G_objService.SB_MyVal(recSource("OrderBillID").Value)
                 oRow("CheckNoteID") = G_objService.SB_MyVal(recSource("CheckNoteID").Value)
                 ''现有数据处理
-                If oRow("AccountID") < 0 AndAlso oRow("OrderBillID") > 0 Then
+                If oRow("AccountID") < 1 AndAlso oRow("OrderBillID") > 0 Then
                     Dim lMyAccID As Integer = oFee.MakeFeeToAcc(recSource("OrderFeeID").Value)
                     If lMyAccID > 0 Then
                         oRow("AccountID") = lMyAccID
@@ -275,7 +279,7 @@ Public Class SvcCheckNote
                         ' The row number in these messages starts at 0.
                         strErrorMsg = strErrorMsg & "第" & CStr(i) & "行已生成过对账单!<BR>"
                     End If
-                    If oTable.Rows(i)("OrderBillID") > 0 Then
+                    If oTable.Rows(i)("OrderBillID") < 1 Then
                         strErrorMsg = strErrorMsg & "第" & CStr(i) & "没有对应托单!<BR>"
                     End If
                 End If
@@ -350,6 +354,7 @@ Public Class SvcCheckNote
             MyBase.ClearData(False)
             Me.ObjStatus = 0
             ' The empty statement is saved first so that CheckNoteID exists for the adds.
+            Me.CheckNoteFlowCode = SubMakeFlowNo()
             If MyBase.SaveToDB() Then
                 Dim strAcc() As String = strMyAccIDs.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
                 For Each strMyID As String In strAcc
@@ -398,7 +403,7 @@ Public Class SvcCheckNote
         Try
             If MyBase.LoadFromDB(lMyCheckNoteID) Then
                 Me.CheckStatus = 20
-                Me.CheckNote = CheckNote & vbCrLf & "作废人:" & G_objService.LG_GetParaStr(101) & " 作废时间：" & Now().ToString("yyyy-MM-dd hh:mm:ss")
+                Me.CheckNote = CheckNote & vbCrLf & "作废人:" & G_objService.LG_GetParaStr(101) & " 作废时间：" & Now().ToString("yyyy-MM-dd HH:mm:ss")
 
                 Dim strSql As String = ""
 
@@ -423,9 +428,11 @@ Public Class SvcCheckNote
                     strArrayID.ToList.ForEach(Sub(x) oAcc.MakeReCalculateCheckAmount(Convert.ToInt32(G_objService.SB_MyVal(x))))
                 End If
                 ' The status and note changes are saved only after the accounts are recalculated.
-                MyBase.SaveToDB()
-
-                Return True
+                If MyBase.SaveToDB() Then
+                    Return True
+                End If
+                strErrorMsg = "SvcCheckNote保存出错" & MyBase.ErrorMessage()
+                Return False
             Else
                 strErrorMsg = "SvcCheckNote加载出错" & MyBase.ErrorMessage()
                 G_objService.Sys_WriteDebug("AWFinMain.SvcCheckNote.MakeCheckNoteCancel", MyBase.ErrorMessage())
