@@ -159,7 +159,8 @@ Public Class SvcCheckNote
             strAccSQL = strAccSQL & " From SvcAccount Where CheckNoteID<1 " & strSQL
             Dim rstSvcAccClass As New Recordset
             G_objService.DB_GetRecordSet(rstSvcAccClass, strAccSQL, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly, -1)
-            rstSvcAccClass.MoveFirst()
+            Dim strFailSQL As String = ""
+            If Not rstSvcAccClass.EOF Then rstSvcAccClass.MoveFirst()
             Do While Not rstSvcAccClass.EOF
                 objCheckNoteDetail.ClearData()
                 objCheckNoteDetail.ObjStatus = SysConst.SysObjStatusConstants.sysObjStatusNew
@@ -172,17 +173,20 @@ Public Class SvcCheckNote
                 objCheckNoteDetail.FeeAmount = G_objService.SB_MyVal(rstSvcAccClass.Fields("TotalFeeAmount").Value) - G_objService.SB_MyVal(rstSvcAccClass.Fields("CheckAmount").Value)
                 objCheckNoteDetail.MakingDate = Now()
                 objCheckNoteDetail.MakingPersonNo = G_objService.LG_GetParaStr(101)
-                objCheckNoteDetail.SaveToDB()
+                If Not objCheckNoteDetail.SaveToDB() Then
+                    strErrorMsg = "SvcCheckNoteDetail保存出错！" & objCheckNoteDetail.ErrorMessage
+                    strFailSQL &= " And SvcAccount.AccountID<>" & objCheckNoteDetail.AccountID
+                End If
                 rstSvcAccClass.MoveNext()
             Loop
             ' This update must run after the insert loop. It sets CheckNoteID, so running it first
             ' would leave the CheckNoteID<1 select above with no rows to insert.
-            strAccSQL = "Update SvcAccount Set CheckNoteID=" & lMyCheckNoteID & " Where CheckNoteID<1 " & strSQL
+            strAccSQL = "Update SvcAccount Set CheckNoteID=" & lMyCheckNoteID & " Where CheckNoteID<1 " & strSQL & strFailSQL
             G_objService.DB_ExecUpdateSQL(strAccSQL)
 
             MakeCheckTotal(lMyCheckNoteID)
 
-            Return True
+            Return strFailSQL.Length = 0
 
         Else
             strErrorMsg = "未找到符合条件的账单!"
@@ -254,7 +258,7 @@ Public Class SvcCheckNote
             Dim strFeeSQL As String = ""
             Dim strFeeID As String = ""
 
-            strFeeSQL = "Select SvcOrderFee.OrderFeeID,SvcOrderFee.AccountID,SvcAccount.CheckNoteID,SvcOrderFee.OrderBillID From SvcOrderFee,SvcAccount Where SvcOrderFee.AccountID=SvcAccount.AccountID " & strSQL
+            strFeeSQL = "Select SvcOrderFee.OrderFeeID,SvcOrderFee.AccountID,SvcAccount.CheckNoteID,SvcOrderFee.OrderBillID From SvcOrderFee left join SvcAccount on SvcOrderFee.AccountID=SvcAccount.AccountID Where 1=1 " & strSQL
             Dim rstSvcFeeClass As Recordset
             rstSvcFeeClass = G_objService.DB_ExecSelectSQL(strFeeSQL)
             Do While Not rstSvcFeeClass.EOF
@@ -265,7 +269,7 @@ Public Class SvcCheckNote
                 rowTmp("CheckNoteID") = G_objService.SB_MyVal(rstSvcFeeClass.Fields("CheckNoteID").Value)
                 ' A fee with no account yet, but with an order bill, gets an account created on
                 ' the spot. Its row then takes part in the selection below.
-                If rowTmp("AccountID") < 0 Then
+                If rowTmp("AccountID") <= 0 Then
                     If rowTmp("OrderBillID") > 0 Then
                         Dim tmpAccID As Integer = objFee.MakeFeeToAcc(rstSvcFeeClass.Fields("OrderFeeID").Value)
                         If tmpAccID > 0 Then
@@ -290,7 +294,7 @@ Public Class SvcCheckNote
                         ' whatever strErrorMsg already holds.
                         strErrorMsg = strErrorMsg & "第" & i & "行已生成过对账单!<BR>"
                     End If
-                    If mytable.Rows(i).Item("OrderBillID") > 0 Then
+                    If mytable.Rows(i).Item("OrderBillID") <= 0 Then
                         strErrorMsg = strErrorMsg & "第" & i & "没有对应托单!<BR>"
                     End If
                 End If
@@ -377,11 +381,12 @@ Public Class SvcCheckNote
 
             ' Details reference Me.CheckNoteID, so the new statement is saved before any are
             ' added.
+            Me.CheckNoteFlowCode = FlowNo(Me.CheckNoteType)
             If SaveToDB() Then
 
                 Dim strAccIDs() As String = strMyAccIDs.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
                 For Each strAccID As String In strAccIDs
-                    MakeAddAcc(Me.CheckNoteID, strMyAccIDs)
+                    MakeAddAcc(Me.CheckNoteID, strAccID)
                 Next
 
                 blnDisposeOK = True
@@ -479,8 +484,11 @@ Public Class SvcCheckNote
                     strAccountIds.ToList.ForEach(Sub(x) objAcc.MakeReCalculateCheckAmount(Convert.ToInt32(G_objService.SB_MyVal(x))))
                 End If
 
-                SaveToDB()
-                blnDisposeOK = True
+                If SaveToDB() Then
+                    blnDisposeOK = True
+                Else
+                    strErrorMsg = "SvcCheckNote保存出错" & MyBase.ErrorMessage
+                End If
             Else
                 strErrorMsg = "SvcCheckNote加载出错" & MyBase.ErrorMessage
                 G_objService.Sys_WriteDebug("AWFinMain.SvcCheckNote.MakeCheckNoteCancel", MyBase.ErrorMessage)
@@ -992,10 +1000,10 @@ Public Class SvcCheckNote
 
         Dim strSQL As String
 
-        ' Type 1 statements drive the fees' CheckFlag and type 2 statements their PayFlag, both
+        ' Type 0 statements drive the fees' CheckFlag and type 1 statements their PayFlag, both
         ' set to the finish value. The statement flag is already saved, so an account that fails
         ' to load or save is just skipped.
-        strSQL = "select distinct AccountID from SvcCheckNoteDetail,SvcCheckNote where SvcCheckNote.CheckNoteID =SvcCheckNoteDetail.CheckNoteID and CheckNoteType =1 and  SvcCheckNoteDetail.CheckNoteID =" & lMyCheckNoteID
+        strSQL = "select distinct AccountID from SvcCheckNoteDetail,SvcCheckNote where SvcCheckNote.CheckNoteID =SvcCheckNoteDetail.CheckNoteID and CheckNoteType =0 and  SvcCheckNoteDetail.CheckNoteID =" & lMyCheckNoteID
         Dim dtAccChk As DataTable = G_objService.DB_ExecSelectSQLTable(strSQL)
         If dtAccChk IsNot Nothing Then
             Dim objAcc As SvcAccount
@@ -1015,7 +1023,7 @@ Public Class SvcCheckNote
         End If
 
 
-        strSQL = "select distinct AccountID from SvcCheckNoteDetail,SvcCheckNote where SvcCheckNote.CheckNoteID =SvcCheckNoteDetail.CheckNoteID and CheckNoteType =2 and  SvcCheckNoteDetail.CheckNoteID =" & lMyCheckNoteID
+        strSQL = "select distinct AccountID from SvcCheckNoteDetail,SvcCheckNote where SvcCheckNote.CheckNoteID =SvcCheckNoteDetail.CheckNoteID and CheckNoteType =1 and  SvcCheckNoteDetail.CheckNoteID =" & lMyCheckNoteID
         Dim dtAccApa As DataTable = G_objService.DB_ExecSelectSQLTable(strSQL)
         If dtAccApa IsNot Nothing Then
             Dim objAcc As SvcAccount
@@ -1158,7 +1166,7 @@ Public Class SvcCheckNote
             Next
         End If
 
-        strSQL = "select distinct AccountID from SvcCheckNoteDetail,SvcCheckNote where SvcCheckNote.CheckNoteID =SvcCheckNoteDetail.CheckNoteID and CheckNoteType =1 and  SvcCheckNoteDetail.CheckNoteID =" & lMyCheckNoteID
+        strSQL = "select distinct AccountID from SvcCheckNoteDetail,SvcCheckNote where SvcCheckNote.CheckNoteID =SvcCheckNoteDetail.CheckNoteID and CheckNoteType =0 and  SvcCheckNoteDetail.CheckNoteID =" & lMyCheckNoteID
         Dim dtAccChk As DataTable = G_objService.DB_ExecSelectSQLTable(strSQL)
         If dtAccChk IsNot Nothing Then
             Dim objAcc As SvcAccount
@@ -1174,7 +1182,7 @@ Public Class SvcCheckNote
             Next
         End If
 
-        strSQL = "select distinct AccountID from SvcCheckNoteDetail,SvcCheckNote where SvcCheckNote.CheckNoteID =SvcCheckNoteDetail.CheckNoteID and CheckNoteType =2 and  SvcCheckNoteDetail.CheckNoteID =" & lMyCheckNoteID
+        strSQL = "select distinct AccountID from SvcCheckNoteDetail,SvcCheckNote where SvcCheckNote.CheckNoteID =SvcCheckNoteDetail.CheckNoteID and CheckNoteType =1 and  SvcCheckNoteDetail.CheckNoteID =" & lMyCheckNoteID
         Dim dtAccApa As DataTable = G_objService.DB_ExecSelectSQLTable(strSQL)
         If dtAccApa IsNot Nothing Then
             Dim objAcc As SvcAccount
@@ -1383,6 +1391,7 @@ Public Class SvcCheckNote
         Me.ObjStatus = SysConst.SysObjStatusConstants.sysObjStatusNew
         strSQL = "select SvcAccount.CurrencyType,SvcAccount.DepartmentNo,SvcAccount.FeeObjectNo from SvcOrderFee inner join SvcAccount on SvcOrderFee.AccountID=SvcAccount.AccountID and SvcOrderFee.OrderFeeID  in (" & strFeeIDs & ") group by SvcAccount.CurrencyType,SvcAccount.DepartmentNo,SvcAccount.FeeObjectNo"
         Dim dtDetail = G_objService.DB_ExecSelectSQLTable(strSQL)
+        If dtDetail IsNot Nothing AndAlso dtDetail.Rows.Count = 0 Then Return False
         If dtDetail IsNot Nothing Then
             ' Only the first group row is used. Callers are expected to have passed
             ' VerifyCheckNote first, which allows only one group.
@@ -1410,7 +1419,7 @@ Public Class SvcCheckNote
                 Dim dtAcc = G_objService.DB_ExecSelectSQLTable(strSQL)
                 If dtAcc IsNot Nothing Then
                     For i = 0 To dtAcc.Rows.Count - 1
-                        Me.AddAccItemToCheckNote(Me.CheckNoteID, G_objService.SB_MyVal(dtAcc.Rows(i)("AccountID")))
+                        If Not Me.AddAccItemToCheckNote(Me.CheckNoteID, G_objService.SB_MyVal(dtAcc.Rows(i)("AccountID"))) Then Return False
                     Next
                 End If
             Else
