@@ -57,7 +57,7 @@ Public Class SvcInvoice
             Dim oRS As New ADODB.Recordset
             G_objService.DB_GetRecordSet(oRS, strSql3, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly, -1)
 
-            oRS.MoveFirst()
+            If Not (oRS.BOF And oRS.EOF) Then oRS.MoveFirst()
 
             If Not oRS.EOF Then
 
@@ -73,10 +73,12 @@ Public Class SvcInvoice
                 ' never moved to this one.
                 strsql2 = strSql2 & "Update SvcAccount Set InvoiceID=" & lMyInoviceID & " Where InvoiceID<1 " & strSql
                 G_objService.DB_ExecUpdateSQL(strSql2, False)
+                oRS.Close()
 
                 Return True
 
             Else
+                oRS.Close()
                 strErrorMsg = "未找到符合条件的账单!"
                 Return False
             End If
@@ -121,9 +123,9 @@ Public Class SvcInvoice
             End If
 
             Dim strsql2 As String = ""
-            ' This is an inner join on AccountID. A fee without a matching SvcAccount row is
-            ' not returned.
-            Dim strSql3 As String = "Select SvcOrderFee.OrderFeeID,SvcOrderFee.AccountID,SvcAccount.InvoiceID,SvcOrderFee.OrderBillID From SvcOrderFee,SvcAccount Where SvcOrderFee.AccountID=SvcAccount.AccountID " & strSql
+            ' This is a left join on AccountID. A fee without a matching SvcAccount row is
+            ' still returned, with an empty InvoiceID.
+            Dim strSql3 As String = "Select SvcOrderFee.OrderFeeID,SvcOrderFee.AccountID,SvcAccount.InvoiceID,SvcOrderFee.OrderBillID From SvcOrderFee Left Join SvcAccount On SvcOrderFee.AccountID=SvcAccount.AccountID Where 1=1 " & strSql
 
             Dim oRS As ADODB.Recordset = G_objService.DB_ExecSelectSQL(strSql3, False)
 
@@ -138,13 +140,14 @@ Public Class SvcInvoice
                 ' The fee has an order bill but no bill of its own, so a bill is created here.
                 ' Its new AccountID is stored in the row, and InvoiceID keeps the joined
                 ' value.
-                If DR.Item("AccountID") < 0 AndAlso DR.Item("OrderBillID") > 0 Then
+                If DR.Item("AccountID") < 1 AndAlso DR.Item("OrderBillID") > 0 Then
                     Dim lOrd As Integer = svcO.MakeFeeToAcc(oRS.Fields("OrderFeeID").Value)
                     If lOrd > 0 Then DR.Item("AccountID") = lOrd
                 End If
                 DT.Rows.Add(DR)
                 oRS.MoveNext()
             End While
+            oRS.Close()
 
             Dim iEffective As Integer = 0
             Dim strSql4 As String = ""
@@ -161,7 +164,7 @@ Public Class SvcInvoice
                         ' which this class never clears.
                         strErrorMsg = strErrorMsg & "第" & i & "行已生成过发票!<BR>"
                     End If
-                    If DT.Rows(i).Item("OrderBillID") > 0 Then
+                    If DT.Rows(i).Item("OrderBillID") < 1 Then
                         strErrorMsg = strErrorMsg & "第" & i & "没有对应托单!<BR>"
                     End If
 
