@@ -76,7 +76,9 @@ Public Class SvcInvoice
              & "isnull(InvoID,-1)<1 " & strAccWhere
             objRs = New ADODB.Recordset
             Me.G_objService.DB_GetRecordSet(objRs, strSQL, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly, -1)
-            objRs.MoveFirst()
+            If Not objRs.EOF Then
+                objRs.MoveFirst()
+            End If
             lRet = False
             Do While Not objRs.EOF
                 oInvoAcc.ClearData(False)
@@ -86,6 +88,7 @@ Public Class SvcInvoice
                 lRet = oInvoAcc.SaveToDB
                 objRs.MoveNext()
             Loop
+            objRs.Close()
 
 
             ' Uses the same filter as the select, so only accounts still unassigned at this moment
@@ -154,7 +157,7 @@ Public Class SvcInvoice
                 Return False
             End If
             strUpSQL = ""
-            strSQL = "Select SvcOrderFee.OrderFeeID,SvcOrderFee.AccountID,SvcAccount.InvoID,SvcOrderFee.OrderBillID From SvcOrderFee,SvcAccount Where SvcOrderFee.AccountID=SvcAccount.AccountID " & strFeeWhere
+            strSQL = "Select SvcOrderFee.OrderFeeID,SvcOrderFee.AccountID,SvcAccount.InvoID,SvcOrderFee.OrderBillID From SvcOrderFee Left Join SvcAccount On SvcOrderFee.AccountID=SvcAccount.AccountID Where 1=1 " & strFeeWhere
             objRs = Me.G_objService.DB_ExecSelectSQL(strSQL, False)
             Do While Not objRs.EOF
                 objRcd = obj.NewRow
@@ -164,7 +167,7 @@ Public Class SvcInvoice
                 objRcd.Item("InvoiceID") = Me.G_objService.SB_MyVal(objRs.Fields("InvoID").Value)
                 ' A fee with no account but with an order bill gets one from MakeFeeToAcc. Only a
                 ' positive returned ID replaces the stored value.
-                If objRcd.Item("AccountID") < 0 Then
+                If objRcd.Item("AccountID") < 1 Then
                     If objRcd.Item("OrderBillID") > 0 Then
                         lAccID = CInt(oInvoFee.MakeFeeToAcc(objRs.Fields("OrderFeeID").Value))
                         If lAccID > 0 Then
@@ -175,6 +178,7 @@ Public Class SvcInvoice
                 obj.Rows.Add(objRcd)
                 objRs.MoveNext()
             Loop
+            objRs.Close()
             lRet = 0
             strAccIDs = ""
             For i = 0 To obj.Rows.Count - 1
@@ -189,7 +193,7 @@ Public Class SvcInvoice
                         ' display.
                         strErrorMsg = strErrorMsg & "第" & i & "行已生成过发票!<BR>"
                     End If
-                    If obj.Rows(i).Item("OrderBillID") > 0 Then
+                    If obj.Rows(i).Item("OrderBillID") < 1 Then
                         strErrorMsg = strErrorMsg & "第" & i & "没有对应托单!<BR>"
                     End If
                 End If
@@ -331,6 +335,7 @@ Public Class SvcInvoice
         ' The first account added sets the invoice's HBillID; later accounts leave it unchanged.
         If Me.HBillID <= 0 Then
             Me.HBillID = oFinMAccount.HBillID
+            Me.SaveToDB()
         End If
 
 
@@ -480,6 +485,7 @@ Public Class SvcInvoice
 
         If Me.HBillID <= 0 Then
             Me.HBillID = oFinMAccount.HBillID
+            Me.SaveToDB()
         End If
 
 
@@ -579,7 +585,7 @@ Public Class SvcInvoice
         Dim iRow As Integer
 
 
-        CreditDebitType = 0
+        CreditDebitType = 1
         sqlstr = ""
         sqlstr = "select SvcHBill.HBillID,SvcHBill.MasterCode,SvcAccount.CreditDebitType"
         sqlstr = sqlstr & " ,isnull(sum(TotalFeeAmount),0) as SumTotalFe "
@@ -1180,6 +1186,7 @@ Public Class SvcInvoice
                 oInvoiceFee.CreditDebitType = objRow("CreditDebitType")
                 oInvoiceFee.UnitType = 0
                 oInvoiceFee.FeeAmount = objRow("Amount")
+                oInvoiceFee.TaxAmount = objRow("Tax")
                 oInvoiceFee.InvoiceID = objRow.Item("InvoiceID")
                 oInvoiceFee.PrintFeeName = objRow.Item("PrintFeeName")
                 oInvoiceFee.PrintAmount = oInvoiceFee.FeeAmount
@@ -1329,6 +1336,7 @@ Public Class SvcInvoice
             oInvoiceFee.CreditDebitType = dt.Rows(0).Item("CreditDebitType")
             oInvoiceFee.UnitType = 0
             oInvoiceFee.FeeAmount = dt.Rows(0).Item("Amount")
+            oInvoiceFee.TaxAmount = dt.Rows(0).Item("Tax")
             oInvoiceFee.InvoiceID = dt.Rows(0).Item("InvoiceID")
             oInvoiceFee.PrintAmount = oInvoiceFee.FeeAmount
             oInvoiceFee.UnitPrice = oInvoiceFee.FeeAmount
@@ -1916,7 +1924,7 @@ Public Class SvcInvoice
                             oAccountOld.Obj_Acc.ConfirmPersonNo = G_objService.LG_GetParaStr(101)
                             oAccountOld.Obj_Acc.ConfirmDate = Now()
 
-                            oAccountNew.Obj_Acc.CHKNumber = ""
+                            oAccountOld.Obj_Acc.CHKNumber = ""
                             oAccountOld.Obj_Acc.PayFlag = 0
                             oAccountOld.Obj_Acc.PayPersonNo = ""
                             oAccountOld.Obj_Acc.PayDate = "1900-01-01"
@@ -2367,7 +2375,7 @@ Public Class SvcInvoice
             End If
         End If
 
-        If Not MergeInviceFeeAllAsOne("", "*经纪代理服务*代理国际运费", Me.InvoiceID) Then
+        If lIDStr.Length = 0 AndAlso Not MergeInviceFeeAllAsOne("", "*经纪代理服务*代理国际运费", Me.InvoiceID) Then
             strErrorMsg = "生成打印明细失败"
             Return False
         End If
@@ -2382,7 +2390,7 @@ Public Class SvcInvoice
         Dim dt As DataTable, dr As DataRow
         GetHBLID = -1
         Dim strSQL As String
-        strSQL = "select HBillID from SvcOrderFee where OrderFeeID in('" & Replace(strFeeIDs, "'", "''") & "')"
+        strSQL = "select distinct HBillID from SvcOrderFee where OrderFeeID in(" & FormatIDList(strFeeIDs) & ")"
         dt = Me.G_objService.DB_ExecSelectSQLTable(strSQL, False)
         If Not dt Is Nothing Then
             If dt.Rows.Count = 1 Then
@@ -2711,6 +2719,8 @@ Public Class SvcInvoice
                 G_objService.Sys_WriteDebug("收付标志修改错误！", oNewChkNote.CheckNoteID)
                 Return False
             End If
+        Else
+            Return False
         End If
         strCheckFlowNo = oNewChkNote.CheckNoteFlowCode
 
