@@ -324,11 +324,15 @@ Public Class SvcInvoiceBase
 
             '判断哪一笔分摊差额
             lastAmd = Val(newFinFee.Obj_Acc.TotalFeeAmount) - (cnt2 * 100000)
+            If lastAmd = 0 Then
+                cnt = cnt2
+                lastAmd = 100000
+            End If
 
             ' Each pass except the last writes a 100,000 piece from the same object. The last pass
             ' reloads the parent and gets the remainder. For 250,000 with Unit 2,500: two pieces
             ' of 100,000 at unit 1000.00, then 50,000 at unit 2500 - 2000 = 500. For an exact
-            ' multiple such as 300,000, cnt is 4 and lastAmd is 0.
+            ' multiple such as 300,000, cnt is 3 and the last pass gets 100,000.
             For i As Integer = 0 To cnt - 1
                 unit = -1
                 If i = cnt - 1 Then
@@ -502,7 +506,7 @@ Public Class SvcInvoiceBase
 
         ' Refuses deletion if any linked fee is written off or already sits on a real invoice.
         Dim strSQLcheck As String
-        strSQLcheck = "select  SvcAccInvReal.AccountID from SvcAccount inner join SvcAccInvReal on SvcAccount.AccountID=SvcAccInvReal.AccountID where (OverFlag>=1 or InvoID>0 ) And invoID =" & lMyInvoiceID
+        strSQLcheck = "select  SvcAccInvReal.AccountID from SvcAccount inner join SvcAccInvReal on SvcAccount.AccountID=SvcAccInvReal.AccountID where (OverFlag>=1 or InvoID>0 ) And SvcAccInvReal.InvoiceID =" & lMyInvoiceID
         Dim adoinv As DataTable
         adoinv = G_objService.DB_ExecSelectSQLTable(strSQLcheck, False)
         If adoinv Is Nothing = False Then
