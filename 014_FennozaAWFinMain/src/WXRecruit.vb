@@ -231,9 +231,9 @@ Public Class WXRecruit
 
         If LoadDataFromDB(lKey) Then
             Me.lRecruitID = lKey
-            ' Status becomes Change, not Load, so a freshly loaded object is written back with an
-            ' UPDATE on the next SaveToDB even if no property was set.
-            Me.lObjStatus = SysObjStatusConstants.ObjStatusChange
+            ' Status becomes Load, so a freshly loaded object is written back with an UPDATE only
+            ' after a property has changed.
+            Me.lObjStatus = SysObjStatusConstants.ObjStatusLoad
             Return True
         Else
             ' A failed load clears every field, including the ID and the status.
