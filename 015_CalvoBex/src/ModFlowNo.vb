@@ -158,6 +158,10 @@ errProc:
         ' Any error logs and returns without a value; if it happens before Update, the counter is
         ' not advanced.
         modConnection.G_WriteDebug("GetFlowNo", ErrorToString)
+        If Not rs Is Nothing AndAlso rs.State = ObjectStateEnum.adStateOpen Then
+            If rs.EditMode <> EditModeEnum.adEditNone Then rs.CancelUpdate()
+            rs.Close()
+        End If
         rs = Nothing
         Exit Function
     End Function
@@ -302,10 +306,10 @@ errProc:
         Try
             Dim lReturn As Integer
             lReturn = DBCvt_MyVal(rs.Fields("StartCount").Value)
-            ' A StartCount above 2 returns one less, so 10 gives 9; a smaller, missing or
-            ' unreadable value gives 2.
-            If lReturn > 2 Then
-                Return lReturn - 1
+            ' A StartCount above 1 returns one more, so 10 gives 11 and prints as 10; a smaller,
+            ' missing or unreadable value gives 2.
+            If lReturn > 1 Then
+                Return lReturn + 1
             End If
         Catch ex As Exception
 

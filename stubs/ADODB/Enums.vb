@@ -30,6 +30,11 @@ Public Enum CursorLocationEnum
     adUseClient = 3
 End Enum
 
+Public Enum EditModeEnum
+    adEditNone = 0
+    adEditInProgress = 1
+End Enum
+
 Public Enum ObjectStateEnum
     adStateClosed = 0
     adStateOpen = 1

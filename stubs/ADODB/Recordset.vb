@@ -261,6 +261,21 @@ Public Class Recordset
         ReleaseLock()
     End Sub
 
+    ' adEditInProgress while the current record holds changes not yet written.
+    Public ReadOnly Property EditMode As EditModeEnum
+        Get
+            Return If(m_bOpen AndAlso Not EOF AndAlso Not BOF AndAlso Rows(m_lPos).Dirty.Contains(True), EditModeEnum.adEditInProgress, EditModeEnum.adEditNone)
+        End Get
+    End Property
+
+    ' Drops the current record's changes that are not yet written.
+    Public Sub CancelUpdate()
+        Dim r As Row = Cur()
+        r.Vals = CType(r.Orig.Clone(), Object())
+        Array.Clear(r.Dirty, 0, r.Dirty.Length)
+        Gen += 1
+    End Sub
+
     Private Shared Function AddPar(ByVal cmd As SqlCommand, ByVal f As Field, ByVal v As Object) As String
         Dim p As SqlParameter = cmd.Parameters.AddWithValue("@p" & cmd.Parameters.Count, If(v, DBNull.Value))
         Dim t As SqlDbType
