@@ -151,6 +151,7 @@ Public Class SysFormList
         rs.Open(strSql, G_objService.DBConnection, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
         If rs.EOF Then
+            rs.Close()
             Return False
         Else
             If G_objService.SB_MyVal(DBSys_GetSystemSetMemory(10107)) = 0 Then
@@ -195,6 +196,7 @@ Public Class SysFormList
             m_ArrFields.Add(ListFields)
             rs.MoveNext()
         End While
+        rs.Close()
 
         For lRow = 0 To m_ArrFields.Count - 1
             ListFields = m_ArrFields.Item(lRow)
@@ -213,7 +215,7 @@ Public Class SysFormList
                     If ListFields.MstTypeIndex = 5 Then
                         If Val(DBSys_GetSystemSetMemory(10202)) = 0 Then
                             Dim aField As New SysFormField
-                            aField.FieldName = ListFields.BaseRename & "." & MTSvc_GetMaintainFieldName(ListFields.MstTypeIndex, 4, 0)
+                            aField.FieldName = strTable & "." & MTSvc_GetMaintainFieldName(ListFields.MstTypeIndex, 4, 0)
                             aField.DataType = ListFields.DataType
                             aField.MstTypeIndex = ListFields.MstTypeIndex
                             aField.DBFieldIndex = ListFields.DBFieldIndex
@@ -227,7 +229,7 @@ Public Class SysFormList
                     If ListFields.MstTypeIndex = 9 Then
                         If Val(DBSys_GetSystemSetMemory(10203)) = 0 Then
                             Dim aField As New SysFormField
-                            aField.FieldName = ListFields.BaseRename & "." & MTSvc_GetMaintainFieldName(ListFields.MstTypeIndex, 4, 0)
+                            aField.FieldName = strTable & "." & MTSvc_GetMaintainFieldName(ListFields.MstTypeIndex, 4, 0)
                             aField.DataType = ListFields.DataType
                             aField.MstTypeIndex = ListFields.MstTypeIndex
                             aField.DBFieldIndex = ListFields.DBFieldIndex
@@ -964,6 +966,7 @@ L0:
 
             WritToXML(True, rs, oXML, strEle, 0, 0, 0)
             GetParaStringFooter(rs)
+            rs.Close()
             strAttr = oXML.CreateAttribute("RowsCount")
             strAttr.Value = Trim(lRow)
             strEle.Attributes.SetNamedItem(strAttr)
@@ -994,6 +997,7 @@ L0:
                 rs.Open(strSql, G_objService.DBConnection, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
                 strXML = WritToXML(True, rs, 0, 0, m_lRowCount)
                 GetParaStringFooter(rs)
+                rs.Close()
             End If
             GetXMLList = strXML
         Catch ex As Exception
@@ -1052,7 +1056,7 @@ L0:
             iShapeType = m_lShpType
             If Len(strSql) > 0 Then
                 lField = WritToXMLShapeNewNew(strSql, oXML, strTotalCols, iShapeType, ShpTableSubTypes)
-                GetXMLShape = True
+                GetXMLShape = (lField = 0)
             End If
         End If
     End Function
@@ -1076,10 +1080,11 @@ L0:
         m_lRowCount = lRow
 
         If lMaxRow = 0 Or lMaxRow > lRow Then
-            WritToXML(True, rs, oXML, strEle, 0, 0, CInt(m_strTotalCols))
+            WritToXML(True, rs, oXML, strEle, 0, 0, lMaxRow)
         Else
             lRow = 0
         End If
+        rs.Close()
 
         strAttr = oXML.CreateAttribute("RowsCount")
         strAttr.Value = Trim(lRow)
@@ -1226,6 +1231,7 @@ L0:
         Dim strSql As String = ""
         If lShpIdx > 0 Then
             rsMaster = G_objService.DB_ExecSelectSQL("Select * from SysShpForm Where ShapeFormIndex=" & Convert.ToString(lShpIdx), False)
+            If rsMaster.EOF Then Return ""
             strSql = FC_AddSQLString(DBCvt_MyTrim(rsMaster.Fields("MstSelectSQL").Value), strAttSQL)
             m_strTotalCols = DBCvt_MyTrim(rsMaster.Fields("TotalCols").Value)
             GetMasterSelectSQL = strSql
@@ -1330,6 +1336,7 @@ L0:
             Return 0
         Catch ex As Exception
             G_WriteDebug("WritToXMLShapeNew", Err.Description & "****" & strSQL)
+            Return -1
         End Try
     End Function
 
@@ -1392,6 +1399,7 @@ L0:
             Next lField
         End If
 
+        rs.Close()
         Return True
 L1:
         G_WriteDebug("GetDataTableList", Err.Description)
@@ -1446,7 +1454,11 @@ L1:
                 Else
                     Select Case rs.Fields(lCol).Type
                         Case DataTypeEnum.adDate, DataTypeEnum.adDBDate, DataTypeEnum.adDBTime, DataTypeEnum.adDBTimeStamp
-                            dr.Item(lCol + lBaseCol) = DBCvt_ShowDate(CDate(rs.Fields(lCol).Value))
+                            If IsDBNull(rs.Fields(lCol).Value) Then
+                                dr.Item(lCol + lBaseCol) = DBNull.Value
+                            Else
+                                dr.Item(lCol + lBaseCol) = DBCvt_ShowDate(CDate(rs.Fields(lCol).Value))
+                            End If
                         Case Else
                             dr.Item(lCol + lBaseCol) = ConvertValue(rs, lCol)
                     End Select
