@@ -28,7 +28,6 @@ Partial Public Module modCalendar
                     dblInterval = DBCvt_MyVal(dsTM.Tables(0).Rows(0)(0))
                     strWorkTimeZone = DBCvt_MyTrim(dsTM.Tables(0).Rows(0)(1))
                     G_FC_GetCorrectWorkTime = dblInterval
-                    Exit Function
                 End If
             End If
  
@@ -44,6 +43,7 @@ Partial Public Module modCalendar
             G_FC_GetCorrectWorkTime = dblInterval
         Catch ex As Exception
             G_WriteDebug("G_FC_GetCorrectWorkTime", ex.Message & SQLStr)
+            G_FC_GetCorrectWorkTime = dblInterval
         End Try
     End Function
 
@@ -67,6 +67,7 @@ Partial Public Module modCalendar
             G_FC_GetCorrectWorkTimeWithType = dblInterval
         Catch ex As Exception
             G_WriteDebug("G_FC_GetCorrectWorkTimeWithType", ex.Message & SQLStr)
+            G_FC_GetCorrectWorkTimeWithType = -1
         End Try
     End Function
 
@@ -98,7 +99,7 @@ Partial Public Module modCalendar
         Dim iTotalDays As Integer
         Dim iDay As Integer
         If EndDate <= StartDate Then Return 0
-        iTotalDays = CType(EndDate.Subtract(StartDate).TotalDays, Integer)
+        iTotalDays = EndDate.Date.Subtract(StartDate.Date).Days
 
         If TimeDefNo.Length = 0 Then   '不选择类型的计算
             '如果开始日期和截止日期相同，直接求余数；否则需要分开时间求
@@ -183,7 +184,7 @@ Partial Public Module modCalendar
         ElseIf workHours < m_dblHoursLimit Then
             Return tempEndDate
         Else
-            While totalHours < workHours Or tempStartDate.Date <> tempEndDate.Date  '未达到限定工作时间或者时间不是同一天，继续
+            While totalHours < workHours Or tempStartDate.Date < tempEndDate.Date  '未达到限定工作时间或者未到截止日期当天，继续
                 totalHours = totalHours + m_dblHoursLimit - tempStartDate.TimeOfDay.ToString("hh")
                 tempStartDate = DateAdd(DateInterval.Day, 1, tempStartDate).Date
             End While
