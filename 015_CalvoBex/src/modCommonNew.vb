@@ -366,7 +366,7 @@ mErrorHandle:
             lStart = Val(Mid(strOne, i + 1, Len(strOne) - i))
             strLeft = Left(strOne, i)
             ' Zero padding keeps the run's width: "T0099" plus 1 gives "T0100". An all-9 run
-            ' becomes 10^n instead, so "A99" gives "A100", and Format widens when the sum needs
+            ' gets the plain sum instead, so "A99" gives "A100", and Format widens when the sum needs
             ' more digits.
             If lStart < Math.Pow(10, Len(strOne) - i) - 1 Then
                 lStart = lStart + lAddCount
@@ -375,7 +375,7 @@ mErrorHandle:
                 Next
                 strRight = Format(lStart, strRight)
             Else
-                strRight = Math.Pow(10, Len(strOne) - i).ToString()
+                strRight = (lStart + lAddCount).ToString()
             End If
             Return strLeft & strRight
         Catch ex As Exception
@@ -388,6 +388,8 @@ mErrorHandle:
         Dim strLeft As String = ""
         Dim strRight As String = "'"
         Dim i As Integer
+        Dim j As Integer
+        Dim k As Integer
         Try
             strOne = Trim(strOne)
             i = Len(strOne)
@@ -403,17 +405,23 @@ mErrorHandle:
             ' A last letter from A to Y steps up by one. Z carries into the letter before it and
             ' restarts at A, so "AZ" gives "BA" and a lone "Z" gives "AA". Letters come back upper
             ' case, and a suffix not ending in a letter gets "A" appended.
-            If UCase(Right(strRight, 1)) >= "A" And UCase(Right(strRight, 1)) < "Z" Then
-                strRight = Left(strRight, strRight.Length - 1) & Chr(Asc(UCase(Right(strRight, 1))) + 1)
-            ElseIf UCase(Right(strRight, 1)) = "Z" Then
-                If strRight.Length > 1 Then
-                    strRight = Left(strRight, strRight.Length - 2) & Chr(Asc(UCase(Mid(strRight, strRight.Length - 1, 1))) + 1) & "A"
+            For k = 1 To lAddCount
+                If UCase(Right(strRight, 1)) >= "A" And UCase(Right(strRight, 1)) < "Z" Then
+                    strRight = Left(strRight, strRight.Length - 1) & Chr(Asc(UCase(Right(strRight, 1))) + 1)
+                ElseIf UCase(Right(strRight, 1)) = "Z" Then
+                    j = strRight.Length
+                    While j >= 1 AndAlso UCase(Mid(strRight, j, 1)) = "Z"
+                        j = j - 1
+                    End While
+                    If j >= 1 Then
+                        strRight = Left(strRight, j - 1) & Chr(Asc(UCase(Mid(strRight, j, 1))) + 1) & New String("A"c, strRight.Length - j)
+                    Else
+                        strRight = New String("A"c, strRight.Length + 1)
+                    End If
                 Else
-                    strRight = Left(strRight, strRight.Length - 1) & "AA"
+                    strRight = strRight & "A"
                 End If
-            Else
-                strRight = strRight & "A"
-            End If
+            Next
             Return strLeft & strRight
         Catch ex As Exception
             Return ""
