@@ -172,6 +172,7 @@ Module modCrypt
             csOA.FlushFinalBlock()
             Return System.Text.Encoding.UTF8.GetString(msOA.ToArray())
         Catch ex As Exception
+            G_WriteDebug("CYPT-3", ex.Message)
             Return ""
         End Try
     End Function
