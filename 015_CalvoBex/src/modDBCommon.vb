@@ -51,7 +51,7 @@ Module modDBCommon
         strSQL = "Select Max(" & MTSvc_GetMaintainFieldName(lMTType, 1, 0) & ") As MaxField " _
               & " From " & MTSvc_GetMaintainFieldName(lMTType, 0, 0) _
               & " Where " & MTSvc_GetMaintainFieldName(lMTType, 1, 0) & " Like '" & strFatherNo.Replace("'", "''") & "%'" _
-              & " And Len(" & MTSvc_GetMaintainFieldName(lMTType, 1, 0) & ") > " & strFatherNo.Length
+              & " And Len(" & MTSvc_GetMaintainFieldName(lMTType, 1, 0) & ") = " & (strFatherNo.Length + "01".Length)
 
         strSQL = FC_AddSQLString(strSQL, strAttachSQL)
 
