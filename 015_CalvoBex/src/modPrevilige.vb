@@ -142,9 +142,11 @@ Module modPrevilige
 
         Exit Function
 ConvertAppSetSQL_Err:
-        Call G_WriteDebug("ConvertAppSetSQL", Err.Description)
+        Dim exConvert As Exception = Err.GetException()
+        Call G_WriteDebug("ConvertAppSetSQL", exConvert.Message)
 
         ConvertAppSetSQL = ""
+        Throw exConvert
     End Function
 
     ' 功能:获取对象对应的表单权限
