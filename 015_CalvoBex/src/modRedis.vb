@@ -70,8 +70,8 @@ Module modRedis
                     strStcSQL = FC_AddSQLString(strStcSQL, strAttSQL)
                     SubMakeTableString(G_Connection, oDB, DBCvt_MyTrim(oMT.Rows(intI).Item("RedisName")), strStcSQL)
                 Case 2
+                    ' The JSON entry holds the whole table, so it is rebuilt from the configured SQL.
                     strStcSQL = DBCvt_MyTrim(oMT.Rows(intI).Item("RedisSQL"))
-                    strStcSQL = FC_AddSQLString(strStcSQL, strAttSQL)
                     SubMakeTableData(G_Connection, oDB, DBCvt_MyTrim(oMT.Rows(intI).Item("RedisName")), strStcSQL)
             End Select
         Next
@@ -241,7 +241,7 @@ Module modRedis
             For intI = 0 To oTB.Rows.Count - 1
                 ' The query needs at least two columns: column 0 is the key and column 1 is the
                 ' value. With a duplicate key, the last row wins.
-                oDB.StringSet(strTable & ":" & DBCvt_MyTrim(oTB.Rows(intI).Item(0).ToUpper), DBCvt_MyTrim(oTB.Rows(intI).Item(1)))
+                oDB.StringSet(strTable & ":" & DBCvt_MyTrim(oTB.Rows(intI).Item(0)).ToUpper, DBCvt_MyTrim(oTB.Rows(intI).Item(1)))
             Next
         Catch ex As Exception
             G_WriteDebug("Redis-SubMakeTableString", ex.Message)
