@@ -31,8 +31,9 @@ Friend Module modSvc
         strSQL = "Select * from " & strTable & " Where " & strID & "=" & lMasterKey
         objRec = G_Connection.Execute(strSQL)
         If Not objRec.EOF Then
-            lResult = objRec.Fields(DBSys_ConvertConst(lLanguage, False, 20, lIDIndex, 0)).Value
+            lResult = DBCvt_MyVal(objRec.Fields(DBSys_ConvertConst(lLanguage, False, 20, lIDIndex, 0)).Value)
         End If
+        objRec.Close()
 
         FC_GetSubOrderBillID = lResult
     End Function
@@ -57,9 +58,11 @@ Friend Module modSvc
             If Not objRec.EOF Then
                 lPortNo = DBCvt_MyTrim(objRec.Fields("DeliveryPortNo").Value)
             Else
+                objRec.Close()
                 FC_GetAirRateClass = ""
                 Exit Function
             End If
+            objRec.Close()
         End If
 
         strRateClass = ""
@@ -89,7 +92,7 @@ Friend Module modSvc
             Else
                 ' Under 45 the minimum charge wins when it exceeds rate times weight. Example:
                 ' minimum 300, rate 10, weight 20 gives 200, so the class is "M" with price 300.
-                If objTsMBLSubPri.Fields("WeiMinCount").Value > objTsMBLSubPri.Fields("WeiLess45Count").Value * dFeeWeight Then
+                If DBCvt_MyVal(objTsMBLSubPri.Fields("WeiMinCount").Value) > DBCvt_MyVal(objTsMBLSubPri.Fields("WeiLess45Count").Value) * dFeeWeight Then
                     strRateClass = "M"
                     dUnirPrice = DBCvt_MyVal(objTsMBLSubPri.Fields("WeiMinCount").Value)
                 Else
@@ -98,6 +101,7 @@ Friend Module modSvc
                 End If
             End If
         End If
+        objTsMBLSubPri.Close()
         ' Returns "" and leaves dUnirPrice untouched when no price row matches.
         FC_GetAirRateClass = strRateClass
     End Function
@@ -147,6 +151,7 @@ Friend Module modSvc
             lOrderDisVslvoyageID = DBCvt_MyVal(objTMP.Fields("OrderDisVslvoyageID").Value)
             lOrderVslvoyageID = DBCvt_MyVal(objTMP.Fields("OrderVslvoyageID").Value)
         End If
+        objTMP.Close()
 
         If lOrderBillID > 0 Then
             objTMP = G_Connection.Execute("Select * From SvcOrderBill Where OrderBillID=" & lOrderBillID)
@@ -170,6 +175,7 @@ Friend Module modSvc
                 lOrderBillDisVslvoyageID = DBCvt_MyVal(objTMP.Fields("OrderDisVslvoyageID").Value)
                 lOrderBillVslvoyageID = DBCvt_MyVal(objTMP.Fields("OrderVslvoyageID").Value)
             End If
+            objTMP.Close()
         End If
         ' Bits: 1 cargo name, 2 custom, 4 customer, 8 quantity, 16 shipper, 32 air, 64 port, 128
         ' danger, 256 stock, 512 profit, 4096 discharge voyage, 8192 sub quantity, 16384 voyage.
@@ -385,6 +391,7 @@ Friend Module modSvc
                 strUpdateSQL = strUpdateSQL & "FeeWeightCount=" & FC_GetAirFeeWeightCount(dTotalWeight, dTotalVolumn)
                 strUpdateSQL = strUpdateSQL & " Where OrderQuantityID=" & lOrderQtyKey
             End If
+            objRec.Close()
         End If
         FC_GetHBillTotalSQL = strUpdateSQL
     End Function
