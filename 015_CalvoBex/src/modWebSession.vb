@@ -277,6 +277,7 @@ L0:
     Private Function WebSub_CheckLoginParallel(ByRef oForm As System.Web.UI.Page, ByVal strUserNo As String, ByRef strErrorMsg As String) As Boolean
         Dim iRow As Integer
         Dim oRun As DataTable
+        Dim bLocked As Boolean = False
 
         Call WebSub_CheckUserTableValid(oForm.Application)
         oRun = oForm.Application.Item("G_Running")
@@ -288,19 +289,28 @@ L0:
         End If
         If DBCvt_MyVal(DBSys_GetSystemSetMemory(10011)) = 8888 Then m_bSingleMode = False
         If m_bSingleMode = True And m_bSingleLogin = True Then
+            oForm.Application.Lock()
+            bLocked = True
             For iRow = 0 To oRun.Rows.Count - 1
                 If UCase(oRun.Rows(iRow).Item("User")) = UCase(strUserNo) Then
                     If oRun.Rows(iRow).Item("SSID") <> oForm.Session.SessionID Then     '必须是同一个SID才行
+                        bLocked = False
+                        oForm.Application.UnLock()
                         Return False
                     End If
+                    bLocked = False
+                    oForm.Application.UnLock()
                     Return True
                 End If
             Next
+            bLocked = False
+            oForm.Application.UnLock()
         End If
         strErrorMsg = "Error! Can't Find This User's Session!"
         '--- 在没有查到时，认为是允许登录的，因为可能使用的是单点登录
         Return True
 L0:
+        If bLocked Then oForm.Application.UnLock()
         Return True
     End Function
 
