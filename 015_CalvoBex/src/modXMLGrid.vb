@@ -19,8 +19,10 @@ Module modXMLGrid
                 If j >= 0 And j < oData.Columns.Count Then
                     For k As Integer = 0 To oData.Rows.Count - 1
                         ' Commas are stripped because cells may already hold thousands-formatted
-                        ' text, such as an earlier totals row.
-                        fTotal = fTotal + DBCvt_MyVal(DBCvt_MyTrim(oData.Rows(k).Item(j)).Replace(",", ""))
+                        ' text. Earlier subtotal and totals rows are skipped.
+                        If DBCvt_MyTrim(oData.Rows(k).Item(1)) <> "SubTotal" AndAlso DBCvt_MyTrim(oData.Rows(k).Item(1)) <> "Total" Then
+                            fTotal = fTotal + DBCvt_MyVal(DBCvt_MyTrim(oData.Rows(k).Item(j)).Replace(",", ""))
+                        End If
                     Next
                     ' Example: a total of 1234567 with lTotalDiv 1000 gives "1,234.57".
                     oNewRow.Item(j) = Format(fTotal / lTotalDiv, "###,###,###,###,###,##0.00")
@@ -77,7 +79,11 @@ Module modXMLGrid
                 Else
                     Select Case rs.Fields(i).Type
                         Case ADODB.DataTypeEnum.adDate, ADODB.DataTypeEnum.adDBDate, ADODB.DataTypeEnum.adDBTime, ADODB.DataTypeEnum.adDBTimeStamp
-                            oNewRow.Item(i + lBaseCol) = DBCvt_ShowDate(CDate(rs.Fields(i).Value))
+                            If IsDBNull(rs.Fields(i).Value) Then
+                                oNewRow.Item(i + lBaseCol) = DBNull.Value
+                            Else
+                                oNewRow.Item(i + lBaseCol) = DBCvt_ShowDate(CDate(rs.Fields(i).Value))
+                            End If
                         Case Else
                             oNewRow.Item(i + lBaseCol) = DBCvt_MyTrim(rs.Fields(i).Value)
                     End Select
