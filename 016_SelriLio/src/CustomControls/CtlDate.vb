@@ -85,7 +85,7 @@ Public Class CtlDate
         End If
         ' Any date up to 1901-01-02 renders blank; e.g. the default 1900-01-01 gives -365 days.
         If DateDiff(DateInterval.Day, CDate("1901-01-01"), m_dtValue) > 1 Then
-            SetTextValue(Format(m_dtValue, "yyyy-MM-dd HH:mm:ss"))
+            SetTextValue(Format(m_dtValue, If(m_bTime, "yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd")))
         Else
             SetTextValue("")
         End If
@@ -97,9 +97,9 @@ Public Class CtlDate
 
         ' An empty post leaves the previous value unchanged.
         If MyBase.Value <> "" Then
-            ' If parsing fails, TryParse sets the value to DateTime.MinValue, so the box renders
+            ' If parsing fails, the value falls back to the 1900-01-01 "no date" value, so the box renders
             ' blank.
-            DateTime.TryParse(MyBase.Value, m_dtValue)
+            If Not DateTime.TryParse(MyBase.Value, m_dtValue) Then m_dtValue = Convert.ToDateTime("1900-01-01")
 
         End If
     End Function
