@@ -279,10 +279,12 @@ Public Class CtlEditGrid
         End Get
         Set(ByVal Value As Boolean)
             MyBase.Locked = Value
-            FormPrv = SysConst.PrvFormOperatorConstants.conPrvReadOnly
-            bDisableUpdate = True
-            bDisableDelete = True
-            bDisableNew = True
+            If Value Then
+                FormPrv = SysConst.PrvFormOperatorConstants.conPrvReadOnly
+                bDisableUpdate = True
+                bDisableDelete = True
+                bDisableNew = True
+            End If
         End Set
     End Property
 
@@ -345,6 +347,7 @@ Public Class CtlEditGrid
                 rs.MoveFirst()
                 strDelID = rs.Fields("FormListBtnID").Value.ToString()
             End If
+            rs.Close()
         End If
 
         If m_strDelEvent <> "" Then
@@ -440,12 +443,13 @@ L0:
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function AddBtn(ByVal strBtnName As String, ByVal strBtnCap As String, ByVal strClickFun As String, ByVal bNoDataEnable As Boolean, Optional ByVal bPrvLocked As Boolean = True) As Boolean
-        AddBtn(strBtnName, strBtnCap, "", "", strClickFun, bNoDataEnable, bPrvLocked)
+        Return AddBtn(strBtnName, strBtnCap, "", "", strClickFun, bNoDataEnable, bPrvLocked)
     End Function
     Public Function AddBtn(ByVal strBtnName As String, ByVal strBtnCap As String, ByVal strAccessKey As String, ByVal strIconCss As String, ByVal strClickFun As String, ByVal bNoDataEnable As Boolean, Optional ByVal bPrvLocked As Boolean = True) As Boolean
         ' No button is added when GetAWErrorValue(Svc) is 5.
         If GetAWErrorValue(Svc) = 5 Then Return False
         m_strAddBtn = m_strAddBtn & GetOneAddBtn(strBtnName, strBtnCap, strAccessKey, strIconCss, strClickFun, bNoDataEnable, bPrvLocked)
+        Return True
     End Function
 
     Private Function GetOneAddBtn(ByVal strBtnName As String, ByVal strBtnCap As String, ByVal strAccessKey As String, ByVal strIconCss As String, ByVal strClickFun As String, ByVal bUnLocked As Boolean, ByVal bPrvLocked As Boolean) As String
@@ -474,17 +478,17 @@ L0:
         End If
 
         If bPrvLocked = True Then
-            ' Builds the abbrdisabled expression; e.g. "%<disabled>% && %<prvdisabled>% && false",
-            ' which becomes "true && false && false" at render.
-            strDisable = strDisable & " && " & conBtnPrvLocked
+            ' Builds the abbrdisabled expression; e.g. "%<disabled>% || %<prvdisabled>% || false",
+            ' which becomes "true || false || false" at render.
+            strDisable = strDisable & " || " & conBtnPrvLocked
         Else
-            strDisable = strDisable & " && " & "false"
+            strDisable = strDisable & " || " & "false"
         End If
 
         If bPrvAllDisable = True Then
-            strDisable = strDisable & " && " & "true"
+            strDisable = strDisable & " || " & "true"
         Else
-            strDisable = strDisable & " && " & "false"
+            strDisable = strDisable & " || " & "false"
         End If
 
         If strIconCss <> "" Then
@@ -512,7 +516,7 @@ L0:
 
         sb.AppendLine("<div id='" & m_strToolBarID & "' style='height:auto;" & strAlign & "'>")
         ' A locked grid gets no buttons at all, neither custom nor standard.
-        If MyBase.Locked Then Return sb.ToString()
+        If MyBase.Locked Then Return sb.AppendLine("</div>" & vbCrLf).ToString()
         sb.AppendLine(strAddBtns)
 
         ' DoNewUpdate is a bit set: 2 shows Add, 16 Delete and 4 Save; e.g. 22 shows all three and
