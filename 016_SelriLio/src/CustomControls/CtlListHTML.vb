@@ -470,7 +470,7 @@ Namespace CustomControls
         Sub ColAttSQL(ByVal strFieldName As String, ByVal strAttSql As String)
             Dim lIndex As Integer
             lIndex = CvtFieldNameToIdx(strFieldName)
-            If lIndex >= 0 And lIndex < Columns.Count Then
+            If lIndex >= 0 And lIndex < oForm.FieldCount Then
                 ColAttSQL(lIndex, strAttSql)
             End If
         End Sub
@@ -540,7 +540,7 @@ Namespace CustomControls
         Sub ColDefault(ByVal strFieldName As String, ByVal strValue As String)
             Dim lIndex As Integer
             lIndex = CvtFieldNameToIdx(strFieldName)
-            If lIndex >= 0 And lIndex < Columns.Count Then
+            If lIndex >= 0 And lIndex < oForm.FieldCount Then
                 ColDefault(lIndex, strValue)
             End If
         End Sub
@@ -1575,7 +1575,7 @@ ErrorHandler:
                         End If
 
                         '处理权限BitIdx  根据权限编号决定按钮是否秀出
-                        If Svc.SB_MyVal(rs.Fields("PrvBtnValIdx").Value) + Svc.SB_MyVal(rs.Fields("PrvBtnValIdx").Value) > 0 Then
+                        If Svc.SB_MyVal(rs.Fields("PrvBtnValIdx").Value) + Svc.SB_MyVal(rs.Fields("PrvBtnBitIdx").Value) > 0 Then
                             If (Svc.PV_GetPreviligeValue(Svc.SB_MyVal(rs.Fields("PrvBtnValIdx").Value)) And (2 ^ Svc.SB_MyVal(rs.Fields("PrvBtnBitIdx").Value))) = 0 Then
                                 DoShowBtn = False
                             End If
@@ -1598,10 +1598,12 @@ ErrorHandler:
                         oBtn.Width = Svc.SB_MyVal(rs.Fields("BtnWidth").Value)
                         Select Case Svc.SB_MyVal(rs.Fields("ListBtnType").Value) '当按钮位置是0或50时，都加到按钮列表中，
                             Case 0 '普通按钮
-                                oBtn.UseByToolbar = True '用于工具栏
-                                m_lstButtonOperator.Add(oBtn)
-                                If Not String.IsNullOrEmpty(Svc.SB_MyTrim(rs.Fields("FunctionBody").Value)) Then
-                                    RunScript(oPage, "script_" + oBtn.ID, GetFilterScript(Svc.SB_MyTrim(rs.Fields("FunctionBody").Value), rs.Fields("FormListBtnID").Value))
+                                If DoShowBtn Then
+                                    oBtn.UseByToolbar = True '用于工具栏
+                                    m_lstButtonOperator.Add(oBtn)
+                                    If Not String.IsNullOrEmpty(Svc.SB_MyTrim(rs.Fields("FunctionBody").Value)) Then
+                                        RunScript(oPage, "script_" + oBtn.ID, GetFilterScript(Svc.SB_MyTrim(rs.Fields("FunctionBody").Value), rs.Fields("FormListBtnID").Value))
+                                    End If
                                 End If
                             Case 50 '自定义按钮 
                                 '当Dobtn为真的时候，秀出按钮
