@@ -17,11 +17,12 @@ Namespace CustomControls
         Private oForm As New CalvoBex.SysFormList
 
         Protected Overrides Sub OnInit(ByVal e As System.EventArgs)
+            MyBase.OnInit(e)
             G_GetPageSvc(Me.Page, G_oSvc)
             oForm.SetService(G_oSvc)
             If G_oSvc Is Nothing = False Then
-                m_lMaxRow = G_oSvc.SB_MyVal(G_oSvc.DB_GetSystemValue(10101))
-                m_lVirturalMode = G_oSvc.SB_MyVal(G_oSvc.DB_GetSystemValue(10100))
+                If m_lMaxRow = 0 Then m_lMaxRow = G_oSvc.SB_MyVal(G_oSvc.DB_GetSystemValue(10101))
+                If m_lVirturalMode = 0 Then m_lVirturalMode = G_oSvc.SB_MyVal(G_oSvc.DB_GetSystemValue(10100))
             End If
             Exit Sub
         End Sub
@@ -329,10 +330,12 @@ Namespace CustomControls
             End Get
             Set(ByVal Value As Boolean)
                 m_bLocked = Value
-                FormPrv = PrvFormOperatorConstants.PrvFormOpPrvRead
-                bDisableUpdate = True
-                bDisableDelete = True
-                bDisableNew = True
+                If Value Then
+                    FormPrv = PrvFormOperatorConstants.PrvFormOpPrvRead
+                    bDisableUpdate = True
+                    bDisableDelete = True
+                    bDisableNew = True
+                End If
             End Set
         End Property
 
@@ -851,7 +854,7 @@ L0:
 
             If m_strToolTipFun.Length > 0 Then sb.Append(m_strToolTipFun)
             If m_lHeightHeader > 0 Then sb.Append(m_strGridObjeName & ".setHeaderHeight(" & m_lHeightHeader.ToString & ");")
-            If m_lHeightRow > 0 Then sb.Append(m_strGridObjeName & ".setHeaderHeight(" & m_lHeightHeader.ToString & ");")
+            If m_lHeightRow > 0 Then sb.Append(m_strGridObjeName & ".setRowHeight(" & m_lHeightRow.ToString & ");")
 
             sb.Append(GetGridHTMLScriptFooter())
 
@@ -1236,6 +1239,7 @@ L0:
                     End If
                     rsTmp.MoveNext()
                 Loop
+                rsTmp.Close()
             End If
             If strRet.Length > 0 Then strRet = Left(strRet, strRet.Length - 1)
 
@@ -1391,6 +1395,8 @@ L0:
                 Loop
             Catch ex As Exception
                 G_oSvc.Sys_WriteDebug("SvrCtrol-InitSysFormListBtn", "未找到SysFormListBtn表！" & ex.Message)
+            Finally
+                If rsTmp IsNot Nothing AndAlso rsTmp.State <> ObjectStateEnum.adStateClosed Then rsTmp.Close()
             End Try
 
             If strScript.Length > 0 Then strScript = "<SCRIPT>" & vbCrLf & strScript & "</SCRIPT>" & vbCrLf
@@ -1415,6 +1421,8 @@ L0:
                 Loop
             Catch ex As Exception
                 G_oSvc.Sys_WriteDebug("SvrCtrol-InitSysFormStdBtn", "未找到SysFormListBtn表！" & ex.Message)
+            Finally
+                If rsTmp IsNot Nothing AndAlso rsTmp.State <> ObjectStateEnum.adStateClosed Then rsTmp.Close()
             End Try
         End Sub
         Private Function ListviewButtonExcept(ByVal lBtnShowValue As Integer, ByVal lExcept As Integer) As Integer
