@@ -106,7 +106,7 @@ Namespace CustomControls
                 End If
                 strSetValue = "$('#" & strID & "').combotree('setValue','" & JsText(Me.Value) & "');"
 
-                RunScript(oPage, strID, "var " & strID & "_dt=" & strData & _
+                RunScript(oPage, strID, "var " & strID & "_dt" & If(strData = "", "", "=" & strData) & _
                         ";$(function(){" & strSetValue & "});")
                 InitControl(EControlType.ComboTree, strInstOption)
                 Return
@@ -242,6 +242,7 @@ Namespace CustomControls
 
                         oRs.MoveNext()
                     End While
+                    oRs.Close()
 
                     strTmp = ""
                     LoadMTTreeDataSub(lstSource, "", strTmp)
@@ -486,9 +487,10 @@ Namespace CustomControls
                 Else
                     ClearMT()
                 End If
+                oRs.Close()
 
             Catch ex As Exception
-
+                Svc.Sys_WriteDebug("GetMTContents", ex.Message)
             End Try
         End Sub
 
@@ -612,7 +614,7 @@ Namespace CustomControls
         End Function
 
         Public Shadows Function LoadPostData(postDataKey As String, postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
-            MyBase.LoadPostData(postDataKey, postCollection)
+            LoadPostData = MyBase.LoadPostData(postDataKey, postCollection)
 
             '更新值
             If MyBase.Value <> "" Then
