@@ -137,7 +137,7 @@ Namespace CustomControls
 
         Protected Overrides Sub Render(ByVal writer As System.Web.UI.HtmlTextWriter)
             ' Only an empty div is written here. Every tab is added by client script.
-            writer.Write("<div id='" & Me.ID & "' class='easyui-tabs' data-options=""tabPosition:'" & m_ePosition.ToString.ToLower() & "'"" style='" & WHStr & "'></div>")
+            writer.Write("<div id='" & Me.ClientID & "' class='easyui-tabs' data-options=""tabPosition:'" & m_ePosition.ToString.ToLower() & "'"" style='" & WHStr & "'></div>")
             ' Database tabs are appended after the tabs added in code, on each render.
             InitTabList()
             '加载卡片列表
@@ -185,14 +185,16 @@ Namespace CustomControls
                 End If
             Next
 
-            ' Selection is applied only after all tabs exist, so the index points at a real tab.
-            strJS &= "$('#" & Me.ClientID & "').tabs({'selected':" & m_lSelectedIndex.ToString & "})"
             RunScript(strJS)
 
             If strReloadScript <> "" Then
                 ' The select handler is bound only when at least one iframe is waiting to load.
                 RunScript("$('#" & Me.ClientID & "').tabs({'onSelect':function(title,idx){" & strReloadScript & "}});$('#" & Me.ClientID & " .panel-body>iframe').each(function(){$(this).height($(this).height() - 4);}); ")
             End If
+
+            ' Selection is applied only after all tabs exist and the select handler is bound, so the
+            ' index points at a real tab and its page loads.
+            RunScript("$('#" & Me.ClientID & "').tabs({'selected':" & m_lSelectedIndex.ToString & "})")
         End Sub
         ''' <summary>
         ''' 清空卡片
@@ -265,6 +267,7 @@ Namespace CustomControls
                 AddTabURL(strTitle, strURL)
                 Rs.MoveNext()
             End While
+            Rs.Close()
         End Sub
     End Class
 
