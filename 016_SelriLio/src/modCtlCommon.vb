@@ -383,7 +383,7 @@ Public Module modCtlCommon
                 strUrl = strUrl.Substring(2)
             End If
             If strUrl.StartsWith("/") = False Then
-                strUrl = "/" + strUrl.Substring(2)
+                strUrl = "/" + strUrl
             End If
             Dim strAppPath As String = page.Request.ApplicationPath
             If strAppPath = "/" Then
@@ -394,15 +394,18 @@ Public Module modCtlCommon
         Dim strRtn As String
         Try
             Dim objReq As System.Net.WebRequest = System.Net.WebRequest.Create(strUrl)
-            Dim objRsp As System.Net.WebResponse = objReq.GetResponse()
-            Dim objStream As System.IO.Stream = objRsp.GetResponseStream()
-            ' The body is decoded with the server's default code page, not the charset the
-            ' response declares.
-            Dim objReader As System.IO.StreamReader = New System.IO.StreamReader(objStream, System.Text.Encoding.Default)
-            strRtn = objReader.ReadToEnd()
-            objRsp.Close()
-            objStream.Close()
-            objReader.Close()
+            Using objRsp As System.Net.WebResponse = objReq.GetResponse()
+                Using objStream As System.IO.Stream = objRsp.GetResponseStream()
+                    ' The body is decoded with the server's default code page, not the charset the
+                    ' response declares.
+                    Using objReader As System.IO.StreamReader = New System.IO.StreamReader(objStream, System.Text.Encoding.Default)
+                        strRtn = objReader.ReadToEnd()
+                        objRsp.Close()
+                        objStream.Close()
+                        objReader.Close()
+                    End Using
+                End Using
+            End Using
         Catch ex As Exception
             ' Any failure is logged with the full URL and returns an empty string.
             Svc.Sys_WriteDebug("GetUrlContent", "URL: " + strUrl + " Error:" + ex.Message)
