@@ -677,6 +677,7 @@ Public Class ExportPDF
             Dim EncodeBarCode As System.Drawing.Image = barCode.Encode(TYPE.CODE128, strCode)
             Dim mstream As New System.IO.MemoryStream()
             EncodeBarCode.Save(mstream, System.Drawing.Imaging.ImageFormat.Png) '将PNG二进制数据写入内存流
+            EncodeBarCode.Dispose()
             Dim iTextimage As iTextSharp.text.Image = iTextSharp.text.Image.GetInstance(mstream.ToArray())
             ' The bottom edge is placed lHei millimetres below y, so y is the top of the bar
             ' code.
@@ -917,7 +918,7 @@ Public Class ExportPDF
         ' lFromPage holds at least one row and rowStarted is always set.
         For xPage As Int32 = 2 To lFromPage
             'tableパラメータ初期化
-            Me.AddPage()
+            Me.oPDF.NewPage()
             Dim rowStarted As Int32 = -1
             Dim rowEnded As Int32 = -1
             Dim i As Int32
@@ -955,7 +956,8 @@ Public Class ExportPDF
             ' The file name is URL-encoded in UTF-8 so that non-ASCII names survive the
             ' header. No name means no Content-Disposition header.
             If strFileName.Length > 0 Then oPage.Response.AddHeader("Content-Disposition", "attachment;filename=" & HttpUtility.UrlEncode(strFileName, System.Text.Encoding.UTF8))
-            oPage.Response.OutputStream.Write(oMemory.GetBuffer(), 0, oMemory.GetBuffer().Length)
+            Dim arrPdf As Byte() = oMemory.ToArray()
+            oPage.Response.OutputStream.Write(arrPdf, 0, arrPdf.Length)
             oPage.Response.OutputStream.Flush()
             oPage.Response.OutputStream.Close()
         End If
@@ -972,6 +974,7 @@ Public Class ExportPDF
         oWriter.Flush()
         oWriter.CloseStream = True
         oPDF.Close()
+        File.WriteAllBytes(strFileName, oMemory.ToArray())
     End Sub
 
     Public Sub G_WriteDebug(strCaption As String, strDebug As String)
