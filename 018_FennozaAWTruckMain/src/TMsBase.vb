@@ -68,7 +68,7 @@ Public Class TrkStockDetail
             Dim lMyTrkStockID As Integer = Me.TrkStockID
             If MyBase.Delete(lMyTrkStockDetailID) = True Then
                 '更新TransItem
-                If lMyTrkTransItemID > 1 Then
+                If lMyTrkTransItemID >= 1 Then
                     Dim objTransItem As New TrkTransItem()
                     objTransItem.SetService(Me.G_objService)
                     objTransItem.MakeTotal(lMyTrkTransItemID)
@@ -186,13 +186,12 @@ Public Class TrkTransBill
                 objRecordSet.MoveNext()
             Loop
             '删除所有的明细
-            objRecordSet.MoveFirst()
+            If objRecordSet.BOF = False Then objRecordSet.MoveFirst()
             Dim objTransItem As New TrkTransItem()
             objTransItem.SetService(Me.G_objService)
             Do While objRecordSet.EOF = False
-                ' When the bill ID is above 1, TrkTransItem.Delete deletes this bill itself once
-                ' its last item is gone, so the bill may already be removed before MyBase.Delete
-                ' below runs.
+                ' TrkTransItem.Delete deletes this bill itself once its last item is gone, so
+                ' the bill may already be removed before MyBase.Delete below runs.
                 If objTransItem.Delete(Me.G_objService.SB_MyVal(objRecordSet.Fields("TrkTransItemID").Value)) = False Then
                     Me.ErrorMessage = "删除TransItem错误! TrkTransItemID=" + CStr(Me.G_objService.SB_MyVal(objRecordSet.Fields("TrkTransItemID").Value))
                     Return False
@@ -202,7 +201,7 @@ Public Class TrkTransBill
             ' The car bill ID is kept so its totals can be recomputed after this bill is gone.
             Dim lMyTrkCarBillID As Integer = Me.TrkCarBillID
             If MyBase.Delete(lMyTrkTransBillID) = True Then
-                If lMyTrkCarBillID > 1 Then
+                If lMyTrkCarBillID >= 1 Then
                     Dim objCarBill As New TrkCarBill()
                     objCarBill.SetService(Me.G_objService)
                     objCarBill.MakeTotal(lMyTrkCarBillID)
@@ -342,7 +341,7 @@ Public Class TrkTransItem
                 recSet.MoveNext()
             Loop
             If MyBase.Delete(lMyTrkTransItemID) = True Then
-                If lMyTrkTransBillID > 1 Then
+                If lMyTrkTransBillID >= 1 Then
                     Dim objTransBill As New TrkTransBill()
                     objTransBill.SetService(Me.G_objService)
                     objTransBill.MakeTotal(lMyTrkTransBillID)
