@@ -225,7 +225,7 @@ ErrorHand:
             oTransBill.TransSiteNo = G_objService.LG_GetParaStr(112)
             oTransBill.MakingDate = Now
             oTransBill.MakingPersonNo = G_objService.LG_GetParaStr(101)
-            oTransBill.SaveToDB()
+            If oTransBill.SaveToDB() = False Then GoTo EndHand
             lTrkTransBillID = oTransBill.TrkTransBillID
         Else
             lTrkTransBillID = G_objService.SB_MyVal(oRst.Fields("TrkTransBillID").Value)
@@ -311,7 +311,7 @@ ErrorHand:
             End If
 
         End If
-        ' Success returns the car bill ID. Callers test for a value above 1.
+        ' Success returns the car bill ID. Callers test for a positive value.
         SubMakeCarStockItem = lMyTrkCarBillID
         Exit Function
 ErrorHand:
@@ -387,7 +387,7 @@ ErrorHand:
 
         lTemp = SubMakeCarStockItem(lMyTrkCarBillID, lMyTrkStockItemID, dQty, dWT, dVol)
         ' SubMakeCarStockItem returns the car bill ID on success, and -1 or 0 otherwise.
-        If lTemp > 1 Then
+        If lTemp > 0 Then
             G_MakeLogTMS(G_objService, SysLogType.Log_TMS_CarBill, "库存货物配载," & IIf(dQty < 0, "全部数量配载  ", "部分数量配载  ") & "件=" & dQty & " 重=" & dWT & " 体=" & dVol, SubGetStockItemOBLID(G_objService, lMyTrkStockItemID), lMyTrkCarBillID, -1, -1)
             MakeStowageStockItem = True
         Else
@@ -614,9 +614,9 @@ ErrorHand:
             Exit Function
         End If
 
-        ' This query has no remaining-quantity filter. A listed stock with nothing left fails in
-        ' MakeStowageStock and ends the run with -1, and the bill already created stays.
-        strSQL = "Select TrkStock.TrkStockID,SubDepNo,SvcOrderBill.OrderBillID,SvcOrderBill.StatusOrderBillType From TrkStock,SvcOrderBill Where TrkStock.OrderBillID=SvcOrderBill.OrderBillID " & strStockIDs
+        ' Only listed stocks that still have quantity left are loaded. A stock that fails in
+        ' MakeStowageStock ends the run with -1, and the bill already created stays.
+        strSQL = "Select TrkStock.TrkStockID,SubDepNo,SvcOrderBill.OrderBillID,SvcOrderBill.StatusOrderBillType From TrkStock,SvcOrderBill Where TrkStock.OrderBillID=SvcOrderBill.OrderBillID And TrkStock.TrkStockID In (Select TrkStockItem.TrkStockID From TrkStockItem Where (StockItemInQty-StockItemOutQty)>0) " & strStockIDs
 
         oRst = G_objService.DB_ExecSelectSQL(strSQL, False)
         Do While oRst.EOF = False
