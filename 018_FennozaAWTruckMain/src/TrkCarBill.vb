@@ -191,7 +191,7 @@ Partial Public Class TrkCarBill
             tblT = Me.G_objService.DB_ExecSelectSQLTable(strSQL, False)
             If tblT.Rows.Count > 0 Then
                 ' The concatenated codes replace CarSealCode on every recompute.
-                Me.G_objService.DB_ExecUpdateSQL("Update TrkCarBill set CarSealCode='" & Me.G_objService.SB_MyTrim(tblT.Rows(0).Item(0)) & "' Where TrkCarBillID=" & lMyTrkCarBillID, False)
+                Me.G_objService.DB_ExecUpdateSQL("Update TrkCarBill set CarSealCode='" & Replace(Me.G_objService.SB_MyTrim(tblT.Rows(0).Item(0)), "'", "''") & "' Where TrkCarBillID=" & lMyTrkCarBillID, False)
             End If
 
         End If
@@ -199,11 +199,11 @@ Partial Public Class TrkCarBill
 
     ''' <summary>
     ''' Writes an order-bill log entry for the waybill through G_MakeLogTMS. The service parameter
-    ''' shadows the field of the same name. lTrkProcessID and lTrkTruckBillID are not forwarded; -1
-    ''' is passed in their place.
+    ''' shadows the field of the same name. lTrkProcessID and lTrkTruckBillID are forwarded as
+    ''' given.
     ''' </summary>
     Public Sub MakeG_MakeLogTMSOrderBill(ByVal G_objService As CalvoBex.SysServer, ByVal strMsg As String, ByVal lMyOrderBillID As Integer, ByVal lMyTrkCarBillID As Integer, ByVal lTrkProcessID As Integer, ByVal lTrkTruckBillID As Integer)
-        G_MakeLogTMS(G_objService, SysLogType.Log_TMS_OrderBill, strMsg, lMyOrderBillID, lMyTrkCarBillID, -1, -1)
+        G_MakeLogTMS(G_objService, SysLogType.Log_TMS_OrderBill, strMsg, lMyOrderBillID, lMyTrkCarBillID, lTrkProcessID, lTrkTruckBillID)
     End Sub
 
     ''' <summary>
@@ -284,13 +284,16 @@ Partial Public Class TrkCarBill
                     objTrkTransBill.TrkCarBillID = lMyTrkCarBillID
                     objTrkTransBill.TransBillType = 0
                     ' A new TrkTransBill takes its site from system parameter 112 and its maker
-                    ' from parameter 101, with TransBillType fixed at 0. The save result is not
-                    ' checked; the ID read next is whatever the object holds afterwards.
+                    ' from parameter 101, with TransBillType fixed at 0. A failed save ends the
+                    ' call with -1.
                     objTrkTransBill.TransSiteNo = Me.G_objService.LG_GetParaStr(112)
                     objTrkTransBill.MakingDate = Now
                     objTrkTransBill.MakingPersonNo = Me.G_objService.LG_GetParaStr(101)
                 End With
-                objTrkTransBill.SaveToDB()
+                If objTrkTransBill.SaveToDB() = False Then
+                    Me.ErrorMessage = objTrkTransBill.ErrorMessage
+                    Return -1
+                End If
 
                 lTrkCarTransID = objTrkTransBill.TrkTransBillID
             Else
@@ -346,9 +349,14 @@ Partial Public Class TrkCarBill
 
             ' A negative quantity is derived from the weight, in proportion to usable stock, which
             ' excludes bad and small goods. Example: usable stock of 100 pieces and 500 kg with
-            ' dWT 200 gives dQty = 100 × 200 / 500 = 40.
+            ' dWT 200 gives dQty = 100 × 200 / 500 = 40. When the weight is negative too, the whole
+            ' available quantity is taken.
             If dQty < 0 Then
-                dQty = (objStockItem.StockItemInQty - objStockItem.StockItemBadInQty - objStockItem.StockItemSmallQty) * (dWT / (objStockItem.StockItemInWT - objStockItem.StockItemBadInQWT - objStockItem.StockItemSmallWT))
+                If dWT < 0 Then
+                    dQty = (objStockItem.StockItemInQty - objStockItem.StockItemOutQty - objStockItem.StockItemBadInQty - objStockItem.StockItemSmallQty)
+                Else
+                    dQty = (objStockItem.StockItemInQty - objStockItem.StockItemBadInQty - objStockItem.StockItemSmallQty) * (dWT / (objStockItem.StockItemInWT - objStockItem.StockItemBadInQWT - objStockItem.StockItemSmallWT))
+                End If
             End If
             ' Any result that is still negative is clamped to zero.
             If dQty < 0 Then dQty = 0
@@ -385,7 +393,7 @@ Partial Public Class TrkCarBill
             objStockDetail.StockDtlVol += dVol
 
             ' On success the method returns the waybill ID rather than True. Callers treat any
-            ' value above 1 as success.
+            ' positive value as success.
             If objStockDetail.SaveToDB() Then
 
 
@@ -503,9 +511,9 @@ Partial Public Class TrkCarBill
         ' Quantity, weight and volume pass through unchanged, so -1 values ask SubMakeCarStockItem
         ' to derive them.
         Dim iRet As Integer = SubMakeCarStockItem(lMyTrkCarBillID, lMyTrkStockItemID, dQty, dWT, dVol)
-        ' SubMakeCarStockItem returns the waybill ID or -1. Only results above 1 count as success
+        ' SubMakeCarStockItem returns the waybill ID or -1. Any positive result counts as success
         ' here.
-        If iRet > 1 Then
+        If iRet > 0 Then
             Me.MakeCarBillNote(lMyTrkCarBillID)
             ' The log text states whole or partial loading from the sign of dWT and includes the
             ' weight value passed in. The order ID is the value SubGetStockItemOBLID returns for
@@ -770,14 +778,14 @@ Partial Public Class TrkCarBill
             Dim strSQl2 As String
             strSQl2 = ""
             ' Counts the distinct orders on the waybill that have a TrkTrace row with
-            ' CurrCBLStatus above 500. The call is refused when this query returns no rows.
+            ' CurrCBLStatus above 500. The call is refused when that count is zero.
             strSQl2 = " select count(distinct TrkTrace.OrderBillID) as num"
             strSQl2 += " from TrkTransBill"
             strSQl2 += " inner join TrkTrace on TrkTrace.OrderBillID=TrkTransBill.OrderBillID "
             strSQl2 += " where TrkTransBill.TrkCarBillID=" & lMyTrkCarBillID
             strSQl2 += " and CurrCBLStatus>500"
             rs2 = Me.G_objService.DB_ExecSelectSQLTable(strSQl2, False)
-            If rs2.Rows.Count < 1 Then
+            If rs2.Rows.Count < 1 OrElse Me.G_objService.SB_MyVal(rs2.Rows(0).Item("num")) < 1 Then
                 Me.ErrorMessage = "运单下存在无行程跟踪信息的订单，不可操作!"
                 Return False
             End If
@@ -923,9 +931,9 @@ Partial Public Class TrkCarBill
         End If
 
 
-        ' This second query lists the stocks by ID without the remaining-quantity filter. Each
+        ' This second query lists the listed stocks that still have quantity left. Each
         ' stock's SubDepNo becomes the next site passed to MakeStowageStock.
-        strMySQL = "Select TrkStock.TrkStockID,SubDepNo,SvcOrderBill.OrderBillID,SvcOrderBill.StatusOrderBillType From TrkStock,SvcOrderBill Where TrkStock.OrderBillID=SvcOrderBill.OrderBillID " + strSQL
+        strMySQL = "Select TrkStock.TrkStockID,SubDepNo,SvcOrderBill.OrderBillID,SvcOrderBill.StatusOrderBillType From TrkStock,SvcOrderBill Where TrkStock.OrderBillID=SvcOrderBill.OrderBillID And TrkStock.TrkStockID In (Select TrkStockItem.TrkStockID From TrkStockItem Where (StockItemInQty-StockItemOutQty)>0) " + strSQL
         rs = Me.G_objService.DB_ExecSelectSQL(strMySQL, False)
 
         ' The first stock that fails to load ends the call with -1. The waybill already created
@@ -1506,13 +1514,12 @@ Partial Public Class TrkCarBill
             strSQLMB += vbCrLf + "Where "
             strSQLMB += vbCrLf + "    FeeGroupType=3 "
             ' With OPNote set, the fee group is chosen by number alone. Otherwise route, carrier,
-            ' InnerType equal to the waybill's ReceiptType and FeeGroupNo equal to OPNote must all
-            ' match.
+            ' InnerType equal to the waybill's ReceiptType must all match.
             If OPNoteInfo.Length > 0 Then
                 strSQLMB += vbCrLf + "   And MTFeeGroup.FeeGroupNo='" + Replace(OPNoteInfo, "'", "''") + "'"
             Else
                 strSQLMB += vbCrLf + vbTab + "And MTFeeGroup.LinerNo='" & Replace(sLinerNo, "'", "''") & "' And MTFeeGroup.CustomerNo='" & Replace(sTruckCarrierNo, "'", "''") & "'"
-                strSQLMB += vbCrLf + "    And MTFeeGroup.InnerType=" & iReceiptType & " And TsInputFee.FeeGroupNo='" & Replace(Me.OPNote, "'", "''") & "'"
+                strSQLMB += vbCrLf + "    And MTFeeGroup.InnerType=" & iReceiptType
             End If
             ' A row applies when StkFromDayCount < basis <= StkToDayCount. Example: a basis of
             ' 5000 matches a 3000–5000 band but not a 5000–8000 band.
@@ -1637,8 +1644,8 @@ Partial Public Class TrkCarBill
                                     ' Tax figures treat TaxRateType in thousandths. Example:
                                     ' TaxRateType 1060 and a total of 106.00 give TotalTaxAmount
                                     ' 106 / 1.06 = 100 and TaxAmount 6.
-                                    objFinFee.Obj_Acc.TotalTaxAmount = objFinFee.Obj_Acc.TotalFeeAmount / (objFinFee.Obj_Acc.TaxRateType / 1000)
-                                    If objFinFee.Obj_Acc.TaxRateType >= 0 Then
+                                    If objFinFee.Obj_Acc.TaxRateType > 0 Then
+                                        objFinFee.Obj_Acc.TotalTaxAmount = objFinFee.Obj_Acc.TotalFeeAmount / (objFinFee.Obj_Acc.TaxRateType / 1000)
                                         objFinFee.Obj_Acc.TaxAmount = objFinFee.Obj_Acc.TotalFeeAmount - objFinFee.Obj_Acc.TotalTaxAmount
                                     End If
 
@@ -1804,7 +1811,8 @@ Partial Public Class TrkCarBill
                     Dim rsp As DataTable = Nothing
                     '需要删除订单费用
                     strSQLp = "Select"
-                    strSQLp += vbCrLf + vbTab + "SvcOrderFee.OrderFeeID"
+                    strSQLp += vbCrLf + vbTab + "SvcOrderFee.OrderFeeID,"
+                    strSQLp += vbCrLf + vbTab + "SvcAccount.AccountID"
                     strSQLp += vbCrLf + "From "
                     strSQLp += vbCrLf + vbTab + "TrkCarBill Inner Join SvcOrderBill On TrkCarBill.OrderBillID=SvcOrderBill.OrderBillID"
                     strSQLp += vbCrLf + vbTab + "Inner Join SvcOrderFee On SvcOrderBill.OrderBillID=SvcOrderFee.OrderBillID"
@@ -2141,7 +2149,6 @@ Partial Public Class TrkCarBill
 
                 strStockNote = tblT.Rows(i).Item("StockNote")
                 strMBLNote = tblT.Rows(i).Item("MBLNote")
-                strCarBillNote = tblT.Rows(0).Item("CarBillNote")
 
                 ' Labels are added only to non-empty notes. An order whose two notes are both
                 ' empty adds no line.
