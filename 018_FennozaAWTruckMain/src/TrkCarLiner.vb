@@ -53,20 +53,21 @@ Public Class TrkCarLiner
         If Me.LoadFromDB(lMyLinerSiteID) = True Then
 
             Dim lRs As ADODB.Recordset
+            Dim lOldIdx As Integer = Me.LinerSiteIdx
 
             ' The neighbour is the nearest stop with a higher index, taken as the first row in
             ' LinerSiteIdx order.
-            lRs = G_objService.DB_ExecSelectSQL("Select TrkCarLinerID From TrkCarLiner Where TrkCarBillID=" & CStr(Me.TrkCarBillID) & " And LinerSiteIdx>" & CStr(Me.LinerSiteIdx) & " Order By LinerSiteIdx", False)
+            lRs = G_objService.DB_ExecSelectSQL("Select TrkCarLinerID, LinerSiteIdx From TrkCarLiner Where TrkCarBillID=" & CStr(Me.TrkCarBillID) & " And LinerSiteIdx>" & CStr(Me.LinerSiteIdx) & " Order By LinerSiteIdx", False)
             If lRs.EOF = True Then
                 Me.ErrorMessage = "不可下移!"
                 Return False
             End If
 
-            Me.LinerSiteIdx = Me.LinerSiteIdx + 1
+            Me.LinerSiteIdx = CInt(lRs.Fields("LinerSiteIdx").value)
             Call Me.SaveToDB()
 
             If Me.LoadFromDB(lRs.Fields("TrkCarLinerID").value) = True Then
-                Me.LinerSiteIdx = Me.LinerSiteIdx - 1
+                Me.LinerSiteIdx = lOldIdx
                 Call Me.SaveToDB()
 
                 Return True
