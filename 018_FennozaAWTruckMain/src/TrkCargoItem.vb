@@ -60,9 +60,9 @@ Public Class TrkCargoItem
                 Dim lRs As ADODB.Recordset
                 Dim strMySql As String
 
-                ' The match is by order, not by item, and only the first row found is updated.
+                ' The match is by order and item, and only the first row found is updated.
                 ' That row is overwritten with this item's quantity, weight and volume.
-                strMySql = "Select TrkStockDetail.TrkStockDetailID,TrkStockDetail.TrkStockID From TrkStockDetail,TrkStock Where TrkStockDetail.TrkStockID=TrkStock.TrkStockID " & " And TrkStock.StockSiteNo='" & G_objService.DB_GetSystemValue(26000) & "' And TrkStock.OrderBillID=" & CStr(Me.OrderBillID)
+                strMySql = "Select TrkStockDetail.TrkStockDetailID,TrkStockDetail.TrkStockID From TrkStockDetail,TrkStock Where TrkStockDetail.TrkStockID=TrkStock.TrkStockID " & " And TrkStock.StockSiteNo='" & G_objService.DB_GetSystemValue(26000) & "' And TrkStock.OrderBillID=" & CStr(Me.OrderBillID) & " And TrkStockDetail.TrkCargoItemID=" & CStr(Me.TrkCargoItemID)
                 lRs = G_objService.DB_ExecSelectSQL(strMySql, False)
                 If lRs.EOF = False Then
                     If lObject.LoadFromDB(lRs.Fields("TrkStockDetailID").Value) = True Then
@@ -263,7 +263,7 @@ Public Class TrkCargoItem
                 Call lObjStockDetail.SetService(G_objService)
                 ' The recordsets read during the checks are rewound, so the same rows that passed
                 ' are the ones updated.
-                lRs1.MoveFirst()
+                If lRs1.BOF = False Then lRs1.MoveFirst()
                 Do Until lRs1.EOF
                     If lObjStockDetail.LoadFromDB(lRs1.Fields("TrkStockDetailID").value) = True Then
                         lObjStockDetail.StockDtlQty = lMyQty
@@ -282,7 +282,7 @@ Public Class TrkCargoItem
                 lObjTransItem = New TrkTransItem
 
                 Call lObjTransItem.SetService(G_objService)
-                lRs2.MoveFirst()
+                If lRs2.BOF = False Then lRs2.MoveFirst()
                 Do Until lRs2.EOF
                     If lObjTransItem.LoadFromDB(lRs2.Fields("TrkTransItemID").value) = True Then
                         lObjTransItem.TransItemQty = lMyQty
