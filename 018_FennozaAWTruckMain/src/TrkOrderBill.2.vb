@@ -107,6 +107,7 @@ Public Class TrkOrderBill
                 ' Any item with a pickup quantity above zero blocks deleting the whole order.
                 If G_objService.SB_MyVal(rsItem.Fields.Item("CargoItemGetQty").Value) > 0.0 Then
                     ErrorMessage = "此订单已有提货，不可删除!"
+                    rsItem.Close()
                     Return False
                 End If
                 rsItem.MoveNext()
@@ -117,14 +118,18 @@ Public Class TrkOrderBill
             objItem = New TrkCargoItem
             objItem.SetService(G_objService)
             Do While Not rsItem.EOF
-                ' A failed item delete is only written to the debug log. The loop goes on, and the
-                ' order itself is still deleted.
+                ' A failed item delete is written to the debug log, and the order itself is then
+                ' not deleted.
                 If objItem.Delete(G_objService.SB_MyVal(rsItem.Fields.Item("TrkCargoItemID").Value)) = False Then
                     G_objService.Sys_WriteDebug("OrderBill Delete TrkCargoItem Error", objItem.ErrorMessage & " OrderBillID=" & lMyOrderBillID & " TrkCargoItemID=" & G_objService.SB_MyVal(rsItem.Fields.Item("TrkCargoItemID").Value))
+                    ErrorMessage = objItem.ErrorMessage
+                    rsItem.Close()
+                    Return False
                 End If
                 rsItem.MoveNext()
             Loop
         End If
+        rsItem.Close()
 
         objOB.SetService(G_objService)
         If objOB.Delete(lMyOrderBillID) Then
