@@ -106,15 +106,15 @@ Public Class TrkOrderBill
     End Function
     ''' <summary>
     ''' Writes an order-bill log entry through the service passed in, not through Me.G_objService.
-    ''' Only the order id and the car-bill id are forwarded; lTrkProcessID and lTrkTruckBillID are
-    ''' accepted, but -1 goes in their places.
+    ''' The order id, the car-bill id, lTrkProcessID and lTrkTruckBillID are all forwarded as
+    ''' given.
     ''' </summary>
     Public Sub MakeG_MakeLogTMSOrderBill(ByVal G_objService As CalvoBex.SysServer,
                                           ByVal strMsg As String, ByVal lMyOrderBillID As Integer,
                                           ByVal lMyTrkCarBillID As Integer, ByVal lTrkProcessID As Integer,
                                           ByVal lTrkTruckBillID As Integer)
         Call G_MakeLogTMS(G_objService, SysLogType.Log_TMS_OrderBill, strMsg,
-                          lMyOrderBillID, lMyTrkCarBillID, -1, -1)
+                          lMyOrderBillID, lMyTrkCarBillID, lTrkProcessID, lTrkTruckBillID)
     End Sub
     ''' <summary>
     ''' Builds fee lines for an order from the fee template named by its customer's CusAgentNo. Each
