@@ -798,8 +798,8 @@ Partial Public Class TrkStock
         End If
 
         strSQL = "Select TrkStockItem.TrkStockItemID,CargoItemQty,CargoItemWT,CargoItemVol,"
-        strSQL = strSQL & "(Select StockItemInQty From TrkStockItem,TrkStock where TrkStockItem.TrkStockID=TrkStock.TrkStockID And TrkStock.OrderBillID =" & lMyOrderBillID & " And TrkStock.StockSiteNo='" & Replace(strMySiteNo, "'", "''") & "' And TrkStockItem.TrkCargoItemID=TrkCargoItem.TrkCargoItemID) AS InQty,"
-        strSQL = strSQL & "(Select StockItemOutQty From TrkStockItem,TrkStock where TrkStockItem.TrkStockID=TrkStock.TrkStockID And TrkStock.OrderBillID =" & lMyOrderBillID & " And TrkStock.StockSiteNo='" & Replace(strMySiteNo, "'", "''") & "' And TrkStockItem.TrkCargoItemID=TrkCargoItem.TrkCargoItemID) AS OutQty"
+        strSQL = strSQL & "TrkStockItem.StockItemInQty AS InQty,"
+        strSQL = strSQL & "TrkStockItem.StockItemOutQty AS OutQty"
         strSQL = strSQL & " From TrkCargoItem,TrkStockItem,TrkStock Where TrkCargoItem.OrderBillID=" & lMyOrderBillID & " And TrkStock.StockSiteNo='" & Replace(strMySiteNo, "'", "''") & "'"
         strSQL = strSQL & " And TrkCargoItem.TrkCargoItemID=TrkStockItem.TrkCargoItemID And TrkStockItem.TrkStockID=TrkStock.TrkStockID"
 		rs = New ADODB.Recordset
