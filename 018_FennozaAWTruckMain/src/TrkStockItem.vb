@@ -206,7 +206,7 @@ Public Class TrkStockItem
         Dim oData As DataTable
         Dim dMySmallWT As Decimal
         Dim dMySmallVol As Decimal
-        Dim lmyCargoItemPerWT As Integer    '根据货物规格，算出每箱的吨数
+        Dim lmyCargoItemPerWT As Decimal    '根据货物规格，算出每箱的吨数
 
         If lMyTrkStockItemID <= 0 Then
             ErrorMessage = "lMyTrkStockItemID不能为空!"
@@ -232,9 +232,9 @@ Public Class TrkStockItem
             lMyTrkCargoItemID = oTrkStockItem.TrkCargoItemID
             If oTrkCargoItem.LoadFromDB(lMyTrkCargoItemID) Then
                 lmyCargoItemPerWT = 0
-                ' CargoItemPerWT is converted to a whole number before it is used in the checks
+                ' CargoItemPerWT is converted to a Decimal before it is used in the checks
                 ' and calculations below.
-                lmyCargoItemPerWT = Convert.ToInt32(oTrkCargoItem.CargoItemPerWT)
+                lmyCargoItemPerWT = Convert.ToDecimal(oTrkCargoItem.CargoItemPerWT)
                 '以防除数等于0
                 If lmyCargoItemPerWT <= 0 Then
                     ErrorMessage = "货物规格为0，请检查订单货物规格数据！"
@@ -257,6 +257,10 @@ Public Class TrkStockItem
                 ' pieces. The parameter is ByVal, so the caller's value is unchanged.
                 If lMyCargoItemBadQty = 0 And lMyCargoItemBadWT > 0 Then
                     lMyCargoItemBadQty = (lMyCargoItemBadWT * 1000) / lmyCargoItemPerWT
+                    If lMyItemStkQty < lMyCargoItemSmallQty + lMyCargoItemBadQty Then
+                        ErrorMessage = "可配载件数不足！"
+                        Return False
+                    End If
                 End If
 
                 strSQL = "Select TrkStockDetail.TrkStockDetailID from TrkStockDetail Where TrkStockItemID=" & lMyTrkStockItemID
@@ -280,7 +284,7 @@ Public Class TrkStockItem
                                 strSQL = strSQL & vbCrLf & ";Update TrkCargoItem Set CargoItemWagonArriveType=1 Where TrkCargoItemID=" & lMyTrkCargoItemID
                                 ' The order bill is found through the stock's OrderBillID, so
                                 ' every bill matching that ID gets the same ArriveDate.
-                                strSQL = strSQL & vbCrLf & ";update SvcOrderBill set ArriveDate='" & ArriveDate & "' where OrderBillID in" & _
+                                strSQL = strSQL & vbCrLf & ";update SvcOrderBill set ArriveDate='" & ArriveDate.ToString("yyyy-MM-dd'T'HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "' where OrderBillID in" & _
                                     "(select OrderBillID from TrkStock where TrkStock.TrkStockID=" & oTrkStockItem.TrkStockID & ")"
                                 OK = G_objService.DB_ExecUpdateSQL(strSQL)
                                 Return OK
