@@ -78,19 +78,21 @@ Public Class TrkTransBill
                     ' fails stops the whole delete.
                     If Not tItem.Delete(G_objService.SB_MyVal(tDtiItems.Fields("TrkTransItemID").Value)) Then
                         ErrorMessage = "删除TransItem错误!  " & tItem.ErrorMessage
+                        tDtiItems.Close()
                         Return False
                     End If
 
                     tDtiItems.MoveNext()
                 End While
             End If
+            tDtiItems.Close()
             ' The car bill and order ids are kept in locals so the updates after MyBase.Delete use
             ' the ids of the bill loaded above.
             iCarBillID = TrkCarBillID
             iMyOrderBillID = OrderBillID
             If MyBase.Delete(lMyTrkTransBillID) Then
-                ' Totals are recalculated only for car bill ids above 1.
-                If iCarBillID > 1 Then
+                ' Totals are recalculated for any car bill id of 1 or more.
+                If iCarBillID >= 1 Then
                     Dim objCarBill As New TrkCarBill
                     objCarBill.SetService(G_objService)
                     objCarBill.MakeTotal(iCarBillID)
