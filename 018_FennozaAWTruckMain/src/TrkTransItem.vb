@@ -58,8 +58,7 @@ Public Class TrkTransItem
     End Function
     ''' <summary>
     ''' Deletes only while the car bill status is below 35; at 35 and above the goods count as
-    ''' loaded. The ID must lead through a transport bill to a car bill, otherwise the status row is
-    ''' not found.
+    ''' loaded. An item whose transport bill is on no car bill yet is deleted without that check.
     ''' </summary>
     Public Function SubJudge(ByVal lMyTrkTransItemID As Integer) As Boolean
 
@@ -71,7 +70,7 @@ Public Class TrkTransItem
                                & " where TrkTransItem.TrkTransItemID=" & lMyTrkTransItemID
         dataTab = G_objService.DB_ExecSelectSQLTable(strSQL, False)
 
-        If G_objService.SB_MyVal(dataTab.Rows(0).Item("CarBillStatus")) >= 35 Then
+        If dataTab.Rows.Count > 0 AndAlso G_objService.SB_MyVal(dataTab.Rows(0).Item("CarBillStatus")) >= 35 Then
 
             ErrorMessage = "已经装货完成，不可删除!"
             Return False
@@ -145,7 +144,7 @@ Public Class TrkTransItem
             Loop
 
             If MyBase.Delete(lMyTrkTransItemID) Then
-                If mi_TransBillID > 1 Then
+                If mi_TransBillID >= 1 Then
                     Dim myBill As New TrkTransBill
 
                     myBill.SetService(G_objService)
@@ -393,7 +392,7 @@ Public Class TrkTransItem
             Dim i As Integer
             ' Stops at the first car bill that fails; car bills already processed keep their fees.
             For i = 0 To OrderCarBill.Rows.Count - 1
-                If Not MakeCarBillFee(OrderCarBill.Rows(i).Item("TrkCarBillID"), 1) Then
+                If Not MakeCarBillFee(OrderCarBill.Rows(i).Item("TrkCarBillID"), lMyCreditDebitType) Then
                     Return False
                 End If
             Next
@@ -579,7 +578,7 @@ Public Class TrkTransItem
                             ' fee equals the chosen price. Other unit types multiply the price by
                             ' mUnit.
                             If G_objService.SB_MyVal(dtMTFeeItem.Rows(si).Item("UnitType")) = 3 Then
-                                If G_objService.SB_MyVal(dtMTFeeItem.Rows(si).Item("UnitPrice") > 0) <> 0 Then
+                                If G_objService.SB_MyVal(dtMTFeeItem.Rows(si).Item("UnitPrice")) > 0 Then
                                     myFinFee.Obj_Acc.UnitPrice = G_objService.SB_MyVal(dtMTFeeItem.Rows(si).Item("UnitPrice"))
                                     myFinFee.Obj_Fee.UnitPrice = G_objService.SB_MyVal(dtMTFeeItem.Rows(si).Item("UnitPrice"))
                                 Else
@@ -589,7 +588,7 @@ Public Class TrkTransItem
                                 myFinFee.Obj_Acc.Unit = 1
                                 myFinFee.Obj_Fee.Unit = 1
                             Else
-                                If G_objService.SB_MyVal(dtMTFeeItem.Rows(si).Item("UnitPrice") > 0) <> 0 Then
+                                If G_objService.SB_MyVal(dtMTFeeItem.Rows(si).Item("UnitPrice")) > 0 Then
                                     myFinFee.Obj_Acc.UnitPrice = G_objService.SB_MyVal(dtMTFeeItem.Rows(si).Item("UnitPrice"))
                                     myFinFee.Obj_Fee.UnitPrice = G_objService.SB_MyVal(dtMTFeeItem.Rows(si).Item("UnitPrice"))
                                 Else
@@ -616,8 +615,8 @@ Public Class TrkTransItem
 
                             myFinFee.Obj_Acc.TaxRateType = G_objService.SB_MyVal(dtMTFeeItem.Rows(si).Item("TaxAmount"))
 
-                            myFinFee.Obj_Acc.TotalTaxAmount = FormatNumber(CDbl(myFinFee.Obj_Acc.TotalFeeAmount) / (myFinFee.Obj_Acc.TaxRateType / 1000), 2)
-                            If myFinFee.Obj_Acc.TaxRateType >= 0 Then
+                            If myFinFee.Obj_Acc.TaxRateType > 0 Then
+                                myFinFee.Obj_Acc.TotalTaxAmount = FormatNumber(CDbl(myFinFee.Obj_Acc.TotalFeeAmount) / (myFinFee.Obj_Acc.TaxRateType / 1000), 2)
                                 myFinFee.Obj_Acc.TaxAmount = FormatNumber(myFinFee.Obj_Acc.TotalFeeAmount - myFinFee.Obj_Acc.TotalTaxAmount, 2)
                             End If
 
