@@ -198,12 +198,14 @@ ErrorHand:
     ''' <returns></returns>
     ''' <remarks>只复制数据到另一个物件中，仅用于装载的数据与物件类型相同且又想使用所装载数据的情况</remarks>
     Public Function CopyFromDB(Optional ByVal strKey As Integer = -1) As Boolean
+        If strKey < 0 And String.IsNullOrEmpty(strObjectNo) Then Return False
         If strKey < 0 Then strKey = strObjectNo
         If strKey < 0 Then Return False
 
         ' Data already loaded for this key is reused; dropping to state 0 makes the next SaveToDB
         ' insert it as a new row.
         If strKey = strObjectNo And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusFromLoad Then
+            strObjectNo = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
 
             Return True
