@@ -179,12 +179,14 @@ ErrorHand:
     ''' <returns></returns>
     ''' <remarks>只复制数据到另一个物件中，仅用于装载的数据与物件类型相同且又想使用所装载数据的情况</remarks>
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
+        If lKey < 0 And strObjectNo.Length = 0 Then Return False
         If lKey < 0 Then lKey = strObjectNo
         If lKey < 0 Then Return False
 
         ' Data already loaded for this key is reused; dropping to state 0 makes the next SaveToDB
         ' insert it as a new row.
         If lKey = strObjectNo And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusFromLoad Then
+            strObjectNo = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
 
             Return True
