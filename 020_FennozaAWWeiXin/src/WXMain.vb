@@ -127,9 +127,12 @@ Public Class WXMain
 
             stream = New IO.FileStream(strPath, IO.FileMode.Create)
 
-            MediaApi.Get(strWXAccessToken, strWXPicID, stream)
-            lPicSize = stream.Length / 1024
-            stream.Close()
+            Try
+                MediaApi.Get(strWXAccessToken, strWXPicID, stream)
+                lPicSize = stream.Length / 1024
+            Finally
+                stream.Close()
+            End Try
             Return True
         Catch oError As Exception
             G_objService.Sys_WriteDebug("WXDownPhoto", oError.Message)
@@ -138,10 +141,15 @@ Public Class WXMain
         End Try
     End Function
 
+    Private Shared ReadOnly rdmShared As New Random
+
     Public Function WXMakePicFileName(strInitName As String) As String
-        Dim rdm As New Random
+        Dim rdm As Random = rdmShared
         ' The upper bound is exclusive, so the suffix runs 000 to 998.
-        Dim intRde As Integer = rdm.Next(0, 999)
+        Dim intRde As Integer
+        SyncLock rdm
+            intRde = rdm.Next(0, 999)
+        End SyncLock
         Dim strNo As String = "WX"
         Dim strPicName As String = ""
 
@@ -214,8 +222,8 @@ Public Class WXMain
 
             strAccess_Token = WXSysAccessToken(lWXCustomerID)
 
-            ' An empty next-openid requests the first batch. Only that one batch is processed,
-            ' since there is no further paging call.
+            ' An empty next-openid requests the first batch. Later batches are requested with
+            ' the next-openid of the previous one until an empty batch is returned.
             openIdResult = Senparc.Weixin.MP.AdvancedAPIs.UserApi.Get(strAccess_Token, "")
 
             Dim lIndex As Integer = 0
@@ -228,6 +236,7 @@ Public Class WXMain
             ' Only followers returned below get ValidFlag=1 back.
             G_objService.DB_ExecUpdateSQL("Update WXMTUser set ValidFlag=0 ", False)
 
+            Do
             For lIndex = 0 To openIdResult.count - 1
                 userInfo = Senparc.Weixin.MP.AdvancedAPIs.UserApi.Info(strAccess_Token, openIdResult.data.openid(lIndex))
                 strOpenID = userInfo.openid
@@ -287,6 +296,9 @@ Public Class WXMain
                 oUser.ClearData(False)
 
             Next
+            If openIdResult.count = 0 OrElse String.IsNullOrEmpty(openIdResult.next_openid) Then Exit Do
+            openIdResult = Senparc.Weixin.MP.AdvancedAPIs.UserApi.Get(strAccess_Token, openIdResult.next_openid)
+            Loop
 
             Return True
 
