@@ -166,11 +166,14 @@ Public Class WMSExcelImp
 		Dim objInItemDtl As New WMSInItemDtl
 		Dim oRs As Recordset
 		For i = 0 To oData.Rows.Count - 1
+			objInItemDtl.ClearData(False)
+			lInItemID = 0
 			' Doubling the single quotes keeps the cell text inside the SQL string literal.
 			oRs = G_objService.DB_ExecSelectSQL("Select InItemID From WMSInItem Where InItemCodeNo='" & _
 			  oData.Rows(i).Item("InItemCodeNo").ToString().Replace("'", "''") & "' and InItemStyleNo='" & oData.Rows(i).Item("InItemStyleNo").ToString().Replace("'", "''") & _
 			  "' and InMainID=" & CInt(G_objService.SB_MyVal(m_ArrPara(0))), False)
 			If Not oRs.EOF Then lInItemID = CInt(G_objService.SB_MyVal(oRs.Fields(0).Value)) ' Record exist
+			oRs.Close()
 			objInItemDtl.InMainID = CInt(G_objService.SB_MyVal(m_ArrPara(0)))
 			objInItemDtl.InItemID = lInItemID
 			objCvt.MakeDataToObject(lEDIRuleIdx, oData, objInItemDtl, i)
@@ -214,9 +217,11 @@ Public Class WMSExcelImp
 			'MTMaterial
 			objOutPreItem.ClearData(False)
 			objOutPreItem.InPreMainID = CInt(G_objService.SB_MyVal(m_ArrPara(1)))
+			strOutPreItemCodeNo = ""
 			oRs = G_objService.DB_ExecSelectSQL("Select CargoCodeNo From MTMaterial Where MaterialNo='" & _
 			  oData.Rows(i).Item("InPreItemCargoNo").ToString().Replace("'", "''") & "'", False)
 			If Not oRs.EOF Then strOutPreItemCodeNo = G_objService.SB_MyTrim(oRs.Fields(0).Value)
+			oRs.Close()
 			objOutPreItem.InPreItemCodeNo = strOutPreItemCodeNo
 			objCvt.MakeDataToObject(lEDIRuleIdx, oData, objOutPreItem, i)
 			objOutPreItem.SaveToDB()
