@@ -341,12 +341,14 @@ Public Class WMSExcelImp
             ' Rows whose code and style match no inbound item under this InMainID are skipped
             ' without being reported.
             If oRS.EOF = False Then
+                oInItem.ClearData(False)
                 objOrderID = G_objService.SB_MyVal(oRS.Fields.Item(0).Value)
                 oInItem.InMainID = G_objService.SB_MyVal(m_ArrPara(0))
                 oInItem.InItemID = objOrderID
                 oExcelImp.MakeDataToObject(lEDIRuleIdx, CType(oData, Object), CType(oInItem, Object), objIndex)
                 oInItem.SaveToDB()
             End If
+            oRS.Close()
         Next
 
         Return True
@@ -395,11 +397,13 @@ Public Class WMSExcelImp
             ' MakeProcessBom after the loop.
             oOrderObj.InPreMainID = G_objService.SB_MyVal(m_ArrPara(1))
 
+            strCargoCodeNo = ""
             strSQL = "Select CargoCodeNo From MTMaterial Where MaterialNo='" & SqlText(oData.Rows(objIndex).Item("InPreItemCargoNo")) & "'"
             objRecordset = G_objService.DB_ExecSelectSQL(strSQL, False)
             If objRecordset.EOF = False Then
                 strCargoCodeNo = G_objService.SB_MyTrim(objRecordset.Fields.Item(0).Value)
             End If
+            objRecordset.Close()
 
             ' The code comes from the material lookup before the mapping runs, so a mapped
             ' InPreItemCodeNo column replaces it.
