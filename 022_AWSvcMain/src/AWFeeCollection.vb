@@ -457,6 +457,7 @@ Public Class FunFeeItem
         lFeeObjectType = CalvoBex.SysConst.SvcTabFeeObjectConstants.Null
         lUnitType = CalvoBex.SysConst.SvcUnitTypeConstants.PerBill
         cMinFee = 0
+        cDiscount = 0
         lUnitType1 = 3
         strClassNo = ""
         cUnitPriceCC = 0
