@@ -680,7 +680,7 @@ Delete_Error:
 
         rsTemp = G_objService.DB_ExecSelectSQL("Select * From MTContact Where ContactNo = '" & G_objService.SB_FormatSQLString(strKey) & "'", False)
 
-        If rsTemp.EOF Then LoadDataFromDB = False : Exit Function
+        If rsTemp.EOF Then rsTemp.Close() : LoadDataFromDB = False : Exit Function
 
         ' Set to True before the field reads. If any read raises, the handler sets it back to
         ' False, leaving the fields partly filled until LoadFromDB clears them.
@@ -719,10 +719,12 @@ Delete_Error:
         strDepartment = G_objService.SB_MyTrim(rsTemp.Fields("Department").Value)            '部门
         strClassNo = G_objService.SB_MyTrim(rsTemp.Fields("ClassNo").Value)
 
+        rsTemp.Close()
         Exit Function
 LoadDataFromDB:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rsTemp Is Nothing Then rsTemp.Close()
 
     End Function
 
@@ -793,6 +795,7 @@ LoadDataFromDB:
         strSql = strSql & "RemberCode,"            '助记码
         strSql = strSql & "ValidFlag,"            '有效标记(0:无效 1:有效)
         strSql = strSql & "DeleteFlag,"            '删除标记
+        strSql = strSql & "Note,"            '备注
         strSql = strSql & "SubLevel,"            '限制用户
         strSql = strSql & "ContactType,"            '投资人员类型
         strSql = strSql & "FatherNo," '父编号
@@ -827,6 +830,7 @@ LoadDataFromDB:
         strSql = strSql & "'" & G_objService.SB_FormatSQLString(strRemberCode) & "',"            '助记码
         strSql = strSql & lValidFlag & ","            '有效标记(0:无效 1:有效)
         strSql = strSql & lDeleteFlag & ","            '删除标记
+        strSql = strSql & "'" & G_objService.SB_FormatSQLString(strNote) & "',"            '备注
         strSql = strSql & lSubLevel & ","            '限制用户
         strSql = strSql & lContactType & ","            '投资人员类型
         strSql = strSql & "'" & G_objService.SB_FormatSQLString(strFatherNo) & "'," '父编号
@@ -939,8 +943,8 @@ LoadDataFromDB:
         Dim rsTemp As Recordset
         ' An exact match on ContactNo. Only whether any row exists matters, not how many.
         rsTemp = G_objService.DB_ExecSelectSQL("Select ContactNo From MTContact Where ContactNo='" & G_objService.SB_FormatSQLString(strNo) & "'", False)
-        If rsTemp.EOF Then CheckKeyExist = False : Exit Function
-        CheckKeyExist = True
+        CheckKeyExist = Not rsTemp.EOF
+        rsTemp.Close()
 
     End Function
 
