@@ -224,6 +224,10 @@ L1:
                 ' row instead of updating the source row.
                 lPriTrkTransID = -1
                 lObjStatus = SysObjStatusConstants.StatusNew
+                oTrkMain.ObjStatus = SysObjStatusConstants.StatusNew
+                oTrkDetail.ObjStatus = SysObjStatusConstants.StatusNew
+                oTrkMainFee.ObjStatus = SysObjStatusConstants.StatusNew
+                oTrkDetailFee.ObjStatus = SysObjStatusConstants.StatusNew
 
                 Return True
             Else
