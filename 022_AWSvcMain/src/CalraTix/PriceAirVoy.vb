@@ -134,6 +134,7 @@ L1:
         '1.放入另外一个已经Load数据的自己
         '2.发现Load的参数就是自己的主键值,而且对象中已经加载了数据,那么就无需再进行Load了
         If lKey = lPriAirVoyID And lObjStatus = SYS_CASE_STATUS_SELECT Then
+            lPriAirVoyID = -1
             lObjStatus = SYS_CASE_STATUS_NEW
             CopyFromDB = True
         Else
@@ -159,6 +160,8 @@ L1:
     Public Function SaveToDB() As Boolean
         On Error GoTo L1
         Dim strSql                          As String
+        Dim rsTmp                           As Recordset
+        Dim lOldPriceID                     As Integer
 
         If G_objService.DB_IsConnect() Then
             Select Case lObjStatus
@@ -177,10 +180,19 @@ L1:
                     End If
 
                 Case SYS_CASE_STATUS_EDIT
+                    lOldPriceID = lPriceID
+                    Dim cmdSel As New ADODB.Command
+                    cmdSel.ActiveConnection = G_objService.DBConnection
+                    cmdSel.CommandText = "Select PriceID From PriceAirVoy Where PriAirVoyID=?"
+                    cmdSel.Parameters.Append(cmdSel.CreateParameter("@PriAirVoyID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lPriAirVoyID))
+                    rsTmp = cmdSel.Execute()
+                    If Not rsTmp.EOF Then lOldPriceID = G_objService.SB_MyVal(rsTmp.Fields("PriceID").Value)
+                    rsTmp.Close()
                     strSql = GetUpdateSQL()
                     If G_objService.DB_ExecUpdateSQL(strSql, False) Then
                         lObjStatus = SYS_CASE_STATUS_SELECT
                         Call UpdateToPriceMain(lPriceID)
+                        If lOldPriceID <> lPriceID Then Call UpdateToPriceMain(lOldPriceID)
                         SaveToDB = True
                     Else
                         strErrorMsg = "更新数据错误!"
@@ -252,12 +264,14 @@ L1:
                                               & " Where PriAirVoyID = " & CStr(lKey), False)
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
         End If
         lPriceID = G_objService.SB_MyVal(rsTmp.Fields("PriceID").Value)
         strVoyageCode = G_objService.SB_MyTrim(rsTmp.Fields("VoyageCode").Value)
+        rsTmp.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
@@ -340,7 +354,7 @@ L0:
 
         objPriceMain.SetService(G_objService)
         If lPriMainID > 0 Then
-            If objPriceMain.LoadFromDB(lPriceID) Then
+            If objPriceMain.LoadFromDB(lPriMainID) Then
                 rsTmp = G_objService.DB_ExecSelectSQL("Select VoyageCode From PriceAirVoy Where PriceID=" & CStr(lPriMainID), False)
                 While Not rsTmp.EOF
                     strAllVoys = strAllVoys & G_objService.SB_MyTrim(rsTmp.Fields("VoyageCode").Value) & " "
