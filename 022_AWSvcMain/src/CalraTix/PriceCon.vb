@@ -258,8 +258,8 @@ L1:
 
     ''' <summary>
     ''' Unlike PriceAirVoy, the copy keeps lPriConID. The next SaveToDB is an insert and replaces it
-    ''' with the new key. TsFeeGroupCode and FrtFeeID are copied too, so the insert keeps the
-    ''' source's group code instead of generating one.
+    ''' with the new key. TsFeeGroupCode and FrtFeeID are cleared, so the insert generates a new
+    ''' group code instead of sharing the source's.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then
@@ -281,6 +281,8 @@ L1:
                 Exit Function
             End If
         End If
+        strTsFeeGroupCode = ""
+        lFrtFeeID = -1
         Exit Function
 
 
@@ -397,6 +399,7 @@ L1:
                                               & " Where PriConID = " & CStr(lKey), False)
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -413,6 +416,7 @@ L1:
         strPriFeeName = G_objService.SB_MyTrim(rsTmp.Fields("PriFeeName").Value)
         strPriFeeNote = G_objService.SB_MyTrim(rsTmp.Fields("PriFeeNote").Value)
         strPriFeeRate = G_objService.SB_MyTrim(rsTmp.Fields("PriFeeRate").Value)
+        rsTmp.Close()
 
         Exit Function
 L0:
@@ -605,6 +609,7 @@ L0:
                 End If
                 rsTemp.MoveNext()
             End While
+            rsTemp.Close()
         End If
 
         ' Forcing EDIT makes SaveToDB issue an update even when the totals match the stored ones.
