@@ -735,7 +735,7 @@ L1:
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
         On Error GoTo L0
 
-        Dim rdoData As ADODB.Recordset
+        Dim rdoData As ADODB.Recordset = Nothing
 
         rdoData = G_objService.DB_ExecSelectSQL("Select * From PriCustomerFee Where PriCustomerFeeID = " & lKey, False)
 
@@ -771,10 +771,14 @@ L1:
 
         End If
 
+        If rdoData.State <> ADODB.ObjectStateEnum.adStateClosed Then rdoData.Close()
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rdoData Is Nothing Then
+            If rdoData.State <> ADODB.ObjectStateEnum.adStateClosed Then rdoData.Close()
+        End If
         LoadDataFromDB = False
     End Function
 
