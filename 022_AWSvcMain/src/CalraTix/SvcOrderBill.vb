@@ -112,6 +112,14 @@ Partial Public Class SvcOrderBill
         End While
         ' No later row changes the key for the last group, so the loop never closes it; its totals
         ' are recalculated here.
+        If objAccount.ObjStatus <> SysObjStatusConstants.SysObjStatusNew And objAccount.HBillID <> lMyAccountID Then
+            Dim cmdUpd As New ADODB.Command
+            cmdUpd.ActiveConnection = G_objService.DBConnection
+            cmdUpd.CommandText = "Update SvcAccount Set HBillID=? Where AccountID=?"
+            cmdUpd.Parameters.Append(cmdUpd.CreateParameter("@HBillID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lMyAccountID))
+            cmdUpd.Parameters.Append(cmdUpd.CreateParameter("@AccountID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, objAccount.AccountID))
+            cmdUpd.Execute()
+        End If
         If objAccount.ObjStatus <> SysObjStatusConstants.SysObjStatusNew Then
             objAccount.CheckAccountTotalFee(objAccount.AccountID)
         End If
@@ -120,7 +128,7 @@ Partial Public Class SvcOrderBill
 
 OrderBillMakingAccountQuareVia_ERR:
         strErrorMsg = ErrorToString()
-        OrderBillMakingAccountQuareVia = lMyAccountID
+        OrderBillMakingAccountQuareVia = -1
     End Function
 
     Private Sub SetCarrierByAirCarrierCode()
@@ -164,6 +172,7 @@ OrderBillMakingAccountQuareVia_ERR:
         Dim strDetailID As String
         Dim strTemp As String
         Dim strHBLIDs As String
+        Dim strDoneIDs As String
 
         CombineOBL = -1
         lOBLCount = G_objService.SB_SeperateGetCount(strOBLIDs, ",")
@@ -217,6 +226,7 @@ OrderBillMakingAccountQuareVia_ERR:
 
         '先将所有的子分单从主单上分离
         strTemp = ""
+        strDoneIDs = ""
         For I = 1 To lOBLCount
             lOBillID = G_objService.SB_SeperateGetItem(strOBLIDs, I, ",")
             strHBLIDs = ""
@@ -248,6 +258,7 @@ OrderBillMakingAccountQuareVia_ERR:
                         G_objService.DB_ExecUpdateSQL("Update SvcOrderBill Set HBillID=-1 Where OrderBillID=" & lOBillID, False)
                     End If
                     strTemp = strTemp & strHBLIDs
+                    strDoneIDs = strDoneIDs & lOBillID & ","
                 End If
             End If
         Next
@@ -267,6 +278,7 @@ OrderBillMakingAccountQuareVia_ERR:
             '将所有主单上的附属对象更改
             For I = 1 To lOBLCount
                 lOBillID = G_objService.SB_SeperateGetItem(strOBLIDs, I, ",")
+                If InStr("," & strDoneIDs, "," & lOBillID & ",") = 0 Then Continue For
                 'SvcOrderCustomDoc
                 strDetailID = "Update SvcOrderCustomDoc Set OrderBillID=" & objCBIBill.Obj_OrderBill.OrderBillID & " Where HBillID=-1 And OrderBillID=" & lOBillID & vbCrLf
                 'SvcConBill
@@ -294,6 +306,8 @@ OrderBillMakingAccountQuareVia_ERR:
             ' -1, even though the new bill is saved and the source bills are deleted.
             If objCBIBill.Obj_OrderBill.AddHBLToOBL(True, strTemp) = True Then
                 CombineOBL = objCBIBill.Obj_OrderBill.OrderBillID
+            Else
+                strErrorMsg = objCBIBill.Obj_OrderBill.ErrorMessage
             End If
         End If
     End Function
@@ -316,6 +330,7 @@ OrderBillMakingAccountQuareVia_ERR:
         Dim tmpSumQty As Decimal
         Dim tmpSumWt As Decimal
         Dim tmpSumVol As Decimal
+        Dim tmpPrevQty As Decimal
         Dim I As Integer
         Dim j As Integer
 
@@ -347,6 +362,7 @@ OrderBillMakingAccountQuareVia_ERR:
                 ' container bill.
                 rs3 = G_objService.DB_ExecSelectSQL("Select * from SvcOrderBill,SvcConBill where SvcConBill.OrderBillID=SvcOrderBill.OrderBillID and SvcOrderBill.OrderBillID=" & lOBillID, False)
 
+                tmpPrevQty = 0
                 If rs3.EOF = False Then
                     For k = 1 To rs3.RecordCount
                         ' Old details are deleted only during the first house bill's pass, so
@@ -360,7 +376,8 @@ OrderBillMakingAccountQuareVia_ERR:
                         ' two places. For example, 100 pieces over container types counting 1 and
                         ' 2 give 33.33 and 66.67.
                         tmpQty = CDec(Format(rs4("QuantityCount").Value * (rs2("EqualToCount").Value) / iInt, "0.00"))
-                        tmpBigQty = tmpQty + ((rs4("QuantityCount").Value) * (rs2("EqualToCount").Value) Mod iInt)
+                        tmpBigQty = rs4("QuantityCount").Value - tmpPrevQty
+                        tmpPrevQty = tmpPrevQty + tmpQty
                         tmpWt = CDec(Format(rs4("WeightCount").Value * (rs2("EqualToCount").Value) / iInt, "0.00"))
                         tmpVol = CDec(Format(rs4("VolumnCount").Value * (rs2("EqualToCount").Value) / iInt, "0.00"))
 
@@ -410,7 +427,7 @@ OrderBillMakingAccountQuareVia_ERR:
                             End If
                             G_objService.DB_ExecUpdateSQL("Update SvcConBill Set TotalQty=" & tmpSumQty & ",TotalWt=" & tmpSumWt & ",TotalVol=" & tmpSumVol & " where ConBillID= " & rs3("ConBillID").Value, False)
                         Else
-                            G_objService.DB_ExecUpdateSQL("Update SvcConBill Set TotalQty=" & tmpQty & ",TotalWt=" & tmpWt & ",TotalVol=" & tmpVol & " where ConBillID= " & rs3("ConBillID").Value, False)
+                            G_objService.DB_ExecUpdateSQL("Update SvcConBill Set TotalQty=" & IIf(k = rs3.RecordCount, tmpBigQty, tmpQty) & ",TotalWt=" & tmpWt & ",TotalVol=" & tmpVol & " where ConBillID= " & rs3("ConBillID").Value, False)
                         End If
 
                         rs3.MoveNext()
