@@ -522,6 +522,7 @@ ErrorHandle:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lOrderCustomDocID And lObjStatus = 1 Then
+            lOrderCustomDocID = -1
             lObjStatus = 0
             CopyFromDB = True
         Else
@@ -669,6 +670,7 @@ ErrorHandle:
         ' error path.
         If rsT.EOF Then
             LoadDataFromDB = False
+            rsT.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -712,6 +714,7 @@ ErrorHandle:
 
 ErrorHandle:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rsT Is Nothing AndAlso rsT.State <> ADODB.ObjectStateEnum.adStateClosed Then rsT.Close()
         Return False
     End Function
 
