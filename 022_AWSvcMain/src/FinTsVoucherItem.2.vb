@@ -432,7 +432,7 @@ ErrHandle:
             bExecResult = G_objService.DB_ExecUpdateSQL(strSql, False)
             If bExecResult Then
                 ' The item is marked New, so saving it again inserts a fresh row.
-                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusNew
+                If lKey = lVoucherItemID Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusNew
                 bResult = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -444,9 +444,8 @@ ErrHandle:
             GoTo ErrHandle
         End If
 
-        ' This runs whichever key was deleted. The object is emptied even when another row's key
-        ' was passed in.
-        ClearData()
+        ' The object is emptied only when its own row was deleted.
+        If lKey = lVoucherItemID Then ClearData()
         Delete = bResult
         Exit Function
 
@@ -472,6 +471,7 @@ ErrHandle:
         ' No matching row counts as a failed load, and the caller then clears the data.
         If objRs.EOF Then
             bResult = False
+            objRs.Close()
             Exit Function
         End If
 
@@ -492,11 +492,15 @@ ErrHandle:
         strItemFeeTypeNo = G_objService.SB_MyTrim(objRs.Fields("ItemFeeTypeNo").Value)
         strItemFeeNote = G_objService.SB_MyTrim(objRs.Fields("ItemFeeNote").Value)
 
+        objRs.Close()
         LoadDataFromDB = bResult
         Exit Function
 
 ErrHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRs Is Nothing Then
+            If objRs.State <> ObjectStateEnum.adStateClosed Then objRs.Close()
+        End If
         LoadDataFromDB = False
         Exit Function
     End Function
