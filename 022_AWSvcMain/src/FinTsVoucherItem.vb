@@ -487,8 +487,8 @@ Public Class FinTsVoucherItem
         Dim strSQL As String
         On Error GoTo ErrDelete
 
-        ' An explicit key may name a row other than the current one. This object is still cleared
-        ' afterwards.
+        ' An explicit key may name a row other than the current one. This object is cleared
+        ' afterwards only when its own row was deleted.
         If lKey < 0 Then lKey = lVoucherItemID
         If lKey < 0 Then
             Delete = False
@@ -503,7 +503,7 @@ Public Class FinTsVoucherItem
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                 ' After a delete the object returns to IsNew with cleared fields, not IsDeleted,
                 ' so it can be filled and saved as a new row.
-                lObjStatus = SysObjStatusConstants.IsNew
+                If lKey = lVoucherItemID Then lObjStatus = SysObjStatusConstants.IsNew
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -518,7 +518,7 @@ Public Class FinTsVoucherItem
 
         End If
 
-        ClearData()
+        If lKey = lVoucherItemID Then ClearData()
         Exit Function
 
         ErrDelete:
@@ -543,6 +543,7 @@ Public Class FinTsVoucherItem
         ' No row sets no error text here. The caller reports the failure.
         If rs.EOF Then
             LoadDataFromDB = False
+            CloseRecordset(rs)
             Exit Function
         Else
             LoadDataFromDB = True
@@ -564,14 +565,22 @@ Public Class FinTsVoucherItem
         strItemFeeTypeScript = G_objService.SB_MyTrim(rs.Fields("ItemFeeTypeScript").Value)
         strItemFeeTypeNo = G_objService.SB_MyTrim(rs.Fields("ItemFeeTypeNo").Value)
         strItemFeeNote = G_objService.SB_MyTrim(rs.Fields("ItemFeeNote").Value)
+        CloseRecordset(rs)
         Exit Function
 
         ErrLoadData:
 
         strErrorMsg = strErrorMsg & ErrorToString
+        CloseRecordset(rs)
         Return False
 
     End Function
+
+    Private Sub CloseRecordset(ByVal rs As ADODB.Recordset)
+        If Not rs Is Nothing Then
+            If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
+        End If
+    End Sub
 
     '----------------------------------------------------------------------------
     ' Function Name  : GetUpdateSQL() As String
