@@ -327,7 +327,7 @@ CatchSaveToDB:
             Dim strSQL As String
             strSQL = "Delete From FinTsVoucherMain Where VoucherMainID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL) Then 'Delete from data table
-                lObjStatus = SysObjStatusConstants.ngStatusDelete
+                If lKey = lVoucherMainID Then lObjStatus = SysObjStatusConstants.ngStatusDelete
                 bRest = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -339,9 +339,9 @@ CatchSaveToDB:
             GoTo CatchDelete
         End If
 
-        ' ClearData runs after the Delete status is set, so a successfully deleted object ends
-        ' with status New and ID -1.
-        ClearData()
+        ' ClearData runs after the Delete status is set, so an object whose own row was deleted
+        ' ends with status New and ID -1.
+        If lKey = lVoucherMainID Then ClearData()
         Return bRest
 CatchDelete:
         strErrorMsg = strErrorMsg & ErrorToString()
@@ -358,6 +358,7 @@ CatchDelete:
         rsData = G_objService.DB_ExecSelectSQL("Select * From FinTsVoucherMain Where VoucherMainID = " & lKey)
         If rsData.EOF Then
             bRest = False
+            rsData.Close()
             Return bRest
         End If
 
@@ -372,6 +373,7 @@ CatchDelete:
         strSectionNo = G_objService.SB_MyTrim(rsData.Fields("SectionNo").Value)
         dtMakingDate = G_objService.DB_MyDate(rsData.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rsData.Fields("MakingPersonNo").Value)
+        rsData.Close()
         Return bRest
 
 CatchLoadData:
@@ -481,7 +483,7 @@ CatchLoadData:
     Function MakeToVoucher(ByVal lMainKey As Integer) As Boolean
         ' Loads voucher lMainKey, finds the rule header for its fin type, direction and
         ' department, loads that header's lines and passes them to the matching flow. Failures are
-        ' reported through ErrorMessage. The return value is False on every path.
+        ' reported through ErrorMessage. The return value is True once the lines were passed on.
         Dim rsData As ADODB.Recordset
         Dim strSQL As String
         Dim oTsItems As ArrayList
@@ -534,7 +536,7 @@ CatchLoadData:
 
 
 
-        Return False
+        Return True
     End Function
 
     ''审审生成流程
@@ -654,7 +656,8 @@ CatchLoadData:
                 If lMatchIDX >= 0 Then
                     oItem = oTsItems(lMatchIDX)
 
-                    Call oVoucherFee.ClearData()
+                    oVoucherFee = New FinVoucherFee
+                    oVoucherFee.SetService(G_objService)
                     oVoucherFee.VoucherID = oVoucher.VoucherID
                     oVoucherFee.OrderBillID = G_objService.SB_MyTrim(rsFee.Fields("OrderBillID").Value)
                     oVoucherFee.AccOverLogID = G_objService.SB_MyVal(rsFee.Fields("AccOverLogID").Value)
