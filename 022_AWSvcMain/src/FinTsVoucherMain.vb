@@ -290,7 +290,7 @@ L1:
             strSQL = "Delete From FinTsVoucherMain Where VoucherMainID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL) Then
                 '删除成功，应该把对象的状态置为新建的，以方便保存
-                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatNew
+                If lKey = lVoucherMainID Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatNew
                 Delete = True
             Else
                 strErrorMsg = "[FinTsVoucherMain::Delete]删除数据错误!"
@@ -303,7 +303,7 @@ L1:
             GoTo L1
         End If
         '如果是删除自己本身，删除后则清空自己
-        Call ClearData()
+        If lKey = lVoucherMainID Then Call ClearData()
         Exit Function
 L1:
         strErrorMsg = strErrorMsg & vbNewLine & ErrorToString()
@@ -318,6 +318,7 @@ L1:
         ' Only the first row is read. No row returns False and leaves the fields unchanged.
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -332,6 +333,7 @@ L1:
         strSectionNo = G_objService.SB_MyTrim(rsData("SectionNo").Value)
         dtMakingDate = G_objService.DB_MyDate(rsData("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rsData("MakingPersonNo").Value)
+        rsData.Close()
         Exit Function
 L0:
         '其它的是非预知的错误
@@ -461,7 +463,7 @@ L0:
             MakeToVoucher = False
             GoTo L0
         End If
-        MakeToVoucher = False
+        MakeToVoucher = True
 L0:
     End Function
     ''' <summary>
@@ -553,7 +555,8 @@ L0:
                 If lIdx >= 0 Then
                     '生成金额部分
                     oTsItem = oTsItems(lIdx)
-                    Call oFeeItem.ClearData()
+                    oFeeItem = New FinVoucherFee
+                    Call oFeeItem.SetService(G_objService)
                     oFeeItem.VoucherID = oVoucher.VoucherID
                     oFeeItem.OrderBillID = G_objService.SB_MyTrim(rsSvcServer("OrderBillID").Value)
                     oFeeItem.AccOverLogID = G_objService.SB_MyVal(rsSvcServer("AccOverLogID").Value)
