@@ -1383,7 +1383,7 @@ L0:
         oVoucherFee.CurrencyType = lVInitCurrType
         oVoucherFee.VouExchRate = Me.cUSDExchangRate
 
-        oVoucherFee.VouDebitFee = VoucherFormatMoney(oVoucherFee.FeeAmount * oVoucherFee.VouExchRate)
+        If Me.lVCdtDbtType <> 0 Then oVoucherFee.VouDebitFee = VoucherFormatMoney(oVoucherFee.FeeAmount * oVoucherFee.VouExchRate)
         oVoucherFee.VouFeeAmount = VoucherFormatMoney(cVInitFeeAmount)
 
         oVoucherFee.FeeNote = g_objService.MT_GetFieldContent(7, oVoucherFee.FeeObjectNo)
@@ -1787,15 +1787,14 @@ L0:
                 oVouFee.VouDebitFee = VoucherFormatMoney(Math.Abs(dFeeAmount) * oVouFee.VouExchRate)
             End If
         Else
-            ' Type 1 is rated at the voucher currency's rate on or before the voucher date. Unlike
-            ' type 0, a negative amount keeps its sign in the credit column. For example, 5 at 7
-            ' debits 35 and -5 at 7 credits -35.
+            ' Type 1 is rated at the voucher currency's rate on or before the voucher date. For
+            ' example, 5 at 7 debits 35 and -5 at 7 credits 35.
             oVouFee.VouFeeCurrType = lVInitCurrType
             oVouFee.VouExchRate = g_objService.SV_GetDefTsExchRate(lVInitCurrType, 0, " And ExchDate<='" & (Format(dtVoucherDate, "yyyy-MM-dd")) & "'")
             If dFeeAmount > 0 Then
                 oVouFee.VouDebitFee = VoucherFormatMoney(Math.Abs(dFeeAmount) * oVouFee.VouExchRate)
             Else
-                oVouFee.VouCreditFee = VoucherFormatMoney(dFeeAmount * oVouFee.VouExchRate)
+                oVouFee.VouCreditFee = VoucherFormatMoney(Math.Abs(dFeeAmount) * oVouFee.VouExchRate)
             End If
         End If
         oVouFee.MakingDate = Now
@@ -1851,6 +1850,8 @@ L0:
             ' The leading " OR" is cut and the rest wrapped in brackets. For example, IDs 5 and 7
             ' give "( OrderBillID=5 OR OrderBillID=7)".
             strInvoiceIDs = "(" & Right(strInvoiceIDs, strInvoiceIDs.Length - 3) & ")"
+        Else
+            Exit Function
         End If
 
         oVoucher = New FinVoucher
@@ -1870,6 +1871,7 @@ L0:
             oVoucher.DepartmentNo = g_objService.LG_GetParaStr(100)
             If oVoucher.SaveToDB() = True Then
                 Me.lVoucherID = oVoucher.VoucherID
+                MakeVoucherOBL = True
                 strSQL = "Update SvcOrderFee Set VoucherID=" & oVoucher.VoucherID & " Where SvcOrderFee.AccountID>1 And SvcOrderFee.CreditDebitType=1 And SvcOrderFee.VoucherID=-1 And (" + strInvoiceIDs + ")" + vbNewLine
                 ' AccVoucherID is set only in this credit-side pass. The debit-side pass below
                 ' sets only TransFlag.
@@ -1904,6 +1906,7 @@ L0:
             If oVoucher.SaveToDB() = True Then
                 ' lVoucherID ends up holding the voucher created last.
                 Me.lVoucherID = oVoucher.VoucherID
+                MakeVoucherOBL = True
                 strSQL = "Update SvcOrderFee Set VoucherID=" & oVoucher.VoucherID & " Where SvcOrderFee.AccountID>1 And SvcOrderFee.CreditDebitType=0 And VoucherID=-1 And (" + strInvoiceIDs + ")" + vbNewLine
                 strSQL = strSQL + "Update SvcAccount Set TransFlag=1,TransDate=GetDate() Where TransFlag=0 And (" & strInvoiceIDs & ")"
                 Call g_objService.DB_ExecUpdateSQL(strSQL)
