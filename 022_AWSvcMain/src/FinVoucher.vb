@@ -1255,6 +1255,7 @@ DataError:
         End If
 
         If lVCdtDbtType = 0 Then
+            clsVoucherFee.VouDebitFee = 0
             clsVoucherFee.VouCreditFee = VoucherFormatMoney(clsVoucherFee.FeeAmount * clsVoucherFee.VouExchRate)
         Else
             clsVoucherFee.VouDebitFee = VoucherFormatMoney(clsVoucherFee.FeeAmount * clsVoucherFee.VouExchRate)
@@ -1663,7 +1664,7 @@ DataError:
             If dFeeAmount > 0 Then
                 oNewFee.VouDebitFee = VoucherFormatMoney(System.Math.Abs(dFeeAmount) * oNewFee.VouExchRate)
             Else
-                oNewFee.VouCreditFee = VoucherFormatMoney(dFeeAmount * oNewFee.VouExchRate)
+                oNewFee.VouCreditFee = VoucherFormatMoney(System.Math.Abs(dFeeAmount) * oNewFee.VouExchRate)
             End If
 
         End If
@@ -1680,7 +1681,7 @@ DataError:
         End Select
 
         oNewFee.FeeNote = G_objService.MT_GetFieldContent(CalvoBex.SysConst.MaintainTypeConstants.MT_Object, oStdFee.FeeObjectNo) & " " & oStdFee.RefCode
-        oNewFee.FeeTypeName = G_objService.MT_GetFieldContent(CalvoBex.SysConst.MaintainTypeConstants.MT_Table_Const, oStdFee.FinFeeTypeNo)
+        oNewFee.FeeTypeName = G_objService.MT_GetFieldContent(CalvoBex.SysConst.MaintainTypeConstants.MT_Table_Const, oNewFee.FinFeeTypeNo)
         oNewFee.SaveToDB()
     End Sub
 
@@ -1703,6 +1704,8 @@ DataError:
             ' Removing the first three characters drops the leading " OR", giving "( OrderBillID=5
             ' OR OrderBillID=7)".
             strWhere = "(" & Right(strWhere, strWhere.Length - 3) & ")"
+        Else
+            Return False
         End If
 
         oVoucher = New FinVoucher
@@ -1730,6 +1733,7 @@ DataError:
                 ' lVoucherID. This object's other fields are not loaded and still hold whatever
                 ' they held before.
                 Me.lVoucherID = oVoucher.VoucherID
+                MakeVoucherOBL = True
                 '2、刷新收费表和账单表
                 strSQL = "Update SvcOrderFee Set VoucherID=" & CStr(oVoucher.VoucherID) & " Where SvcOrderFee.AccountID>1 And SvcOrderFee.CreditDebitType=1 And SvcOrderFee.VoucherID=-1 And (" & strWhere & ")" & vbCrLf
                 ' Accounts are stamped only while AccVoucherID is below 1, and they are marked
@@ -1786,6 +1790,7 @@ DataError:
                 ' As in the receivable step, lVoucherID now points at the payable voucher, so the
                 ' re-rating loop below touches only its fees.
                 Me.lVoucherID = oVoucher.VoucherID
+                MakeVoucherOBL = True
                 '2、刷新收费表和账单表
                 strSQL = "Update SvcOrderFee Set VoucherID=" & CStr(oVoucher.VoucherID) & " Where SvcOrderFee.AccountID>1 And SvcOrderFee.CreditDebitType=0 And VoucherID=-1 And (" & strWhere & ")" & vbCrLf
                 ' The payable step selects accounts by TransFlag=0 and does not set AccVoucherID.
@@ -1820,9 +1825,8 @@ DataError:
         ' All selected bills are flagged, whether or not a voucher was created for them.
         G_objService.DB_ExecUpdateSQL(strSQL, False)
 
-        ' Always returns False, whatever was created. lVoucherID holds the last voucher created,
-        ' if any.
-        Return False
+        ' Returns True when a voucher was created. lVoucherID holds the last voucher created, if
+        ' any.
     End Function
 
     Public Function MakeEDIU8(ByVal strVoucherIDs As String) As String
@@ -2106,6 +2110,8 @@ DataError:
         Next
         If strWhere.Length > 0 Then
             strWhere = "(" & Right(strWhere, strWhere.Length - 3) & ")"
+        Else
+            Return False
         End If
 
         oVoucher = New FinVoucher
