@@ -589,6 +589,9 @@ ErrH:
     Public Function SaveToDB() As Boolean
         On Error GoTo ErrH
         Dim strSql As String
+        Dim rstOld As ADODB.Recordset
+        Dim cmdOld As New ADODB.Command
+        Dim lOldVouID As Int32
         SaveToDB = False
         If G_objService.DB_IsConnect Then
             ' Only NEW, EDIT and LOAD are handled. Any other status, including NEWEDIT and DEL,
@@ -615,11 +618,19 @@ ErrH:
 
                 Case CalvoBex.SysConst.SysObjStatusConstants.WS_STAT_EDIT
                     CheckCreditDebit()
+                    lOldVouID = -1
+                    cmdOld.ActiveConnection = G_objService.DBConnection
+                    cmdOld.CommandText = "Select VoucherID From FinVoucherFee Where VoucherFeeID=?"
+                    cmdOld.Parameters.Append(cmdOld.CreateParameter("@VoucherFeeID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lVoucherFeeID))
+                    rstOld = cmdOld.Execute()
+                    If Not rstOld.EOF Then lOldVouID = G_objService.SB_MyVal(rstOld.Fields("VoucherID").Value)
+                    rstOld.Close()
                     strSql = GetUpdateSQL()
                     If G_objService.DB_ExecUpdateSQL(strSql, False) = True Then
                         lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.WS_STAT_LOAD
                         ' The voucher's totals are rechecked only after the update succeeds.
                         CheckVoucherTotal(lVoucherID)
+                        If lOldVouID <> lVoucherID Then CheckVoucherTotal(lOldVouID)
                         SaveToDB = True
                     Else
                         strErrorMsg = "更新数据错误!"
