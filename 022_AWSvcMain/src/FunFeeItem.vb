@@ -527,6 +527,7 @@ Public Class FunFeeItem
         lStkToDayCount = 0
 
         lCarType = 0
+        strDepartmentNo = ""
     End Sub
 
     ''' <summary>
