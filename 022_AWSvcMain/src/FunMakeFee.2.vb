@@ -194,6 +194,8 @@ Public Class FunMakeFee
         Dim lRecordCount As Integer
         Dim i As Integer
         Dim lOutItemID As Integer
+        Dim oAllFees As FunFeeItems = New FunFeeItems
+        Dim j As Integer
 
         strSQL = "Select OutItemID from WMSOutItem where OutMainID=" & CStr(lKey)
         rsItems = G_objService.DB_ExecSelectSQL(strSQL)
@@ -203,10 +205,18 @@ Public Class FunMakeFee
                 lOutItemID = CInt(rsItems.Fields("OutItemID").Value)
 
                 LoadFromFeeGroup(strFeeGroupNo, CalvoBex.SysConst.SvcTabShareTypeConstants.WMSOutput, lOutItemID, 1)
+                For j = 0 To oFees.Count - 1
+                    Call oAllFees.Add(oFees.Item(j))
+                Next
 
                 rsItems.MoveNext()
 
             Next
+            oFees.RemoveAll()
+            For j = 0 To oAllFees.Count - 1
+                Call oFees.Add(oAllFees.Item(j))
+            Next
+            LoadFromWMSFeeGroup = True
 
 
         End If
@@ -1275,9 +1285,8 @@ Public Class FunMakeFee
                 Case 1, 4
                     '月结
                     For lCon = oFees.Count - 1 To 0 Step -1
-                        ' InStr matches a fee type number found anywhere in the list text, not
-                        ' item by item.
-                        If InStr(strFeeSP, oFees.Item(lCon).FeeTypeNo) > 0 Then
+                        ' Tests membership of the fee type in the comma list of the 11020 value.
+                        If IsInSepList(strFeeSP, oFees.Item(lCon).FeeTypeNo) Then
                             oFees.Item(lCon).AccountType = 1
                             oFees.Item(lCon).FeeObjectType = CalvoBex.SysConst.SvcTabFeeObjectConstants.Agent
                             oFees.Item(lCon).FeePayType = CalvoBex.SysConst.SvcFeePayTypeConstants.FixAgent
@@ -1819,6 +1828,7 @@ Public Class FunMakeFee
                     strAllConTypeNo = ""
                     strAllConCount = ""
                     strAllConCost = ""
+                    strAllConStatus = ""
                     strOTher = ""
                     lIdex = -1
                     lConCount = 0
@@ -1835,7 +1845,7 @@ Public Class FunMakeFee
                                 strAllConTypeNo = strAllConTypeNo & strOTher & ","
                                 strAllConCount = strAllConCount & CStr(lConCount) & ","
                                 strAllConCost = strAllConCost & CStr(lIdex) & ","
-                                strAllConStatus = strAllConStatus & G_objService.SB_MyTrim(rsC.Fields("StatusCon").Value) & ","
+                                strAllConStatus = strAllConStatus & CStr(lStatusCon) & ","
                             End If
 
                             strOTher = G_objService.SB_MyTrim(rsC.Fields("ContainerTypeNo").Value)
@@ -1946,6 +1956,7 @@ Public Class FunMakeFee
                     If Not rsObj.EOF Then
                         lFreeStockDays = G_objService.SB_MyVal(rsObj.Fields("FreeStockDays").Value)
                     End If
+                    rsObj.Close()
                     LoadAndCvtContant = True
                 End If
                 rsC.Close()
@@ -2001,6 +2012,7 @@ Public Class FunMakeFee
                     strAllConTypeNo = ""
                     strAllConCount = ""
                     strAllConCost = ""
+                    strAllConStatus = ""
                     lFEUCount = 0
                     ' Truck orders take one entry per container row without grouping. The same
                     ' UnitType can therefore appear more than once, each entry with its own
@@ -2092,10 +2104,10 @@ Public Class FunMakeFee
                 Next
 
             Case SvcTabShareTypeConstants.TruckOrder '拖车作业 7
-                ' The key is read as a house bill ID: the order bill comes from SvcHBill, and fees
-                ' are saved through AddToHBLFee.
+                ' The key is a truck bill ID: the order bill comes from SvcTruckBill, and fees are
+                ' saved through AddToHBLFee.
                 lHBillID = lBillKey
-                lOrderBillID = GetOrderBillIDFrmHBill(lHBillID)
+                lOrderBillID = GetOrderBillIDFrmTruckBill(lHBillID)
                 '
                 For lLoop1 = 0 To oFees.Count - 1
                     oItem = oFees.Item(lLoop1)
@@ -2383,6 +2395,29 @@ Public Class FunMakeFee
             GetOrderBillIDFrmHBill = -1
         End If
 
+    End Function
+
+    Private Function GetOrderBillIDFrmTruckBill(ByVal lTruckBillID As Integer) As Integer
+        Dim rsC As ADODB.Recordset
+        Dim cmdSel As New ADODB.Command
+        cmdSel.ActiveConnection = G_objService.DBConnection
+        cmdSel.CommandText = "Select OrderBillID From SvcTruckBill Where TruckBillID=?"
+        cmdSel.Parameters.Append(cmdSel.CreateParameter("@TruckBillID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lTruckBillID))
+        rsC = cmdSel.Execute()
+        If Not rsC.EOF Then
+            GetOrderBillIDFrmTruckBill = rsC.Fields("OrderBillID").Value
+        Else
+            GetOrderBillIDFrmTruckBill = -1
+        End If
+    End Function
+
+    Private Function IsInSepList(ByVal strList As String, ByVal strItem As String) As Boolean
+        Dim k As Integer
+        If Len(strItem) < 1 Then Return False
+        For k = 1 To G_objService.SB_SeperateGetCount(strList, ",")
+            If G_objService.SB_SeperateGetItem(strList, k, ",") = strItem Then Return True
+        Next
+        Return False
     End Function
 
     ''' <summary>
