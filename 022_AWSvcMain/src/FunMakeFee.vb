@@ -152,14 +152,24 @@ Public Class FunMakeFee
         Dim rsData As Recordset
         Dim i As Integer
         Dim lOutiD As Integer
+        Dim j As Integer
+        Dim oAll As New FunFeeItems
         rsData = G_objService.DB_ExecSelectSQL("Select OutItemID from WMSOutItem where OutMainID=" & lKey, False)
         If rsData.EOF = False Then
             For i = 1 To rsData.RecordCount
                 lOutiD = rsData.Fields("OutItemID").Value
                 LoadFromFeeGroup(strFeeGroupNo, CalvoBex.SysConst.SvcTabShareTypeConstants.svTabShareType06WMSOutItem, lOutiD, 1)
+                For j = 0 To oFees.Count - 1
+                    oAll.Add(oFees.Item(j))
+                Next
                 rsData.MoveNext()
             Next
+            oFees.RemoveAll()
+            For j = 0 To oAll.Count - 1
+                oFees.Add(oAll.Item(j))
+            Next
         End If
+        LoadFromWMSFeeGroup = True
     End Function
     ''' <summary>
     ''' Order matters here. The group's lines are loaded first, and then LoadAndCvtContant loads the
@@ -941,9 +951,8 @@ Public Class FunMakeFee
             strSQL = G_objService.DB_GetSystemValue(11020)
             If lPayType = CalvoBex.SysConst.SvcFeePayTypeConstants.avReBill Or lPayType = 4 Then
                 For i1 = oFees.Count - 1 To 0 Step -1
-                    ' InStr tests substring containment in the 11020 value, not membership of a
-                    ' comma list.
-                    If InStr(strSQL, oFees.Item(i1).FeeTypeNo) > 0 Then
+                    ' Tests membership of the fee type in the comma list of the 11020 value.
+                    If IsInSepList(strSQL, oFees.Item(i1).FeeTypeNo) Then
                         oFees.Item(i1).AccountType = CalvoBex.SysConst.SvcAccountTypeConstants.avOtherReceivable
                         oFees.Item(i1).FeeObjectType = CalvoBex.SysConst.SvcTabFeeObjectConstants.FO1_Agent
                         oFees.Item(i1).FeePayType = CalvoBex.SysConst.SvcFeePayTypeConstants.avReBill
@@ -1316,6 +1325,7 @@ Public Class FunMakeFee
                     strAllConTypeNo = ""
                     strAllConCount = ""
                     strAllConCost = ""
+                    strAllConStatus = ""
                     Dim i, j, lUnitType As Integer
                     Dim strConTyp As String = ""
                     lUnitType = -1
@@ -1328,7 +1338,7 @@ Public Class FunMakeFee
                                 strAllConTypeNo = strAllConTypeNo & strConTyp & ","
                                 strAllConCount = strAllConCount & j & ","
                                 strAllConCost = strAllConCost & lUnitType & ","
-                                strAllConStatus = strAllConStatus & G_objService.SB_MyTrim(rsData.Fields("StatusCon").Value) & ","
+                                strAllConStatus = strAllConStatus & i & ","
                             End If
                             strConTyp = G_objService.SB_MyTrim(rsData.Fields("ContainerTypeNo").Value)
                             lUnitType = G_objService.SB_MyVal(rsData.Fields("UnitType").Value)
@@ -1432,6 +1442,7 @@ Public Class FunMakeFee
                     If Not rs2.EOF Then
                         lFreeStockDays = G_objService.SB_MyVal(rs2.Fields("FreeStockDays").Value)
                     End If
+                    rs2.Close()
                     LoadAndCvtContant = True
                 End If
                 rsData.Close()
@@ -1476,6 +1487,7 @@ Public Class FunMakeFee
                     strAllConTypeNo = ""
                     strAllConCount = ""
                     strAllConCost = ""
+                    strAllConStatus = ""
                     lFEUCount = 0
                     ' Truck bill containers are one entry per row, without grouping, so the same
                     ' UnitType can appear more than once. LoadFromATFTruck adds counts, so repeats
@@ -1542,7 +1554,7 @@ Public Class FunMakeFee
                 Next
             Case CalvoBex.SysConst.SvcTabShareTypeConstants.svTabShareType07TruckBill
                 lKey = lBillKey
-                lOrderID = GetOrderBillIDFrmHBill(lKey)
+                lOrderID = GetOrderBillIDFrmTruckBill(lKey)
                 For i = 0 To oFees.Count - 1
                     If oFees.Item(i).Selected Then
                         If CheckFeeItemValid(oFees.Item(i), i) Then
@@ -1766,6 +1778,29 @@ Public Class FunMakeFee
         Else
             GetOrderBillIDFrmHBill = -1
         End If
+    End Function
+
+    Private Function GetOrderBillIDFrmTruckBill(ByVal lTruckBillID As Integer) As Integer
+        Dim rsData As Recordset
+        Dim cmdSel As New ADODB.Command
+        cmdSel.ActiveConnection = G_objService.DBConnection
+        cmdSel.CommandText = "Select OrderBillID From SvcTruckBill Where TruckBillID=?"
+        cmdSel.Parameters.Append(cmdSel.CreateParameter("@TruckBillID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lTruckBillID))
+        rsData = cmdSel.Execute()
+        If rsData.EOF = False Then
+            GetOrderBillIDFrmTruckBill = rsData.Fields("OrderBillID").Value
+        Else
+            GetOrderBillIDFrmTruckBill = -1
+        End If
+    End Function
+
+    Private Function IsInSepList(ByVal strList As String, ByVal strItem As String) As Boolean
+        Dim k As Integer
+        If Len(strItem) < 1 Then Return False
+        For k = 1 To G_objService.SB_SeperateGetCount(strList, ",")
+            If G_objService.SB_SeperateGetItem(strList, k, ",") = strItem Then Return True
+        Next
+        Return False
     End Function
 
     ''' <summary>
