@@ -348,12 +348,11 @@ L1:
             Select Case lObjStatus
                 Case CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
                     strSQL = GetInsertSQL()
-                    G_objService.DB_ExecSelectSQL(strSQL, False)
 
                     ' An empty AccidentNo ends in failure with the status left New. On success the
                     ' record becomes Load, so a later edit turns it into Modify and it is updated
                     ' instead of inserted again.
-                    If strAccidentNo.Length > 0 Then
+                    If strAccidentNo.Length > 0 AndAlso G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                         lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusLoad
                         SaveToDB = True
                     Else
@@ -462,6 +461,7 @@ L1:
             ' object.
             If rsTemp.EOF Then
                 LoadDataFromDB = False
+                rsTemp.Close()
                 Exit Function
             End If
 
@@ -485,11 +485,13 @@ L1:
             cAcdSysPoint = G_objService.SB_MyVal(rsTemp.Fields("AcdSysPoint").Value)
 
         End With
+        rsTemp.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
 
     End Function
 
