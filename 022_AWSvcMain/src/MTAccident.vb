@@ -408,7 +408,7 @@ L1:
                     End If
 
                     Dim sSql As String = GetInsertSQL()
-                    Dim lID As Integer = G_objService.DB_GetInsertID(sSql, False)
+                    If Not G_objService.DB_ExecUpdateSQL(sSql, False) Then strErrorMsg = "新增数据错误!" : GoTo L1
                     lObjStatus = SysConst.SysObjStatusConstants.Status_Normal
                     SaveToDB = True
                 Case SysConst.SysObjStatusConstants.Status_Modify
@@ -494,6 +494,7 @@ L1:
         rsTemp = G_objService.DB_ExecSelectSQL(sSql, False)
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -517,10 +518,14 @@ L1:
         cAcdSysPoint = CDec(G_objService.SB_MyVal(rsTemp.Fields("AcdSysPoint").Value))
         lAccidentType = G_objService.SB_MyVal(rsTemp.Fields("AccidentType").Value)
 
+        rsTemp.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rsTemp Is Nothing AndAlso (rsTemp.State And ObjectStateEnum.adStateOpen) <> 0 Then
+            rsTemp.Close()
+        End If
     End Function
 
     ''' <summary>
@@ -660,5 +665,6 @@ L0:
         Else
             CheckKeyExist = True
         End If
+        rsCheck.Close()
     End Function
 End Class
