@@ -839,7 +839,7 @@ L1:     ' 错误控制
     Private Function LoadDataFromDB(ByVal strKey As String) As Boolean
         On Error GoTo L0
 
-        Dim objRec As Recordset
+        Dim objRec As Recordset = Nothing
         Dim strSql As String = "Select * From MTContact Where ContactNo= '" & G_objService.SB_FormatSQLString(strKey) & "'"
 
 
@@ -849,6 +849,7 @@ L1:     ' 错误控制
         ' and clears the object.
         If objRec.EOF Then
             LoadDataFromDB = False
+            CloseRecordset(objRec)
             Exit Function
         End If
         LoadDataFromDB = True
@@ -900,8 +901,10 @@ L1:     ' 错误控制
         lBusinessType = G_objService.SB_MyVal(objRec.Fields("BusinessType").Value)
         lRoleType = G_objService.SB_MyVal(objRec.Fields("RoleType").Value)
 
+        CloseRecordset(objRec)
         Exit Function
 L0:     ' 错误控制
+        CloseRecordset(objRec)
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
@@ -1174,11 +1177,19 @@ L0:     ' 错误控制
         objRec = G_objService.DB_ExecSelectSQL(strSql, False)
         ' EOF on the first read means no row has this key.
         If objRec.EOF Then
+            CloseRecordset(objRec)
             Return False
         Else
+            CloseRecordset(objRec)
             Return True
         End If
     End Function
+
+    Private Sub CloseRecordset(ByVal objRec As Recordset)
+        If objRec IsNot Nothing AndAlso (objRec.State And ObjectStateEnum.adStateOpen) <> 0 Then
+            objRec.Close()
+        End If
+    End Sub
 
 #End Region
 
