@@ -435,7 +435,8 @@ ErrorHandle:
                         strErrorMsg = "编号不能为空!!"
                         Return False
                     End If
-                    ' The check uses the key as typed, while GetInsertSQL writes it in upper case.
+                    ' The key is set to upper case before the check, as GetInsertSQL writes it.
+                    strContainerTypeNo = UCase(strContainerTypeNo)
                     If CheckKeyExist(strContainerTypeNo) = True Then
                         SaveToDB = False
                         strErrorMsg = "保存失败: 当前编号的记录已经存在!"
@@ -533,7 +534,7 @@ ErrorHandle:
 
         On Error GoTo ErrorHandle
 
-        Dim rsTemp As ADODB.Recordset
+        Dim rsTemp As ADODB.Recordset = Nothing
         Dim sSQL As String
         sSQL = "Select * From MTContainerType Where ContainerTypeNo = '" & G_objService.SB_FormatSQLString(strKey) & "'"
         rsTemp = G_objService.DB_ExecSelectSQL(sSQL, False)
@@ -541,6 +542,7 @@ ErrorHandle:
         ' When no row matches, the method returns False before any field is touched. LoadFromDB
         ' then clears them.
         If rsTemp.EOF Then
+            rsTemp.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -570,10 +572,12 @@ ErrorHandle:
         cOuterWid = G_objService.SB_MyVal(rsTemp.Fields("OuterWid").Value)
         cOuterHei = G_objService.SB_MyVal(rsTemp.Fields("OuterHei").Value)
         cOuterLen = G_objService.SB_MyVal(rsTemp.Fields("OuterLen").Value)
+        rsTemp.Close()
 
         Exit Function
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
         Return False
 
     End Function
@@ -694,8 +698,8 @@ ErrorHandle:
 
         sSQL = sSQL & ") Values("
 
-        ' The key is stored in upper case, so "ab12" is saved as "AB12". The in-memory
-        ' strContainerTypeNo keeps its original case.
+        ' The key is stored in upper case, so "ab12" is saved as "AB12". SaveToDB has already
+        ' set strContainerTypeNo to upper case as well.
         sSQL = sSQL & "'" & G_objService.SB_FormatSQLString(UCase(strContainerTypeNo)) & "',"
 
         sSQL = sSQL & "'" & G_objService.SB_FormatSQLString(strContainerTypeNameC) & "',"
@@ -812,8 +816,10 @@ ErrorHandle:
         ' Any returned row means the key exists. Only the key column is fetched, because the
         ' values are not needed.
         If rsTemp.EOF Then
+            rsTemp.Close()
             Return False
         Else
+            rsTemp.Close()
             Return True
         End If
 
