@@ -398,10 +398,9 @@ L1:
 
     Public Function CopyFromDB(Optional ByVal strKey As String = "") As Boolean
 
-        ' strKey must convert with CDbl, since that conversion runs before any other check. A
-        ' negative value selects the key this object already holds.
-        If CDbl(strKey) < 0 Then strKey = strContainerTypeNo
-        If CDbl(strKey) < 0 Then
+        ' An empty key or a negative numeric value selects the key this object already holds.
+        If strKey = "" OrElse (IsNumeric(strKey) AndAlso CDbl(strKey) < 0) Then strKey = strContainerTypeNo
+        If strKey = "" OrElse (IsNumeric(strKey) AndAlso CDbl(strKey) < 0) Then
             'Not defined key or defined wrong key
             CopyFromDB = False
 
@@ -438,7 +437,8 @@ L1:
                         strErrorMsg = "编号不能为空!!"
                         Return False
                     End If
-
+                    ' The key is set to upper case before the check, as GetInsertSQL writes it.
+                    strContainerTypeNo = UCase(strContainerTypeNo)
                     If CheckKeyExist(strContainerTypeNo) Then
                         SaveToDB = False
                         strErrorMsg = "保存失败: 当前编号的记录已经存在!"
@@ -544,6 +544,7 @@ L1:
         rs = G_objService.DB_ExecSelectSQL("Select * From MTContainerType Where ContainerTypeNo = '" & Replace(strKey, "'", "''") & "'", False)
         If rs.EOF Then
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         End If
 
@@ -572,10 +573,12 @@ L1:
         cOuterWid = G_objService.SB_MyVal(rs.Fields("OuterWid").Value)
         cOuterHei = G_objService.SB_MyVal(rs.Fields("OuterHei").Value)
         cOuterLen = G_objService.SB_MyVal(rs.Fields("OuterLen").Value)
+        rs.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State = ObjectStateEnum.adStateOpen Then rs.Close()
         LoadDataFromDB = False
     End Function
 
@@ -642,8 +645,8 @@ L0:
         strSQL = strSQL & "OuterLen"
         strSQL = strSQL & ") Values("
 
-        ' The key is stored in upper case, but strContainerTypeNo keeps the caller's casing. After
-        ' an insert the key held in memory can differ in case from the stored one.
+        ' The key is stored in upper case. SaveToDB has already set strContainerTypeNo to upper
+        ' case as well.
         strSQL = strSQL & "'" & Replace(UCase(strContainerTypeNo), "'", "''") & "',"
         strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strContainerTypeNameC) & "',"
         strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strStandarCode) & "',"
@@ -750,5 +753,6 @@ L0:
         Else
             CheckKeyExist = True
         End If
+        rs.Close()
     End Function
 End Class
