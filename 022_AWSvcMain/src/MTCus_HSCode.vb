@@ -852,6 +852,7 @@ L1:
 
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -900,9 +901,11 @@ L1:
         strHSCodeNote = G_objService.SB_MyTrim(rsTemp.Fields("HSCodeNote").Value)
         '=========================================
 
+        rsTemp.Close()
         Exit Function
 
 L0:
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ObjectStateEnum.adStateClosed Then rsTemp.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
 
