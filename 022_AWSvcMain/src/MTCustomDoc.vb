@@ -443,6 +443,7 @@ Label_Err:
         Dim rsData As Recordset = G_objService.DB_ExecSelectSQL("Select * From MTCustomDoc Where CustomDocNo= '" & G_objService.SB_FormatSQLString(strKey) & "'", False)
         If rsData.EOF = True Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -466,8 +467,10 @@ Label_Err:
         strClassNo = G_objService.SB_MyTrim(rsData.Fields("ClassNo").Value)
         lCustomDocType = CInt(G_objService.SB_MyVal(rsData.Fields("CustomDocType").Value))
 
+        rsData.Close()
         Exit Function
 Label_Err:
+        If Not rsData Is Nothing AndAlso (rsData.State And ObjectStateEnum.adStateOpen) <> 0 Then rsData.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
@@ -605,5 +608,6 @@ Label_Err:
         Else
             CheckKeyExist = True
         End If
+        rsData.Close()
     End Function
 End Class
