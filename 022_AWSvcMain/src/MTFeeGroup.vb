@@ -634,6 +634,7 @@ LDelete:
 
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         End If
 
@@ -672,10 +673,12 @@ LDelete:
         lImExType = G_objService.SB_MyVal(rsTemp.Fields("ImExType").Value)
         strAgentNo = G_objService.SB_MyTrim(rsTemp.Fields("AgentNo").Value)
         strContractCode = G_objService.SB_MyTrim(rsTemp.Fields("ContractCode").Value)
+        rsTemp.Close()
         Exit Function
 
 LMyLoadFromDB:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ObjectStateEnum.adStateClosed Then rsTemp.Close()
         LoadDataFromDB = False
     End Function
 
@@ -877,6 +880,7 @@ LMyLoadFromDB:
         Else
             CheckKeyExist = True
         End If
+        rsTemp.Close()
     End Function
 
     ''' <summary>
@@ -938,6 +942,7 @@ LMyLoadFromDB:
         objFG.ObjStatus = 0
         If objFG.SaveToDB() Then
             Dim rsTemp As ADODB.Recordset
+            Dim blnEntriesOK As Boolean = True
             ' The query still uses the source rule group's number. The ByRef parameter is
             ' overwritten with the new number only after this recordset is opened.
             rsTemp = G_objService.DB_ExecSelectSQL("Select InputFeeID From  TsInputFee Where FeeGroupNo='" & G_objService.SB_FormatSQLString(strFeeGroupNo) & "'", False)
@@ -952,14 +957,22 @@ LMyLoadFromDB:
                     ' its SaveToDB insert a copy rather than update the source entry.
                     objInputFee.ObjStatus = 0
                     objInputFee.FeeGroupNo = objFG.FeeGroupNo
-                    objInputFee.SaveToDB()
+                    If Not objInputFee.SaveToDB() Then
+                        blnEntriesOK = False
+                    End If
                 End If
                 rsTemp.MoveNext()
             End While
+            rsTemp.Close()
             ' The caller's variable receives the new number only after the entries have been
             ' copied.
             strFeeGroupNo = objFG.FeeGroupNo
-            DoCopyFeeGroup = True
+            If blnEntriesOK Then
+                DoCopyFeeGroup = True
+            Else
+                Me.strErrorMsg = "计费规则拷贝错误！"
+                DoCopyFeeGroup = False
+            End If
         Else
             ' The inner object's error text is appended so the caller sees why the insert failed.
             Me.strErrorMsg = "计费规则拷贝错误！" & objFG.ErrorMessage
