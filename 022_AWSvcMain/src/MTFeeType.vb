@@ -732,6 +732,7 @@ L1:
         rsTable = G_objService.DB_ExecSelectSQL(strSQL, False)
         If rsTable.EOF Then
             LoadDataFromDB = False
+            rsTable.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -769,9 +770,13 @@ L1:
         lTranseferType = G_objService.SB_MyVal(rsTable.Fields("TranseferType").Value)
         strOPSubjectCode = G_objService.SB_MyTrim(rsTable.Fields("OPSubjectCode").Value)
 
+        rsTable.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTable Is Nothing AndAlso rsTable.State = ObjectStateEnum.adStateOpen Then
+            rsTable.Close()
+        End If
         '返回
         LoadDataFromDB = False
         '退出
@@ -969,6 +974,7 @@ L0:
         Else
             CheckKeyExist = True
         End If
+        rsTable.Close()
 
     End Function
 
