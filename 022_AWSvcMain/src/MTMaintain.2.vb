@@ -284,6 +284,7 @@ ErrorHandler:
         Dim blnOK As Boolean
 
         strSql = ""
+        strErrorMsg = ""
 
         On Error GoTo ErrorHandler
 
@@ -322,7 +323,7 @@ ErrorHandler:
         End If
 
         If strSql <> "" Then
-            G_objService.DB_ExecSelectSQL(strSql, False)
+            If Not G_objService.DB_ExecUpdateSQL(strSql, False) Then strErrorMsg = "保存数据错误!" : GoTo ErrorHandler
             blnOK = True
             ' The status becomes Old after the write, so a second SaveToDB without any change
             ' writes nothing.
@@ -348,6 +349,7 @@ ErrorHandler:
         If rstRecord.EOF Then
             LoadDataFromDB = False
             strErrorMsg = "在数据维护" & G_objService.DB_ConstConvert(False, 6, lMTType) & strKey & "不存在!"
+            rstRecord.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -381,11 +383,19 @@ ErrorHandler:
         dtMakingDate = G_objService.DB_MyDate(rstRecord.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rstRecord.Fields("MakingPersonNo").Value)
         strClassNo = G_objService.SB_MyTrim(rstRecord.Fields("ClassNo").Value)
+        Select Case lMTType
+            Case CalvoBex.SysConst.MaintainTypeConstants.MaintainTypeDepartment
+                lAttachIndex = CInt(G_objService.SB_MyVal(rstRecord.Fields("EqualToCount").Value))
+            Case CalvoBex.SysConst.MaintainTypeConstants.MaintainTypePackDocument
+                lAttachIndex = CInt(G_objService.SB_MyVal(rstRecord.Fields("DocumentType").Value))
+        End Select
+        rstRecord.Close()
         Exit Function
 
 ErrorHandler:
         LoadDataFromDB = False
         strErrorMsg = "数据装载错误:" + ErrorToString()
+        If Not rstRecord Is Nothing AndAlso rstRecord.State = ADODB.ObjectStateEnum.adStateOpen Then rstRecord.Close()
     End Function
 	
     Private Function GetUpdateSQL() As String
@@ -421,14 +431,16 @@ ErrorHandler:
         strSql = strSql & "SubLevel=" & CStr(lSubLevel) & ","
 
         strSql = strSql & "FatherNo='" & Replace(strFatherNo, "'", "''") & "',"
-        strSql = strSql & "Note='" & G_objService.SB_FormatSQLString(strNote) & "',"
+        If lMTType <> CalvoBex.SysConst.MaintainTypeConstants.MaintainTypeEmployee Then
+            strSql = strSql & "Note='" & G_objService.SB_FormatSQLString(strNote) & "',"
+        End If
         strSql = strSql & "StandarCode='" & G_objService.SB_FormatSQLString(strStandardCode) & "',"
         strSql = strSql & "ValidFlag=" & CStr(lValidFlag) & ","
         strSql = strSql & "ClassNo='" & G_objService.SB_FormatSQLString(strClassNo) & "',"
 
         strSql = strSql & "SectionNo='" & Replace(strSectionNo, "'", "''") & "',"
         strSql = strSql & "DepartmentNo='" & Replace(strDepartmentNo, "'", "''") & "',"
-        strSql = strSql & "MakingDate='" & dtMakingDate & "',"
+        strSql = strSql & "MakingDate='" & Format(dtMakingDate, "yyyy-MM-dd HH:mm:ss") & "',"
         strSql = strSql & "MakingPersonNo='" & Replace(strMakingPersonNo, "'", "''") & "',"
         ' DeleteFlag is the last column, so it takes no trailing comma; every earlier piece ends
         ' with one.
@@ -586,10 +598,11 @@ ErrorHandler:
         rstRecord = G_objService.DB_ExecSelectSQL(strSql, False)
 
         If rstRecord.EOF Then
-            Return False
+            CheckKeyExist = False
         Else
-            Return True
+            CheckKeyExist = True
         End If
+        rstRecord.Close()
     End Function
 
 
