@@ -323,6 +323,7 @@ errHandle:
         Dim strSQL As String
         Dim bReturn As Boolean
         strSQL = ""
+        strErrorMsg = ""
         On Error GoTo errHandle
         'check db connection
         If G_objService.DB_IsConnect Then
@@ -366,7 +367,7 @@ errHandle:
 
         'if there are changes, update DB
         If strSQL <> "" Then
-            G_objService.DB_ExecSelectSQL(strSQL, False)
+            If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then strErrorMsg = "保存数据错误!" : GoTo errHandle
             bReturn = True
             ' After a successful save the object counts as unchanged, so a second SaveToDB call
             ' does not insert or update again.
@@ -404,6 +405,7 @@ errHandle:
         If rsTemp.EOF Then
             bReturn = False
             strErrorMsg = "在数据维护" & G_objService.DB_ConstConvert(False, 6, lMTType) & strKey & "不存在!"
+            rsTemp.Close()
             Exit Function
         End If
 
@@ -419,7 +421,13 @@ errHandle:
         If lMTType <> MaintainTypeConstants.maintainTechInfoSub Then
             strNote = G_objService.SB_MyTrim(rsTemp.Fields("Note").Value)
         End If
-        ' AttachIndex is not read here. It keeps whatever value it had before the load.
+        ' AttachIndex is read only for attachments and document types, from the column Update writes.
+        Select Case lMTType
+            Case MaintainTypeConstants.maintainAttach
+                lAttachIndex = CInt(G_objService.SB_MyVal(rsTemp.Fields("EqualToCount").Value))
+            Case MaintainTypeConstants.maintainDocumentType
+                lAttachIndex = CInt(G_objService.SB_MyVal(rsTemp.Fields("DocumentType").Value))
+        End Select
         lSubLevel = CInt(G_objService.SB_MyVal(rsTemp.Fields("SubLevel").Value))
         strFatherNo = G_objService.SB_MyTrim(rsTemp.Fields("FatherNo").Value)
         lValidFlag = CInt(G_objService.SB_MyVal(rsTemp.Fields("ValidFlag").Value))
@@ -436,10 +444,12 @@ errHandle:
 
         strClassNo = G_objService.SB_MyTrim(rsTemp.Fields("ClassNo").Value)
 
+        rsTemp.Close()
         Return bReturn
 errHandle:
         LoadDataFromDB = False
         strErrorMsg = "数据装载错误:" & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ObjectStateEnum.adStateOpen Then rsTemp.Close()
     End Function
 
     ''' <summary>
@@ -483,7 +493,7 @@ errHandle:
         strSQL = strSQL & "SectionNo='" & G_objService.SB_FormatSQLString(strSectionNo) & "',"
         strSQL = strSQL & "DepartmentNo='" & G_objService.SB_FormatSQLString(strDepartmentNo) & "',"
 
-        strSQL = strSQL & "MakingDate='" & dtMakingDate & "',"
+        strSQL = strSQL & "MakingDate='" & Format(dtMakingDate, "yyyy-MM-dd HH:mm:ss") & "',"
         strSQL = strSQL & "MakingPersonNo='" & G_objService.SB_FormatSQLString(strMakingPersonNo) & "',"
 
         strSQL = strSQL & "DeleteFlag=" & lDeleteFlag
@@ -658,6 +668,7 @@ errHandle:
         Else
             bReturn = True
         End If
+        rsTemp.Close()
 
         CheckKeyExist = bReturn
     End Function
