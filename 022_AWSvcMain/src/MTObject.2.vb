@@ -126,7 +126,7 @@ Public Class MTObject
         Set(ByVal Value As CalvoBex.SysConst.SysObjStatusConstants)
             If lObjStatus <> Value Then
                 lObjStatus = Value
-                ChangeObjStatus()
+                If lObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_CLEAR Then ChangeObjStatus()
                 If lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_NEW Then
                     SetDefaultNew()
                 End If
@@ -1352,19 +1352,20 @@ L1:     '失败
                     End If
 
                     '保证ObjectNo在主表中不重复
+                    strObjectNo = UCase(strObjectNo)
                     If CheckKeyExist(strObjectNo) = True Then
                         SaveToDB = False
                         strErrorMsg = "保存失败: 当前编号的记录已经存在!"
                         Exit Function
                     End If
                     pTemp = GetInsertSQL()
-                    G_objService.DB_ExecSelectSQL(pTemp, False)
+                    If Not G_objService.DB_ExecUpdateSQL(pTemp, False) Then strErrorMsg = "保存数据错误!" : GoTo L1
                     lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_CLEAR
                     SaveToDB = True
                 Case CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_CHANGEED
                     If strClassNo.Length = 0 Then strClassNo = G_objService.LG_GetParaStr(106)
                     pTemp = GetUpdateSQL()
-                    G_objService.DB_ExecSelectSQL(pTemp, False)
+                    If Not G_objService.DB_ExecUpdateSQL(pTemp, False) Then strErrorMsg = "保存数据错误!" : GoTo L1
                     lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_CLEAR
                     SaveToDB = True
                 Case CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_CLEAR
@@ -1437,6 +1438,7 @@ L1:     '失败
         prs = G_objService.DB_ExecSelectSQL("Select * From MTObject Where ObjectNo = '" + Replace(strKey, "'", "''") + "'", False)
         If prs.EOF Then
             LoadDataFromDB = False
+            prs.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -1534,9 +1536,11 @@ L1:     '失败
         cIncomeLevel = CDec(G_objService.SB_MyVal(prs.Fields("IncomeLevel").Value))
         lMTAppType = G_objService.SB_MyVal(prs.Fields("MTAppType").Value)
         strDefLocationNo = G_objService.SB_MyTrim(prs.Fields("DefLocationNo").Value)
+        prs.Close()
 
         Exit Function
 L0:
+        If Not prs Is Nothing AndAlso prs.State = ADODB.ObjectStateEnum.adStateOpen Then prs.Close()
         strErrorMsg = strErrorMsg + ErrorToString()
         LoadDataFromDB = False
     End Function
@@ -1967,8 +1971,10 @@ L0:
         Dim prs As ADODB.Recordset
         prs = G_objService.DB_ExecSelectSQL("Select ObjectNo From MTObject Where ObjectNo='" + Replace(strNo, "'", "''") + "'", False)
         If prs.EOF = True Then
+            prs.Close()
             Return False
         Else
+            prs.Close()
             Return True
         End If
     End Function
