@@ -50,7 +50,9 @@ Public Class MTObject
                 '设置属性
                 lObjStatus = Value
                 '改变对象状态的处理
-                ChangeObjStatus()
+                If lObjStatus <> SysConst.SysObjStatusConstants.C_OSC_UNCHANGE Then
+                    ChangeObjStatus()
+                End If
                 ' After the new status is stored and ChangeObjStatus has run, switching to NEW
                 ' wipes every field through ClearData. Setting ObjStatus = C_OSC_NEW is therefore
                 ' a reset, not a way to save loaded data as a new record; CopyFromDB keeps the
@@ -1661,7 +1663,9 @@ L1:
 
                     ' An existing row with this number stops the insert with an error message, and
                     ' the status stays NEW. This is also what rejects a CopyFromDB result saved
-                    ' without a new ObjectNo.
+                    ' without a new ObjectNo. The key is set to upper case first, as the INSERT
+                    ' stores it.
+                    strObjectNo = UCase(strObjectNo)
                     If CheckKeyExist(strObjectNo) = True Then
                         SaveToDB = False
                         strErrorMsg = "保存失败: 当前编号的记录已经存在!"
@@ -1670,10 +1674,10 @@ L1:
 
                     '新对象
                     strSQL = GetInsertSQL()
-                    ' The return value is not checked. Only a runtime error that reaches L1 makes
-                    ' SaveToDB return False. In that case the status below is never set, so a
-                    ' retry issues the same INSERT again.
-                    G_objService.DB_ExecSelectSQL(strSQL, False)
+                    ' A statement that fails, or a runtime error, reaches L1 and makes SaveToDB
+                    ' return False. In that case the status below is never set, so a retry issues
+                    ' the same INSERT again.
+                    If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then strErrorMsg = "保存数据错误!" : GoTo L1
 
                     ' Set only after the statement returns, so a failed save leaves the object NEW
                     ' or CHANGE. The in-memory MTLastPersonNo and MTLastDate are not refreshed
@@ -1692,7 +1696,7 @@ L1:
                     ' a loaded object therefore makes this statement target the row carrying the
                     ' new number; it does not rename the old row.
                     strSQL = GetUpdateSQL()
-                    G_objService.DB_ExecSelectSQL(strSQL, False)
+                    If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then strErrorMsg = "保存数据错误!" : GoTo L1
 
                     lObjStatus = SysConst.SysObjStatusConstants.C_OSC_UNCHANGE
                     SaveToDB = True
@@ -1817,6 +1821,7 @@ L1:
         ' message and without touching any field.
         If objRecord.EOF Then
             LoadDataFromDB = False
+            objRecord.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -1932,6 +1937,7 @@ L1:
         lWHType = G_objService.SB_MyVal(objRecord.Fields("WHType").Value)
         lInvoicelimit = G_objService.SB_MyVal(objRecord.Fields("Invoicelimit").Value)
         lMonitorType = G_objService.SB_MyVal(objRecord.Fields("MonitorType").Value)
+        objRecord.Close()
         ' Leaves before L0, which would otherwise turn a complete load into False.
         Exit Function
 
@@ -1940,6 +1946,11 @@ L1:
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
         LoadDataFromDB = False
+        If Not objRecord Is Nothing Then
+            If (objRecord.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then
+                objRecord.Close()
+            End If
+        End If
     End Function
 
     ''' <summary>
@@ -2071,8 +2082,8 @@ L0:
         ' comma added to this line.
         strReturn = strReturn + "MonitorType=" & lMonitorType & ""
 
-        ' The key comes from strObjectNo without UCase, while the INSERT stores ObjectNo
-        ' upper-cased.
+        ' The key comes from strObjectNo, which SaveToDB upper-cases before an INSERT, as the
+        ' INSERT stores ObjectNo upper-cased.
         strReturn = strReturn + " Where ObjectNo='" + G_objService.SB_FormatSQLString(strObjectNo) + "'"
 
         GetUpdateSQL = strReturn
@@ -2504,6 +2515,7 @@ L0:
         Else
             CheckKeyExist = True
         End If
+        objRec.Close()
     End Function
 
     ''' <summary>
