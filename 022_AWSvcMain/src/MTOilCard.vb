@@ -501,6 +501,7 @@ L1:
 
         If objRs.EOF Then
             LoadDataFromDB = False
+            objRs.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -529,10 +530,12 @@ L1:
         Me.strContactPerson = G_objService.SB_MyTrim(objRs.Fields("ContactPerson").Value)
         Me.cBalanceFee = G_objService.SB_MyVal(objRs.Fields("BalanceFee").Value)
         Me.lCardStatusType = G_objService.SB_MyVal(objRs.Fields("CardStatusType").Value)
+        objRs.Close()
 
         Exit Function
 L0:
         Me.strErrorMsg = Me.strErrorMsg & ErrorToString()
+        If Not objRs Is Nothing AndAlso objRs.State = ADODB.ObjectStateEnum.adStateOpen Then objRs.Close()
         Return False
     End Function
 
@@ -572,9 +575,10 @@ L0:
     Friend Function GetInsertSQL() As String
         Dim strSQLCom As String
 
-        ' The column list and the Values list must stay in the same order, 21 entries each. Adding
+        ' The column list and the Values list must stay in the same order, 22 entries each. Adding
         ' or moving a column means changing both halves together.
         strSQLCom = "Insert Into MTOilCard ("
+        strSQLCom = strSQLCom & "OilCardNo,"
         strSQLCom = strSQLCom & "OilCardNameC,"
         strSQLCom = strSQLCom & "RemberCode,"
         strSQLCom = strSQLCom & "OilCardNameE,"
@@ -597,6 +601,7 @@ L0:
         strSQLCom = strSQLCom & "BalanceFee,"
         strSQLCom = strSQLCom & "CardStatusType"
         strSQLCom = strSQLCom & ") Values("
+        strSQLCom = strSQLCom & "'" & G_objService.SB_FormatSQLString(Me.strOilCardNo) & "',"
         strSQLCom = strSQLCom & "'" & G_objService.SB_FormatSQLString(Me.strOilCardNameC) & "',"
         strSQLCom = strSQLCom & "'" & G_objService.SB_FormatSQLString(Me.strRemberCode) & "',"
         strSQLCom = strSQLCom & "'" & G_objService.SB_FormatSQLString(Me.strOilCardNameE) & "',"
@@ -674,6 +679,7 @@ L0:
         Dim objRs As ADODB.Recordset
         objRs = G_objService.DB_ExecSelectSQL("Select OilCardNo From MTOilCard Where OilCardNo='" & G_objService.SB_FormatSQLString(strNo) & "'", False)
         ' Any returned row counts as existing. The number is matched exactly as passed in.
-        If objRs.EOF Then Return False Else Return True
+        CheckKeyExist = Not objRs.EOF
+        objRs.Close()
     End Function
 End Class
