@@ -696,6 +696,7 @@ L1:
         ' A missing row returns False with no message; LoadFromDB then clears the object.
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
 
@@ -721,10 +722,13 @@ L1:
         strRF4Code = G_objService.SB_MyTrim(rsData.Fields("RF4Code").Value)
         strClassNo = G_objService.SB_MyTrim(rsData.Fields("ClassNo").Value)
         strContainerTypeNo = G_objService.SB_MyTrim(rsData.Fields("ContainerTypeNo").Value)
+        rsData.Close()
 
         Exit Function
 L0:
+        LoadDataFromDB = False
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
         Exit Function
     End Function
 
@@ -907,8 +911,10 @@ L0:
         ' an error here is caught by the handler of SaveToDB, which calls this.
         rsData = G_objService.DB_ExecSelectSQL("Select PalletNo From MTPallet Where PalletNo='" & G_objService.SB_FormatSQLString(strNo) & "'", False)
         If rsData.EOF = True Then     '当前记录在数据库中不存在
+            rsData.Close()
             Return False
         Else
+            rsData.Close()
             Return True
         End If
     End Function
