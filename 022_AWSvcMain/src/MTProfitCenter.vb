@@ -34,8 +34,8 @@ Public Class MTProfitCenter
         End Get
         Set(ByVal ObjStatusIn As SysConst.SysObjStatusConstants)
             If lObjStatus <> ObjStatusIn Then
-                lObjStatus = ObjStatusIn
                 ChangeObjStatus()
+                lObjStatus = ObjStatusIn
                 ' Switching to New wipes every field, including the number, through SetDefaultNew.
                 If lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew Then
                     SetDefaultNew()
@@ -328,15 +328,16 @@ L1:
             ' message.
             Select Case lObjStatus
                 Case SysConst.SysObjStatusConstants.SysObjStatusNew
+                    strProfitCenterNo = UCase(strProfitCenterNo)
                     strSQL = GetInsertSQL()
-                    G_objService.DB_ExecSelectSQL(strSQL, False)
-                    ' The status is reset only after the statement ran. An error raised by the
-                    ' call skips this line, and the record keeps its status.
+                    If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then strErrorMsg = "保存数据错误!" : GoTo L1
+                    ' The status is reset only after the statement succeeded. A failed statement
+                    ' or an error skips this line, and the record keeps its status.
                     lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusUnchanged
                     SaveToDB = True
                 Case SysConst.SysObjStatusConstants.SysObjStatusModified
                     strSQL = GetUpdateSQL()
-                    G_objService.DB_ExecSelectSQL(strSQL, False)
+                    If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then strErrorMsg = "保存数据错误!" : GoTo L1
                     lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusUnchanged
                     SaveToDB = True
                 Case SysConst.SysObjStatusConstants.SysObjStatusUnchanged
@@ -416,6 +417,7 @@ L1:
         ' record.
         If rsIn.EOF Then
             LoadDataFromDB = False
+            rsIn.Close()
             Exit Function
         End If
 
@@ -438,11 +440,15 @@ L1:
         strClassNo = G_objService.SB_MyTrim(rsIn.Fields("ClassNo").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rsIn.Fields("MakingPersonNo").Value)
         dtMakingDate = G_objService.DB_MyDate(rsIn.Fields("MakingDate").Value)
+        rsIn.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
         LoadDataFromDB = False
+        If Not rsIn Is Nothing Then
+            If rsIn.State = ObjectStateEnum.adStateOpen Then rsIn.Close()
+        End If
     End Function
     Private Function GetUpdateSQL() As String
         Dim strSQL As String
@@ -490,8 +496,8 @@ L0:
         strSQL = strSQL + "MakingDate"
         strSQL = strSQL + ") Values("
 
-        ' Only the insert upper-cases the number. Select, Update and Delete use it as held, and
-        ' the object keeps the case it was given.
+        ' The number is stored upper-cased. SaveToDB upper-cases the held number before an insert,
+        ' so a later Update or Delete uses the stored case.
         strSQL = strSQL + "'" + G_objService.SB_FormatSQLString(UCase(strProfitCenterNo)) + "',"
         strSQL = strSQL + "'" + G_objService.SB_FormatSQLString(strProfitCenterNameC) + "',"
         strSQL = strSQL + "'" + G_objService.SB_FormatSQLString(strProfitCenterNameE) + "',"
