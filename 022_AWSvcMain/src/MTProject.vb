@@ -782,15 +782,15 @@ L1:
 			Select Case lObjStatus
 				Case SysObjStatusConstants.SysObjStatus_CanInsert
 					strSQL = GetInsertSQL()
-					' The return value of this call is not checked; only a runtime error reaches
-					' L1. The status becomes ReadOnly whether or not a row was affected.
-					G_objService.DB_ExecSelectSQL(strSQL, False)
+					' A statement that fails, or a runtime error, reaches L1 and the status stays
+					' as it was. Otherwise the status becomes ReadOnly.
+					If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then strErrorMsg = "保存数据错误!" : GoTo L1
 					lObjStatus = SysObjStatusConstants.SysObjStatus_ReadOnly
 					Return True
 
 				Case SysObjStatusConstants.SysObjStatus_CanUpdate
 					strSQL = GetUpdateSQL()
-					G_objService.DB_ExecSelectSQL(strSQL, False)
+					If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then strErrorMsg = "保存数据错误!" : GoTo L1
 					lObjStatus = SysObjStatusConstants.SysObjStatus_ReadOnly
 					Return True
 
@@ -936,10 +936,12 @@ L1:
 			lReceipDays = G_objService.SB_MyVal(rdoRecordSet.Fields.Item("ReceipDays").Value)
 
 		End If
+		rdoRecordSet.Close()
 		Exit Function
 
 L0:
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not rdoRecordSet Is Nothing AndAlso rdoRecordSet.State = ADODB.ObjectStateEnum.adStateOpen Then rdoRecordSet.Close()
 		Return False
 	End Function
 
@@ -1010,12 +1012,13 @@ L0:
 	End Function
 
 	''' <summary>
-	''' Lists every column except ProjectNo, in the same order as the values below.
+	''' Lists every column, ProjectNo only when it is set, in the same order as the values below.
 	''' </summary>
 	Friend Function GetInsertSQL() As String
 		Dim strSQL As String
 
 		strSQL = "Insert Into MTProject ("
+		If strProjectNo <> "" Then strSQL = strSQL & "ProjectNo,"
 
 		strSQL = strSQL & "ObjectNo,"
 		strSQL = strSQL & "RemberCode,"
@@ -1065,10 +1068,11 @@ L0:
 		strSQL = strSQL & "Proportion,"
 		strSQL = strSQL & "ReceipDays"
 
-		' ProjectNo is not in the column list, so the value held in strProjectNo is not written by
-		' an insert, and nothing reads a key back afterwards. Columns and values must stay in the
-		' same order, 47 of each.
+		' ProjectNo is in the column list only when strProjectNo is set, and nothing reads a key
+		' back afterwards. Columns and values must stay in the same order, 47 of each, or 48
+		' with ProjectNo.
 		strSQL = strSQL & ") Values("
+		If strProjectNo <> "" Then strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strProjectNo) & "',"
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strObjectNo) 		& "',"
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strRemberCode) 		& "',"
 		strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strProjectNameC) 	& "',"
