@@ -313,7 +313,7 @@ Partial Public Class FunJournaling
 
                 ''年度收入
 
-                SvrRows = (From dr In dtland1 Where dr.Field(Of String)("VouCostCenterNo") = pdtEntry.Rows(i).Item("Session").ToString Select dr).ToArray()
+                SvrRows = (From dr In dtland1 Where dr.Field(Of String)("VouCostCenterNo") = pdtEntry.Rows(i).Item("Session").ToString AndAlso Val(dr.Item("d1").ToString) = Val(pdtEntry.Rows(i).Item("Year").ToString) AndAlso Val(dr.Item("d2").ToString) = Val(pdtEntry.Rows(i).Item("Month").ToString) Select dr).ToArray()
                 If (From dr In SvrRows Select dr).ToList().Count > 0 Then
 
                     pdtEntry.Rows(i).Item("salesmoney") = Format((Val(pdtEntry.Rows(i).Item("salesmoney")) + Val(SvrRows.First().Item("m1").ToString)) / 10000, "0.00")
@@ -332,7 +332,7 @@ Partial Public Class FunJournaling
 
                 End If
                 ''上月收入
-                SvrRows = (From dr In dtlandAdd Where dr.Field(Of String)("VouCostCenterNo") = pdtEntry.Rows(i).Item("Session").ToString Select dr).ToArray()
+                SvrRows = (From dr In dtlandAdd Where dr.Field(Of String)("v2") = pdtEntry.Rows(i).Item("Session").ToString AndAlso Val(dr.Item("d2").ToString) = Val(pdtEntry.Rows(i).Item("Month").ToString) Select dr).ToArray()
                 If (From dr In SvrRows Select dr).ToList().Count > 0 Then
                     If pdtEntry.Rows(i).Item("Session").ToString = "044" Then
                         pdtEntry.Rows(i).Item("onsalesmoney") = Val(SvrRows.First().Item("zhushounew").ToString) - Val(SvrRows.First().Item("costnew").ToString)
@@ -347,7 +347,7 @@ Partial Public Class FunJournaling
                 End If
 
 
-                SvrRows = (From dr In dtlandAddds Where dr.Field(Of String)("VouCostCenterNo") = pdtEntry.Rows(i).Item("Session").ToString Select dr).ToArray()
+                SvrRows = (From dr In dtlandAddds Where dr.Field(Of String)("VouCostCenterNo") = pdtEntry.Rows(i).Item("Session").ToString AndAlso Val(dr.Item("d2").ToString) = Val(pdtEntry.Rows(i).Item("Month").ToString) Select dr).ToArray()
                 If (From dr In SvrRows Select dr).ToList().Count > 0 Then
 
 
@@ -374,7 +374,7 @@ Partial Public Class FunJournaling
                 End If
 
 
-                SvrRows = (From dr In dtsalesPlan Where dr.Field(Of String)("SalesPlansessionNo") = pdtEntry.Rows(i).Item("Session").ToString Select dr).ToArray()
+                SvrRows = (From dr In dtsalesPlan Where dr.Field(Of String)("SalesPlansessionNo") = pdtEntry.Rows(i).Item("Session").ToString AndAlso Val(dr.Item("SalesPlanMonth").ToString) = Val(pdtEntry.Rows(i).Item("Month").ToString) Select dr).ToArray()
                 If (From dr In SvrRows Select dr).ToList().Count > 0 Then
 
 
