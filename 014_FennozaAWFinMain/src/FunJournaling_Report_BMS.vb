@@ -154,6 +154,7 @@ Partial Public Class FunJournaling
                 aggRow("VouCreditFee_Last") = If(TSum_VouDebitFee_Last < TSum_VouCreditFee_Last, Math.Abs(TSum_VouDebitFee_Last - TSum_VouCreditFee_Last), 0D)
             Catch ex As Exception
                 Me.G_objService.Sys_WriteDebug("生成含辅助末及科目余额表异常", ex.Message)
+                _GETReport_MatchMT(ResultShow, StaticResultData)
                 Return ResultShow
             End Try
         End If
@@ -195,6 +196,8 @@ Partial Public Class FunJournaling
                 aggRow("FinItemProjectType") = -1
             Catch ex As Exception
                 Me.G_objService.Sys_WriteDebug("生成含辅助末及科目余额表异常", ex.Message)
+                ResultShow.RejectChanges()
+                _GETReport_MatchMT(ResultShow, StaticResultData)
                 Return ResultShow
             End Try
         End If
