@@ -20,6 +20,7 @@ Public Class SvcAccount : Inherits LanleTec.SvcAccount
                 strSQL = "select isNull(SUM(FeeAmount),0) as Fee from SvcCheckNoteDetail where SvcCheckNoteDetail.AccountID =" & lMyAccID
                 rsTemp = G_objService.DB_ExecSelectSQL(strSQL, False)
                 If rsTemp.EOF = False Then CheckAmount = G_objService.SB_MyVal(rsTemp.Fields("Fee").Value)
+                rsTemp.Close()
                 If CheckAmount = 0 Then '没有审核单号
                     ' The 1900-01-01 date and the empty person mark the account as unchecked.
                     CheckFlag = 0 : CheckDate = "1900-01-01" : CheckPersonNo = ""
@@ -32,6 +33,8 @@ Public Class SvcAccount : Inherits LanleTec.SvcAccount
                 If SaveToDB() = False Then
                     strErrorMsg = "SvcAccount保存出错 " & MyBase.ErrorMessage
                     G_objService.Sys_WriteDebug("AWFinMain.SvcAccount.MakeReCalculate", strErrorMsg)
+                Else
+                    MakeReCalculateCheckAmount = True
                 End If
             Else
                 strErrorMsg = "SvcAccount加载出错 " & MyBase.ErrorMessage
