@@ -411,6 +411,7 @@ Delete_err:
         If objTemp.EOF Then
             lRet = False
             LoadDataFromDB = False
+            objTemp.Close()
             Exit Function
         End If
         lRet = True
@@ -433,10 +434,12 @@ Delete_err:
         strClassNo = g_objService.SB_MyTrim(objTemp.Fields("ClassNo").Value)
         lCustomDocType = g_objService.SB_MyVal(objTemp.Fields("CustomDocType").Value)
         LoadDataFromDB = lRet
+        objTemp.Close()
         Exit Function
 LoadDataFromDB_err:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not objTemp Is Nothing AndAlso objTemp.State = ADODB.ObjectStateEnum.adStateOpen Then objTemp.Close()
     End Function
     Private Function GetUpdateSQL() As String
         Dim strSQLCode As String
@@ -559,6 +562,7 @@ LoadDataFromDB_err:
         Else
             CheckKeyExist = True
         End If
+        objTemp.Close()
     End Function
 
 End Class
