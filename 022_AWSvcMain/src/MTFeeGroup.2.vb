@@ -625,6 +625,7 @@ L1:
 
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
 
@@ -659,10 +660,12 @@ L1:
         strFeeGroupScript = G_objService.SB_MyTrim(rsData.Fields("FeeGroupScript").Value)
         dtBeginDate = G_objService.DB_MyDate(rsData.Fields("BeginDate").Value)
         dtOverDate = G_objService.DB_MyDate(rsData.Fields("OverDate").Value)
+        rsData.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
         Exit Function
     End Function
 
@@ -828,8 +831,10 @@ L0:
 
         rsTest = G_objService.DB_ExecSelectSQL("Select FeeGroupNo From MTFeeGroup Where FeeGroupNo='" & G_objService.SB_FormatSQLString(strNo) & "'", False)
         If rsTest.EOF Then
+            rsTest.Close()
             Return False
         Else
+            rsTest.Close()
             Return True
         End If
     End Function
