@@ -615,6 +615,7 @@ L1:
         objRec = G_objService.DB_ExecSelectSQL("Select * From MTFeeType Where FeeTypeNo = '" & G_objService.SB_FormatSQLString(strKey) & "'", False)
         ' No matching row returns False without a message. Only the first row is read.
         If objRec.EOF Then
+            objRec.Close()
             Return False
         End If
         LoadDataFromDB = True
@@ -646,8 +647,10 @@ L1:
         strClassNo = G_objService.SB_MyTrim(objRec.Fields("ClassNo").Value)
         lBizType = G_objService.SB_MyVal(objRec.Fields("BizType").Value)
         lUseType = G_objService.SB_MyVal(objRec.Fields("UseType").Value)
+        objRec.Close()
         Exit Function
 L0:
+        If Not objRec Is Nothing AndAlso objRec.State = ADODB.ObjectStateEnum.adStateOpen Then objRec.Close()
         strErrorMsg += ErrorToString()
         Return False
     End Function
@@ -830,8 +833,10 @@ L0:
         ' True when any row already has this key.
         objRec = G_objService.DB_ExecSelectSQL("Select FeeTypeNo From MTFeeType Where FeeTypeNo='" & G_objService.SB_FormatSQLString(strNo) & "'", False)
         If objRec.EOF Then
+            objRec.Close()
             Return False
         Else
+            objRec.Close()
             Return True
         End If
     End Function
