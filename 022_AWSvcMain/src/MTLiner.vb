@@ -498,6 +498,7 @@ L1:
 		' No matching row returns False without a message; LoadFromDB then clears the object.
 		If rsFind.EOF Then
 			LoadDataFromDB = False
+			rsFind.Close()
 			Exit Function
 		End If
 		
@@ -523,11 +524,13 @@ L1:
 		lLinerType = G_objService.SB_MyVal(rsFind.Fields("LinerType").Value)
 		
 		LoadDataFromDB = bFlag
+		rsFind.Close()
 		
 		Exit Function
 L0: 
 		strErrorMsg = strErrorMsg & ErrorToString
 		LoadDataFromDB = False
+		If Not rsFind Is Nothing AndAlso rsFind.State = ObjectStateEnum.adStateOpen Then rsFind.Close()
 		
 	End Function
 	
@@ -666,6 +669,7 @@ L0:
 		Else
 			CheckKeyExist = True
 		End If
+		rsFind.Close()
 		
 	End Function
 End Class
