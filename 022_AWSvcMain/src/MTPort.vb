@@ -487,6 +487,7 @@ L1:
         ' No matching row returns False without adding anything to the error text.
         If myrec.EOF = True Then
             LoadDataFromDB = False
+            myrec.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -511,9 +512,11 @@ L1:
             strPortNameCY = G_objService.SB_MyTrim(myrec.Fields.Item("PortNameCY").Value)
             strClassNo = G_objService.SB_MyTrim(myrec.Fields.Item("ClassNo").Value)
         End If
+        myrec.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not myrec Is Nothing AndAlso myrec.State = ObjectStateEnum.adStateOpen Then myrec.Close()
         Return False
     End Function
 
@@ -639,8 +642,8 @@ L0:
     Private Function CheckKeyExist(ByVal strNo As String) As Boolean
         Dim myRec As Recordset
         myRec = G_objService.DB_ExecSelectSQL("Select PortNo From MTPort Where PortNo='" & G_objService.SB_FormatSQLString(strNo) & "'", False)
-        If myRec.EOF = True Then Return False
-        Return True
+        CheckKeyExist = Not myRec.EOF
+        myRec.Close()
     End Function
 
     ''' <summary>
