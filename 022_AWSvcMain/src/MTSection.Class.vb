@@ -52,11 +52,11 @@ Public Class MTSection
             Return lObjStatus
         End Get
         Set(ByVal value As CalvoBex.SysConst.SysObjStatusConstants)
-            ' The new value is stored before ChangeObjStatus runs, so assigning Synchronize comes
-            ' out as Modified. Assigning 0 also wipes every field through SetDefaultNew.
+            ' Synchronize is stored as given, without ChangeObjStatus, which would turn it into
+            ' Modified. Assigning 0 also wipes every field through SetDefaultNew.
             If lObjStatus <> value Then
                 lObjStatus = value
-                Call ChangeObjStatus()
+                If lObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.Synchronize Then Call ChangeObjStatus()
                 If lObjStatus = 0 Then
                     Call SetDefaultNew()
                 End If
@@ -313,15 +313,14 @@ L1:
             Select Case lObjStatus
                 Case CalvoBex.SysConst.SysObjStatusConstants.NewDefault
                     strSql = Me.GetInsertSQL()
-                    Call G_objService.DB_ExecSelectSQL(strSql, False)
-                    ' The status becomes Synchronize whenever executing the statement raises no
-                    ' error.
+                    If Not G_objService.DB_ExecUpdateSQL(strSql, False) Then strErrorMsg = "保存数据错误!" : GoTo L1
+                    ' The status becomes Synchronize only when the statement succeeded.
                     lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Synchronize
                     SaveToDB = True
 
                 Case CalvoBex.SysConst.SysObjStatusConstants.Modified
                     strSql = Me.GetUpdateSQL()
-                    Call G_objService.DB_ExecSelectSQL(strSql, False)
+                    If Not G_objService.DB_ExecUpdateSQL(strSql, False) Then strErrorMsg = "保存数据错误!" : GoTo L1
                     lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Synchronize
                     SaveToDB = True
 
@@ -411,6 +410,7 @@ L1:
         ' A missing row returns False without setting a message.
         If objRs.EOF Then
             LoadDataFromDB = False
+            objRs.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -431,12 +431,14 @@ L1:
         strMakingPersonNo = G_objService.SB_MyTrim(objRs.Fields("MakingPersonNo").Value)
         dtMakingDate = G_objService.DB_MyDate(objRs.Fields("MakingDate").Value)
         lInnerType = G_objService.SB_MyVal(objRs.Fields("InnerType").Value)
+        objRs.Close()
 
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not objRs Is Nothing AndAlso objRs.State = ADODB.ObjectStateEnum.adStateOpen Then objRs.Close()
         Exit Function
 
     End Function
