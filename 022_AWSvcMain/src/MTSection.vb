@@ -56,12 +56,11 @@ Public Class MTSection
             Return lObjStatus
         End Get
         Set(ByVal strVal As CalvoBex.SysConst.SysObjStatusConstants)
-            ' The status is stored before ChangeObjStatus runs. Assigning OBJ_SAME_DB_DATA from
-            ' another state therefore ends as OBJ_MODIFIED. Assigning OBJ_NEW also wipes every
-            ' field through SetDefaultNew.
+            ' OBJ_SAME_DB_DATA is stored as given, without ChangeObjStatus, which would turn it
+            ' into OBJ_MODIFIED. Assigning OBJ_NEW also wipes every field through SetDefaultNew.
             If lObjStatus <> strVal Then
                 lObjStatus = strVal
-                Call ChangeObjStatus()
+                If lObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.OBJ_SAME_DB_DATA Then Call ChangeObjStatus()
                 If lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_NEW Then
                     Call SetDefaultNew()
                 End If
@@ -355,14 +354,14 @@ L1:
             Select Case lObjStatus
                 Case CalvoBex.SysConst.SysObjStatusConstants.OBJ_NEW
                     strSQL = GetInsertSQL()
-                    ' The returned value is not checked. Only a raised error reaches L1, so the
-                    ' status becomes OBJ_SAME_DB_DATA whenever the call returns.
-                    G_objService.DB_ExecSelectSQL(strSQL, False)
+                    ' A failed statement or a raised error reaches L1, so the status becomes
+                    ' OBJ_SAME_DB_DATA only when the statement succeeded.
+                    If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then strErrorMsg = "保存数据错误!" : GoTo L1
                     lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_SAME_DB_DATA
                     SaveToDB = True
                 Case CalvoBex.SysConst.SysObjStatusConstants.OBJ_MODIFIED
                     strSQL = GetUpdateSQL()
-                    G_objService.DB_ExecSelectSQL(strSQL, False)
+                    If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then strErrorMsg = "保存数据错误!" : GoTo L1
                     lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_SAME_DB_DATA
                     SaveToDB = True
                 ' Nothing changed since the last load or save, so no SQL is run.
@@ -446,6 +445,7 @@ L1:
         ' No matching row returns False without a message. The caller's L1 path then clears the
         ' object.
         If rsTmp.EOF Then
+            rsTmp.Close()
             Return False
         End If
 
@@ -464,9 +464,11 @@ L1:
         strMakingPersonNo = G_objService.SB_MyTrim(rsTmp("MakingPersonNo").Value)
         dtMakingDate = G_objService.DB_MyDate(rsTmp("MakingDate").Value)
 
+        rsTmp.Close()
         Return True
 L0:
         strErrorMsg &= ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTmp.Close()
         Return False
     End Function
 
