@@ -1314,6 +1314,7 @@ Delete_Error:
 		' comes only from ErrorToString.
 		If rs.EOF Then
 			LoadDataFromDB = False
+			rs.Close()
 			Exit Function
 		End If
 
@@ -1393,6 +1394,7 @@ Delete_Error:
 		strUseSectionNo = G_objService.SB_MyTrim(rs.Fields("UseSectionNo").Value)
 		lOwnerType = G_objService.SB_MyVal(rs.Fields("OwnerType").Value)
 		strDriverNo = G_objService.SB_MyTrim(rs.Fields("DriverNo").Value)
+		rs.Close()
 
 		Exit Function
 
@@ -1400,6 +1402,7 @@ Delete_Error:
 LoadData_Error:
 
 		strErrorMsg += ErrorToString()
+		If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
 		Return False
 
 	End Function
@@ -1770,8 +1773,10 @@ LoadData_Error:
 		rs = G_objService.DB_ExecSelectSQL("Select VehicleNo From MTVehicle Where VehicleNo='" & G_objService.SB_FormatSQLString(strNo) & "'", False)
 
 		If rs.EOF Then
+			rs.Close()
 			Return False
 		Else
+			rs.Close()
 			Return True
 		End If
 
