@@ -528,6 +528,7 @@ L1:
         ' No matching row means failure, and LoadFromDB then clears the object.
         If (rsFriends.EOF = True) Then
             LoadDataFromDB = False
+            rsFriends.Close()
             Exit Function
         End If
 
@@ -574,6 +575,7 @@ L1:
         strMakingPersonNo = G_objService.SB_MyTrim(rsFriends.Fields("MakingPersonNo").Value)
         ' 船只类型
         strClassNo = G_objService.SB_MyTrim(rsFriends.Fields("ClassNo").Value)
+        rsFriends.Close()
         Exit Function
 
 L0:
@@ -621,7 +623,7 @@ L0:
         ' 制单科室
         strSQL = strSQL & "DepartmentNo='" & G_objService.SB_FormatSQLString(strDepartmentNo) & "',"
         ' 制单日期
-        strSQL = strSQL & "MakingDate='" & CStr(dtMakingDate) & "',"
+        strSQL = strSQL & "MakingDate='" & Format(dtMakingDate, "yyyy-MM-dd HH:mm:ss") & "',"
         ' 船只类型
         strSQL = strSQL & "ClassNo='" & G_objService.SB_FormatSQLString(strClassNo) & "',"
         ' 制单制单
