@@ -295,6 +295,10 @@ L1:
                 ' source row.
                 lPriTrkTransID = -1
                 lObjStatus = 0
+                oTrkMain.ObjStatus = 0
+                oTrkDetail.ObjStatus = 0
+                oTrkMainFee.ObjStatus = 0
+                oTrkDetailFee.ObjStatus = 0
                 CopyFromDB = True
             Else
                 CopyFromDB = False
