@@ -131,6 +131,7 @@ L1:
     If lKey < 0 Then
       CopyFromDB = False
     ElseIf lKey = lPriAirVoyID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADED Then
+      lPriAirVoyID = -1
       lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT
       CopyFromDB = True
     ElseIf LoadFromDB(lKey) Then
@@ -170,10 +171,19 @@ L1:
           End If
 
         Case CalvoBex.SysConst.SysObjStatusConstants.OBJ_UPDATED
+          Dim lOldPriceID As Integer = lPriceID
+          Dim cmdSel As New ADODB.Command
+          cmdSel.ActiveConnection = G_objService.DBConnection
+          cmdSel.CommandText = "Select PriceID From PriceAirVoy Where PriAirVoyID=?"
+          cmdSel.Parameters.Append(cmdSel.CreateParameter("@PriAirVoyID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lPriAirVoyID))
+          Dim objOld As ADODB.Recordset = cmdSel.Execute()
+          If Not objOld.EOF Then lOldPriceID = G_objService.SB_MyVal(objOld.Fields("PriceID").Value)
+          objOld.Close()
           strSQL = GetUpdateSQL()
           If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADED
             UpdateToPriceMain(lPriceID)
+            If lOldPriceID <> lPriceID Then UpdateToPriceMain(lOldPriceID)
             SaveToDB = True
           Else
             strErrorMsg = "更新数据错误!"
@@ -249,12 +259,14 @@ L1:
     ' When no row has this key, the method returns False and leaves the fields unchanged.
     If objRec.EOF Then
       LoadDataFromDB = False
+      objRec.Close()
       Exit Function
     End If
 
     LoadDataFromDB = True
     lPriceID = G_objService.SB_MyVal(objRec.Fields("PriceID").Value)
     strVoyageCode = G_objService.SB_MyTrim(objRec.Fields("VoyageCode").Value)
+    objRec.Close()
 
     Exit Function
 L0:
@@ -338,7 +350,7 @@ L0:
 
     ' A PriMainID of zero or less, including the -1 default, skips the refresh.
     If lPriMainID > 0 Then
-      If objMain.LoadFromDB(lPriceID) Then
+      If objMain.LoadFromDB(lPriMainID) Then
         strSQL = "Select VoyageCode From PriceAirVoy Where PriceID=" & lPriMainID
         objRec = G_objService.DB_ExecSelectSQL(strSQL, False)
         While Not objRec.EOF
