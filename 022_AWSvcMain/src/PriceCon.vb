@@ -271,16 +271,19 @@ L1:
   '*** Copy from database
   Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
     ' Unlike PriceAirVoy, PriConID is kept here, and the next insert overwrites it. TsFeeGroupCode
-    ' and FrtFeeID are kept as well. MakingTsFeeGroupCode makes a new code only when the field is
-    ' empty, so after saving, the copy carries the source's fee group code.
+    ' and FrtFeeID are cleared, so MakingTsFeeGroupCode makes the copy its own fee group code.
     If lKey < 0 Then lKey = lPriConID
     If lKey < 0 Then
       CopyFromDB = False
     ElseIf lKey = lPriConID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADED Then
       lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT
+      strTsFeeGroupCode = ""
+      lFrtFeeID = -1
       CopyFromDB = True
     ElseIf LoadFromDB(lKey) Then
       lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT
+      strTsFeeGroupCode = ""
+      lFrtFeeID = -1
       CopyFromDB = True
     Else
       CopyFromDB = False
@@ -396,6 +399,7 @@ L1:
 
     If objRec.EOF Then
       LoadDataFromDB = False
+      objRec.Close()
       Exit Function
     End If
 
@@ -413,6 +417,7 @@ L1:
     strPriFeeName = G_objService.SB_MyTrim(objRec.Fields("PriFeeName").Value)
     strPriFeeNote = G_objService.SB_MyTrim(objRec.Fields("PriFeeNote").Value)
     strPriFeeRate = G_objService.SB_MyTrim(objRec.Fields("PriFeeRate").Value)
+    objRec.Close()
 
     Exit Function
 L0:
@@ -599,6 +604,7 @@ L0:
         End If
         objRec.MoveNext()
       End While
+      objRec.Close()
 
     End If
 
