@@ -589,6 +589,7 @@ ErrorHandler:
 		' No matching row: returns False with no message and leaves every field as it was.
 		If rsTmp.EOF Then
 			LoadDataFromDB = False
+			rsTmp.Close()
 			Exit Function
 		End If
 		
@@ -619,6 +620,7 @@ ErrorHandler:
 		lDistributeType = G_objService.SB_MyVal(rsTmp.Fields("DistributeType").Value)
 		cTaxAmount = G_objService.SB_MyVal(rsTmp.Fields("TaxAmount").Value)
 		lUnitType = G_objService.SB_MyVal(rsTmp.Fields("UnitType").Value)
+		rsTmp.Close()
 		
 		Exit Function
 		
