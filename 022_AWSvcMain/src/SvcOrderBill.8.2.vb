@@ -106,6 +106,14 @@ Partial Public Class SvcOrderBill
         Loop
 
         ' The last group never meets a key change inside the loop, so its totals are checked here.
+        If objSvcAccount.ObjStatus <> SysObjStatusConstants.ObjStatusEmpty And objSvcAccount.HBillID <> lHBillID Then
+            Dim cmdUpd As New ADODB.Command
+            cmdUpd.ActiveConnection = G_objService.DBConnection
+            cmdUpd.CommandText = "Update SvcAccount Set HBillID=? Where AccountID=?"
+            cmdUpd.Parameters.Append(cmdUpd.CreateParameter("@HBillID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lHBillID))
+            cmdUpd.Parameters.Append(cmdUpd.CreateParameter("@AccountID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, objSvcAccount.AccountID))
+            cmdUpd.Execute()
+        End If
         If objSvcAccount.ObjStatus <> SysObjStatusConstants.ObjStatusEmpty Then
             objSvcAccount.CheckAccountTotalFee(objSvcAccount.AccountID)
         End If
@@ -150,6 +158,7 @@ errHandle:
 		Dim intOBLNum As Integer
 		Dim intI As Integer
 		Dim intImExType, intWholePartType As Integer
+		Dim strDoneIDs As String = ""
 		CombineOBL = -1
 		intOBLNum = G_objService.SB_SeperateGetCount(strOBLIDs, ",")
 		If intOBLNum < 1 Then
@@ -213,6 +222,7 @@ errHandle:
 					End If
 					' Only house bills that RemoveHBL detached are collected for the new bill.
 					strNewHBillIDs = strNewHBillIDs & strOBLIDs_Sub
+					strDoneIDs = strDoneIDs & CStr(lOBLID) & ","
 				End If
 			End If
 		Next
@@ -231,6 +241,7 @@ errHandle:
 		If ObjMF.SaveToDB() Then
 			For intI = 1 To intOBLNum
 				lOBLID = G_objService.SB_SeperateGetItem(strOBLIDs, intI, ",")
+				If InStr("," & strDoneIDs, "," & CStr(lOBLID) & ",") = 0 Then Continue For
 				'把其他主单的内容合并到合并后的主单中
 				'字体分单中的单证、自由箱名单、TruckBill,按柜子和HBLID区分ConDetail
 				strsql = "Update SvcOrderCustomDoc Set OrderBillID=" & CStr(ObjMF.Obj_OrderBill.OrderBillID) & " Where HBillID=-1 And OrderBillID=" & CStr(lOBLID) & vbCrLf
@@ -244,7 +255,7 @@ errHandle:
 				G_objService.DB_ExecUpdateSQL(strsql, False)
 				Me.Delete(lOBLID)
 			Next
-			If ObjMF.Obj_OrderBill.AddHBLToOBL(True, strNewHBillIDs) Then CombineOBL = ObjMF.Obj_OrderBill.OrderBillID
+			If ObjMF.Obj_OrderBill.AddHBLToOBL(True, strNewHBillIDs) Then CombineOBL = ObjMF.Obj_OrderBill.OrderBillID Else strErrorMsg = ObjMF.Obj_OrderBill.ErrorMessage
 		End If
 		Exit Function
     End Function
@@ -254,6 +265,7 @@ errHandle:
         Dim vl_noreturn As Boolean = False
         Dim decConQty As Decimal = 0
         Dim decLastConQty As Decimal = 0
+        Dim decPrevConQty As Decimal
         Dim decConWt As Decimal = 0
         Dim decConVol As Decimal = 0
         Dim lngHbill, i As Integer
@@ -294,6 +306,7 @@ errHandle:
             ordercon = G_objService.DB_ExecSelectSQL("Select * from SvcOrderBill,SvcConBill where SvcConBill.OrderBillID=SvcOrderBill.OrderBillID and SvcOrderBill.OrderBillID=" & CStr(lOBillID), False)
 
 
+            decPrevConQty = 0
             If ordercon.EOF = False Then
                 For i = 1 To ordercon.RecordCount          '循环出所有的柜佷h
 
@@ -310,7 +323,8 @@ errHandle:
                     ' 100 pieces over containers counted 2 and 1 (total 3) gives 66.67 and 33.33.
                     decConQty = Format(RecordsetCon.Fields("QuantityCount").Value * (tempequal.Fields("EqualToCount").Value / decConTotal), "0.00")
 
-                    decLastConQty = decConQty + (RecordsetCon.Fields("QuantityCount").Value * tempequal.Fields("EqualToCount").Value Mod decConTotal)
+                    decLastConQty = RecordsetCon.Fields("QuantityCount").Value - decPrevConQty
+                    decPrevConQty = decPrevConQty + decConQty
 
                     decConWt = Format(RecordsetCon.Fields("WeightCount").Value * (tempequal.Fields("EqualToCount").Value / decConTotal), "0.00")
 
@@ -370,7 +384,7 @@ errHandle:
                         G_objService.DB_ExecUpdateSQL("Update SvcConBill Set TotalQty=" & decTotalQty & ",TotalWt=" & decTotalWt1 & ",TotalVol=" & decTotalVol1 & " where ConBillID= " & ordercon.Fields("ConBillID").Value, False)
 
                     Else
-                        G_objService.DB_ExecUpdateSQL("Update SvcConBill Set TotalQty=" & decConQty & ",TotalWt=" & decConWt & ",TotalVol=" & decConVol & " where ConBillID= " & ordercon.Fields("ConBillID").Value, False)
+                        G_objService.DB_ExecUpdateSQL("Update SvcConBill Set TotalQty=" & IIf(i = ordercon.RecordCount, decLastConQty, decConQty) & ",TotalWt=" & decConWt & ",TotalVol=" & decConVol & " where ConBillID= " & ordercon.Fields("ConBillID").Value, False)
                     End If
 
 
