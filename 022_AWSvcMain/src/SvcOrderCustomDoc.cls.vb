@@ -522,9 +522,10 @@ L1:
             CopyFromDB = False
         Else
             ' Already loaded and unchanged, so the in-memory values are reused without reading the
-            ' table. The ID is left as is: GetInsertSQL does not use it, and the insert replaces
-            ' it with the new key.
+            ' table. The ID is cleared as on the other path, so the copy no longer points at the
+            ' source row.
             If lKey = lOrderCustomDocID And lObjStatus = SysObjStatusConstants.SysObjStatusOldData Then
+                lOrderCustomDocID = -1
                 lObjStatus = SysObjStatusConstants.SysObjStatusInit
                 CopyFromDB = True
 
@@ -672,6 +673,7 @@ L1:
         With rsData
             If .EOF Then
                 LoadDataFromDB = False
+                .Close()
                 Exit Function
             End If
             LoadDataFromDB = True
@@ -712,6 +714,7 @@ L1:
 L0:
         strErrorMsg &= ErrorToString()
         LoadDataFromDB = False
+        If Not rsData Is Nothing AndAlso rsData.State <> ADODB.ObjectStateEnum.adStateClosed Then rsData.Close()
     End Function
 
     ''' <summary>
