@@ -56,4 +56,107 @@ Public Class AWSvcMainTests
         Assert.Equal("上海测试物流", oLoad.ObjectNameC)
         Assert.Equal("SH TEST LOGISTICS", oLoad.ObjectNameE)
     End Sub
+
+    ' A trucking price copied from another record and saved gets linked rows of its own, not the source's.
+    <Fact>
+    Public Sub TruckPriceCopyGetsItsOwnLinkedRows()
+        Dim o = TestDB.Service()
+        Dim oSrc As New CalraTix.PriTrkTrans
+        Assert.True(oSrc.SetService(o))
+        oSrc.LinerNo = "L1"
+        Assert.True(oSrc.SaveToDB(), oSrc.ErrorMessage)
+        Dim oLoad As New CalraTix.PriTrkTrans
+        oLoad.SetService(o)
+        Assert.True(oLoad.LoadFromDB(oSrc.PriTrkTransID), oLoad.ErrorMessage)
+
+        Dim oCopy As New CalraTix.PriTrkTrans
+        oCopy.SetService(o)
+        Assert.True(oCopy.CopyFromDB(oSrc.PriTrkTransID))
+        Assert.True(oCopy.SaveToDB(), oCopy.ErrorMessage)
+        Assert.NotEqual(oSrc.PriTrkTransID, oCopy.PriTrkTransID)
+        Assert.NotEqual(oLoad.PriTrkMainID, oCopy.PriTrkMainID)
+        Assert.NotEqual(oLoad.PriTrkDetailID, oCopy.PriTrkDetailID)
+    End Sub
+
+    ' A new contact keeps the note it was saved with.
+    <Fact>
+    Public Sub NewContactKeepsItsNote()
+        Dim o = TestDB.Service()
+        Dim oContact As New CalraTix.MTContact
+        Assert.True(oContact.SetService(o))
+        oContact.ContactNameC = "李四"
+        oContact.Note = "周末不接电话"
+        Assert.True(oContact.SaveToDB(), oContact.ErrorMessage)
+
+        Dim oLoad As New CalraTix.MTContact
+        oLoad.SetService(o)
+        Assert.True(oLoad.LoadFromDB(oContact.ContactNo), oLoad.ErrorMessage)
+        Assert.Equal("周末不接电话", oLoad.Note)
+    End Sub
+
+    ' Issue 49: an out order with two out items gets the fee group's lines for each item, not only the last one.
+    <Fact>
+    Public Sub WMSFeeGroupKeepsFeesOfEveryOutItem()
+        Dim o = TestDB.Service()
+        Dim strGroup As String = "FG-W" & Environment.TickCount
+        Dim lOutMain As Integer = 900000 + (Environment.TickCount Mod 90000)
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into TsInputFee (FeeTypeNo,FeeGroupNo,UnitPrice,Discount) Values ('WH','" & strGroup & "',10,0)"))
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into WMSOutItem (OutMainID) Values (" & lOutMain & ")"))
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into WMSOutItem (OutMainID) Values (" & lOutMain & ")"))
+        Dim oMake As New AWSvcMain.FunMakeFee
+        Assert.True(oMake.SetService(o))
+        Assert.True(oMake.LoadFromWMSFeeGroup(strGroup, CalvoBex.SysConst.SvcTabShareTypeConstants.svTabShareType06WMSOutItem, lOutMain))
+        Assert.Equal(2, oMake.PriceFeeItems.Count)
+    End Sub
+
+    ' Issue 49: a voucher line moved to another voucher leaves the first voucher's totals without it.
+    <Fact>
+    Public Sub VoucherFeeMovedToAnotherVoucherUpdatesBothTotals()
+        Dim o = TestDB.Service()
+        Dim lVouA As Integer = o.DB_GetInsertID("Insert Into FinVoucher (VoucherCode,VCdtDbtType) Values ('TA" & Environment.TickCount & "',0)", False)
+        Dim lVouB As Integer = o.DB_GetInsertID("Insert Into FinVoucher (VoucherCode,VCdtDbtType) Values ('TB" & Environment.TickCount & "',0)", False)
+        Assert.True(lVouA > 0 And lVouB > 0)
+        Dim oFee As New AWSvcMain.FinVoucherFee
+        oFee.SetService(o)
+        oFee.VoucherID = lVouA
+        oFee.VouDebitFee = 100D
+        Assert.True(oFee.SaveToDB(), oFee.ErrorMessage)
+        Assert.Equal(100D, CDec(o.DB_ExecSelectSQLTable("Select VPayMakeAmount From FinVoucher Where VoucherID=" & lVouA, False).Rows(0)(0)))
+
+        Dim oMove As New AWSvcMain.FinVoucherFee
+        oMove.SetService(o)
+        Assert.True(oMove.LoadFromDB(oFee.VoucherFeeID), oMove.ErrorMessage)
+        oMove.VoucherID = lVouB
+        Assert.True(oMove.SaveToDB(), oMove.ErrorMessage)
+        Assert.Equal(100D, CDec(o.DB_ExecSelectSQLTable("Select VPayMakeAmount From FinVoucher Where VoucherID=" & lVouB, False).Rows(0)(0)))
+        Assert.Equal(0D, CDec(o.SB_MyVal(o.DB_ExecSelectSQLTable("Select VPayMakeAmount From FinVoucher Where VoucherID=" & lVouA, False).Rows(0)(0))))
+    End Sub
+
+    ' An oil card saved with its number loads back by that number (its insert wrote no OilCardNo).
+    <Fact>
+    Public Sub OilCardSavesWithItsNumberAndLoadsBack()
+        Dim o = TestDB.Service()
+        Dim strNo As String = "OC" & (Environment.TickCount Mod 100000000).ToString
+        Dim oCard As New AWSvcMain.MTOilCard
+        Assert.True(oCard.SetService(o))
+        oCard.OilCardNo = strNo
+        oCard.OilCardNameC = "中石化加油卡"
+        Assert.True(oCard.SaveToDB(), oCard.ErrorMessage)
+        Dim oLoad As New AWSvcMain.MTOilCard
+        oLoad.SetService(o)
+        Assert.True(oLoad.LoadFromDB(strNo), oLoad.ErrorMessage)
+        Assert.Equal("中石化加油卡", oLoad.OilCardNameC)
+    End Sub
+
+    ' A container type copies from a stored row by its text key (CopyFromDB put the key through CDbl first).
+    <Fact>
+    Public Sub ContainerTypeCopiesFromTextKey()
+        Dim o = TestDB.Service()
+        Dim strNo As String = "CT" & (Environment.TickCount Mod 100000000).ToString
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into MTContainerType (ContainerTypeNo,ContainerTypeNameC,ValidFlag) Values ('" & strNo & "','二十尺柜',1)"))
+        Dim oCopy As New AWSvcMain.MTContainerType
+        Assert.True(oCopy.SetService(o))
+        Assert.True(oCopy.CopyFromDB(strNo), oCopy.ErrorMessage)
+        Assert.Equal("二十尺柜", oCopy.ContainerTypeNameC)
+    End Sub
 End Class
