@@ -66,4 +66,25 @@ Public Class ExcelImpTests
         Assert.True(oExcel.MakeLoadFile(0, lRuleIdx, oStream), oExcel.ErrorMessage)
         Assert.True(oExcel.MakeCheckValid(), oExcel.ErrorMessage)
     End Sub
+
+    ' Two detail rows of one inbound detail import are saved as two details, the second not written over the first.
+    <Fact>
+    Public Sub InItemDtlImportSavesEveryRow()
+        Dim o = TestDB.Service()
+        Dim lRuleIdx As Integer = 7000 + New Random().Next(999)
+        Dim lObjID = o.DB_GetInsertID("Insert Into SysEDIObject (EDIRuleIdx,EDIType,RowStart,SheetIdx,ValidFlag,ObjectName,ObjectClass) Values (" & lRuleIdx & ",0,1,0,1,'WMSInItemDtl','Fennoza.AWWMSMain.WMSInItemDtl')")
+        o.DB_ExecUpdateSQL("Insert Into SysEDIObjField (ValidFlag,EDIObjectID,MatchColIdx,DataType,MustFlag,ObjPropertyName,FieldName,DuplicateType,OverWriteFlag) Values (1," & lObjID & ",2,2,0,'DtlBarCode','DtlBarCode',0,0)")
+        Dim lMainID As Integer = 800000 + lObjID
+        o.DB_ExecUpdateSQL("Insert Into WMSInItem (InMainID,InItemCodeNo,InItemStyleNo) Values (" & lMainID & ",'C1','S1')")
+        Dim dt As New DataTable
+        For Each strCol In {"InItemCodeNo", "InItemStyleNo", "DtlBarCode"}
+            dt.Columns.Add(strCol)
+        Next
+        dt.Rows.Add("C1", "S1", "BC1")
+        dt.Rows.Add("C1", "S1", "BC2")
+        Dim oImp As New Fennoza.SvcExcelImp.WMSExcelImp()
+        oImp.SetService(o)
+        Assert.True(oImp.ExcelImpInItemDtl(lRuleIdx, dt, New String() {CStr(lMainID)}))
+        Assert.Equal(2, o.DB_ExecSelectSQLTable("Select DtlBarCode From WMSInItemDtl Where InMainID=" & lMainID).Rows.Count)
+    End Sub
 End Class
