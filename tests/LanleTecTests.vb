@@ -242,4 +242,48 @@ Public Class LanleTecTests
         Assert.True(oName.LoadFromDB(oName.OrderCargoNameID))
         Assert.Equal("MACHINE PARTS", oName.CargoName)
     End Sub
+
+    ' Period close (FMSGuanZhang): a master bill closed in the afternoon is taken by a later cutoff that day, and its accounts close by the master close date.
+    <Fact>
+    Public Sub PeriodCloseTakesAnAfternoonMasterCloseAndClosesItsAccounts()
+        Dim o = TestDB.Service()
+        Dim lHBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (DeleteFlag,MBLCloseFlag,MBLClosedate,HBLCloseFlag,HBLCloseDate) Values (0,1,'1990-03-10 14:00:00',1,'1990-03-11 09:00:00')")
+        o.DB_ExecUpdateSQL("Insert Into SvcAccount (TotalFeeAmount,CurrencyType,CreditDebitType,HBillID,AccountType,ExchangeRate,InnerFeeType,FinCloseFlag) Values (100,0,1," & lHBill & ",0,1,0,0)")
+        Dim oVou As New Fennoza.AWFinMain.FinVoucher
+        oVou.SetService(o)
+        Assert.True(oVou.MakeGuanZhang(CDate("1990-03-10 15:00:00"), "199003"), oVou.ErrorMessage)
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("select * from SvcOrderProfitMonth where HBillID=" & lHBill).Rows.Count)
+        Assert.Equal(1, CInt(o.DB_ExecSelectSQLTable("select FinCloseFlag from SvcAccount where HBillID=" & lHBill).Rows(0)(0)))
+    End Sub
+
+    ' Finishing a reconciliation statement (type 0), as TMSChkAccountRec's BtnFishFlag does, marks its fees checked.
+    <Fact>
+    Public Sub FinishedReconciliationStatementMarksItsFeesChecked()
+        Dim o = TestDB.Service()
+        Dim lAcc As Integer = o.DB_GetInsertID("insert into SvcAccount (CreditDebitType,CurrencyType,TotalFeeAmount,ConfirmFlag,CheckFlag) values (1,0,100,1,0)", False)
+        Dim lChk As Integer = o.DB_GetInsertID("insert into SvcCheckNote (CheckNoteFlowCode,CheckNoteType,FinishFlag) values ('CHK-T9',0,0)", False)
+        o.DB_GetInsertID("insert into SvcCheckNoteDetail (CheckNoteID,AccountID) values (" & lChk & "," & lAcc & ")", False)
+        Dim oChk As New Fennoza.AWFinMain.SvcCheckNote
+        oChk.SetService(o)
+        Assert.True(oChk.ChangeFinishFlag(lChk, 1), oChk.ErrorMessage)
+        Assert.Equal(1, CInt(o.DB_ExecSelectSQLTable("select CheckFlag from SvcAccount where AccountID=" & lAcc, False).Rows(0)(0)))
+    End Sub
+
+    ' Invoice lines merged by printed name keep the sum of their tax.
+    <Fact>
+    Public Sub InvoiceLinesMergedByNameKeepTheirTax()
+        Dim o = TestDB.Service()
+        Dim lInvo As Integer = o.DB_GetInsertID("insert into SvcInvoice (InvoiceCode,CreditDebitType) values ('MRG-T9',1)", False)
+        Dim strIDs As String = ""
+        For Each lAmount As Integer In {100, 50}
+            strIDs &= o.DB_GetInsertID("insert into SvcInvoiceFee (InvoiceID,CreditDebitType,FeeAmount,TaxAmount,PrintFeeName) values (" & lInvo & ",1," & lAmount & "," & lAmount \ 10 & ",'AGENCY')", False) & ","
+        Next
+        Dim oInvo As New Fennoza.AWFinMain.SvcInvoice
+        oInvo.SetService(o)
+        Assert.True(oInvo.MergeInvoiceFeeBySameName(strIDs.TrimEnd(","c)), oInvo.ErrorMessage)
+        Dim dt As Data.DataTable = o.DB_ExecSelectSQLTable("select FeeAmount,TaxAmount from SvcInvoiceFee where InvoiceID=" & lInvo, False)
+        Assert.Equal(1, dt.Rows.Count)
+        Assert.Equal(150D, CDec(dt.Rows(0)("FeeAmount")))
+        Assert.Equal(15D, CDec(dt.Rows(0)("TaxAmount")))
+    End Sub
 End Class
