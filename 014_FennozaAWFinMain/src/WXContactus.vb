@@ -247,9 +247,9 @@ Public Class WXContactus
 
         If LoadDataFromDB(lKey) Then
             lContactusID = lKey
-            ' A freshly loaded record is marked FromLoad, not FromDB. SaveToDB will therefore run
-            ' an UPDATE even if no property was changed.
-            lObjStatus = SysConst.SysObjStatusConstants.FromLoad
+            ' A freshly loaded record is marked FromDB, so SaveToDB runs an UPDATE only after a
+            ' property has changed.
+            lObjStatus = SysConst.SysObjStatusConstants.FromDB
             Return True
         Else
             ' On failure the object is reset to a blank new record with ID -1, so the caller
