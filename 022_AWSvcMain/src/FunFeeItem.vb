@@ -505,6 +505,7 @@ Public Class FunFeeItem
         lFeeObjectType = SvcTabFeeObjectConstants.K_SVC_FEEOBJECT_CO
         lUnitType = SvcUnitTypeConstants.K_SVC_UNIT_CONTAINER
         cMinFee = Nothing
+        cDiscount = 0
 
         lUnitType1 = SvcUnitTypeConstants.K_SVC_UNIT_CONTAINER
         strClassNo = ""
