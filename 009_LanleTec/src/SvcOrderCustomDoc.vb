@@ -523,8 +523,9 @@ Public Class SvcOrderCustomDoc
         If lKey < 0 Then Return False
 
         ' With the same key and an already saved object, the in-memory values are kept and not
-        ' reloaded. Only the status flips, so the next SaveToDB inserts them as a new row.
+        ' reloaded. The ID is cleared and the status flips, so the next SaveToDB inserts them as a new row.
         If lKey = lOrderCustomDocID And lObjStatus = SysConst.SysObjStatusConstants.SavedToDB Then
+            lOrderCustomDocID = -1
             lObjStatus = SysConst.SysObjStatusConstants.Newly_Added
             Return True
         End If
