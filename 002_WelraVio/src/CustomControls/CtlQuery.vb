@@ -138,6 +138,7 @@ Public Class CtlQuery
                 writer.Write("</TR>")
             End If
         Next
+        If Me.Controls.Count Mod m_lCols <> 0 Then writer.Write("</TR>")
 
         writer.Write("</table>")
 
@@ -430,11 +431,11 @@ ErrorHandler:
                         ' 不处理
                     Else
                         If ctlConst.QryOperator = 6 Then
-                            strSQL = strSQL & "And (" & _
+                            strSQL = strSQL & " And (" & _
                                     oForm.Fields(i).FieldName & " & Power(2," & _
                                     Convert.ToString(ctlConst.Value) & "))=0"
                         Else
-                            strSQL = strSQL & "And (" & _
+                            strSQL = strSQL & " And (" & _
                                     oForm.Fields(i).FieldName & " & Power(2," & _
                                     Convert.ToString(ctlConst.Value) & "))!=0"
                         End If
