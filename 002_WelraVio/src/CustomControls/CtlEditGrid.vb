@@ -920,7 +920,7 @@ Public Class CtlEditGrid
                     End If
 
                     '检查是否允许所有者可以查看
-                    If G_oSvc.SB_MyVal(oTable.Rows(I).Item("PrvBtnValIdx")) + G_oSvc.SB_MyVal(oTable.Rows(I).Item("PrvBtnValIdx")) > 0 Then
+                    If G_oSvc.SB_MyVal(oTable.Rows(I).Item("PrvBtnValIdx")) + G_oSvc.SB_MyVal(oTable.Rows(I).Item("PrvBtnBitIdx")) > 0 Then
                         ' The privilege value is tested as a bit set. PrvBtnBitIdx 3 checks mask
                         ' 2^3 = 8, and a zero result hides the button.
                         If (G_oSvc.PV_GetPreviligeValue(G_oSvc.SB_MyVal(oTable.Rows(I).Item("PrvBtnValIdx"))) And CLng(2 ^ G_oSvc.SB_MyVal(oTable.Rows(I).Item("PrvBtnBitIdx")))) = 0 Then
