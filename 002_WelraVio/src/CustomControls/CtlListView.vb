@@ -1245,7 +1245,7 @@ LocalError:
                             G_oSvc.Sys_WriteDebug("InitSysFormListBtn-ScritpVisible", "BtnID=" & CStr(G_oSvc.SB_MyVal(oTable.Rows(i)("FormListBtnID"))) & "--" & ex.Message)
                         End Try
                     End If
-                    If G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnValIdx")) + G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnValIdx")) > 0 Then If (G_oSvc.PV_GetPreviligeValue(G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnValIdx"))) And 2 ^ G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnBitIdx"))) = 0 Then bVis = False
+                    If G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnValIdx")) + G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnBitIdx")) > 0 Then If (G_oSvc.PV_GetPreviligeValue(G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnValIdx"))) And 2 ^ G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnBitIdx"))) = 0 Then bVis = False
                     If m_bRunning = False Then
                         If G_oSvc.SB_MyVal(oTable.Rows(i)("NewShowFlag")) = 1 Then bNewFlag = False
                         If G_oSvc.SB_MyVal(oTable.Rows(i)("NewShowFlag")) = 2 Then bVis = False
@@ -1368,7 +1368,7 @@ LocalError:
                             G_oSvc.Sys_WriteDebug("InitSysFormListBtn-ScritpVisible", "BtnID=" & CStr(G_oSvc.SB_MyVal(oTable.Rows(i)("FormListBtnID"))) & "--" & ex.Message)
                         End Try
                     End If
-                    If G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnValIdx")) + G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnValIdx")) > 0 Then If (G_oSvc.PV_GetPreviligeValue(G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnValIdx"))) And 2 ^ G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnBitIdx"))) = 0 Then bVis = False
+                    If G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnValIdx")) + G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnBitIdx")) > 0 Then If (G_oSvc.PV_GetPreviligeValue(G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnValIdx"))) And 2 ^ G_oSvc.SB_MyVal(oTable.Rows(i)("PrvBtnBitIdx"))) = 0 Then bVis = False
                     If m_bRunning = False Then
                         If G_oSvc.SB_MyVal(oTable.Rows(i)("NewShowFlag")) = 1 Then bNewFlag = False
                         If G_oSvc.SB_MyVal(oTable.Rows(i)("NewShowFlag")) = 2 Then bVis = False
