@@ -1358,7 +1358,7 @@ Public Class CtlListViewMy
                         End Try
                     End If
                     '权限判定.
-                    If G_oSvc.SB_MyVal(oTable.Rows(Fld).Item("PrvBtnValIdx")) + G_oSvc.SB_MyVal(oTable.Rows(Fld).Item("PrvBtnValIdx")) > 0 Then
+                    If G_oSvc.SB_MyVal(oTable.Rows(Fld).Item("PrvBtnValIdx")) + G_oSvc.SB_MyVal(oTable.Rows(Fld).Item("PrvBtnBitIdx")) > 0 Then
                         If (G_oSvc.PV_GetPreviligeValue(G_oSvc.SB_MyVal(oTable.Rows(Fld).Item("PrvBtnValIdx"))) And (2 ^ G_oSvc.SB_MyVal(oTable.Rows(Fld).Item("PrvBtnBitIdx")))) = 0 Then bLocked = False
                     End If
 
