@@ -279,7 +279,7 @@ Public Class CtlTreeGrid
                             G_oSvc.Sys_WriteDebug("InitSysFormListBtn-ScritpVisible", "BtnID=" + CStr(G_oSvc.SB_MyVal(rDt.Rows(lIdx)("FormListBtnID"))) + "--" + ex1.Message)
                         End Try
                     End If
-                    If (G_oSvc.SB_MyVal(rDt.Rows(lIdx)("PrvBtnValIdx")) + G_oSvc.SB_MyVal(rDt.Rows(lIdx)("PrvBtnValIdx"))) > 0 Then
+                    If (G_oSvc.SB_MyVal(rDt.Rows(lIdx)("PrvBtnValIdx")) + G_oSvc.SB_MyVal(rDt.Rows(lIdx)("PrvBtnBitIdx"))) > 0 Then
                         If (G_oSvc.PV_GetPreviligeValue(G_oSvc.SB_MyVal(rDt.Rows(lIdx)("PrvBtnValIdx"))) And (2 ^ G_oSvc.SB_MyVal(rDt.Rows(lIdx)("PrvBtnBitIdx")))) = 0 Then IsVisible = False
                     End If
                     If G_oSvc.SB_MyVal(rDt.Rows(lIdx)("DisableType")) = 0 Then
