@@ -76,7 +76,7 @@ Public Class CtlListView
         oForm.SetService(G_oSvc)
         If G_oSvc Is Nothing = False Then
             If m_lMaxRow = 0 Then m_lMaxRow = G_oSvc.SB_MyVal(G_oSvc.DB_GetSystemValue(10101))
-            m_lVirturalMode = G_oSvc.SB_MyVal(G_oSvc.DB_GetSystemValue(10100))
+            If m_lVirturalMode = 0 Then m_lVirturalMode = G_oSvc.SB_MyVal(G_oSvc.DB_GetSystemValue(10100))
             If G_oSvc.SB_MyVal(G_oSvc.DB_GetSystemValue(10106)) > 0 Then
                 m_lHeightRow = G_oSvc.SB_MyVal(G_oSvc.DB_GetSystemValue(10106))
             End If
@@ -431,10 +431,12 @@ Public Class CtlListView
         End Get
         Set(value As Boolean)
             m_bLocked = value
-            FormPrv = CalvoBex.SysConst.PrvFormOperatorConstants.PrvFOpView
-            bDisableUpdate = True
-            bDisableDelete = True
-            bDisableNew = True
+            If value Then
+                FormPrv = CalvoBex.SysConst.PrvFormOperatorConstants.PrvFOpView
+                bDisableUpdate = True
+                bDisableDelete = True
+                bDisableNew = True
+            End If
         End Set
     End Property
 
@@ -519,14 +521,17 @@ Public Class CtlListView
         If GetAWErrorValue(G_oSvc) = 5 Then Return False
         If lWidth = 0 Then lWidth = 0
         m_strAddBtn += GetOneAddBtn(0, strBtnName, strBtnCap, "", "", strClickFun, bNoDataEnable, bPrvLocked, lWidth)
+        Return True
     End Function
     Public Function AddBtn(strBtnName As String, strBtnCap As String, strClickFun As String, bNoDataEnable As Boolean, strIconCss As String, Optional bPrvLocked As Boolean = False, Optional lWidth As Integer = 0) As Boolean
         If GetAWErrorValue(G_oSvc) = 5 Then Return False
         If lWidth = 0 Then lWidth = 0
         m_strAddBtn += GetOneAddBtn(0, strBtnName, strBtnCap, strIconCss, "", strClickFun, bNoDataEnable, bPrvLocked, lWidth)
+        Return True
     End Function
     Public Function AddBtnMenu(strBtnName As String, strBtnCap As String, strClickFun As String, strSubItems As String, bNoDataEnable As Boolean, Optional bPrvLocked As Boolean = True, Optional bDropDown As Boolean = True) As Boolean
         m_strAddBtn += GetOneAddBtnMenu(strBtnName, strBtnCap, strClickFun, strSubItems, bNoDataEnable, 70, bPrvLocked, bDropDown)
+        Return True
     End Function
 
     Public Function CvtFDNameToIdx(strFieldName As String) As Integer
