@@ -310,6 +310,7 @@ Public Class CtlListViewMy
         Dim strBtn As String
         strBtn = GetOneAddBtnMenu(strBtnName, strBtnCap, strClickFun, strSubItems, bNoDataEnable, 70)
         m_strAddBtn = m_strAddBtn + strBtn
+        AddBtnMenu = True
     End Function
     Public Sub SetData(ByRef oData As DataTable, ByVal bWithTotalRow As Boolean)
         m_oDataTable = oData
