@@ -187,12 +187,10 @@ Namespace CustomControls
                 Dim strOnlyPart As String = "locked:" & Locked.ToString.ToLower()
                 Dim strReadonlyPart As String = "onlyselect:" & m_bReadOnly.ToString.ToLower()
                 If m_strDataOptions <> "" Then
-                    m_strDataOptions = strReadonlyPart & "," & strOnlyPart & "," & m_strDataOptions
+                    Return strReadonlyPart & "," & strOnlyPart & "," & m_strDataOptions
                 Else
-                    m_strDataOptions = strReadonlyPart & "," & strOnlyPart & m_strDataOptions
+                    Return strReadonlyPart & "," & strOnlyPart & m_strDataOptions
                 End If
-
-                Return m_strDataOptions
             End Get
             Set(ByVal Value As String)
                 ' The data-options attribute is written only when the value is non-empty.
@@ -447,7 +445,7 @@ Namespace CustomControls
             ' control's own id.
             Page.RegisterRequiresPostBack(Me)
 
-            If ColorCtrl.Length > 0 Then RunScript(GetJQObj() & ".css({background:'" & ColorCtrl & ")")
+            If ColorCtrl.Length > 0 Then RunScript(GetJQObj() & ".css({background:'" & ColorCtrl & "'})")
             If Locked Then m_ctltxtText.Attributes("abbrdisabled") = "disabled"
 
             If [Locked] = False Then
