@@ -81,6 +81,7 @@ Namespace CustomControls
         End Property
 
         Protected Overrides Sub OnPreRender(ByVal e As System.EventArgs)
+            MyBase.OnPreRender(e)
             CreateQryCtl()
         End Sub
 
@@ -104,6 +105,7 @@ Namespace CustomControls
                     writer.Write("</TR>")
                 End If
             Next
+            If Controls.Count Mod m_lCols <> 0 Then writer.Write("</TR>")
             writer.Write("</table>")
             If Svc.SB_MyVal(Svc.DB_GetSystemValue(10104)) > 0 Then
                 writer.Write("<Script>function QueryClear(){")
@@ -312,9 +314,9 @@ SkipNext:
                             End If
                             If oForm.Fields(lCnt).SubTypeIndex = SysConst.SysFieldSubType.SysFieldSubTypeMult Then
                                 If ConstTemp.QryOperator = SysQryOperator.SysQryOperatorExceptMultCon Then
-                                    strResult &= "And (" & oForm.Fields(lCnt).FieldName & " & Power(2," & ConstTemp.Value & "))=0"
+                                    strResult &= " And (" & oForm.Fields(lCnt).FieldName & " & Power(2," & ConstTemp.Value & "))=0"
                                 Else
-                                    strResult &= "And (" & oForm.Fields(lCnt).FieldName & " & Power(2," & ConstTemp.Value & "))!=0"
+                                    strResult &= " And (" & oForm.Fields(lCnt).FieldName & " & Power(2," & ConstTemp.Value & "))!=0"
                                 End If
                             End If
                         End If
