@@ -1632,6 +1632,7 @@ ErrorHandler:
                         End Select
                         rs.MoveNext()
                     End While
+                    rs.Close()
                 End If
             Catch ex As Exception
                 Svc.Sys_WriteDebug("SvrCtrol-InitSysFormListBtn", "未找到SysFormListBtn表！" & ex.Message)
