@@ -411,7 +411,7 @@ Namespace CustomControls
         End Function
 
         Public Function AddBtn(ByVal strBtnName As String, ByVal strBtnCap As String, ByVal strClickFun As String, ByVal bNoDataEnable As Boolean, Optional ByVal lWidth As Integer = 50, Optional ByVal bPrvLocked As Boolean = True) As Boolean
-            AddBtn(strBtnName, strBtnCap, "", "", strClickFun, bNoDataEnable, lWidth, bPrvLocked)
+            Return AddBtn(strBtnName, strBtnCap, "", "", strClickFun, bNoDataEnable, lWidth, bPrvLocked)
         End Function
 
         Public Function AddBtn(ByVal strBtnName As String, ByVal strBtnCap As String, ByVal strAccessKey As String, ByVal strIconCss As String, ByVal strClickFun As String, ByVal bNoDataEnable As Boolean, Optional ByVal lWidth As Integer = 50, Optional ByVal bPrvLocked As Boolean = True) As Boolean
@@ -421,9 +421,11 @@ Namespace CustomControls
             End If
             If lWidth = 0 Then lWidth = 50
             m_strAddBtn = m_strAddBtn & GetOneAddBtn(strBtnName, strBtnCap, strAccessKey, strIconCss, strClickFun, bNoDataEnable, bPrvLocked)
+            Return True
         End Function
         Public Function AddBtnMenu(ByVal strBtnName As String, ByVal strBtnCap As String, ByVal strClickFun As String, ByVal strSubItems As String, ByVal bNoDataEnable As Boolean, Optional ByVal bPrvLocked As Boolean = True, Optional ByVal bDropDown As Boolean = True) As Boolean
             m_strAddBtn = m_strAddBtn & GetOneAddBtnMenu(strBtnName, strBtnCap, strClickFun, strSubItems, bNoDataEnable, 70, bPrvLocked, bDropDown)
+            Return True
         End Function
 
         Public Function CvtFDNameToIdx(ByVal strFieldName As String) As Integer
@@ -1063,17 +1065,17 @@ L0:
                 strLocked = "false"
             End If
             If bPrvLocked Then
-                strLocked = strLocked & " && " & conBtnPrvLocked
+                strLocked = strLocked & " || " & conBtnPrvLocked
             Else
-                strLocked = strLocked & " && false"
+                strLocked = strLocked & " || false"
             End If
 
             If bPrvAllDisable Then
                 strLocked = strLocked &
-                    " && true"
+                    " || true"
             Else
                 strLocked = strLocked &
-                 " && false"
+                 " || false"
             End If
 
             If strIconCss <> "" Then
@@ -1334,7 +1336,7 @@ L0:
                             G_oSvc.Sys_WriteDebug("InitSysFormListBtn", "BtnID=" & G_oSvc.SB_MyVal(rsTmp.Fields("FormListBtnID").Value) & "--" & ex.Message)
                         End Try
                     End If
-                    If G_oSvc.SB_MyVal(rsTmp.Fields("PrvBtnValIdx").Value) + G_oSvc.SB_MyVal(rsTmp.Fields("PrvBtnValIdx").Value) > 0 Then
+                    If G_oSvc.SB_MyVal(rsTmp.Fields("PrvBtnValIdx").Value) + G_oSvc.SB_MyVal(rsTmp.Fields("PrvBtnBitIdx").Value) > 0 Then
                         lPV = G_oSvc.PV_GetPreviligeValue(G_oSvc.SB_MyVal(rsTmp.Fields("PrvBtnValIdx").Value))
                         If (lPV And (2 ^ G_oSvc.SB_MyVal(rsTmp.Fields("PrvBtnBitIdx").Value))) = 0 Then bShow = False
                     End If
@@ -1413,7 +1415,7 @@ L0:
                 rsTmp = G_oSvc.DB_ExecSelectSQL(strSQL, False)
                 Do While rsTmp.EOF = False
 
-                    If G_oSvc.SB_MyVal(rsTmp.Fields("PrvBtnValIdx").Value) + G_oSvc.SB_MyVal(rsTmp.Fields("PrvBtnValIdx").Value) > 0 Then
+                    If G_oSvc.SB_MyVal(rsTmp.Fields("PrvBtnValIdx").Value) + G_oSvc.SB_MyVal(rsTmp.Fields("PrvBtnBitIdx").Value) > 0 Then
                         lPV = G_oSvc.PV_GetPreviligeValue(G_oSvc.SB_MyVal(rsTmp.Fields("PrvBtnValIdx").Value))
                         If (lPV And (2 ^ G_oSvc.SB_MyVal(rsTmp.Fields("PrvBtnBitIdx").Value))) = 0 Then m_lNewUpdate = ListviewButtonExcept(m_lNewUpdate, 2 ^ (G_oSvc.SB_MyVal(rsTmp.Fields("ListBtnType").Value)))
                     End If
