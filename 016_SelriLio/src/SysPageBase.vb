@@ -381,6 +381,7 @@ L0:
                 End If
                 rsPrvControl.MoveNext()
             End While
+            rsPrvControl.Close()
         Catch ex As Exception
             G_objService.Sys_WriteDebug("PageChkPrvControl", lFormIndex.ToString & "--" & ErrorToString())
         End Try
