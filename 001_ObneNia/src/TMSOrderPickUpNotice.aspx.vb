@@ -79,7 +79,7 @@ Public Class TMSOrderPickUpNotice
 
                                 '----创建文件-----------------------------------------------------------------------
                                 Dim outByte() As Byte = Nothing
-                                outByte = oPDF.ExportStream.GetBuffer
+                                outByte = oPDF.ExportStream.ToArray
                                 Dim strFullPath = "E:\ExampleCo\TMS\文件下载\" + strAddName + ".pdf"
                                 Dim ooFile As IO.FileStream
                                 Try
