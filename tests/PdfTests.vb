@@ -23,4 +23,28 @@ Public Class PdfTests
             Assert.Equal({"BC0017", "QR-TMS-0017"}, lstCodes)
         End Using
     End Sub
+
+    ' A grid too long for one page goes on over three pages: PageCount tells three, and ExportFile writes them to the file.
+    <Fact>
+    Public Sub GridOverThreePagesIsCountedAndWrittenToFile()
+        Dim oTable As New System.Data.DataTable
+        oTable.Columns.Add("CargoNo")
+        oTable.Columns.Add("Qty")
+        For i As Integer = 1 To 140
+            oTable.Rows.Add("CARGO-" & i, i.ToString)
+        Next
+        Dim oPDF As New Fennoza.AWSysPDF.ExportPDF(Nothing, iTextSharp.text.PageSize.A4)
+        oPDF.AddGrid(20, 20, 20, 15, {60.0F, 30.0F}, {0, 1}, oTable, True)
+        Dim strFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "GridOverThreePages" & Environment.TickCount & ".pdf")
+        oPDF.ExportFile(strFile)
+        Try
+            Assert.Equal(3, oPDF.PageCount)
+            Using oDoc = UglyToad.PdfPig.PdfDocument.Open(IO.File.ReadAllBytes(strFile))
+                Assert.Equal(3, oDoc.NumberOfPages)
+                Assert.Contains("CARGO-140", oDoc.GetPage(3).Text)
+            End Using
+        Finally
+            IO.File.Delete(strFile)
+        End Try
+    End Sub
 End Class
