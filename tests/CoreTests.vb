@@ -19,6 +19,16 @@ Public Class CoreTests
         Assert.NotEqual(strFirst, strSecond)
     End Sub
 
+    ' A rule with a start value begins at that value when its counter restarts, as it does for its first number.
+    <Fact>
+    Public Sub FlowNumberStartsAtTheRuleStartValue()
+        Dim o = TestDB.Service()
+        Dim lIdx As Integer = 910000 + (Environment.TickCount And &HFFFF)
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into SysFlowNo (FlowNoIndex,ConstHead1,ValidFlag,FlowIndex1,FlowIndex2,FlowNoLength,IntervalType,StepCount,CurrentCount,BackFlag,StartCount) Values (" & lIdx & ",'ST',1,1,5,4,1,1,0,0,10)"))
+        Assert.Equal("ST0010", o.FL_GenerateFlowNo(lIdx))
+        Assert.Equal("ST0011", o.FL_GenerateFlowNo(lIdx))
+    End Sub
+
     <Fact>
     Public Sub LoginRefusesAWrongPasswordAndTakesTheRightOne()
         Dim o = TestDB.Service()
@@ -33,5 +43,15 @@ Public Class CoreTests
         Dim o As New CalvoBex.SysServer
         Assert.Equal("壹仟贰佰叁拾肆圆伍角整", o.SB_ConvertNumToChinese(1234.5))
         Assert.StartsWith("ONE THOUSAND, TWO HUNDRED AND THIRTY-FOUR", o.SB_ConvertNumToEnglish(1234).ToUpper())
+    End Sub
+
+    ' Codes step by the count asked (0 keeps the start, as a batch's first location or barcode takes it): letters carry over Z, a run of nines widens.
+    <Fact>
+    Public Sub CodesStepByTheCountAsked()
+        Dim o As New CalvoBex.SysServer
+        Assert.Equal("A", o.SB_AddStringCount("A", 0))
+        Assert.Equal("C", o.SB_AddStringCount("A", 2))
+        Assert.Equal("BAA", o.SB_AddStringCount("AZZ"))
+        Assert.Equal("A104", o.SB_AddStringCount("A99", 5))
     End Sub
 End Class
