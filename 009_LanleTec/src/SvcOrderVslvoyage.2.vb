@@ -49,7 +49,6 @@ Public Class SvcOrderVslvoyage
         End Get
         Set(ByVal lStatus As SysConst.SysObjStatusConstants)
             If lObjStatus = lStatus Then Exit Property
-            ChangeObjStatus()
             lObjStatus = lStatus
         End Set
     End Property

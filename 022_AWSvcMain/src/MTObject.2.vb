@@ -126,7 +126,6 @@ Public Class MTObject
         Set(ByVal Value As CalvoBex.SysConst.SysObjStatusConstants)
             If lObjStatus <> Value Then
                 lObjStatus = Value
-                If lObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_CLEAR Then ChangeObjStatus()
                 If lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_NEW Then
                     SetDefaultNew()
                 End If

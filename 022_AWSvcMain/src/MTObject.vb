@@ -49,14 +49,9 @@ Public Class MTObject
             If Not (lObjStatus = Value) Then
                 '设置属性
                 lObjStatus = Value
-                '改变对象状态的处理
-                If lObjStatus <> SysConst.SysObjStatusConstants.C_OSC_UNCHANGE Then
-                    ChangeObjStatus()
-                End If
-                ' After the new status is stored and ChangeObjStatus has run, switching to NEW
-                ' wipes every field through ClearData. Setting ObjStatus = C_OSC_NEW is therefore
-                ' a reset, not a way to save loaded data as a new record; CopyFromDB keeps the
-                ' values.
+                ' The status is stored as given. Switching to NEW wipes every field through
+                ' ClearData. Setting ObjStatus = C_OSC_NEW is therefore a reset, not a way to save
+                ' loaded data as a new record; CopyFromDB keeps the values.
                 If lObjStatus = SysConst.SysObjStatusConstants.C_OSC_NEW Then
                     '设置默认的对象状态
                     Call SetDefaultNew()

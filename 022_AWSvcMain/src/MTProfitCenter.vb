@@ -34,7 +34,6 @@ Public Class MTProfitCenter
         End Get
         Set(ByVal ObjStatusIn As SysConst.SysObjStatusConstants)
             If lObjStatus <> ObjStatusIn Then
-                ChangeObjStatus()
                 lObjStatus = ObjStatusIn
                 ' Switching to New wipes every field, including the number, through SetDefaultNew.
                 If lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew Then

@@ -52,11 +52,10 @@ Public Class MTSection
             Return lObjStatus
         End Get
         Set(ByVal value As CalvoBex.SysConst.SysObjStatusConstants)
-            ' Synchronize is stored as given, without ChangeObjStatus, which would turn it into
-            ' Modified. Assigning 0 also wipes every field through SetDefaultNew.
+            ' The status is stored as given. Assigning 0 also wipes every field through
+            ' SetDefaultNew.
             If lObjStatus <> value Then
                 lObjStatus = value
-                If lObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.Synchronize Then Call ChangeObjStatus()
                 If lObjStatus = 0 Then
                     Call SetDefaultNew()
                 End If

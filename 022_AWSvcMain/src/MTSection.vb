@@ -56,11 +56,10 @@ Public Class MTSection
             Return lObjStatus
         End Get
         Set(ByVal strVal As CalvoBex.SysConst.SysObjStatusConstants)
-            ' OBJ_SAME_DB_DATA is stored as given, without ChangeObjStatus, which would turn it
-            ' into OBJ_MODIFIED. Assigning OBJ_NEW also wipes every field through SetDefaultNew.
+            ' The status is stored as given. Assigning OBJ_NEW also wipes every field through
+            ' SetDefaultNew.
             If lObjStatus <> strVal Then
                 lObjStatus = strVal
-                If lObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.OBJ_SAME_DB_DATA Then Call ChangeObjStatus()
                 If lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_NEW Then
                     Call SetDefaultNew()
                 End If
