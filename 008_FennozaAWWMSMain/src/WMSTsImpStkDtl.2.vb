@@ -755,9 +755,6 @@ L2:
             ' lKey is an Integer, so only digits can enter the statement here.
             strSQLCmd = "Delete From WMSTsImpStkDtl Where ImpStkDtlID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQLCmd, False) Then
-                ' After a delete the status is EmptyData, not DeleData, so a later SaveToDB
-                ' without edits inserts a row again.
-                If lKey = lImpStkDtlID Then lObjStatus = SysObjStatusConstants.EmptyData
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"

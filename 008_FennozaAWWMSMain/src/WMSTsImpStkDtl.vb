@@ -879,9 +879,6 @@ L1:
             strSQL = "Delete From WMSTsImpStkDtl Where ImpStkDtlID= " & lKey
 
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                ' ClearData below sets NEW again. After deleting the row held here, the object can
-                ' only be saved as a new row.
-                If lKey = lImpStkDtlID Then lObjStatus = SysObjStatusConstants.SB_OBJECT_NEW
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"

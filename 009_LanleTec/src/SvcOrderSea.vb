@@ -385,7 +385,6 @@ ErrorHandler:
 			
 			sSql = "Delete From SvcOrderSea Where OrderSeaID= " & CStr(lKey)
 			If G_objService.DB_ExecUpdateSQL(sSql, False) = True Then
-				If lKey = lOrderSeaID Then lObjStatus = 0
 				Delete = True
 			Else
 				strErrorMsg = "删除数据错误!"

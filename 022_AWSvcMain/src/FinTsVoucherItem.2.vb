@@ -431,8 +431,6 @@ ErrHandle:
             strSql = "Delete From FinTsVoucherItem Where VoucherItemID= " & CStr(lKey)
             bExecResult = G_objService.DB_ExecUpdateSQL(strSql, False)
             If bExecResult Then
-                ' The item is marked New, so saving it again inserts a fresh row.
-                If lKey = lVoucherItemID Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusNew
                 bResult = True
             Else
                 strErrorMsg = "删除数据错误!"

@@ -501,9 +501,6 @@ Public Class FinTsVoucherItem
             strSQL = "Delete From FinTsVoucherItem Where VoucherItemID= " & lKey
 
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                ' After a delete the object returns to IsNew with cleared fields, not IsDeleted,
-                ' so it can be filled and saved as a new row.
-                If lKey = lVoucherItemID Then lObjStatus = SysObjStatusConstants.IsNew
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -518,6 +515,8 @@ Public Class FinTsVoucherItem
 
         End If
 
+        ' After deleting its own row the object returns to IsNew with cleared fields, not
+        ' IsDeleted, so it can be filled and saved as a new row.
         If lKey = lVoucherItemID Then ClearData()
         Exit Function
 

@@ -327,7 +327,6 @@ CatchSaveToDB:
             Dim strSQL As String
             strSQL = "Delete From FinTsVoucherMain Where VoucherMainID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL) Then 'Delete from data table
-                If lKey = lVoucherMainID Then lObjStatus = SysObjStatusConstants.ngStatusDelete
                 bRest = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -339,8 +338,7 @@ CatchSaveToDB:
             GoTo CatchDelete
         End If
 
-        ' ClearData runs after the Delete status is set, so an object whose own row was deleted
-        ' ends with status New and ID -1.
+        ' An object whose own row was deleted ends with status New and ID -1.
         If lKey = lVoucherMainID Then ClearData()
         Return bRest
 CatchDelete:

@@ -289,8 +289,6 @@ L1:
         If G_objService.DB_IsConnect() Then
             strSQL = "Delete From FinTsVoucherMain Where VoucherMainID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL) Then
-                '删除成功，应该把对象的状态置为新建的，以方便保存
-                If lKey = lVoucherMainID Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatNew
                 Delete = True
             Else
                 strErrorMsg = "[FinTsVoucherMain::Delete]删除数据错误!"

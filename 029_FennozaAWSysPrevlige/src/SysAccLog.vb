@@ -798,9 +798,6 @@ Quit:
             ' The key is numeric and joined with CStr, so it needs no quoting.
             strSQL = "Delete From SysAccLog Where AccLogID= " & CStr(lKey)
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                ' ClearData below sets New_Record again. A failed delete leaves the data and
-                ' status unchanged.
-                If lKey = lAccLogID Then lObjStatus = SysObjStatusConstants.New_Record
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
