@@ -590,7 +590,6 @@ ErrH:
         On Error GoTo ErrH
         Dim strSql As String
         Dim rstOld As ADODB.Recordset
-        Dim cmdOld As New ADODB.Command
         Dim lOldVouID As Int32
         SaveToDB = False
         If G_objService.DB_IsConnect Then
@@ -619,6 +618,7 @@ ErrH:
                 Case CalvoBex.SysConst.SysObjStatusConstants.WS_STAT_EDIT
                     CheckCreditDebit()
                     lOldVouID = -1
+                    Dim cmdOld As New ADODB.Command
                     cmdOld.ActiveConnection = G_objService.DBConnection
                     cmdOld.CommandText = "Select VoucherID From FinVoucherFee Where VoucherFeeID=?"
                     cmdOld.Parameters.Append(cmdOld.CreateParameter("@VoucherFeeID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lVoucherFeeID))

@@ -2409,6 +2409,7 @@ Public Class FunMakeFee
         Else
             GetOrderBillIDFrmTruckBill = -1
         End If
+        rsC.Close()
     End Function
 
     Private Function IsInSepList(ByVal strList As String, ByVal strItem As String) As Boolean

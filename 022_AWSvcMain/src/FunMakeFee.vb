@@ -1792,6 +1792,7 @@ Public Class FunMakeFee
         Else
             GetOrderBillIDFrmTruckBill = -1
         End If
+        rsData.Close()
     End Function
 
     Private Function IsInSepList(ByVal strList As String, ByVal strItem As String) As Boolean
