@@ -511,8 +511,6 @@ Partial Public Class FunJournaling
             Catch ex As Exception
                 G_objService.Sys_WriteDebug("生成含辅助末及科目余额表异常", ex.Message)
                 T_WorkTableForBasicOutData.RejectChanges()
-                _GETReport_MatchMT(T_WorkTableForBasicOutData, T_WorkTableForOutDataTempForeign)
-                Return T_WorkTableForBasicOutData
             End Try
 
         End If

@@ -197,8 +197,6 @@ Partial Public Class FunJournaling
             Catch ex As Exception
                 Me.G_objService.Sys_WriteDebug("生成含辅助末及科目余额表异常", ex.Message)
                 ResultShow.RejectChanges()
-                _GETReport_MatchMT(ResultShow, StaticResultData)
-                Return ResultShow
             End Try
         End If
 #End Region
