@@ -1852,6 +1852,7 @@ Public Class FinTsVoucherMain
 
             If ss.Count > 0 Then
 
+                Dim rowFee As DataRow = ss.First
                 Dim finfee = New FinVoucherFee()
                 finfee.SetService(Me.G_objService)
                 Dim rate As Decimal = 0
@@ -1859,9 +1860,9 @@ Public Class FinTsVoucherMain
                 Dim aggregateFee As Decimal = 0
                 Dim aggregateFeebzb As Decimal = 0
                 Dim exchangeMoney As Decimal = 0
-                finFeeAmount = ss.First.Field(Of Decimal)("kmqmyb")
-                aggregateFee = ss.First.Field(Of Decimal)("kmqmbwb")
-                rate = GetAccountingRate(strZhangQi, GetCurrID(ss.First.Item("CurrencyType")))
+                finFeeAmount = rowFee.Field(Of Decimal)("kmqmyb")
+                aggregateFee = rowFee.Field(Of Decimal)("kmqmbwb")
+                rate = GetAccountingRate(strZhangQi, GetCurrID(rowFee.Item("CurrencyType")))
                 aggregateFeebzb = rate * finFeeAmount
                 exchangeMoney = aggregateFeebzb - aggregateFee
                 If exchangeMoney > 0 Then
@@ -1877,10 +1878,10 @@ Public Class FinTsVoucherMain
                     moumjffss = moumjffss + exchangeMoney
                 End If
                 finfee.VoucherID = iVoucherID
-                finfee.FinFeeTypeNo = ss.First.Item("FinFeeTypeNo")
-                finfee.FeeTypeName = ss.First.Item("FeTypeNoName")
+                finfee.FinFeeTypeNo = rowFee.Item("FinFeeTypeNo")
+                finfee.FeeTypeName = rowFee.Item("FeTypeNoName")
                 finfee.FeeNote = "汇兑损益结转"
-                finfee.CurrencyType = GetCurrID(ss.First.Item("CurrencyType"))
+                finfee.CurrencyType = GetCurrID(rowFee.Item("CurrencyType"))
                 finfee.VouFeeAmount = finFeeAmount
                 finfee.MakingDate = Now()
                 finfee.MakingPersonNo = G_objService.LG_GetParaStr(101)
