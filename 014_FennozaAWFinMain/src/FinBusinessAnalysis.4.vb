@@ -300,8 +300,9 @@ Partial Public Class FinBusinessAnalysis
             dr("TotalFeeTaxMoney") = 0
             dr("TotalPlanFeeTaxMoney") = 0
             dr("onTotalFeeTaxMoney") = 0
+            Dim lSeenMonths As New HashSet(Of Integer)
             For t1 = 0 To Dtprior.Rows.Count - 1
-                If (From s In Dtprior.AsEnumerable Where s.Field(Of Integer)("d2") = Dtprior.Rows(t1).Field(Of Integer)("d2")).First Is Dtprior.Rows(t1) Then
+                If lSeenMonths.Add(Dtprior.Rows(t1).Field(Of Integer)("d2")) Then
                     dr("TotalFeeTaxMoney") += Val(Dtprior.Rows(t1)("moneys").ToString)
                     dr("onTotalFeeTaxMoney") += Val(Dtprior.Rows(t1)("moneyss").ToString)
                 End If
