@@ -400,9 +400,6 @@ Public Module modCtlCommon
                     ' response declares.
                     Using objReader As System.IO.StreamReader = New System.IO.StreamReader(objStream, System.Text.Encoding.Default)
                         strRtn = objReader.ReadToEnd()
-                        objRsp.Close()
-                        objStream.Close()
-                        objReader.Close()
                     End Using
                 End Using
             End Using
