@@ -27,7 +27,6 @@ Partial Public Module modCalendar
                 If dsTM.Tables(0).Rows.Count > 0 Then
                     dblInterval = DBCvt_MyVal(dsTM.Tables(0).Rows(0)(0))
                     strWorkTimeZone = DBCvt_MyTrim(dsTM.Tables(0).Rows(0)(1))
-                    G_FC_GetCorrectWorkTime = dblInterval
                 End If
             End If
  
