@@ -439,7 +439,6 @@ L1:
 			' the error paths jump past it.
 			If lObjStatus <> SysObjStatusConstants.ObjStatusNew And objFeeItem.FeeItemID > 0 Then
 				If Not objFeeItem.SaveToDB() Then
-					SaveToDB = False
 					strErrorMsg = "保存费用项目错误!"
 					GoTo L1
 				End If

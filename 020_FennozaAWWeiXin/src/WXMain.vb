@@ -144,11 +144,10 @@ Public Class WXMain
     Private Shared ReadOnly rdmShared As New Random
 
     Public Function WXMakePicFileName(strInitName As String) As String
-        Dim rdm As Random = rdmShared
         ' The upper bound is exclusive, so the suffix runs 000 to 998.
         Dim intRde As Integer
-        SyncLock rdm
-            intRde = rdm.Next(0, 999)
+        SyncLock rdmShared
+            intRde = rdmShared.Next(0, 999)
         End SyncLock
         Dim strNo As String = "WX"
         Dim strPicName As String = ""
