@@ -119,12 +119,13 @@ Partial Public Class ExcelImp
         strErrorMsg = ""
         Try
             For i = 0 To m_FieldTable.Rows.Count - 1
+                Dim lMatchColIdx As Integer = CInt(G_objService.SB_MyVal(m_FieldTable.Rows(i)("MatchColIdx")))
                 If G_objService.SB_MyVal(m_FieldTable.Rows(i)("MustFlag")) > 0 And (G_objService.SB_MyVal(m_FieldTable.Rows(i)("DataType")) <> 1) Then
                     lDataType = G_objService.SB_MyVal(m_FieldTable.Rows(i)("DataType"))
                     strFieldName = G_objService.SB_MyTrim(m_FieldTable.Rows(i)("FieldName"))
                     strFieldDefValue = G_objService.SB_MyTrim(m_FieldTable.Rows(i)("FieldDefValue"))
                     For j = 0 To m_oDataInit.Rows.Count - 1
-                        If G_objService.SB_MyTrim(m_oDataInit.Rows(j)(CInt(G_objService.SB_MyVal(m_FieldTable.Rows(i)("MatchColIdx"))))).Length = 0 Then
+                        If G_objService.SB_MyTrim(m_oDataInit.Rows(j)(lMatchColIdx)).Length = 0 Then
                             m_oDataInit.Rows(j)("ErrorMsg") = "列" + CType(i + 1, String) + "值不能为空！"
                             bIsDataOK = False
                         End If

@@ -122,12 +122,13 @@ Partial Public Class ExcelImp
         strErrorMsg = ""
         Try
             For lCol = 0 To m_FieldTable.Rows.Count - 1 '检查初始EDI数据的重复有效性
+                Dim lMatchColIdx As Integer = CInt(G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("MatchColIdx")))
                 If G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("MustFlag")) > 0 And G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("DataType")) <> 1 Then
                     lDataType = G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("DataType"))
                     strFieldName = G_objService.SB_MyTrim(m_FieldTable.Rows(lCol)("FieldName"))
                     strDefValue = G_objService.SB_MyTrim(m_FieldTable.Rows(lCol)("FieldDefValue"))
                     For lRow = 0 To m_oDataInit.Rows.Count - 1
-                        If G_objService.SB_MyTrim(m_oDataInit.Rows(lRow)(CInt(G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("MatchColIdx"))))).Length = 0 Then
+                        If G_objService.SB_MyTrim(m_oDataInit.Rows(lRow)(lMatchColIdx)).Length = 0 Then
                             m_oDataInit.Rows(lRow)("ErrorMsg") = "列" & lCol + 1 & "值不能为空！"
                             bAllOK = False
                         End If
@@ -137,12 +138,12 @@ Partial Public Class ExcelImp
                 If G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("DuplicateType")) > 0 Then
                     Select Case G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("DuplicateType"))
                         Case 1, 21 '源数据重复检查
-                            If SubMakeChkDuplicateDT(m_oDataInit, CInt(G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("MatchColIdx"))), False) Then
+                            If SubMakeChkDuplicateDT(m_oDataInit, lMatchColIdx, False) Then
                                 bAllOK = False
 
                             End If
                         Case 2, 22 '检查源数据重复:忽略空值
-                            If SubMakeChkDuplicateDT(m_oDataInit, CInt(G_objService.SB_MyVal(m_FieldTable.Rows(lCol)("MatchColIdx"))), True) Then
+                            If SubMakeChkDuplicateDT(m_oDataInit, lMatchColIdx, True) Then
                                 bAllOK = False
                             End If
                     End Select
