@@ -134,11 +134,11 @@ Partial Public Class ExcelImp
                 If G_objService.SB_MyVal(m_FieldTable.Rows(i)("DuplicateType")) > 0 Then
                     dcN = G_objService.SB_MyVal(m_FieldTable.Rows(i)("DuplicateType"))
                     If dcN = 1 Or dcN = 21 Then
-                        If SubMakeChkDuplicateDT(m_oDataInit, i, False) Then
+                        If SubMakeChkDuplicateDT(m_oDataInit, lMatchColIdx, False) Then
                             bIsDataOK = False
                         End If
                     ElseIf dcN = 2 Or dcN = 22 Then
-                        If SubMakeChkDuplicateDT(m_oDataInit, i, True) Then
+                        If SubMakeChkDuplicateDT(m_oDataInit, lMatchColIdx, True) Then
                             bIsDataOK = False
                         End If
                     End If
