@@ -938,20 +938,15 @@ Inherits SysBaseCargo   '继承通用基类
         ' for another key the row is read into a separate object, only to check it exists. The ID
         ' and the status are not touched here. A missing row ends the delete without sending the
         ' statement.
-        If lKey = lOrderCustomerID Then
-            If LoadDataFromDB(lKey) = False Then    '更新所有属性
-                strErrorMsg = "LoadDataFromDB错误!"
-                Delete = False
-                Exit Function
-            End If
-        Else
-            Dim objCheck As New SvcOrderCustomer
+        Dim objCheck As SvcOrderCustomer = Me
+        If lKey <> lOrderCustomerID Then
+            objCheck = New SvcOrderCustomer
             objCheck.SetService(G_objService)
-            If objCheck.LoadDataFromDB(lKey) = False Then
-                strErrorMsg = "LoadDataFromDB错误!"
-                Delete = False
-                Exit Function
-            End If
+        End If
+        If objCheck.LoadDataFromDB(lKey) = False Then    '更新所有属性
+            strErrorMsg = "LoadDataFromDB错误!"
+            Delete = False
+            Exit Function
         End If
 
         strSQL = "Delete From SvcOrderCustomer Where OrderCustomerID= " & lKey
