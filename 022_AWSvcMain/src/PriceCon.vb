@@ -275,12 +275,7 @@ L1:
     If lKey < 0 Then lKey = lPriConID
     If lKey < 0 Then
       CopyFromDB = False
-    ElseIf lKey = lPriConID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADED Then
-      lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT
-      strTsFeeGroupCode = ""
-      lFrtFeeID = -1
-      CopyFromDB = True
-    ElseIf LoadFromDB(lKey) Then
+    ElseIf (lKey = lPriConID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADED) OrElse LoadFromDB(lKey) Then
       lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT
       strTsFeeGroupCode = ""
       lFrtFeeID = -1
