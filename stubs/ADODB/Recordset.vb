@@ -207,7 +207,7 @@ Public Class Recordset
 
     ' Moving off an edited record writes it first, as ADO does.
     Private Sub MoveTo(ByVal lPos As Integer)
-        If m_bOpen AndAlso m_lPos >= 0 AndAlso m_lPos < Rows.Count AndAlso Rows(m_lPos).Dirty.Contains(True) Then Update()
+        If EditMode = EditModeEnum.adEditInProgress Then Update()
         m_lPos = lPos
         Gen += 1
     End Sub
