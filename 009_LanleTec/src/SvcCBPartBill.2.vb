@@ -314,7 +314,7 @@ L1:
                 strErrorMsg = objHBill.ErrorMessage
             End If
         End If
-        Exit Function
+        Return SaveToDB
     End Function
     ''' <summary>
     ''' With no key, the currently loaded house bill is reloaded and turned into a new copy.

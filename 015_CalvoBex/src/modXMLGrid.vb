@@ -20,7 +20,8 @@ Module modXMLGrid
                     For k As Integer = 0 To oData.Rows.Count - 1
                         ' Commas are stripped because cells may already hold thousands-formatted
                         ' text. Earlier subtotal and totals rows are skipped.
-                        If DBCvt_MyTrim(oData.Rows(k).Item(1)) <> "SubTotal" AndAlso DBCvt_MyTrim(oData.Rows(k).Item(1)) <> "Total" Then
+                        Dim strRowTag As String = DBCvt_MyTrim(oData.Rows(k).Item(1))
+                        If strRowTag <> "SubTotal" AndAlso strRowTag <> "Total" Then
                             fTotal = fTotal + DBCvt_MyVal(DBCvt_MyTrim(oData.Rows(k).Item(j)).Replace(",", ""))
                         End If
                     Next
