@@ -357,6 +357,7 @@ L1:
         rsAdoDB = G_objService.DB_ExecSelectSQL("Select * From MsgSMS Where MsgSMSID = " & lKey, False)
         If rsAdoDB.EOF Then
             LoadDataFromDB = False
+            rsAdoDB.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -381,10 +382,13 @@ L1:
         '外部短信提供商ID
         lOutSMSID = G_objService.SB_MyVal(rsAdoDB.Fields("OutSMSID").Value)
 
+        rsAdoDB.Close()
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        LoadDataFromDB = False
+        If Not rsAdoDB Is Nothing AndAlso rsAdoDB.State = ObjectStateEnum.adStateOpen Then rsAdoDB.Close()
     End Function
 
     ''' <summary>
