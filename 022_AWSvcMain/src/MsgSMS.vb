@@ -363,6 +363,7 @@ L1:
 
         If rdData.EOF = True Then
             LoadDataFromDB = False
+            rdData.Close()
             Exit Function
         End If
 
@@ -377,11 +378,15 @@ L1:
         strCompanyNo = G_objService.SB_MyTrim(rdData.Fields("CompanyNo").Value)
         lSendStatus = G_objService.SB_MyVal(rdData.Fields("SendStatus").Value)
         lOutSMSID = G_objService.SB_MyVal(rdData.Fields("OutSMSID").Value)
+        rdData.Close()
 
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rdData Is Nothing Then
+            If rdData.State = ADODB.ObjectStateEnum.adStateOpen Then rdData.Close()
+        End If
         LoadDataFromDB = False
         Exit Function
 
