@@ -771,6 +771,7 @@ ErrorHandler:
 
 			'如果对象已经是读出状态，复制成功，对象状态设定为新增
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusNew
+			bAttachChange = True
 
 			CopyFromDB = True
 
@@ -783,6 +784,7 @@ ErrorHandler:
 			'复制完成， 设定复制对象主键为 -1 , 对象状态设定为新增
 			lFileAttachID = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusNew
+			bAttachChange = True
 
 			CopyFromDB = True
 		Else
@@ -991,6 +993,7 @@ ErrorHandler:
 			' No record with this key. Returns False without adding a message, so LoadFromDB's
 			' handler appends only ErrorToString().
 			LoadDataFromDB = False
+			objRs.Close()
 
 			Exit Function
 		End If
@@ -1034,6 +1037,7 @@ ErrorHandler:
 		' The image column is read in a single GetChunk call of at most 20000000 bytes. It is
 		' assigned straight to the field, so bAttachChange stays as it was.
 		oFileData = objRs.Fields("FileData").GetChunk(20000000)
+		objRs.Close()
 
 		Exit Function
 
@@ -1042,6 +1046,10 @@ ErrorHandler:
 ErrorHandler:
 
 		strErrorMsg = strErrorMsg & ErrorToString()
+
+		If Not objRs Is Nothing Then
+			If objRs.State = ADODB.ObjectStateEnum.adStateOpen Then objRs.Close()
+		End If
 
 		LoadDataFromDB = False
 
@@ -1302,14 +1310,21 @@ ErrorHandler:
 			' the field can be written and Update called on it.
 			G_objService.DB_GetRecordSet(rsPic, sqlPic, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockOptimistic, -1)
 
-			' No row with this ID means nothing is written and no error message is set.
-			If rsPic.EOF = False Then
+			Try
+				' No row with this ID means nothing is written and no error message is set.
+				If rsPic.EOF = False Then
 
-				rsPic.Fields("FileData").AppendChunk(oFileData) '调用AppendChunk方法将文件数据写入数据库
-				rsPic.Update()
-				rsPic.Close()
+					rsPic.Fields("FileData").AppendChunk(oFileData) '调用AppendChunk方法将文件数据写入数据库
+					rsPic.Update()
+					rsPic.Close()
 
-			End If
+				End If
+			Finally
+				If rsPic.State = ADODB.ObjectStateEnum.adStateOpen Then
+					If rsPic.EditMode <> ADODB.EditModeEnum.adEditNone Then rsPic.CancelUpdate()
+					rsPic.Close()
+				End If
+			End Try
 
 		End If
 
