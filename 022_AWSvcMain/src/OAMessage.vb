@@ -598,6 +598,7 @@ L1:
         ' only when a row was read.
         If rsData.EOF = True Then
             bEOF = False
+            rsData.Close()
             Exit Function
         End If
         bEOF = True
@@ -628,10 +629,12 @@ L1:
         lOut5ID = G_objService.SB_MyVal(rsData.Fields("Out5ID").Value)
 
 
+        rsData.Close()
         LoadDataFromDB = bEOF
         Exit Function
 
 L0:
+        If Not rsData Is Nothing AndAlso rsData.State <> ADODB.ObjectStateEnum.adStateClosed Then rsData.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
