@@ -282,10 +282,10 @@ L1:
         End If
 
         ' Shortcut when the same row is already loaded and unedited: no database read, and
-        ' ToPersonID keeps the source key. That key is harmless, because the insert path in
-        ' SaveToDB overwrites it. A record in UPDATE state takes the reload path, which discards
-        ' its unsaved edits.
+        ' the source key is dropped as on the reload path. A record in UPDATE state takes the
+        ' reload path, which discards its unsaved edits.
         If lKey = lToPersonID And lObjStatus = SysObjStatusConstants.SYS_SAVE Then
+            lToPersonID = -1
             lObjStatus = SysObjStatusConstants.SYS_NEW
             CopyFromDB = True
             Exit Function
