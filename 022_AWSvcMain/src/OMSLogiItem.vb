@@ -851,6 +851,7 @@ L1:
         ' No row for the key returns False without adding any message of its own.
         If RS.EOF Then
             LoadDataFromDB = False
+            CloseRecordset(RS)
             Exit Function
         End If
         ' This is set before the field reads, so an error part way through goes to L0 and returns
@@ -900,11 +901,19 @@ L1:
         strLogiItemMatch7No = G_objService.SB_MyTrim(RS.Fields("LogiItemMatch7No").Value)
         lLogiItemMatch1Type = G_objService.SB_MyVal(RS.Fields("LogiItemMatch1Type").Value)
         lLogiItemMatch2Type = G_objService.SB_MyVal(RS.Fields("LogiItemMatch2Type").Value)
+        CloseRecordset(RS)
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        CloseRecordset(RS)
     End Function
+
+    Private Sub CloseRecordset(ByVal RS As Recordset)
+        If Not RS Is Nothing Then
+            If RS.State <> ObjectStateEnum.adStateClosed Then RS.Close()
+        End If
+    End Sub
 
 
     '********************************************************************
