@@ -212,8 +212,8 @@ End Function
 '将另一个商品从数据库中复制到本对象中,并没有写到数据库中.
 Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
 
-    ' With a matching key and freshly loaded data, no reload happens. Only the status changes, so
-    ' the next SaveToDB inserts a new row.
+    ' With a matching key and freshly loaded data, no reload happens. Only the status and the ID
+    ' change, so the next SaveToDB inserts a new row.
     If lKey < 0 Then lKey = lPriTrkDetailID
 
     If lKey < 0 Then
@@ -223,6 +223,7 @@ Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         '不用调入数据库,避免占用太多网络资源
         
         '修改状态
+        lPriTrkDetailID = -1
         lObjStatus = SysObjStatusConstants.SysObjStatus_UpdateNew
         
         CopyFromDB = True
@@ -242,6 +243,7 @@ End Function
 '如果对象状态是其他状态,则返回错误
 Public Function SaveToDB() As Boolean
     Dim strSQL As String
+    Dim lNewFeeOPID As Integer = -1
     '出错处理转向
     On Error GoTo err_SaveToDB
 
@@ -259,6 +261,7 @@ Public Function SaveToDB() As Boolean
                     ' ClearData), and the detail row is still inserted.
                     If objPriTrkFeeOP.SaveToDB() Then
                         lPriTrkFeeOPID = objPriTrkFeeOP.PriTrkFeeOPID
+                        lNewFeeOPID = lPriTrkFeeOPID
                     End If
                 End If
                 strSQL = GetInsertSQL
@@ -296,6 +299,12 @@ Public Function SaveToDB() As Boolean
     Exit Function
 err_SaveToDB:
     strErrorMsg = strErrorMsg & ErrorToString()
+    If lNewFeeOPID > 0 And lPriTrkDetailID < 1 Then
+        Dim objFeeOPDel As New PriTrkFeeOP
+        Call objFeeOPDel.SetService(G_objService)
+        Call objFeeOPDel.Delete(lNewFeeOPID)
+        lPriTrkFeeOPID = -1
+    End If
     SaveToDB = False
 End Function
     
