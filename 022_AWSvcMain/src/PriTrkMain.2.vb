@@ -228,9 +228,9 @@ L1:
 
         '同一记录，而且是连结到数据库的，设置为增加状态
         If lKey = lPriTrkMainID And lObjStatus = SysObjStatusConstants.OSTATUS_DBCONNECT Then
-            ' The copy keeps lPriTrkFeeOPID, so the original and the copy point to the same fee
-            ' option row. SaveToDB creates a new one only when that key is below 1, and deleting
-            ' either entry removes the shared row.
+            ' The copy drops lPriTrkFeeOPID, so the original keeps its own fee option row and
+            ' SaveToDB may create a new one for the copy.
+            lPriTrkFeeOPID = -1
             lObjStatus = SysObjStatusConstants.OSTATUS_ADDNEW
             Return True
         End If
@@ -238,6 +238,7 @@ L1:
         If LoadFromDB(lKey) Then
             '重新复制一份
             lPriTrkMainID = -1
+            lPriTrkFeeOPID = -1
             '设置状态为增加
             lObjStatus = SysObjStatusConstants.OSTATUS_ADDNEW
             Return True
@@ -339,16 +340,17 @@ L1:
 
         If G_objService.DB_IsConnect = True Then
             ' The row is read first to learn which fee option it links. This overwrites the fields
-            ' of this object with the stored ones. If the row is not found, the fee option key the
-            ' object already holds is used.
-            Call LoadDataFromDB(lKey)
+            ' of this object with the stored ones. If the row is not found, no fee option is
+            ' deleted.
+            Dim lFeeOPID As Integer = -1
+            If LoadDataFromDB(lKey) = True Then lFeeOPID = lPriTrkFeeOPID
             '删除
             strSQL = "Delete From PriTrkMain Where PriTrkMainID= " & lKey
             ' Both statements go into one call, joined by a line break, with the main row first.
             ' With a fee option key of 0 or less, only the main row is deleted.
-            If lPriTrkFeeOPID > 0 Then
+            If lFeeOPID > 0 Then
                 strSQL = strSQL & vbCrLf
-                strSQL = strSQL & "Delete From PriTrkFeeOP Where PriTrkFeeOPID= " & lPriTrkFeeOPID
+                strSQL = strSQL & "Delete From PriTrkFeeOP Where PriTrkFeeOPID= " & lFeeOPID
             End If
             If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
                 '成功删除把状态设置为增加
@@ -387,6 +389,7 @@ L1:
 
         If adoRcd.EOF Then
             '数据不存在
+            adoRcd.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -402,6 +405,7 @@ L1:
         strMainAreaNo = G_objService.SB_MyTrim(adoRcd.Fields("MainAreaNo").Value)
         strMainAddr = G_objService.SB_MyTrim(adoRcd.Fields("MainAddr").Value)
         strPriTrkMainNote = G_objService.SB_MyTrim(adoRcd.Fields("PriTrkMainNote").Value)
+        adoRcd.Close()
         Return bRtnValue
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
