@@ -112,8 +112,8 @@ Public Class PriTrkMain
             PriTrkMainType = lPriTrkMainType
         End Get
         Set(ByVal strNewValue As String)
-            If lPriTrkMainType <> strNewValue Then
-                lPriTrkMainType = strNewValue
+            If lPriTrkMainType <> Val(strNewValue) Then
+                lPriTrkMainType = Val(strNewValue)
                 ChangeObjStatus()
             End If
         End Set
@@ -333,16 +333,28 @@ L1:
 
         If G_objService.DB_IsConnect() = True Then
 
-            ' Re-reads the target row so lPriTrkFeeOPID holds that row's link. The return value is
-            ' ignored, so if no row is found the link already in memory is used.
-            LoadDataFromDB(lKey)
+            ' Re-reads the target row so lPriTrkFeeOPID holds that row's link. If no row is found,
+            ' no fee-rule row is deleted.
+            Dim bFound As Boolean
+            bFound = LoadDataFromDB(lKey)
 
             Dim strSQL As String
             strSQL = "Delete From PriTrkMain Where PriTrkMainID= " & lKey
             ' Both deletes are sent as one batch separated by a line break. For example, key 7
-            ' with link 15 removes record 7 and fee-rule row 15 in a single call.
-            If lPriTrkFeeOPID > 0 Then
-                strSQL = strSQL & vbCrLf & "Delete From PriTrkFeeOP Where PriTrkFeeOPID= " & lPriTrkFeeOPID
+            ' with link 15 removes record 7 and fee-rule row 15 in a single call. The fee-rule row
+            ' is kept while another record still links to it.
+            If bFound And lPriTrkFeeOPID > 0 Then
+                Dim cmdLink As New ADODB.Command
+                Dim rsLink As ADODB.Recordset
+                cmdLink.ActiveConnection = G_objService.DBConnection
+                cmdLink.CommandText = "Select Count(*) From PriTrkMain Where PriTrkFeeOPID=? And PriTrkMainID<>?"
+                cmdLink.Parameters.Append(cmdLink.CreateParameter("@PriTrkFeeOPID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lPriTrkFeeOPID))
+                cmdLink.Parameters.Append(cmdLink.CreateParameter("@PriTrkMainID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lKey))
+                rsLink = cmdLink.Execute()
+                If G_objService.SB_MyVal(rsLink.Fields(0).Value) = 0 Then
+                    strSQL = strSQL & vbCrLf & "Delete From PriTrkFeeOP Where PriTrkFeeOPID= " & lPriTrkFeeOPID
+                End If
+                rsLink.Close()
             End If
 
             If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
