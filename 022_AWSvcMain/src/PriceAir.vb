@@ -1679,6 +1679,7 @@ L1:
             ' the runtime error text, which is empty when no error occurred.
             If .EOF = True Then
                 LoadDataFromDB = False
+                .Close()
                 Exit Function
             End If
 
@@ -1805,11 +1806,15 @@ L1:
 
 
         End With
+        rsTmp.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rsTmp Is Nothing AndAlso rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then
+            rsTmp.Close()
+        End If
 
     End Function
 
