@@ -355,9 +355,10 @@ L1:
       ' The load supplies the fee group code used by the second delete statement.
       If LoadFromDB(lKey) Then
         ' Both statements go to the database as one batch, separated by a line break. The first
-        ' removes the condition row and the second removes every TsInputFee line in its fee group.
+        ' removes the condition row and, when a fee group code is set, the second removes every
+        ' TsInputFee line in its fee group.
         strSQL = "Delete PriceCon Where PriConID= " & lKey & vbCrLf
-        strSQL = strSQL & "Delete TsInputFee Where FeeGroupNo='" & G_objService.SB_FormatSQLString(strTsFeeGroupCode) & "'" & vbCrLf
+        If strTsFeeGroupCode <> "" Then strSQL = strSQL & "Delete TsInputFee Where FeeGroupNo='" & G_objService.SB_FormatSQLString(strTsFeeGroupCode) & "'" & vbCrLf
       Else
         ' This message replaces the text LoadFromDB appended, and the L1 handler is skipped.
         Delete = False
