@@ -834,6 +834,7 @@ L1:
         With rs
             If .EOF Then
                 LoadDataFromDB = False
+                .Close()
                 Exit Function
             End If
             LoadDataFromDB = True
@@ -891,9 +892,11 @@ L1:
             lCheckFlag = G_objService.SB_MyVal(.Fields("CheckFlag").Value)
 
         End With
+        rs.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
         LoadDataFromDB = False
     End Function
     ''' <summary>
@@ -1190,6 +1193,8 @@ L0:
             bLoad = True
         End If
 
+        If Not bLoad Then Exit Function
+
         ' A quotation that already has a house bill is refused, so this path makes at most one
         ' house bill per quotation.
         If lHBillID > 0 Then
@@ -1273,6 +1278,8 @@ L0:
         ElseIf LoadFromDB(lKey) Then
             bLoad = True
         End If
+
+        If Not bLoad Then Exit Function
 
         ' When system setting 41 is zero, a quotation already linked to an order bill is
         ' refused. Otherwise each call builds another order bill and repoints OrderBillID to
@@ -1493,6 +1500,7 @@ L0:
             Call MakeFromSeaFreightFee(lPriSeaIndex)
 
             Call MakeFromOtherFee(strGroupNo)
+            bResult = True
         End If
 
         MakeFromPrice = bResult
@@ -1760,6 +1768,7 @@ L0:
                     Else
                         strErrorMsg = "未找到本公司海运此港口的对外报价!"
                     End If
+                    rs.Close()
                 Case 2
 
 
@@ -1800,6 +1809,7 @@ L0:
                 strFax = G_objService.SB_MyTrim(rs.Fields("Fax1").Value)
                 lClassType = G_objService.SB_MyTrim(rs.Fields("ClassType").Value)
             End If
+            rs.Close()
         End If
     End Sub
 End Class
