@@ -576,8 +576,8 @@ L0:
         ' Each key comes from the record loaded before it: the port gives PriceID, and that main
         ' record gives PriAirID. These three loads must stay in this order.
         If objPort.LoadFromDB(PriPortID) Then
-            objMain.LoadFromDB(objPort.PriceID)
-            objAir.LoadFromDB(objMain.PriAirID)
+            If objMain.LoadFromDB(objPort.PriceID) = False Then strErrorMsg = "加载数据错误!" : Return bReturn
+            If objAir.LoadFromDB(objMain.PriAirID) = False Then strErrorMsg = "加载数据错误!" : Return bReturn
             ' Fields are written directly, not through the setters, so the status stays New and
             ' SaveToDB inserts a row. PriCustomerID, VoyageNote and PriCustAirNote are not touched
             ' and go into the insert with whatever values were set before the call.
