@@ -461,6 +461,7 @@ ErrorHand:
 			' previous values until the caller's error path clears them.
 			If .EOF Then
 				LoadDataFromDB = False
+				.Close()
 				Exit Function
 			Else
 				LoadDataFromDB = True
@@ -480,12 +481,16 @@ ErrorHand:
 			cWeiLess1000Count = G_objService.SB_MyVal(.Fields("WeiLess1000Count").Value)
 			cWeiLess2000Count = G_objService.SB_MyVal(.Fields("WeiLess2000Count").Value)
 			cWeiMore2000Count = G_objService.SB_MyVal(.Fields("WeiMore2000Count").Value)
+			.Close()
 		End With
 		Exit Function
 
 ErrorHand:
 		strErrorMsg = strErrorMsg & ErrorToString()
 		LoadDataFromDB = False
+		If Not rsTmp Is Nothing Then
+			If (rsTmp.State And ObjectStateEnum.adStateOpen) <> 0 Then rsTmp.Close()
+		End If
 		Exit Function
 	End Function
 
@@ -628,11 +633,11 @@ ErrorHand:
 			Exit Function
 		End If
 		' The chain runs from the port entry's PriceID to that price's PriAirID, which supplies
-		' the bracket amounts. Only the first load decides whether the import goes ahead. If it
+		' the bracket amounts. Every load must succeed for the import to go ahead. If one
 		' fails, False is returned and this object's strErrorMsg is left unchanged.
 		If objPricePort.LoadFromDB(PriPortID) = True Then
-			objPriceMain.LoadFromDB(objPricePort.PriceID)
-			objPriceAir.LoadFromDB(objPriceMain.PriAirID)
+			If Not objPriceMain.LoadFromDB(objPricePort.PriceID) Then Exit Function
+			If Not objPriceAir.LoadFromDB(objPriceMain.PriAirID) Then Exit Function
 
 			' Fields are written directly, bypassing the setters; the status is already New, so
 			' nothing needs marking. PriCustomerID, VoyageNote and PriCustAirNote keep whatever
