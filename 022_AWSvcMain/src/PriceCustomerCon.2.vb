@@ -264,6 +264,7 @@ L1:
         rdData = G_objService.DB_ExecSelectSQL(strSQL, False)
 
         If rdData.EOF = True Then
+            rdData.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -271,11 +272,13 @@ L1:
         lPriCustomerID = G_objService.SB_MyVal(rdData.Fields("PriCustomerID").Value)
         strContainerTypeNo = G_objService.SB_MyTrim(rdData.Fields("ContainerTypeNo").Value)
         lContainerCount = G_objService.SB_MyVal(rdData.Fields("ContainerCount").Value)
+        rdData.Close()
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rdData Is Nothing AndAlso (rdData.State And CInt(ADODB.ObjectStateEnum.adStateOpen)) <> 0 Then rdData.Close()
 
     End Function
 
