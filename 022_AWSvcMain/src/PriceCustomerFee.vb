@@ -626,6 +626,9 @@ ErrorHandler:
 		
 ErrorHandler: 
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not rsTmp Is Nothing Then
+			If rsTmp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTmp.Close()
+		End If
 		LoadDataFromDB = False
 		
 	End Function
