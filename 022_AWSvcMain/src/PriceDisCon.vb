@@ -257,7 +257,7 @@ ErrorHandler:
             ' edits in this object are replaced.
             If LoadFromDB(lKey) = True Then
                 strSQL = "Delete PriceDisCon Where PriDisConID= " & lKey & vbCrLf
-                strSQL = strSQL & "Delete TsInputFee Where FeeGroupNo='" & G_objService.SB_FormatSQLString(strDisConFeeGrpNo) & "'" & vbCrLf
+                If strDisConFeeGrpNo <> "" Then strSQL = strSQL & "Delete TsInputFee Where FeeGroupNo='" & G_objService.SB_FormatSQLString(strDisConFeeGrpNo) & "'" & vbCrLf
             Else
                 Delete = False
                 strErrorMsg = "装载数据错误!"
@@ -412,14 +412,15 @@ ErrorHandler:
     Private Sub MakingTsFeeGroupCode()
         'after Insert 
         Dim strSQL As String
+        Dim lPrevFeeID As Integer = lDisFrtFeeID
         ' This must come first so that lDisFrtFeeID is known when the update batch is built.
         AfterInsert()
 
         strDisConFeeGrpNo = GetFeeGroupNo(3, lPriDisConID)
         strSQL = "Update PriceDisCon Set DisFrtFeeID=" & lDisFrtFeeID & ",DisConFeeGrpNo='" & G_objService.SB_FormatSQLString(strDisConFeeGrpNo) & "' Where PriDisConID = " & lPriDisConID & vbCrLf
-        ' Tags the new fee entry with this row's group number so Delete can find it again. Both
-        ' updates go in one batch, and its result is not checked.
-        strSQL = strSQL & "Update TsInputFee Set FeeGroupNo='" & G_objService.SB_FormatSQLString(strDisConFeeGrpNo) & "' Where InputFeeID=" & lDisFrtFeeID
+        ' Tags the new fee entry with this row's group number so Delete can find it again. When a
+        ' new entry was saved, both updates go in one batch, and its result is not checked.
+        If lDisFrtFeeID <> lPrevFeeID Then strSQL = strSQL & "Update TsInputFee Set FeeGroupNo='" & G_objService.SB_FormatSQLString(strDisConFeeGrpNo) & "' Where InputFeeID=" & lDisFrtFeeID
         G_objService.DB_ExecUpdateSQL(strSQL, False)
     End Sub
 End Class
