@@ -287,6 +287,7 @@ ErrorHandle:
         ' No row with this key gives False and leaves the fields unchanged. Only the first row is
         ' read.
         If rsData.EOF = True Then
+            rsData.Close()
             bResult = False
             Exit Function
         End If
@@ -297,8 +298,13 @@ ErrorHandle:
         lPriPortID = G_objService.SB_MyVal(rsData.Fields("PriPortID").Value)
         lPriDischargeID = G_objService.SB_MyVal(rsData.Fields("PriDischargeID").Value)
 
+        rsData.Close()
+
         Return bResult
     ErrorHandle:
+        If Not rsData Is Nothing Then
+            If (rsData.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then rsData.Close()
+        End If
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
