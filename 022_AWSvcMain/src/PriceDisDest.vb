@@ -282,6 +282,7 @@ L1:
         rsTmp = G_objService.DB_ExecSelectSQL("Select * From PriceDisDest Where PriDisDestID = " & lKey, False)
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -290,6 +291,7 @@ L1:
             ' True.
             lPriPortID = G_objService.SB_MyVal(rsTmp.Fields("PriPortID").Value)
             lPriDischargeID = G_objService.SB_MyVal(rsTmp.Fields("PriDischargeID").Value)
+            rsTmp.Close()
 
             Exit Function
         End If
