@@ -245,6 +245,10 @@ ErrHandle:
 					' made after the insert has returned the key. A copied record first inserts
 					' the source's group number, and this call then replaces it.
 					MakingTsFeeGroupCode()
+					If lObjStatus <> SysObjStatusConstants.OBJ_INIT Then
+						strErrorMsg = "更新数据错误!"
+						GoTo ErrHandle
+					End If
 
 				Case SysObjStatusConstants.OBJ_UPDATE
 					'Update
@@ -373,7 +377,11 @@ ErrHandle:
 				obj.ClearData()
 				obj.DisConTypeNo = G_objService.SB_SeperateGetItem(strTmp, i, ",")
 				obj.PriDischargeID = lPriDischargeID
-				obj.SaveToDB()
+				If Not obj.SaveToDB() Then
+					strErrorMsg = "新增数据错误!"
+					CopyConFromPriceMain = False
+					Exit Function
+				End If
 			Next i
 		End If
 		CopyConFromPriceMain = True
@@ -391,6 +399,7 @@ ErrHandle:
 		rs = G_objService.DB_ExecSelectSQL("Select * From PriceDischarge Where PriDischargeID = " & lKey)
 		If rs.EOF Then
 			LoadDataFromDB = False
+			rs.Close()
 			Exit Function
 		Else
 			LoadDataFromDB = True
@@ -401,6 +410,7 @@ ErrHandle:
 			strDestDaysNote = G_objService.SB_MyTrim(rs.Fields("DestDaysNote").Value)
 			strDestPortNote = G_objService.SB_MyTrim(rs.Fields("DestPortNote").Value)
 		End If
+		rs.Close()
 		Exit Function
 
 ErrHandle:
@@ -523,7 +533,9 @@ ErrHandle:
 		' 产生标识
 		strDestFeeGrpNo = GetFeeGroupNo(FromTypeConst.PriceDis, lPriDischargeID)
 		' This runs as a separate update because the insert has already stored the earlier group
-		' number. SaveToDB does not check its result.
-		G_objService.DB_ExecUpdateSQL("Update PriceDischarge Set DestFeeGrpNo='" & G_objService.SB_FormatSQLString(strDestFeeGrpNo) & "' Where PriDischargeID = " & lPriDischargeID)
+		' number. If it fails, the record is left as OBJ_UPDATE so a later save writes it.
+		If Not G_objService.DB_ExecUpdateSQL("Update PriceDischarge Set DestFeeGrpNo='" & G_objService.SB_FormatSQLString(strDestFeeGrpNo) & "' Where PriDischargeID = " & lPriDischargeID) Then
+			lObjStatus = SysObjStatusConstants.OBJ_UPDATE
+		End If
 	End Sub
 End Class
