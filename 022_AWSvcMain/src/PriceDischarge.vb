@@ -369,6 +369,7 @@ ErrorHandler:
 
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -380,6 +381,7 @@ ErrorHandler:
         strDestAgentNo = G_objService.SB_MyTrim(rsTmp.Fields("DestAgentNo").Value)
         strDestDaysNote = G_objService.SB_MyTrim(rsTmp.Fields("DestDaysNote").Value)
         strDestPortNote = G_objService.SB_MyTrim(rsTmp.Fields("DestPortNote").Value)
+        rsTmp.Close()
 
         Exit Function
 
