@@ -1032,8 +1032,8 @@ ErrHandle:
         '
         If (lKey = lPriceID And lObjStatus = SysObjStatusConstants.LOADED) Then
             ' Reuses the fields already in memory, so any edits made since the load are carried
-            ' into the copy. lPriceID keeps the old key here, but SaveToDB replaces it with the
-            ' inserted ID.
+            ' into the copy. lPriceID is cleared here, and SaveToDB sets it to the inserted ID.
+            lPriceID = -1   'Just for new one
             lObjStatus = SysObjStatusConstants.NEW_OBJ
             Return True
         End If
@@ -1185,8 +1185,19 @@ ErrHandle:
                 strSQL = strSQL & "Delete PriceAirVoy Where PriceID=" & lKey & vbCrLf
                 strSQL = strSQL & "Delete PricePort Where PriceID=" & lKey & vbCrLf
                 ' Also removes fee rows filed directly under this record's own fee group code, not
-                ' only those reached through TsAutoFee.
-                strSQL = strSQL & "Delete TsInputFee Where FeeGroupNo='" & G_objService.SB_FormatSQLString(strFeeGrpCode) & "'" & (vbCrLf)
+                ' only those reached through TsAutoFee, unless the code is blank or another record
+                ' still uses it.
+                If strFeeGrpCode <> "" Then
+                    Dim cmdGrp As New ADODB.Command
+                    Dim rsGrp As ADODB.Recordset
+                    cmdGrp.ActiveConnection = G_objService.DBConnection
+                    cmdGrp.CommandText = "Select 1 From PriceMain Where FeeGrpCode=? And PriceID<>?"
+                    cmdGrp.Parameters.Append(cmdGrp.CreateParameter("@FeeGrpCode", ADODB.DataTypeEnum.adVarWChar, ADODB.ParameterDirectionEnum.adParamInput, 200, Trim(strFeeGrpCode)))
+                    cmdGrp.Parameters.Append(cmdGrp.CreateParameter("@PriceID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lKey))
+                    rsGrp = cmdGrp.Execute()
+                    If rsGrp.EOF Then strSQL = strSQL & "Delete TsInputFee Where FeeGroupNo='" & G_objService.SB_FormatSQLString(strFeeGrpCode) & "'" & (vbCrLf)
+                    rsGrp.Close()
+                End If
 
                 ' Log type 7001 marks a delete. It is appended to the same batch, so it is written
                 ' only when the whole batch is sent.
@@ -1245,6 +1256,7 @@ ErrHandle:
         '
         If objRs.EOF Then
             LoadDataFromDB = False
+            objRs.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -1308,10 +1320,12 @@ ErrHandle:
         strCityNo = G_objService.SB_MyTrim(objRs.Fields("CityNo").Value)
         strDoorName = G_objService.SB_MyTrim(objRs.Fields("DoorName").Value)
         strContainerType = G_objService.SB_MyTrim(objRs.Fields("ContainerType").Value)
+        objRs.Close()
         Exit Function
 
 ErrHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRs Is Nothing AndAlso objRs.State = ADODB.ObjectStateEnum.adStateOpen Then objRs.Close()
         LoadDataFromDB = False
         Exit Function
     End Function
