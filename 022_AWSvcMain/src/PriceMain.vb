@@ -877,9 +877,10 @@ ErrorHandle:
             CopyFromDB = False
         Else
             ' When the key asked for is the record already loaded and unchanged, nothing is
-            ' reloaded and the object is only flagged New. lPriceID keeps the old value on this
-            ' path, but SaveToDB replaces it with the insert ID.
+            ' reloaded. The object loses its key and is flagged New, and SaveToDB gives it the
+            ' insert ID.
             If (lKey = lPriceID) And (lObjStatus = SysObjStatusConstants.cSysObjStatusSaved) Then
+                lPriceID = -1
                 lObjStatus = SysObjStatusConstants.cSysObjStatusNew
                 CopyFromDB = True
             Else
@@ -922,19 +923,22 @@ ErrorHandle:
                         ' still treated as stored.
                         lObjStatus = SysObjStatusConstants.cSysObjStatusSaved
                         ' This runs after the insert because the fee group code is built from the
-                        ' new lPriceID. It writes FeeGrpCode back with its own update, and that
-                        ' update's result is not checked here.
+                        ' new lPriceID. It writes FeeGrpCode back with its own update, and a failed
+                        ' update makes SaveToDB return False.
                         MakingTsFeeGroupCode()
                         ' For any PriceType other than 1, the PriceAir row named by PriAirID is
-                        ' loaded and linked to the new price by ID and code. SaveToDB returns True
-                        ' whatever these PriceAir calls return.
+                        ' loaded and linked to the new price by ID and code; when none loads, a new one is
+                        ' saved. SaveToDB returns False when that PriceAir save fails.
                         If lPriceType <> 1 Then
                             Dim objPriAir As New PriceAir()
                             objPriAir.SetService(G_objService)
                             objPriAir.LoadFromDB(lPriAirID)
                             objPriAir.PriceID = lPriceID
                             objPriAir.PriceNo = strPriceCode
-                            objPriAir.SaveToDB()
+                            If Not objPriAir.SaveToDB() Then
+                                strErrorMsg = "更新数据错误!"
+                                GoTo ErrorHandle
+                            End If
                             objPriAir = Nothing
                         End If
                         SaveToDB = True
@@ -1007,10 +1011,8 @@ ErrorHandle:
                 ' The audit entry with code 7001 is part of the same batch, so it is written only
                 ' when the batch executes.
                 strSQL = strSQL & GetAccLogSQL(G_objService, lPriceID, 7001, "删除", "", "", "", "", 0D, -1, "", "")
-                ' DeleteOther issues the PriceCon deletes at once, before the batch below runs, so
-                ' they do not depend on that batch succeeding. It reads lPriceID, which LoadFromDB
-                ' has just set to lKey.
-                DeleteOther()
+                ' DeleteOther issues the PriceCon deletes only after the batch below has run. It
+                ' reads lPriceID, which LoadFromDB has just set to lKey.
             Else
                 Delete = False
                 strErrorMsg = "装载数据错误!"
@@ -1018,6 +1020,7 @@ ErrorHandle:
             End If
             ' All statements go to the database in one call, separated by vbCrLf.
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
+                DeleteOther()
                 lObjStatus = SysObjStatusConstants.cSysObjStatusNew
                 Delete = True
             Else
@@ -1109,9 +1112,11 @@ ErrorHandle:
             strDoorName = G_objService.SB_MyTrim(rdoPrice.Fields("DoorName").Value)
             strContainerType = G_objService.SB_MyTrim(rdoPrice.Fields("ContainerType").Value)
         End If
+        rdoPrice.Close()
         Exit Function
 ErrorHandle:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rdoPrice Is Nothing AndAlso rdoPrice.State <> ADODB.ObjectStateEnum.adStateClosed Then rdoPrice.Close()
         LoadDataFromDB = False
     End Function
 
@@ -1453,7 +1458,9 @@ ErrorHandle:
         ' The generated code is stored both in the field and in the database row, so the object
         ' and its row agree without a full update.
         strFeeGrpCode = GetFeeGroupNo(0, lPriceID)
-        g_objService.DB_ExecUpdateSQL("Update PriceMain Set FeeGrpCode='" + g_objService.SB_FormatSQLString(strFeeGrpCode) + "' Where PriceID = " + CStr(lPriceID), False)
+        If Not g_objService.DB_ExecUpdateSQL("Update PriceMain Set FeeGrpCode='" + g_objService.SB_FormatSQLString(strFeeGrpCode) + "' Where PriceID = " + CStr(lPriceID), False) Then
+            Throw New Exception("更新数据错误!")
+        End If
     End Sub
 
     ''' <summary>
