@@ -351,6 +351,7 @@ L1:
 
         If rsSvcData.EOF Then
             bResult = False
+            rsSvcData.Close()
             Exit Function
         Else
             bResult = True
@@ -361,6 +362,7 @@ L1:
         strDisAgentNo = G_objService.SB_MyTrim(rsSvcData.Fields("DisAgentNo").Value)
         strDaysNote = G_objService.SB_MyTrim(rsSvcData.Fields("DaysNote").Value)
         strPortNote = G_objService.SB_MyTrim(rsSvcData.Fields("PortNote").Value)
+        rsSvcData.Close()
 
         LoadDataFromDB = bResult
         Exit Function
@@ -523,11 +525,12 @@ L0:
         While Not rsData.EOF
             ' Skips a port whose code already occurs in the list, so a city shared by several
             ' delivery ports adds its ports once.
-            If InStr(strRelateAllPortNos, G_objService.SB_MyTrim(rsData.Fields("PortNo").Value)) < 1 Then
+            If InStr(" " & strRelateAllPortNos, " " & G_objService.SB_MyTrim(rsData.Fields("PortNo").Value) & " ") < 1 Then
                 strRelateAllPortNos = strRelateAllPortNos & G_objService.SB_MyTrim(rsData.Fields("PortNo").Value) & " "
             End If
             rsData.MoveNext()
         End While
+        rsData.Close()
 
 
     End Sub
