@@ -19,6 +19,7 @@ Private strErrorMsg As String           '运行错误或不成功时的错误信
 
 Private lPriPortID As Integer     '0商务费用记录的唯一标示符,PriPortID, 非业务定义
 Private lPriceID As Integer     '1报价单ID,PriceID, ForeignKey
+Private lDBPriceID As Integer     '数据库中本记录的报价单ID
 Private strDeliveryPortNo As String     '2交货地点,DeliveryPortNo
 Private strDisAgentNo As String     '3代理,DisAgentNo, ForeignKey
 Private strDaysNote As String     '4交货Days,DaysNote
@@ -209,6 +210,8 @@ End Function
 '如果对象状态是其他状态,则返回错误
 Public Function SaveToDB() As Boolean
     Dim strSQL As String
+    Dim lOldPriceID As Integer
+    Dim lNewPriceID As Integer
     '出错处理转向
     On Error GoTo err_SaveToDB
 
@@ -223,6 +226,7 @@ Public Function SaveToDB() As Boolean
                 If lPriPortID > 0 Then
                     MyClass.lObjStatus = SysObjStatusConstants.SysObjStatus_UpdateFromDB
                     SaveToDB = True
+                    lDBPriceID = lPriceID
                     
                     ' The summary is rebuilt only after the row is written, because it reads this
                     ' quote's ports back from the table.
@@ -233,11 +237,19 @@ Public Function SaveToDB() As Boolean
                 End If
             Case SysObjStatusConstants.SysObjStatus_UpdateFromDB_Changed
                 strSQL = GetUpdateSQL
+                lOldPriceID = lDBPriceID
                 If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                     lObjStatus = SysObjStatusConstants.SysObjStatus_UpdateFromDB
                     SaveToDB = True
                     
                     Call UpdateToPriceMain()
+                    If lOldPriceID <> lPriceID Then
+                        lNewPriceID = lPriceID
+                        lPriceID = lOldPriceID
+                        Call UpdateToPriceMain()
+                        lPriceID = lNewPriceID
+                    End If
+                    lDBPriceID = lPriceID
                 Else
                     strErrorMsg = "更新数据错误!"
                     GoTo err_SaveToDB
@@ -323,6 +335,7 @@ Private Function LoadDataFromDB(ByRef lKey As Integer) As Boolean
     ' A missing row returns False without adding an error message.
     If rs.EOF Then
         LoadDataFromDB = False
+        rs.Close()
         
         Exit Function
     End If
@@ -331,10 +344,12 @@ Private Function LoadDataFromDB(ByRef lKey As Integer) As Boolean
 
     ' The numeric column is read through SB_MyVal and the text columns through SB_MyTrim.
     lPriceID = G_objService.SB_MyVal(rs.Fields!PriceID.Value)               '1报价单ID,PriceID, ForeignKey
+    lDBPriceID = lPriceID
     strDeliveryPortNo = G_objService.SB_MyTrim(rs.Fields!DeliveryPortNo.Value)          '2交货地点,DeliveryPortNo
     strDisAgentNo = G_objService.SB_MyTrim(rs.Fields!DisAgentNo.Value)          '3代理,DisAgentNo, ForeignKey
     strDaysNote = G_objService.SB_MyTrim(rs.Fields!DaysNote.Value)          '4交货Days,DaysNote
     strPortNote = G_objService.SB_MyTrim(rs.Fields!PortNote.Value)          '5PortNote
+    rs.Close()
     
     Exit Function
 err_LoadDataFromDB:
@@ -486,14 +501,15 @@ Private Sub GetRelatePort(ByRef strRelateAllPortNos As String, ByVal strCityNo A
         
     rs = G_objService.DB_ExecSelectSQL("Select PortNo From MTPort Where CityNo='" & G_objService.SB_FormatSQLString(strCityNo) & "'", False)
     Do While Not rs.EOF
-        ' This uses the same substring dedup as the country list. Each new port code is appended
+        ' A port code is matched as a whole space-delimited entry. Each new port code is appended
         ' followed by a space.
-        If InStr(strRelateAllPortNos, G_objService.SB_MyTrim(rs.Fields!PortNo.Value)) < 1 Then
+        If InStr(" " & strRelateAllPortNos, " " & G_objService.SB_MyTrim(rs.Fields!PortNo.Value) & " ") < 1 Then
             strRelateAllPortNos = strRelateAllPortNos & G_objService.SB_MyTrim(rs.Fields!PortNo.Value) & " "
         End If
                 
         rs.MoveNext()
     Loop
+    rs.Close()
 
 End Sub
 
