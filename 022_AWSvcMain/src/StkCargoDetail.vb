@@ -74,10 +74,10 @@ Public Class StkCargoDetail
             ' SetDefaultNew and resets CargoDetailID to -1, so it cannot be used to duplicate a
             ' record. CopyFromDB keeps the fields while switching to New.
             If lObjStatus = vData Then Exit Property
-            lObjStatus = vData
             '/// 如果对原对象数据进行了修改
             '/// 转入修改状态
             ChangeObjStatus()
+            lObjStatus = vData
             '/// 如果设置为新状态
             If lObjStatus = SysObjStatusConstants.ObjStatusNew Then
                 SetDefaultNew()
@@ -589,6 +589,7 @@ DeleteDataErr:
         ' object.
         If rdo.EOF Then
             LoadDataFromDB = False
+            rdo.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -622,10 +623,11 @@ DeleteDataErr:
         strStkSubMark = G_objService.SB_MyTrim(rdo.Fields("StkSubMark").Value)
         lStkRestQty = G_objService.SB_MyVal(rdo.Fields("StkRestQty").Value)
 
-
+        rdo.Close()
         Exit Function
 
 LoadErr:
+        If Not rdo Is Nothing AndAlso rdo.State = ADODB.ObjectStateEnum.adStateOpen Then rdo.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
