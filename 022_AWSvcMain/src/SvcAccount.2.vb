@@ -1011,6 +1011,7 @@ L1:
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                         lObjStatus = SysObjStatusConstants.SYS_LOADED
                         SaveToDB = True
+                        strOverChangeLog = ""
                         '更新轨迹状态
                         G_objService.SV_UpdateOrderBillProfit(lOrderBillID)
                         Call ExecProcedure(G_objService, 2, 0, Me.lOrderBillID, -1, "", "")
@@ -1072,6 +1073,7 @@ L1:
                 ' Deletion goes ahead only when no fee still points to the bill, so the fee delete
                 ' in DeleteAccountSQL finds nothing to remove.
                 If rsTmp.EOF Then
+                    rsTmp.Close()
                     strSQL = DeleteAccountSQL(lKey)
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                         If Me.lOrderBillID > 0 Then G_objService.SV_UpdateOrderBillProfit(lOrderBillID)
@@ -1086,6 +1088,7 @@ L1:
                         GoTo L1
                     End If
                 Else
+                    rsTmp.Close()
                     strErrorMsg = "此账单下有费用，不可删除!"
                     GoTo L1
                 End If
@@ -1125,6 +1128,7 @@ L1:
 
         If rsLoad.EOF Then
             LoadDataFromDB = False
+            rsLoad.Close()
             Exit Function
         End If
 
@@ -1291,7 +1295,7 @@ L0:
         ' which is one, so only AccOp1Flag/Date/PersonNo are written.
         For IDx = 1 To lArrayCount
             strSQL = strSQL & ",AccOp" & CStr(IDx) & "Flag=" & ArrayItem(IDx - 1).lAccOpFlag
-            strSQL = strSQL & ",AccOp" & CStr(IDx) & "Date='" & ArrayItem(IDx - 1).dtAccOpDate & "'"
+            strSQL = strSQL & ",AccOp" & CStr(IDx) & "Date='" & Format(ArrayItem(IDx - 1).dtAccOpDate, "yyyy-MM-dd HH:mm:ss") & "'"
             strSQL = strSQL & ",AccOp" & CStr(IDx) & "PersonNo='" & G_objService.SB_FormatSQLString(ArrayItem(IDx - 1).strAccOpPersonNo) & "'"
         Next
         strSQL = strSQL & " Where AccountID=" & Me.lAccountID
@@ -1600,7 +1604,10 @@ L0:
         Dim strLogTitle As String = ""
         Dim iLogType As Integer
         If lAccID > 0 Then
-            If OrderAccount.LoadFromDB(lAccID) Then
+            If Not OrderAccount.LoadFromDB(lAccID) Then
+                strErrorMsg = "装载账单数据错误!"
+                OverAccount = False
+                Exit Function
             End If
             ' Only non-empty inputs are written. The note is appended to the stored note after a
             ' space, while the codes replace their stored values.
@@ -1658,6 +1665,11 @@ L0:
                                 If cOverFeeAmount > 0 Then cOverFeeAmount = -cOverFeeAmount
                             End If
                         ElseIf cTmp1 = 0 Then
+                            If OrderAccount.TotalFeeAmount > 0 Then
+                                If cOverFeeAmount < 0 Then cOverFeeAmount = -cOverFeeAmount
+                            Else
+                                If cOverFeeAmount > 0 Then cOverFeeAmount = -cOverFeeAmount
+                            End If
                             'Full OverFlag
                             lOprate = 1
                         Else
@@ -1749,7 +1761,7 @@ L0:
                         strLogTitle = "对冲帐单" : iLogType = 105
                 End Select
                 G_objService.DB_ExecUpdateSQL(modSysLog.GetAccLogSQL(G_objService, lAccID, iLogType, strLogTitle, strInvoiceCode, strCallCode, strCheckCode, strSubAccountCode, cOverFeeAmount, lAccountPayType, strBankNo, ""), False)
-                Dim strLogString As String = strLogTitle & " Amount=" & cOverFeeAmount.ToString & " AccID=" & lAccountID.ToString
+                Dim strLogString As String = strLogTitle & " Amount=" & cOverFeeAmount.ToString & " AccID=" & lAccID.ToString
                 G_objService.LG_WriteToLog(strLogString, lOrderBillID)
             End If
         Else
@@ -2081,6 +2093,7 @@ L0:
         If Not rstOrder.EOF Then
             dtRefDate = G_objService.DB_MyDate(rstOrder.Fields("ShippingDate").Value)
         End If
+        rstOrder.Close()
         If dtRefDate < "1910-01-01" Then
             CacuEstimatePayDay = "1900-01-01"
             Exit Function
@@ -2096,6 +2109,7 @@ L0:
         Else
             CacuEstimatePayDay = "1900-01-01"
         End If
+        rstAccPayDay.Close()
 
     End Function
     Private Function ReverseAccount(ByVal lAccID As Integer) As Boolean
@@ -2109,6 +2123,7 @@ L0:
             ' This instance is cleared and refilled with the original bill's header so that it is
             ' saved as a new bill. Amounts and flags start from the cleared defaults.
             Me.ClearData()
+            lObjStatus = SysObjStatusConstants.SYS_NEW
             lOrderBillID = OrigAcc.OrderBillID
             lHBillID = OrigAcc.HBillID
             lAccountType = OrigAcc.AccountType
@@ -2147,6 +2162,7 @@ L0:
                     End If
                     RstTmp.MoveNext()
                 Loop
+                RstTmp.Close()
             End If
         Else
             Return False
@@ -2364,7 +2380,7 @@ L0:
             '更新工作流及费用计算
             If rstAccount.OrderBillID > 0 Then Call ExecProcedure(G_objService, 2, 0, rstAccount.OrderBillID, -1, "", "")
             '日志
-            G_objService.DB_ExecUpdateSQL(modSysLog.GetAccLogSQL(G_objService, lAccID, 120, "FinOverFlag(N->Y)", "", "", "", "", 0, 0, "", ""), False)
+            G_objService.DB_ExecUpdateSQL(modSysLog.GetAccLogSQL(G_objService, lAccID, 103, "PrintFlag(N->Y)", "", "", "", "", 0, 0, "", ""), False)
             '导出凭证
             If rstAccount.AccountType = 0 Then
                 If rstAccount.OrderBillID > 0 Then
@@ -2375,6 +2391,7 @@ L0:
                         G_objService.DB_ExecUpdateSQL(strPrintSQL, False)
                         rstTmp.MoveNext()
                     Loop
+                    rstTmp.Close()
                 End If
             End If
             Return True
