@@ -1192,6 +1192,7 @@ L1:
                     ' retry rebuilds the same SQL.
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                         lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_Saved
+                        strOverChangeLog = ""
 
                         Call G_objService.SV_UpdateOrderBillProfit(lOrderBillID)
                         Call ExecProcedure(G_objService, 2, 0, lOrderBillID)
@@ -1255,6 +1256,7 @@ L1:
                    & "from  SvcOrderFee,SvcAccount " _
                    & "where SvcOrderFee.AccountID=SvcAccount.AccountID and SvcAccount.AccountID= " & lKey)
                 If objRec.EOF = True Then
+                    objRec.Close()
                     ' The batch also deletes fee rows of this account, and by this point there are
                     ' none.
                     strSQL = DeleteAccountSQL(lKey)
@@ -1273,6 +1275,7 @@ L1:
                         GoTo L1
                     End If
                 Else
+                    objRec.Close()
                     strErrorMsg = "此账单下有费用，不可删除!"
                     GoTo L1
                 End If
@@ -1312,6 +1315,7 @@ L1:
         If objRec.EOF = True Then
             bSucess = False
 
+            objRec.Close()
             Return bSucess
         Else
             bSucess = True
@@ -1397,6 +1401,9 @@ L1:
         Return bSucess
 
 L0:
+        If Not objRec Is Nothing Then
+            If (objRec.State And CInt(ObjectStateEnum.adStateOpen)) <> 0 Then objRec.Close()
+        End If
         strErrorMsg &= ErrorToString()
         Return False
     End Function
@@ -1507,7 +1514,7 @@ L0:
         Call CheckArray()
         For i = 1 To lArrayCount
             strSQL = strSQL & ",AccOp" & CStr(i) & "Flag=" & ArrayItem(i - 1).lAccOpFlag
-            strSQL = strSQL & ",AccOp" & CStr(i) & "Date='" & ArrayItem(i - 1).dtAccOpDate & "'"
+            strSQL = strSQL & ",AccOp" & CStr(i) & "Date='" & Format(ArrayItem(i - 1).dtAccOpDate, "yyyy-MM-dd HH:mm:ss") & "'"
             strSQL = strSQL & ",AccOp" & CStr(i) & "PersonNo='" & G_objService.SB_FormatSQLString(ArrayItem(i - 1).strAccOpPersonNo) & "'"
         Next
 
@@ -1941,6 +1948,7 @@ L0:
                                 End If
                             ElseIf cTempFee = 0 Then
                                 lOprate = 1
+                                If (objAcc.TotalFeeAmount > 0) <> (cOverFeeAmount > 0) Then cOverFeeAmount = -cOverFeeAmount
                             Else
                                 strErrorMsg = "销帐金额不对,帐单未销帐金额必须大于准备销帐金额!"
                                 OverAccount = False
@@ -1999,7 +2007,7 @@ L0:
 
                 bReturn = G_objService.DB_ExecUpdateSQL(strSQL, False)
 
-                Call ExecProcedure(G_objService, 2, 0, lOrderBillID)
+                Call ExecProcedure(G_objService, 2, 0, objAcc.OrderBillID)
                 Call ExecProcedure(G_objService, 80, 0, lAccID)
             End If
             'Update Account OrderBillProfit
@@ -2077,8 +2085,8 @@ L0:
 
                 Call G_objService.DB_ExecUpdateSQL(GetAccLogSQL(G_objService, lAccID, nLogTypeNo1, strOpLog, strInvoiceCode, strCallCode, strCheckCode, strSubAccountCode, cOverFeeAmount, lAccountPayType, strBankNo), False)
 
-                Dim strLog As String = strOpLog & " Amount=" & cOverFeeAmount.ToString & " AccID=" & lAccountID.ToString
-                Call G_objService.LG_WriteToLog(strLog, lOrderBillID)
+                Dim strLog As String = strOpLog & " Amount=" & cOverFeeAmount.ToString & " AccID=" & lAccID.ToString
+                Call G_objService.LG_WriteToLog(strLog, objAcc.OrderBillID)
             End If
         Else
             strErrorMsg = "帐单ID号不对!"
@@ -2443,6 +2451,7 @@ L0:
         If Not objRS.EOF Then
             dtShippingDate = G_objService.DB_MyDate(objRS.Fields("ShippingDate").Value)
         End If
+        objRS.Close()
 
         If dtShippingDate < CDate("1910-01-01") Then
             CacuEstimatePayDay = "1900-01-01"
@@ -2462,6 +2471,7 @@ L0:
         Else
             CacuEstimatePayDay = "1900-01-01"
         End If
+        objRec.Close()
     End Function
 #End Region
 
@@ -2531,6 +2541,8 @@ L0:
                     End If
                     objRec.MoveNext()
                 Loop
+            Else
+                ReverseAccount = False
             End If
         Else
             ReverseAccount = False
@@ -2653,7 +2665,7 @@ L0:
                     bSucess = False
                 End If
             Else
-                If objFee.AccountID > 1 Then
+                If objFee.AccountID > 0 Then
                     objFee.AccountID = -1
                     ' Removing restores the fee's initial amount and currency with rate 1.
                     objFee.FeeAmount = objFee.InitAmount
@@ -2744,7 +2756,12 @@ L0:
 
             SQLStr = "Update SvcAccount Set FinCloseFlag=1,FinCloseDate='" & Format(dtOpDate, "yyyy-MM-dd HH:mm:ss") & "',FinClosePersonNo='" & G_objService.LG_GetParaStr(ParaTypeConstants.PARA_ExUserNo) & "' Where (AccountID=" & lAccID & ")"
 
-            Call G_objService.DB_ExecUpdateSQL(SQLStr, False)
+            If Not G_objService.DB_ExecUpdateSQL(SQLStr, False) Then
+                strErrorMsg = "更新数据错误!"
+                MakeAccFinClose = False
+
+                Exit Function
+            End If
 
             Call ExecProcedure(G_objService, 80, 0, lAccID)
             If objAccount.OrderBillID > 0 Then
@@ -2852,7 +2869,7 @@ L0:
                 Call ExecProcedure(G_objService, 2, 0, objAccount.OrderBillID)
             End If
 
-            Call G_objService.DB_ExecUpdateSQL(GetAccLogSQL(G_objService, lAccID, LogTypeConstants.LOG_ChangeFinFlag, "FinOverFlag(N->Y)"), False)
+            Call G_objService.DB_ExecUpdateSQL(GetAccLogSQL(G_objService, lAccID, LogTypeConstants.LOG_AccountPrint, "PrintFlag(N->Y)"), False)
 
             '同时未出帐单的内部帐也打印，汇率可以锁入新的打印日期
             If objAccount.AccountType = 0 And objAccount.OrderBillID > 0 Then
