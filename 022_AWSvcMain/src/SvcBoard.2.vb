@@ -676,13 +676,21 @@ L0:
                     ObjBoardDet.ClearData()
                     ObjBoardDet.BoardID = lBoardID
                     ObjBoardDet.OrderBillID = lTmp
-                    ObjBoardDet.SaveToDB()
+                    If ObjBoardDet.SaveToDB() = False Then
+                        Delete(lBoardID)
+                        strErrorMsg &= "新增数据错误!"
+                        MakeBoard = -1
+                        Exit Function
+                    End If
                 End If
             Next ILoop
             ' Writes the voyage, shipping date and carrier via Update. If no field changed, this
             ' is a no-op.
-            SaveToDB()
-            IRet = lBoardID
+            If SaveToDB() = True Then
+                IRet = lBoardID
+            Else
+                Delete(lBoardID)
+            End If
         End If
         MakeBoard = IRet
 L1:
