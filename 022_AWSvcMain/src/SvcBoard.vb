@@ -695,7 +695,7 @@ ErrorHand:
             For lIndex = 1 To G_objService.SB_SeperateGetCount(strOBLIDs, ",")
                 lOBLID = G_objService.SB_SeperateGetItem(strOBLIDs, lIndex, ",")
                 ' A bill that fails to load gets no detail row and leaves the header fields as
-                ' they were. The result of each detail save is not checked.
+                ' they were. A failed detail save removes the new board and -1 is returned.
                 If objOBL.LoadFromDB(lOBLID) Then
                     ' These go through the properties, not the fields, so the change is recorded.
                     ' With several bills the board ends with the voyage, shipping date and carrier
@@ -707,13 +707,22 @@ ErrorHand:
                     objBD.ClearData()
                     objBD.BoardID = Me.lBoardID
                     objBD.OrderBillID = lOBLID
-                    objBD.SaveToDB()
+                    If Not objBD.SaveToDB() Then
+                        Delete(Me.lBoardID)
+                        strErrorMsg = strErrorMsg & "新增数据错误!"
+                        MakeBoard = -1
+                        Exit Function
+                    End If
                 End If
             Next
-            Me.SaveToDB()
-            lBoardID = Me.lBoardID
+            If Me.SaveToDB() Then
+                lBoardID = Me.lBoardID
+            Else
+                Delete(Me.lBoardID)
+                lBoardID = -1
+            End If
         End If
-        ' This is -1 when the first save fails, otherwise the new board's ID.
+        ' This is -1 when a save fails, otherwise the new board's ID.
         MakeBoard = lBoardID
     End Function
 
