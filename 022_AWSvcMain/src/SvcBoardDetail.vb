@@ -474,6 +474,8 @@ ErrorHandle:
             If .EOF Then
                 LoadDataFromDB = False
 
+                .Close()
+
                 Exit Function
             Else
                 LoadDataFromDB = True
@@ -492,12 +494,15 @@ ErrorHandle:
             cFeeWTCount = g_objService.SB_MyVal(.Fields("FeeWTCount").Value)
 
         End With
+        rsSQL.Close()
         Exit Function
 ErrorHandle:
 
         strErrorMsg = strErrorMsg & ErrorToString()
 
         LoadDataFromDB = False
+
+        If Not rsSQL Is Nothing AndAlso rsSQL.State = ObjectStateEnum.adStateOpen Then rsSQL.Close()
 
     End Function
 
