@@ -28,6 +28,7 @@ Public Class SvcCBInvoice
                     bStatus = True
                 End If
             End If
+            Return objInvo.ObjStatus
         End Get
         Set(ByVal Value As SysConst.SysObjStatusConstants)
             If objInvo.ObjStatus <> Value Then
@@ -100,8 +101,9 @@ L1:     '出错时转到
                 Return False
             End If
         Else
-            objInvo.SaveToDB()
-            Return True
+            If objInvo.SaveToDB = True Then Return True
+            strErrorMsg = objInvo.ErrorMessage
+            Return False
         End If
     End Function
     '拷贝数据
@@ -329,6 +331,7 @@ L0:
             If rd.EOF = False Then
                 CanCombine = False
                 strErrorMsg = "某个账单已经并票过，不可重复并票！"
+                rd.Close()
                 Exit Function
             Else
                 rd.Close()
@@ -340,6 +343,7 @@ L0:
             If rd.RecordCount <> 1 Then
                 CanCombine = False
                 strErrorMsg = "所选账单的收付对象不一致，请重新选择！"
+                rd.Close()
                 Exit Function
             Else
                 rd.Close()
@@ -349,8 +353,10 @@ L0:
             If rd.RecordCount <> 1 Then
                 CanCombine = False
                 strErrorMsg = "所选账单的币制不一致，请重新选择！"
+                rd.Close()
                 Exit Function
             End If
+            rd.Close()
         Else
             CanCombine = False
             strErrorMsg = "未有对应账单!"
@@ -473,6 +479,7 @@ L0:
             strField = strField & objFee.GetInsertSQL & vbCrLf
             rd.MoveNext()
         Loop
+        rd.Close()
         ' All inserts run as one batch, and nothing is sent when no fee matched.
         If Len(strField) > 0 Then
             G_objService.DB_ExecUpdateSQL(strField, True)
@@ -507,6 +514,7 @@ L0:
             strNote = strNote & "VOL:" & Format(G_objService.SB_MyTrim(rd.Fields("VolumnCount").Value), "0.00") & "M3" & " "
             strNote = strNote & G_objService.SB_MyTrim(rd.Fields("CargoNameC").Value)
         End If
+        rd.Close()
         Return strNote
     End Function
 #End Region
@@ -551,6 +559,7 @@ L0:
             strFeeIDs = strFeeIDs & rd.Fields(0).Value & ","
             rd.MoveNext()
         Loop
+        rd.Close()
         ' This drops the trailing comma, e.g. "5,9," becomes "5,9".
         If strFeeIDs <> "" Then strFeeIDs = Left(strFeeIDs, Len(strFeeIDs) - 1)
         Return strFeeIDs
@@ -601,7 +610,7 @@ L0:
         '添加费用到发票费用表中
         AddOBLFeeToInvoFee(objInvo.InvoiceID, strAttch, strFeeNote)
         objInvo.CheckAccountTotalFee(objInvo.InvoiceID)
-        Return False
+        Return True
     End Function
     ''' <summary>
     ''' Creates a new invoice from loose order fees. The first fee defines the payee, currency and
@@ -680,6 +689,7 @@ L0:
             strFeeIDs = strFeeIDs & " Or OrderFeeID=" & rd.Fields(0).Value
             rd.MoveNext()
         Loop
+        rd.Close()
         If strFeeIDs <> "" Then
             ' The leading " Or " is stripped as in AddOrderFee, giving "And (OrderFeeID=a Or
             ' ...)".
@@ -711,6 +721,7 @@ L0:
             strAccIDs = strAccIDs & rd.Fields("AccountID").Value.ToString() & ","
             rd.MoveNext()
         Loop
+        rd.Close()
         If strAccIDs.Length() > 0 Then
             strAccIDs = Left(strAccIDs, Len(strAccIDs) - 1)
             strSQL = GetComibineAccSQL(strAccIDs)
