@@ -27,6 +27,7 @@ Public Class SvcCBInvoice
                 If objInvo.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjLoaded Then
                     bIsLoad = True
                 End If
+                ObjStatus = objInvo.ObjStatus
             End If
         End Get
         Set(ByVal Value As CalvoBex.SysConst.SysObjStatusConstants)
@@ -101,7 +102,10 @@ L1:
             End If
 
         Else
-            objInvo.SaveToDB()
+            If objInvo.SaveToDB() = False Then
+                strErrorMsg = objInvo.ErrorMessage
+                Return False
+            End If
         End If
 
         Return True
@@ -237,7 +241,7 @@ L0:
         If objInvo.ObjStatus <> CalvoBex.SysConst.SysObjStatusConstants.SysObjNoneLoad Then
             strErrorMsg = "当前状态错误,必须为初始！" : CombineAccount = -1 : Exit Function
         End If
-        If CanCombine(strAccIDs) = False Then Exit Function
+        If CanCombine(strAccIDs) = False Then CombineAccount = -1 : Exit Function
 
         objAcc.SetService(G_objService)
         objInvo.SetService(G_objService)
@@ -317,15 +321,16 @@ L0:
         Next
         If strAccIDs.Length > 0 Then
             rsTmp = G_objService.DB_ExecSelectSQL("Select InvoID From SvcAccount Where InvoID>=1 And AccountID in (" & strIDList & ")", False)
-            If rsTmp.EOF = False Then strErrorMsg = "某个账单已经并票过，不可重复并票！" : CanCombine = False : Exit Function
+            If rsTmp.EOF = False Then strErrorMsg = "某个账单已经并票过，不可重复并票！" : CanCombine = False : rsTmp.Close() : Exit Function
             rsTmp.Close()
             rsTmp = G_objService.DB_ExecSelectSQL("Select AccountObjectNo From SvcAccount Where AccountID in (" & strIDList & ") Group By AccountObjectNo", False)
             ' Grouping gives one row per distinct value, so a count other than 1 means the
             ' selection is mixed, or that none of the IDs matched.
-            If rsTmp.RecordCount <> 1 Then strErrorMsg = "所选账单的收付对象不一致，请重新选择！" : CanCombine = False : Exit Function
+            If rsTmp.RecordCount <> 1 Then strErrorMsg = "所选账单的收付对象不一致，请重新选择！" : CanCombine = False : rsTmp.Close() : Exit Function
             rsTmp.Close()
             rsTmp = G_objService.DB_ExecSelectSQL("Select CurrencyType From SvcAccount Where AccountID in (" & strIDList & ") Group By CurrencyType", False)
-            If rsTmp.RecordCount <> 1 Then strErrorMsg = "所选账单的币制不一致，请重新选择！" : CanCombine = False : Exit Function
+            If rsTmp.RecordCount <> 1 Then strErrorMsg = "所选账单的币制不一致，请重新选择！" : CanCombine = False : rsTmp.Close() : Exit Function
+            rsTmp.Close()
         Else
             strErrorMsg = "未有对应账单!" : CanCombine = False : Exit Function
         End If
@@ -657,6 +662,11 @@ L0:
         End If
         strSQL = "Delete SvcInvoiceFee Where InvoiceID=" & objInvo.InvoiceID
         G_objService.DB_ExecSelectSQL(strSQL, False)
+        Dim cmdDel As New ADODB.Command
+        cmdDel.ActiveConnection = G_objService.DBConnection
+        cmdDel.CommandText = "Delete SvcInvoAcc Where InvoiceID=?"
+        cmdDel.Parameters.Append(cmdDel.CreateParameter("@InvoiceID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, objInvo.InvoiceID))
+        cmdDel.Execute()
         strSQL = "Select AccountID From SvcAccount Where InvoID=" & objInvo.InvoiceID
         rsTmp = G_objService.DB_ExecSelectSQL(strSQL, False)
         While rsTmp.EOF = False
