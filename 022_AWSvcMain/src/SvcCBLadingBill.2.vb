@@ -566,9 +566,13 @@ Public Class SvcCBLadingBill
             Return ""
         End Get
         Set(ByVal Value As String)
-            ' The setter always writes the house-bill note, whatever lBillType is. For an order
-            ' bill the getter reads MBLNote instead.
-            If objHBill.HBLNote <> Value Then
+            ' An order bill writes MBLNote, matching the getter; other bill types write the
+            ' house-bill note.
+            If lBillType = 0 Then
+                If objOrderBill.MBLNote <> Value Then
+                    objOrderBill.MBLNote = Value
+                End If
+            ElseIf objHBill.HBLNote <> Value Then
                 objHBill.HBLNote = Value
             End If
         End Set
@@ -683,40 +687,40 @@ L1:
     'Œ Œ××éÏìÓ¦µÄÊ±¼ä
     Public Function SaveToDB() As Boolean
 
-        Dim bTmp As Boolean = False
+        Dim bTmp As Boolean = True
         ' Only bills that are not new are saved here. New order or house bills are not inserted by
         ' this guarded step.
         If objHBill.ObjStatus <> SysObjStatusConstants.SOS_NEW Then
-            If objHBill.SaveToDB(-1) Then
-
+            If Not objHBill.SaveToDB(-1) Then
+                bTmp = False
             End If
         End If
 
 
         If objOrderBill.ObjStatus <> SysObjStatusConstants.SOS_NEW Then
-            objOrderBill.SaveToDB(-1)
+            bTmp = objOrderBill.SaveToDB(-1) And bTmp
 
         End If
 
         ' All parts are saved with the same fixed arguments, whether the bill is an order bill or
         ' a house bill.
-        objCargoName.SaveToDB(0, -1)
-        objCustom.SaveToDB(0, -1)
-        objCustomer.SaveToDB(0, -1)
-        objQuantity.SaveToDB(0, -1, 0)
-        objProfit.SaveToDB(0, -1)
-        objShipper.SaveToDB(0, -1)
-        objAir.SaveToDB(0, -1)
-        objSea.SaveToDB(0, -1)
-        objPort.SaveToDB(0, -1)
-        objDanger.SaveToDB(0, -1)
-        objStock.SaveToDB(0, -1)
-        objDisVslvoyage.SaveToDB(0, -1)
+        bTmp = objCargoName.SaveToDB(0, -1) And bTmp
+        bTmp = objCustom.SaveToDB(0, -1) And bTmp
+        bTmp = objCustomer.SaveToDB(0, -1) And bTmp
+        bTmp = objQuantity.SaveToDB(0, -1, 0) And bTmp
+        bTmp = objProfit.SaveToDB(0, -1) And bTmp
+        bTmp = objShipper.SaveToDB(0, -1) And bTmp
+        bTmp = objAir.SaveToDB(0, -1) And bTmp
+        bTmp = objSea.SaveToDB(0, -1) And bTmp
+        bTmp = objPort.SaveToDB(0, -1) And bTmp
+        bTmp = objDanger.SaveToDB(0, -1) And bTmp
+        bTmp = objStock.SaveToDB(0, -1) And bTmp
+        bTmp = objDisVslvoyage.SaveToDB(0, -1) And bTmp
         ' This second house-bill save runs whatever the house bill's status is, unlike the guarded
         ' call above.
-        objHBill.SaveToDB(-1)
-        ' Returns True whatever the individual saves return.
-        Return True
+        bTmp = objHBill.SaveToDB(-1) And bTmp
+        ' Returns True only when every individual save succeeds.
+        Return bTmp
     End Function
 
 #Region "ÄÚ²¿º¯Êý"
