@@ -531,9 +531,16 @@ Public Class SvcCBLadingBill
             End Select
         End Get
         Set(ByVal Value As String)
-            If objHBill.HBLNote <> Value Then
-                objHBill.HBLNote = Value
-            End If
+            Select Case lBillType
+                Case 0
+                    If objOrderBill.MBLNote <> Value Then
+                        objOrderBill.MBLNote = Value
+                    End If
+                Case 1
+                    If objHBill.HBLNote <> Value Then
+                        objHBill.HBLNote = Value
+                    End If
+            End Select
         End Set
     End Property
     Public ReadOnly Property ContainerInfo() As String
@@ -795,7 +802,6 @@ err_LoadFromDB:
         objDanger.SaveToDB(0, -1)
         objStock.SaveToDB(0, -1)
         objDisVslvoyage.SaveToDB(0, -1)
-        objHBill.SaveToDB(-1)
         SaveToDB = True
     End Function
     ''' <summary>
