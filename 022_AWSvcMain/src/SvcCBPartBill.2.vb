@@ -314,9 +314,12 @@ L1:
                 strErrorMsg = objHBill.ErrorMessage
             End If
         Else
-            ' On this path the header save result is not checked, and the method returns True
+            ' On this path a failed header save returns False; otherwise the method returns True
             ' whatever the part saves report.
-            objHBill.SaveToDB(-1)
+            If Not objHBill.SaveToDB(-1) Then
+                strErrorMsg = objHBill.ErrorMessage
+                Return False
+            End If
 
             CheckFeeWT()
             objCargoName.SaveToDB(1, objHBill.HBillID) '20041225 b
@@ -668,7 +671,7 @@ L0:
         If objHBill.OrderVslvoyageID > 0 Then
             objVslvoyage.OrderVslvoyageID = objHBill.OrderVslvoyageID
             objVslvoyage.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Sys_Const_Modify
-            objVslvoyage.SaveToDB(1, objHBill.OrderVslvoyageID)
+            objVslvoyage.SaveToDB(1, objHBill.HBillID)
         End If
         objPort.OrderPortID = objHBill.OrderPortID
         objPort.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Sys_Const_Modify
@@ -790,6 +793,7 @@ L0:
                 objQuantity.CargoNameC = objQuantity.CargoNameC + " " + G_objService.SB_MyTrim(rsTemp.Fields("CargoNameC").Value)
                 rsTemp.MoveNext()
             Loop
+            rsTemp.Close()
         End If
 
         CombineHBL = True
@@ -829,6 +833,7 @@ L0:
                 strTemp = G_objService.SB_MyTrim(rsTemp.Fields("OrderBillCode").Value) + "-01"
             End If
         End If
+        rsTemp.Close()
         Return strTemp
 
     End Function
@@ -848,6 +853,7 @@ L0:
             If rsBill.EOF = False Then
                 iAirSeaType = G_objService.SB_MyVal(rsBill.Fields("AirSeaType").Value)
             End If
+            rsBill.Close()
         Else
             iAirSeaType = objVslvoyage.AirSeaType
         End If
