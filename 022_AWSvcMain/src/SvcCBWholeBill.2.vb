@@ -374,7 +374,7 @@ L1:
             SaveToDB = True
         End If
 
-        Return True
+        Return SaveToDB
     End Function
     ''' <summary>
     ''' A key of zero or below falls back to the current booking's key. If that is also zero or
@@ -978,12 +978,14 @@ L0:
                 ' The new booking code is the source code with "-1" added, for example "ABC"
                 ' becomes "ABC-1". Single quotes are doubled to fit inside the SQL literal.
                 G_objService.DB_ExecUpdateSQL("Update SvcOrderBill Set OrderBillCode='" & Replace(G_objService.SB_MyTrim(rs.Fields("OrderBillCode").Value), "'", "''") & "-1' Where OrderBillID=" & objOrderBill.OrderBillID.ToString, False)
+                rs.Close()
                 rsTemp = G_objService.DB_ExecSelectSQL("Select HBillID From SvcHBill Where OrderBillID=" & lOrderBillID.ToString, False)
                 Do While Not rsTemp.EOF
 
                     objCBPartBill.CopyHBLAll(G_objService.SB_MyVal(rsTemp.Fields("HBillID").Value), objOrderBill.OrderBillID)
                     rsTemp.MoveNext()
                 Loop
+                rsTemp.Close()
 
                 rsConBill = G_objService.DB_ExecSelectSQL("Select * From SvcConBill Where OrderBillID=" & lOrderBillID.ToString, False)
                 Do While Not rsConBill.EOF
@@ -1018,6 +1020,7 @@ L0:
                     objConBill.ClearData(False)
                     rsConBill.MoveNext()
                 Loop
+                rsConBill.Close()
 
                 CopyOBLAllCon = objOrderBill.OrderBillID
                 Exit Function
@@ -1060,7 +1063,10 @@ L0:
             objStock.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysStatusAddNew
             objStock.StockCode = ""          '仓库编码
             objDisVslvoyage.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysStatusAddNew
-            SaveToDB()
+            If SaveToDB() Then
+                CopyTMSOBLAll = objOrderBill.OrderBillID
+                Exit Function
+            End If
 
         End If
 
