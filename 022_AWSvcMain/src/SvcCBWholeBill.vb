@@ -263,43 +263,43 @@ LoadError:
                 strErrorMsg = objOrderBill.ErrorMessage()
             End If
         Else
+            bSuccess = True
             ' The house bill is saved before the order bill, and its sales number is filled from
             ' the order bill only when it has none of its own.
             If objOrderBill.HBillID > 0 Then
                 If objOrderBill.SalesNo.Length > 0 And objHBill.BLSalesNo.Length = 0 Then
                     objHBill.BLSalesNo = objOrderBill.SalesNo
                 End If
-                objHBill.SaveToDB(True)
+                bSuccess = objHBill.SaveToDB(True) And bSuccess
             Else
                 ' With no house bill linked, the master bill code and DRCode fill each other in
                 ' whichever direction is empty. If both are empty, both stay empty.
                 If objHBill.MBLCode = "" Then objHBill.MBLCode = objOrderBill.DRCode
                 If objOrderBill.DRCode = "" Then objOrderBill.DRCode = objHBill.MBLCode
             End If
-            ' Once the order bill is not New, the result of each part's save is ignored, so this
-            ' path always returns True.
-            objOrderBill.SaveToDB(True)
-            objCargoName.SaveToDB(0, objOrderBill.OrderBillID)
-            objCustom.SaveToDB(0, objOrderBill.OrderBillID)
-            objCustomer.SaveToDB(0, objOrderBill.OrderBillID)
-            objQuantity.SaveToDB(0, objOrderBill.OrderBillID, 0)
-            objSubQty.SaveToDB(0, objOrderBill.OrderBillID, 1)
-            objProfit.SaveToDB(0, objOrderBill.OrderBillID)
-            objShipper.SaveToDB(0, objOrderBill.OrderBillID)
-            objAir.SaveToDB(0, objOrderBill.OrderBillID)
-            objSea.SaveToDB(0, objOrderBill.OrderBillID)
+            ' Once the order bill is not New, every part is still saved when one fails, and any
+            ' failed save makes this path return False.
+            bSuccess = objOrderBill.SaveToDB(True) And bSuccess
+            bSuccess = objCargoName.SaveToDB(0, objOrderBill.OrderBillID) And bSuccess
+            bSuccess = objCustom.SaveToDB(0, objOrderBill.OrderBillID) And bSuccess
+            bSuccess = objCustomer.SaveToDB(0, objOrderBill.OrderBillID) And bSuccess
+            bSuccess = objQuantity.SaveToDB(0, objOrderBill.OrderBillID, 0) And bSuccess
+            bSuccess = objSubQty.SaveToDB(0, objOrderBill.OrderBillID, 1) And bSuccess
+            bSuccess = objProfit.SaveToDB(0, objOrderBill.OrderBillID) And bSuccess
+            bSuccess = objShipper.SaveToDB(0, objOrderBill.OrderBillID) And bSuccess
+            bSuccess = objAir.SaveToDB(0, objOrderBill.OrderBillID) And bSuccess
+            bSuccess = objSea.SaveToDB(0, objOrderBill.OrderBillID) And bSuccess
             If objOrderBill.TruckBillID > 0 Then
-                objTruck.SaveToDB(0, objOrderBill.OrderBillID)
+                bSuccess = objTruck.SaveToDB(0, objOrderBill.OrderBillID) And bSuccess
             End If
             ' CheckPort runs before the voyage and port parts are saved so that both are written
             ' in their checked state.
             CheckPort(objPort, objDisVslvoyage)
-            objDisVslvoyage.SaveToDB(0, objOrderBill.OrderBillID)
-            objPort.SaveToDB(0, objOrderBill.OrderBillID)
-            objDanger.SaveToDB(0, objOrderBill.OrderBillID)
-            objStock.SaveToDB(0, objOrderBill.OrderBillID)
+            bSuccess = objDisVslvoyage.SaveToDB(0, objOrderBill.OrderBillID) And bSuccess
+            bSuccess = objPort.SaveToDB(0, objOrderBill.OrderBillID) And bSuccess
+            bSuccess = objDanger.SaveToDB(0, objOrderBill.OrderBillID) And bSuccess
+            bSuccess = objStock.SaveToDB(0, objOrderBill.OrderBillID) And bSuccess
             ExecProcedure(G_objService, 50, 1, objOrderBill.OrderBillID, -1, "", "")
-            bSuccess = True
         End If
         SaveToDB = bSuccess
     End Function
@@ -874,8 +874,11 @@ LoadError:
         objStock.StockCode = ""
         objDisVslvoyage.ObjStatus = SysObjStatus_New
 
-        SaveToDB()
-        CopyTMSOBLAll = -1
+        If SaveToDB() Then
+            CopyTMSOBLAll = objOrderBill.OrderBillID
+        Else
+            CopyTMSOBLAll = -1
+        End If
     End Function
 
 End Class
