@@ -569,9 +569,10 @@ L1:
 		If lKey < 0 Then lKey = lCheckNoteID
 		If lKey < 0 Then Return False
 		
-		' The data already in memory is this row, so only the status is reset. INIT makes the next
+		' The data already in memory is this row, so only the id and the status are reset. INIT makes the next
 		' SaveToDB insert a new row, and the insert replaces lCheckNoteID with the new id.
 		If (lKey = lCheckNoteID) And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJSTATUS_LOADED) Then
+			lCheckNoteID = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJSTATUS_INIT
 			Return True
 		End If
@@ -707,6 +708,7 @@ L1:
 		' No row for the key returns False, which LoadFromDB turns into a cleared object.
 		If rsResult.EOF Then
 			LoadDataFromDB = False
+			rsResult.Close()
 			Exit Function
 		End If
 		
@@ -786,10 +788,14 @@ L1:
 		
 		lImExType = G_objService.SB_MyVal(rsResult.Fields("ImExType").Value)
 		
+		rsResult.Close()
+		
 		
 		Exit Function
 		
 L0: 
+		LoadDataFromDB = False
+		If Not rsResult Is Nothing AndAlso rsResult.State = ADODB.ObjectStateEnum.adStateOpen Then rsResult.Close()
 		strErrorMsg = strErrorMsg & ErrorToString
 		
 	End Function
@@ -1027,18 +1033,23 @@ L0:
 		
 		If Not rsService.EOF Then rsService.MoveFirst()
 		If Not rsService.EOF Then
+			rsService.Close()
 			
 			' The update repeats "CheckNoteID<1" with the same id list. Listed entries already
 			' tied to a note keep their note; every unassigned entry in the list moves to this
 			' one.
 			strUpdateSQL = strUpdateSQL & "Update SvcAccount Set CheckNoteID=" & lMyCheckNoteID & " Where CheckNoteID<1 " & strCondition
-			G_objService.DB_ExecUpdateSQL(strUpdateSQL, False)
+			If G_objService.DB_ExecUpdateSQL(strUpdateSQL, False) = False Then
+				strErrorMsg = "更新数据错误!"
+				Exit Function
+			End If
 			
 			SubCheckTotal(lMyCheckNoteID)
 			
 			Return True
 			
 		Else
+			rsService.Close()
 			strErrorMsg = "未找到符合条件的账单!"
 			Exit Function
 		End If
