@@ -579,6 +579,7 @@ ErrorHandler:
 		' No matching row leaves all fields untouched. LoadFromDB then clears them.
 		If objRec.EOF = True Then
 			LoadDataFromDB = False
+			objRec.Close()
 			Exit Function
 		Else
 			LoadDataFromDB = True
@@ -608,9 +609,11 @@ ErrorHandler:
         cChkTotalCreditRMB = G_objService.SB_MyVal(objRec.Fields("ChkTotalCreditRMB").Value)
         lAirSeaType = G_objService.SB_MyVal(objRec.Fields("AirSeaType").Value)
         lImExType = G_objService.SB_MyVal(objRec.Fields("ImExType").Value)
+        objRec.Close()
 
         Exit Function
 ErrorHandler:
+        If Not objRec Is Nothing AndAlso objRec.State = ADODB.ObjectStateEnum.adStateOpen Then objRec.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
@@ -825,20 +828,25 @@ ErrorHandler:
             strSQL = "Select AccountObjectNo,CreditDebitType,AccountType,CurrencyType,TotalFeeAmount,CheckNoteID From SvcAccount Where CheckNoteID<1 " & strSQLTemp
             objRs = New ADODB.Recordset
             G_objService.DB_GetRecordSet(objRs, strSQL, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly, -1)
-            objRs.MoveFirst()
+            If objRs.EOF = False Then objRs.MoveFirst()
 
             If objRs.EOF = False Then
+                objRs.Close()
 
                 ' The update repeats the same filter, so only the unlinked accounts from the list
                 ' are attached to this statement.
                 strSQLWhere = strSQLWhere & "Update SvcAccount Set CheckNoteID=" & lMyCheckNoteID & " Where CheckNoteID<1 " & strSQLTemp
-                G_objService.DB_ExecUpdateSQL(strSQLWhere, False)
+                If G_objService.DB_ExecUpdateSQL(strSQLWhere, False) <> True Then
+                    strErrorMsg = "更新数据错误!"
+                    Return False
+                End If
 
                 '合并时，建立账单合计资料
                 SubCheckTotal(lMyCheckNoteID)
 
                 Return True
             Else
+                objRs.Close()
                 strErrorMsg = "未找到符合条件的账单!"
                 Return False
             End If
