@@ -792,6 +792,8 @@ lErrorHandle:
                         g_objService.DB_ExecUpdateSQL(strSQL, False)
                         Dim objConDtl As SvcConDetail = New SvcConDetail()
                         objConDtl.SetService(g_objService)
+                        objConDtl.ConBillID = lConBillID
+                        objConDtl.OrderBillID = lOrderBillID
                         objConDtl.SaveToDB()
                         strSQL = "Update SvcConBill Set OrderProfitID = " & objOrderProfit.OrderProfitID & " where ConBillID= " & lConBillID
                         g_objService.DB_ExecUpdateSQL(strSQL, False)
@@ -863,6 +865,7 @@ lErrorHandle:
         Dim bResult As Boolean
         Dim rsTmp As Recordset
         Dim strSQL As String
+        Dim lDelOrderBillID As Integer
 
         ' A negative lKey means the loaded container. If neither is set, nothing is touched.
         If lKey < 0 Then lKey = lConBillID
@@ -883,6 +886,13 @@ lErrorHandle:
                 strErrorMsg = "该箱子已配车!"
                 Exit Function
             End If
+            lDelOrderBillID = lOrderBillID
+            Dim cmdOBL As New ADODB.Command
+            cmdOBL.ActiveConnection = g_objService.DBConnection
+            cmdOBL.CommandText = "Select OrderBillID From SvcConBill Where ConBillID=?"
+            cmdOBL.Parameters.Append(cmdOBL.CreateParameter("@ConBillID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lKey))
+            rsTmp = cmdOBL.Execute()
+            If Not rsTmp.EOF Then lDelOrderBillID = g_objService.SB_MyVal(rsTmp.Fields("OrderBillID").Value)
             ' The three statements run as one batch, in this order. The container row goes first,
             ' then the quantity update, then the detail rows.
             strSQL = "Delete SvcConBill Where ConBillID= " & lKey & vbCrLf
@@ -898,10 +908,10 @@ lErrorHandle:
                 ' Only called after the batch succeeds, so the order container link is kept when
                 ' the delete fails.
                 Call OrderContainerDelete(lKey)
-                lObjStatus = SysObjStatusConstants.SysObjStatusDefault
-                ' Uses this object's lOrderBillID, not one looked up from lKey. When deleting by
-                ' another key, the loaded container's order is the one refreshed.
-                Call ExecProcedure(g_objService, 2, 0, lOrderBillID, -1, "", "")
+                If lKey = lConBillID Then lObjStatus = SysObjStatusConstants.SysObjStatusDefault
+                ' Uses the order looked up from lKey before the delete, so the deleted
+                ' container's order is the one refreshed.
+                Call ExecProcedure(g_objService, 2, 0, lDelOrderBillID, -1, "", "")
                 bResult = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -912,8 +922,9 @@ lErrorHandle:
             strErrorMsg = "没有数据库联结!"
             GoTo lErrorHandle
         End If
-        ' After a successful delete the object is reset to an empty, insertable state with ID -1.
-        ClearData()
+        ' After a successful delete of the loaded container the object is reset to an empty,
+        ' insertable state with ID -1.
+        If lKey = lConBillID Then ClearData()
         Delete = bResult
         Exit Function
 lErrorHandle:
@@ -1314,6 +1325,7 @@ lErrorHandle:
             Call objDtl.SaveToDB()
             rsTemp.MoveNext()
         Loop
+        rsTemp.Close()
 
         ' Points this object at the rebuilt container. The status and the other fields are not
         ' reloaded.
