@@ -873,7 +873,7 @@ L1:
             ' This batch is sent in one call and its order matters. The update reads the
             ' SvcConDetail rows of this container to lower SvcOrderQuantity.ConQtyCount, so it has
             ' to run after the header delete but before the detail delete that removes those rows.
-            sSQL &= "Update SvcOrderQuantity Set ConQtyCount=ConQtyCount-(Select Sum(ConQty) From SvcConDetail Where SvcConDetail.HBillID=SvcHBill.HBillID) " & _
+            sSQL &= "Update SvcOrderQuantity Set ConQtyCount=ConQtyCount-(Select Sum(D.ConQty) From SvcConDetail D Where D.HBillID=SvcHBill.HBillID And D.ConBillID=" & lKey & ") " & _
                     " From SvcConDetail,SvcHBill,SvcOrderQuantity Where SvcConDetail.HBillID=SvcHBill.HBillID And SvcHBill.OrderQuantityID=SvcOrderQuantity.OrderQuantityID And (SvcConDetail.ConBillID=" & lKey & ")" & vbCrLf
             sSQL &= "Delete SvcConDetail Where ConBillID= " & lKey & vbCrLf
             ' This call runs before the batch, while the header and detail rows still exist. It
