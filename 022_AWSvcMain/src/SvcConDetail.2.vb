@@ -682,11 +682,10 @@ L0:
             strSql = strSql & " And SvcHBill.OrderQuantityID=SvcOrderQuantity.OrderQuantityID And SvcHBill.OrderCargoNameID=SvcOrderCargoName.OrderCargoNameID And SvcHBill.HBillID=" & lHBLID
             objRec = G_objService.DB_ExecSelectSQL(strSql, False)
             If objRec.EOF = False Then
-                ' ConBLCode, SubDRCode, CustomerNo and HBillID are set directly and do not mark
-                ' the object changed. The status moves to Updated only when a setter below sees a
-                ' different value.
-                strConBLCode = G_objService.SB_MyTrim(objRec.Fields("DRCode").Value)
-                strSubDRCode = G_objService.SB_MyTrim(objRec.Fields("BLCode").Value)
+                ' CustomerNo is set directly and does not mark the object changed. The status
+                ' moves to Updated only when a setter below sees a different value.
+                ConBLCode = G_objService.SB_MyTrim(objRec.Fields("DRCode").Value)
+                SubDRCode = G_objService.SB_MyTrim(objRec.Fields("BLCode").Value)
                 ConQty = G_objService.SB_MyVal(objRec.Fields("QuantityCount").Value)
                 ConWt = G_objService.SB_MyVal(objRec.Fields("WeightCount").Value)
                 ' WeightCount feeds both ConWt and ConRealWt, so both weights start out equal.
@@ -700,7 +699,7 @@ L0:
                 ' The consignee becomes the customer name. CheckCustomerName then keeps it,
                 ' because it only fills a blank name.
                 CustomerName = G_objService.SB_MyTrim(objRec.Fields("Consignee").Value)
-                lHBillID = lHBLID
+                HBillID = lHBLID
             End If
         End If
 
@@ -768,9 +767,11 @@ L0:
                     VanDelConDetail = True
                 Else
                     strErrorMsg = "VAN HBL Not Exist!"
+                    UpdateOther(lConDetailID)
                 End If
             Else
                 strErrorMsg = "VAN must with HBL!"
+                UpdateOther(lConDetailID)
             End If
         End If
 
