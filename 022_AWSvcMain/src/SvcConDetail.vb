@@ -752,11 +752,9 @@ Error_Handle:
 
             If Not adrTemp.EOF Then
 
-                ' ConBLCode, SubDRCode, CustomerNo and HBillID are written to the fields directly
-                ' and do not mark the object modified. The property assignments below do, but only
-                ' when a value differs.
-                strConBLCode = G_objService.SB_MyTrim(adrTemp.Fields("DRCode").Value)
-                strSubDRCode = G_objService.SB_MyTrim(adrTemp.Fields("BLCode").Value)
+                ' Every value below marks the object modified, but only when it differs.
+                ConBLCode = G_objService.SB_MyTrim(adrTemp.Fields("DRCode").Value)
+                SubDRCode = G_objService.SB_MyTrim(adrTemp.Fields("BLCode").Value)
                 ConQty = G_objService.SB_MyVal(adrTemp.Fields("QuantityCount").Value)
                 ConWt = G_objService.SB_MyVal(adrTemp.Fields("WeightCount").Value)
                 ' The real weight starts equal to the booked weight, because both come from
@@ -767,11 +765,14 @@ Error_Handle:
                 PackageNo = G_objService.SB_MyTrim(adrTemp.Fields("PackageNo").Value)
                 CargoNameC = G_objService.SB_MyTrim(adrTemp.Fields("CargoName").Value)
                 Mark = G_objService.SB_MyTrim(adrTemp.Fields("Mark").Value)
-                strCustomerNo = G_objService.SB_MyTrim(adrTemp.Fields("CustomerNo").Value)
+                If strCustomerNo <> G_objService.SB_MyTrim(adrTemp.Fields("CustomerNo").Value) Then
+                    strCustomerNo = G_objService.SB_MyTrim(adrTemp.Fields("CustomerNo").Value)
+                    ChangeObjStatus()
+                End If
                 ' The consignee becomes the customer name. Since the name is then not empty,
                 ' CheckCustomerName leaves it alone at save.
                 CustomerName = G_objService.SB_MyTrim(adrTemp.Fields("Consignee").Value)
-                lHBillID = lHBLID
+                HBillID = lHBLID
 
             End If
 
@@ -851,9 +852,11 @@ Error_Handle:
                     VanDelConDetail = True
                 Else
                     strErrorMsg = "VAN HBL Not Exist!"
+                    UpdateOther(lConDetailID)
                 End If
             Else
                 strErrorMsg = "VAN must with HBL!"
+                UpdateOther(lConDetailID)
             End If
         End If
     End Function
