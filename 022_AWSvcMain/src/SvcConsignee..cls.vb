@@ -380,7 +380,10 @@ L1:
                         SaveToDB = True
                         ' The link to the bill needs the new OrderShipperID, so it has to run
                         ' after the insert and cannot be built before it.
-                        G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SysConst.SvcIDOrderBillConstants.SvcIDOrderShipper, lBillKey, lOrderShipperID), False)
+                        If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SysConst.SvcIDOrderBillConstants.SvcIDOrderShipper, lBillKey, lOrderShipperID), False) Then
+                            strErrorMsg = "更新数据错误!"
+                            GoTo L1
+                        End If
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo L1
@@ -472,6 +475,7 @@ L1:
 
         ' When no row matches the key, this returns False and LoadFromDB treats it as a failure.
         If odrData.EOF Then
+            odrData.Close()
             LoadDataFromDB = False    ' 失败返回
             Exit Function
         End If
@@ -502,6 +506,9 @@ L1:
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not odrData Is Nothing Then
+            If (odrData.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then odrData.Close()
+        End If
         LoadDataFromDB = False
 
     End Function
