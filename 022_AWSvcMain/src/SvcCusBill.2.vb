@@ -895,6 +895,7 @@ ErrorHandler:
             rsTmp = G_objService.DB_ExecSelectSQL("Select * From SvcCusBill Where CusBillID = " & CStr(lKey))
             If rsTmp.EOF = True Then
                 LoadDataFromDB = False
+                rsTmp.Close()
                 Exit Function
             End If
             LoadDataFromDB = True
@@ -944,6 +945,7 @@ ErrorHandler:
             strCustomNote = G_objService.SB_MyTrim(rsTmp.Fields("CustomNote").Value)
             cWorkFee = G_objService.SB_MyVal(rsTmp.Fields("WorkFee").Value)
             cMaterialFee = G_objService.SB_MyVal(rsTmp.Fields("MaterialFee").Value)
+            rsTmp.Close()
         End With
         Exit Function
 
@@ -1253,6 +1255,7 @@ ErrorHandler:
                     strCargoNameC = G_objService.SB_MyTrim(rsTmp.Fields("CargoNameC").Value)
                     strMark = G_objService.SB_MyTrim(rsTmp.Fields("Mark").Value)
                 End If
+                rsTmp.Close()
             Case CalvoBex.SysConst.SvcTabShareTypeConstants.tsDownDRBill
             Case CalvoBex.SysConst.SvcTabShareTypeConstants.tsDownONBill
         End Select
@@ -1309,6 +1312,7 @@ ErrorHandler:
             cNetWt += G_objService.SB_MyVal(rsTmp.Fields("ConRealWt").Value)
             rsTmp.MoveNext()
         Loop
+        rsTmp.Close()
         ' The totals are written to the fields directly, so this call is what marks a loaded
         ' record as edited. It does so even when the sums equal the old values, so the next
         ' SaveToDB always issues an UPDATE. Nothing is written to the database until SaveToDB
