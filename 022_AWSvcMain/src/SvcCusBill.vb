@@ -1248,7 +1248,6 @@ ErrorHandler:
             dtOrderDate = Today
 
         End If
-        LoadDefault = True
     End Function
 
     ''' <summary>
