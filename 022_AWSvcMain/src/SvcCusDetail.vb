@@ -363,6 +363,7 @@ L1:
         ' This object already holds the row, so it is only re-marked New and its loaded values are
         ' reused without another read.
         If (lKey = lCusDetailID) And (lObjStatus = SysConst.SysObjStatusConstants.StsLoaded) Then
+            lCusDetailID = -1
             lObjStatus = SysConst.SysObjStatusConstants.StsNew
             Return True
         End If
