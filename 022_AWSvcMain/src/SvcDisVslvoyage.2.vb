@@ -410,6 +410,7 @@ L1:
         ' ErrorToString().
         If objRec.EOF Then
             LoadDataFromDB = False
+            objRec.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -430,10 +431,12 @@ L1:
         strDesFeeNote = G_objService.SB_MyTrim(objRec.Fields("DesFeeNote").Value)
         strDisVslNote = G_objService.SB_MyTrim(objRec.Fields("DisVslNote").Value)
         strDisCarrierNo = G_objService.SB_MyTrim(objRec.Fields("DisCarrierNo").Value)
+        objRec.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not objRec Is Nothing AndAlso objRec.State <> CInt(ObjectStateEnum.adStateClosed) Then objRec.Close()
     End Function
 
     Private Function GetUpdateSQL() As String
