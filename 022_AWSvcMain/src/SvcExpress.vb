@@ -558,6 +558,7 @@ L1:
 		' cleared object.
 		If rs.EOF Then
 			LoadDataFromDB = False
+			rs.Close()
 			Exit Function
 		End If
 		LoadDataFromDB = True
@@ -588,10 +589,12 @@ L1:
 		strSectionNo = G_objService.SB_MyTrim(rs.Fields("SectionNo").Value)
 		strExpressNo = G_objService.SB_MyTrim(rs.Fields("ExpressNo").Value)
 		
+		rs.Close()
 		Exit Function
 L0: 
 		strErrorMsg = strErrorMsg & ErrorToString()
 		LoadDataFromDB = False
+		If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
 	End Function
 	
 	' Get update SQL string.
