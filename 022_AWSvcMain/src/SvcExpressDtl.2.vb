@@ -327,6 +327,7 @@ errDelete:
 
 		If oRecord.EOF Then
 			bFinded = False
+			oRecord.Close()
 			Exit Function
 		Else
 			bFinded = True
@@ -342,10 +343,14 @@ errDelete:
 		dtMakingDate = G_objService.DB_MyDate(oRecord.Fields("MakingDate").Value)
 		lOrderCustomDocID = CInt(G_objService.SB_MyVal(oRecord.Fields("OrderCustomDocID").Value))
 		lExpressID = CInt(G_objService.SB_MyVal(oRecord.Fields("ExpressID").Value))
+		oRecord.Close()
 		LoadDataFromDB = bFinded
 		Exit Function
 errLoadData:
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not oRecord Is Nothing Then
+			If oRecord.State = ObjectStateEnum.adStateOpen Then oRecord.Close()
+		End If
 		LoadDataFromDB = False
 	End Function
 
