@@ -352,6 +352,7 @@ L1:
 
         rsData = G_objService.DB_ExecSelectSQL("Select * From SvcExpressDtl Where ExpressDtlID = " & lKey, False)
         If rsData.EOF Then
+            rsData.Close()
             Return (False)
         End If
         bRetVal = True
@@ -366,9 +367,11 @@ L1:
         dtMakingDate = G_objService.DB_MyDate(rsData.Fields("MakingDate").Value)
         lOrderCustomDocID = G_objService.SB_MyVal(rsData.Fields("OrderCustomDocID").Value)
         lExpressID = G_objService.SB_MyVal(rsData.Fields("ExpressID").Value)
+        rsData.Close()
         Return bRetVal
 L0:
         strErrorMsg &= ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State <> ObjectStateEnum.adStateClosed Then rsData.Close()
         Return (False)
     End Function
     ''' <summary>
