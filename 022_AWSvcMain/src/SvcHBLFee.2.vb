@@ -408,6 +408,7 @@ L1:
         ' Only the first matching row is read. If there is none, it returns False with no message.
         If rsData.EOF = True Then
             bolReturn = False
+            rsData.Close()
             Return bolReturn
         Else
             bolReturn = True
@@ -428,9 +429,11 @@ L1:
         cUnit = G_objService.SB_MyVal(rsData.Fields("Unit").Value)
         lFeePayType = G_objService.SB_MyVal(rsData.Fields("FeePayType").Value)
 
+        rsData.Close()
         Return bolReturn
 
 L0:
+        If Not rsData Is Nothing AndAlso rsData.State = ObjectStateEnum.adStateOpen Then rsData.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
