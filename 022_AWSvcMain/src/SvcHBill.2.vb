@@ -1457,7 +1457,7 @@ LABEL_DELETEERROR:
         On Error GoTo LABEL_LOADDATAERROR
 
 
-        Dim recData As Recordset
+        Dim recData As Recordset = Nothing
         Dim strSQL As String
         ' The key is an Integer, so joining it into the statement yields only digits and a sign.
         strSQL = "Select * From SvcHBill Where HBillID = " & lKey
@@ -1465,6 +1465,7 @@ LABEL_DELETEERROR:
 
         If recData.EOF Then
             LoadDataFromDB = False
+            recData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -1561,6 +1562,7 @@ LABEL_DELETEERROR:
         End If
 
 LABEL_LOADDATAERROR:
+        If recData IsNot Nothing AndAlso (recData.State And ObjectStateEnum.adStateOpen) <> 0 Then recData.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
 
@@ -2055,6 +2057,7 @@ LABEL_LOADDATAERROR:
                 ' SetFlowNo fills MasterCode only while it is still empty.
                 Call SetFlowNo(G_objService.SB_MyVal(recOrder.Fields("AirSeaType").Value), G_objService.SB_MyVal(recOrder.Fields("ImExType").Value), G_objService.SB_MyVal(recOrder.Fields("WholePartType").Value))
             End If
+            recOrder.Close()
         Else
 
         End If
@@ -2132,6 +2135,7 @@ LABEL_LOADDATAERROR:
         If recOrder.Fields(0).Value > 0 Then
             strErrorMsg = strErrorMsg & "分单" & lKey & "已经有费用,不可删除!" & vbCrLf
             bRet = False
+            recOrder.Close()
             Exit Function
         Else
             recOrder.Close()
@@ -2227,6 +2231,7 @@ LABEL_LOADDATAERROR:
             End If
         Else
             strErrorMsg = strErrorMsg & "分单" & lKey & "装载未成功!" & vbCrLf
+            bRet = False
         End If
 
         DeleteHBill = bRet
@@ -2276,7 +2281,7 @@ LABEL_LOADDATAERROR:
             ' CargoDetailID 0.
             strSQL = strSQL & "Update StkCargoDetail Set OrderStockID= -1, OrderBillID= -1, HBillID= -1 Where CargoDetailID=" & Val(G_objService.SB_SeperateGetItem(strStkDetails, i, ",")) & vbCrLf
         Next
-        If strSQL <> "" Then G_objService.DB_ExecSelectSQL(strSQL, False)
+        If strSQL <> "" Then RemoveStkDetail = G_objService.DB_ExecUpdateSQL(strSQL, False)
     End Function
 
     Private Function AddStkDetail(ByVal strStkDetails As String) As Boolean
@@ -2294,7 +2299,7 @@ LABEL_LOADDATAERROR:
                 ", HBillID= " & lHBillID & _
                 " Where CargoDetailID=" & Val(G_objService.SB_SeperateGetItem(strStkDetails, i, ",")) & vbCrLf
         Next
-        If strSQL <> "" Then G_objService.DB_ExecSelectSQL(strSQL, False)
+        If strSQL <> "" Then AddStkDetail = G_objService.DB_ExecUpdateSQL(strSQL, False)
     End Function
 
     ''' <summary>
@@ -2324,6 +2329,7 @@ LABEL_LOADDATAERROR:
                 eAirSeaType = CalvoBex.SysConst.SvcAirSeaTypeConstants.SysAirSeaAir_1
                 eImExType = CalvoBex.SysConst.SvcImExTypeConstants.SysImExEx_0
             End If
+            recSub.Close()
             bUpdateQvm = False
             If Val(G_objService.DB_GetSystemValue(218)) > 0 Then 'auto update all
                 bUpdateQvm = True
@@ -2441,7 +2447,7 @@ LABEL_LOADDATAERROR:
                     ",HBLOverDate='" & Format(dtDate, "yyyy-MM-dd HH:mm:ss") & _
                     "',HBLOverPersonNo='" & G_objService.LG_GetParaStr(101) & _
                     "' Where HBLOverFlag=0 And (HBillID=" & lHBLID & ")" & vbCrLf
-                    strLogString = "HBLClose:" & G_objService.DB_ConstConvert(False, 1, lValue) & vbCrLf
+                    strLogString = "HBLOver:" & G_objService.DB_ConstConvert(False, 1, lValue) & vbCrLf
                     strAccLogSQL = strAccLogSQL & modSysLog.GetAccLogSQL(G_objService, lHBLID, 402, strLogString, strBLCode, strMBLCode, strMasterCode, strReferenceCode, 1, 0, "", "") & vbCrLf
                     G_objService.LG_WriteToLog(strLogString & " HBLID=" & lHBLID.ToString, lOrderBillID)
                 Next
