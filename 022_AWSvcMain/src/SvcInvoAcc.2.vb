@@ -279,6 +279,7 @@ L1:
         ' No matching row returns False without a message, and LoadFromDB then clears the object.
         If rsData.EOF = True Then
             bolReturn = False
+            rsData.Close()
             Return bolReturn
         Else
             bolReturn = True
@@ -288,10 +289,14 @@ L1:
         lAccountID = G_objService.SB_MyVal(rsData.Fields("AccountID").Value)
         lInvoiceID = G_objService.SB_MyVal(rsData.Fields("InvoiceID").Value)
 
+        rsData.Close()
         Return bolReturn
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State = ObjectStateEnum.adStateOpen Then
+            rsData.Close()
+        End If
         Return False
     End Function
 
