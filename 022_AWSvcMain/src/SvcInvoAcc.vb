@@ -243,6 +243,7 @@ L1:
         ' An empty result returns False with no message, and LoadFromDB then clears the object.
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -251,11 +252,13 @@ L1:
         '写入到对象中
         lAccountID = G_objService.SB_MyVal(rsData.Fields("AccountID").Value)
         lInvoiceID = G_objService.SB_MyVal(rsData.Fields("InvoiceID").Value)
+        rsData.Close()
 
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State <> ADODB.ObjectStateEnum.adStateClosed Then rsData.Close()
         LoadDataFromDB = False
     End Function
 
