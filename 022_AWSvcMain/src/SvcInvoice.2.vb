@@ -948,9 +948,10 @@ NoLoad:
             Exit Function
         End If
 
-        ' When this record is already loaded and Idle, only the status is flipped and no reload
-        ' happens. A Dirty object with the same key is reloaded, and its edits are lost.
+        ' When this record is already loaded and Idle, only the ID and status are reset and no
+        ' reload happens. A Dirty object with the same key is reloaded, and its edits are lost.
         If lKey = lInvoiceID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObj_Idle Then
+            lInvoiceID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObj_New
             Return True
         End If
@@ -2106,15 +2107,20 @@ NoLoadData:
 
                 Next i
 
+                CombineFee = True
                 For i = 0 To iRSCount - 1
                     If arrInvoFee(i).FeeNote = "" Then
                         arrInvoFee(i).InvoiceID = lInvoiceID
-                        arrInvoFee(i).SaveToDB()
+                        If Not arrInvoFee(i).SaveToDB() Then CombineFee = False
                     End If
                 Next i
 
             Case 2
                 'Combine all fees into one
+                If iRSCount = 0 Then
+                    CombineFee = True
+                    Exit Select
+                End If
                 TmpAmount = 0
                 ' The net is credit minus debit. UnitPrice keeps the sign, and FeeAmount keeps the
                 ' absolute value. For example, credits 300 and debits 500 give -200, which is
