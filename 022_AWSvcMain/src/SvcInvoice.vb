@@ -1030,7 +1030,10 @@ L1:
         On Error GoTo L0
         LoadDataFromDB = False
         Dim rsTmp As Recordset = G_objService.DB_ExecSelectSQL("Select * From SvcInvoice Where InvoiceID = " & lKey, False)
-        If rsTmp.EOF = True Then Return False
+        If rsTmp.EOF = True Then
+            rsTmp.Close()
+            Return False
+        End If
         ' The result is set to True as soon as a row is found. An error while reading a field then
         ' jumps to L0 and returns False.
         LoadDataFromDB = True
@@ -1101,6 +1104,7 @@ L1:
         strVATNote = G_objService.SB_MyTrim(rsTmp.Fields("VATNote").Value)
         strSectionNo = G_objService.SB_MyTrim(rsTmp.Fields("SectionNo").Value)
         strPrintFeeName = G_objService.SB_MyTrim(rsTmp.Fields("PrintFeeName").Value)
+        rsTmp.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
@@ -1643,7 +1647,7 @@ L0:
         Dim lLogID As Int32 = 0
         If bolReturn = True Then
             ' Marks are passed on to linked accounts only after the invoice update has succeeded.
-            OverInvoAcc(lOprate, lInvoID, lOperateType, dtTmp)
+            bolReturn = OverInvoAcc(lOprate, lInvoID, lOperateType, dtTmp)
             Select Case lOperateType
                 Case 1
                     strOperate = G_objService.DB_ConstConvert(False, 1, lOprate)
@@ -1753,6 +1757,7 @@ L0:
             invoInvoFee(lCount).MakingPersonNo = G_objService.LG_GetParaStr(101)
             rsTmp.MoveNext()
         Next
+        rsTmp.Close()
         ' Every row is read into memory before this delete, because the new rows are built only
         ' from those copies.
         strTmp = "Delete SvcInvoiceFee Where InvoiceID=" & lInvoiceID
@@ -1797,12 +1802,14 @@ L0:
                         lPre = lCount + 1
                     End If
                 Next
+                Dim bolSaved As Boolean = True
                 For lCount = 0 To lFeeCount - 1
                     If invoInvoFee(lCount).FeeNote = "" Then
                         invoInvoFee(lCount).InvoiceID = lInvoiceID
-                        invoInvoFee(lCount).SaveToDB()
+                        If invoInvoFee(lCount).SaveToDB() = False Then bolSaved = False
                     End If
                 Next
+                Return bolSaved
             Case 2
                 ' Debit adds and Credit subtracts. Debit 500 and Credit 200 give 300, which is
                 ' saved as one Debit row of 300. A negative total becomes Credit with its absolute
@@ -1817,6 +1824,7 @@ L0:
                 Next
                 ' The first object is cleared and reused for the single row, whose fee type comes
                 ' from system value 6005.
+                If lFeeCount = 0 Then Return True
                 invoInvoFee(0).SetService(G_objService)
                 invoInvoFee(0).ClearData()
                 invoInvoFee(0).InvoiceID = lInvoiceID
@@ -1873,14 +1881,15 @@ L0:
             accTmp.SubAccountCode = strSubAccountCode
             ' dtOpDate is passed on so that each account gets the same operation date as the
             ' invoice.
-            bolReturn = accTmp.OverAccount(lOprate, rsTmp.Fields("AccountID").Value, lOperateType, dtOpDate, -1)
-            If bolReturn = False Then
+            If accTmp.OverAccount(lOprate, rsTmp.Fields("AccountID").Value, lOperateType, dtOpDate, -1) = False Then
+                bolReturn = False
                 ' Error text from each failing account is appended, so several failures appear
                 ' together.
                 strErrorMsg = strErrorMsg & accTmp.ErrorMessage
             End If
             rsTmp.MoveNext()
         End While
+        rsTmp.Close()
         Return bolReturn
     End Function
 
