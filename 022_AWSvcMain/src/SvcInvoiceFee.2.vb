@@ -308,6 +308,7 @@ L1:
         ' If this key is already loaded and unchanged, no reload is needed, because the fields
         ' already match the database.
         If lKey = lInvoiceFeeID And lObjStatus = SysConst.SysObjStatusConstants.Ready Then
+            lInvoiceFeeID = -1
             lObjStatus = SysConst.SysObjStatusConstants.RS_VOID
             Return True
         End If
