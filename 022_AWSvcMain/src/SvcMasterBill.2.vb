@@ -477,10 +477,10 @@ L1:
             If LoadDataFromDB(lKey) = True Then
 
                 sSQL = "Delete From SvcOrderCustomer Where OrderCustomerID= " & lMstCustomerID & vbCrLf
-                sSQL = "Delete From SvcOrderQuantity Where OrderQuantityID= " & lMasterQtyID & vbCrLf
-                sSQL = "Delete From SvcOrderVslvoyage Where OrderVslvoyageID= " & lMasterVslvoyID & vbCrLf
+                sSQL = sSQL & "Delete From SvcOrderQuantity Where OrderQuantityID= " & lMasterQtyID & vbCrLf
+                sSQL = sSQL & "Delete From SvcOrderVslvoyage Where OrderVslvoyageID= " & lMasterVslvoyID & vbCrLf
 
-                sSQL = "Delete From SvcMasterBill Where MasterBillID= " & lKey
+                sSQL = sSQL & "Delete From SvcMasterBill Where MasterBillID= " & lKey
                 If G_objService.DB_ExecUpdateSQL(sSQL, False) = True Then
                     lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjNew
                     Delete = True
