@@ -484,9 +484,9 @@ L1:
 			' from unsaved edits. If no row exists, the result is False and no message is set.
 			If LoadDataFromDB(lKey) = True Then
 				strSQL = "Delete From SvcOrderCustomer Where OrderCustomerID= " & CStr(lMstCustomerID) & vbCrLf
-				strSQL = "Delete From SvcOrderQuantity Where OrderQuantityID= " & CStr(lMasterQtyID) & vbCrLf
-				strSQL = "Delete From SvcOrderVslvoyage Where OrderVslvoyageID= " & CStr(lMasterVslvoyID) & vbCrLf
-				strSQL = "Delete From SvcMasterBill Where MasterBillID= " & CStr(lKey)
+				strSQL = strSQL & "Delete From SvcOrderQuantity Where OrderQuantityID= " & CStr(lMasterQtyID) & vbCrLf
+				strSQL = strSQL & "Delete From SvcOrderVslvoyage Where OrderVslvoyageID= " & CStr(lMasterVslvoyID) & vbCrLf
+				strSQL = strSQL & "Delete From SvcMasterBill Where MasterBillID= " & CStr(lKey)
 				If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
 					lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.AW_JUSTCOPIED
 				Else
