@@ -507,9 +507,10 @@ L1:
         If lKey < 0 Then lKey = lAccidentID
         If lKey < 0 Then Return False
         ' This is a shortcut when the object is already located on the wanted key. It skips the
-        ' reload and keeps lAccidentID, which SaveToDB overwrites with the new identity after the
-        ' insert.
+        ' reload and drops the source key as the normal path does; SaveToDB sets the new identity
+        ' after the insert.
         If lKey = lAccidentID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Locate Then
+            lAccidentID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Copy
             Return True
         End If
