@@ -543,7 +543,7 @@ L1:
         strSQL = "Select * From SvcOrderAir Where OrderAirID = " & lKey
         rs = G_objService.DB_ExecSelectSQL(strSQL, False)
         ' A missing row returns False, and LoadFromDB then clears the object.
-        If rs.EOF Then LoadDataFromDB = False : Exit Function
+        If rs.EOF Then rs.Close() : LoadDataFromDB = False : Exit Function
         bResult = True
         '
         lCurrencyType = G_objService.SB_MyVal(rs.Fields("CurrencyType").Value)
@@ -580,6 +580,7 @@ L1:
         Return bResult
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing Then If rs.State = ObjectStateEnum.adStateOpen Then rs.Close()
         Return False
     End Function
     ''' <summary>
@@ -837,6 +838,7 @@ L0:
                     rsFee.MoveNext()
                 Loop
             End If
+            rsFee.Close()
         End If
     End Sub
 
