@@ -582,6 +582,7 @@ L1:
         ' When no row matches, the fields are left as they were and False is returned.
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -620,6 +621,7 @@ L1:
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ObjectStateEnum.adStateOpen Then rsTemp.Close()
     End Function
     ''' <summary>
     ''' Numbers go in through CStr, which follows the current culture, so the decimal separator must
@@ -864,7 +866,10 @@ L0:
         strSQL = strSQL & " And TsMBLAirFee.CarrierNo=SvcOrderBill.CarrierNo"
         strSQL = strSQL & " And (SvcOrderBill.OrderBillID=" & CStr(lOBLID) & ")"
         rsRes = G_objService.DB_ExecSelectSQL(strSQL, False)
-        If rsRes.EOF Then Exit Sub
+        If rsRes.EOF Then
+            rsRes.Close()
+            Exit Sub
+        End If
         strOtherFeeNote = ""
         cOtherFeeTotal = 0
 
@@ -887,5 +892,6 @@ L0:
             strOtherFeeNote = strOtherFeeNote & G_objService.SB_GetStringFixLength(G_objService.SB_MyTrim(rsRes.Fields("Note").Value), 5, True) & Format(cUnitPrice, "###,###,###.00") & vbCrLf
             rsRes.MoveNext
         Loop
+        rsRes.Close()
     End Sub
 End Class
