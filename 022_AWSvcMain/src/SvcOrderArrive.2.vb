@@ -346,6 +346,7 @@ Err_Rtn:
 
         snapTemp = G_objService.DB_ExecSelectSQL("Select * From SvcOrderArrive Where OrderArriveID = " & lKey, False)
         If snapTemp.EOF Then
+            snapTemp.Close()
             Return False
         Else
             bRet = True
@@ -363,6 +364,7 @@ Err_Rtn:
         snapTemp.Close()
         Return bRet
 Err_Rtn:
+        If Not snapTemp Is Nothing AndAlso snapTemp.State = ADODB.ObjectStateEnum.adStateOpen Then snapTemp.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
