@@ -372,7 +372,10 @@ L1:
 
         Dim San As Recordset
         San = G_objService.DB_ExecSelectSQL("Select * From SvcOrderArrive Where OrderArriveID = " & lKey, False)
-        If San.EOF Then Return False
+        If San.EOF Then
+            Call San.Close()
+            Return False
+        End If
         ' ClearData runs only once a row is found. It also resets lOrderArriveID to -1 and the
         ' state to SysNew, which LoadFromDB sets back after a True result.
         Call ClearData()
@@ -393,6 +396,7 @@ L1:
         Exit Function
 
 L0:
+        If Not San Is Nothing AndAlso (San.State And CInt(ObjectStateEnum.adStateOpen)) <> 0 Then Call San.Close()
         strErrorMsg &= ErrorToString()
         Return False
     End Function
