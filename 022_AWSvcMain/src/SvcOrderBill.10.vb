@@ -377,7 +377,7 @@ Partial Public Class SvcOrderBill
                 ' is not logged, while changing or clearing an existing one is. For example, "A1"
                 ' to "B2" appends caption 1016 followed by "(A1->B2)".
                 If strDRCode <> "" And lObjStatus <> Nothing Then
-                    strOBLChangeLog &= G_objService.DB_GetFieldCaption(1016) & "(" & strDRCode & "->" & Value.ToString & ")"
+                    strOBLChangeLog &= G_objService.DB_GetFieldCaption(1016) & "(" & strDRCode & "->" & Value & ")"
                 End If
                 strDRCode = Value
                 ChangeObjStatus()
@@ -672,7 +672,7 @@ Partial Public Class SvcOrderBill
                 ' This follows the same rule as DRCode, with caption 1042, so moving away from a
                 ' blank department is not logged.
                 If strDepartmentNo <> "" And lObjStatus <> Nothing Then
-                    strOBLChangeLog &= G_objService.DB_GetFieldCaption(1042) & "(" & strDepartmentNo & "->" & Value.ToString & ")"
+                    strOBLChangeLog &= G_objService.DB_GetFieldCaption(1042) & "(" & strDepartmentNo & "->" & Value & ")"
                 End If
                 strDepartmentNo = Value
                 ChangeObjStatus()
