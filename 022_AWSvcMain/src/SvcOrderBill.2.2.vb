@@ -27,6 +27,7 @@ Partial Public Class SvcOrderBill
         If (lKey = lOrderBillID And lObjStatus = SysObjStatusConstants.SysDataModified) Then
             ' The data already in memory belongs to this key and has been saved, so it is reused
             ' as the template without reading the database again.
+            lOrderBillID = -1
             lObjStatus = SysObjStatusConstants.SysCopy
             CopyFromDB = True
             Exit Function
@@ -102,14 +103,15 @@ Partial Public Class SvcOrderBill
                 If strOBLChangeLog.Length > 0 Then
                     strSQL = strSQL & vbNewLine & _
                             modSysLog.GetAccLogSQL(G_objService, lOrderBillID, SysLogOperateTypeConstants.SysLogOperateModify, strOBLChangeLog, "", "", "", "", 0D, 0, "", "")
-                    ' This log entry is written before the batch runs, whatever the batch's
-                    ' outcome.
-                    G_objService.LG_WriteToLog(strOBLChangeLog, lOrderBillID)
                 End If
 
                 If (G_objService.DB_ExecUpdateSQL(strSQL, False) = True) Then
                     lObjStatus = SysObjStatusConstants.SysDataModified
                     blnResult = True
+                    ' The log entry is written only after the batch succeeds.
+                    If strOBLChangeLog.Length > 0 Then
+                        G_objService.LG_WriteToLog(strOBLChangeLog, lOrderBillID)
+                    End If
 
                     ' Voyage records are updated only after the order update succeeds.
                     UpdateToVslvoyage(lOrderBillID)
@@ -214,6 +216,7 @@ ErrHandle:
         pRecordset = G_objService.DB_ExecSelectSQL(strSQL, False)
         ' When no row matches, the function returns False and leaves every field unchanged.
         If pRecordset.EOF = True Then
+            pRecordset.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -309,7 +312,7 @@ ErrHandle:
         lVANType = CInt(G_objService.SB_MyVal(pRecordset.Fields("VANType").Value))
         dtPreETADate = G_objService.DB_MyDate(pRecordset.Fields("PreETADate").Value)
         strMBarCode = G_objService.SB_MyTrim(pRecordset.Fields("MBarCode").Value)
-        ' The recordset is closed only on this success path.
+        ' The recordset is closed here and on the no-row path, but not on the error path.
         pRecordset.Close()
         Return lResult
 
