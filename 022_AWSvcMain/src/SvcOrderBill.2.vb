@@ -343,10 +343,11 @@ Label_Default:
         ' The key is an Integer, so only a number is joined into the WHERE clause.
         rsTmp = G_objService.DB_ExecSelectSQL("Select * From SvcOrderBill Where OrderBillID = " & lKey, False)
 
-        ' No matching row makes the function return False. The recordset is left open on this
+        ' No matching row makes the function return False. The recordset is closed on this
         ' path.
         If rsTmp.EOF Then
             LoadDataFromDBRet = False
+            rsTmp.Close()
 
             Exit Function
         End If
@@ -454,6 +455,9 @@ Label_Default:
 Label_Default:
 
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing Then
+            If (rsTmp.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then rsTmp.Close()
+        End If
         Exit Function
 
     End Function
