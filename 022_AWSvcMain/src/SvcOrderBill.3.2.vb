@@ -493,6 +493,7 @@ Partial Public Class SvcOrderBill
                                 "From SvcOrderFee Where SvcOrderFee.AccountID<0 And (SvcOrderFee.OrderBillID=" & CStr(lCurrOrderBillID) & ") " & AttachstrSQL, False)
         ' Each pass posts one fee. An order with three unposted fees makes three MakingAccount
         ' calls, and so also runs ExecProcedure three times.
+        Try
         While (R.EOF = False)
             ' The filter is built from the fee's own ID, so each post covers exactly one fee.
             sNow = " And SvcOrderFee.OrderFeeID=" & R.Fields("OrderFeeID").Value
@@ -502,6 +503,9 @@ Partial Public Class SvcOrderBill
             iTarget = MakingAccount(lCurrOrderBillID, sNow)
             R.MoveNext()
         End While
+        Finally
+            R.Close()
+        End Try
         ' Still -1 when the query found no unposted fee.
         Return iTarget
     End Function
