@@ -526,6 +526,7 @@ Partial Public Class SvcOrderBill
         Dim strSQL As String
         Dim lResult As Integer
         Dim Temp As String
+        Dim lFailResult As Integer = 0
         lResult = -1
         ' AttachstrSQL is appended after the closing parenthesis, so it must be empty or begin
         ' with " And ". Otherwise the Where clause breaks.
@@ -541,10 +542,12 @@ Partial Public Class SvcOrderBill
             ' here. Each call gets only the single-fee filter, and because lCurrOrderBillID is
             ' positive at this point, MakingAccount does not fall back to lOrderBillID.
             lResult = MakingAccount(lCurrOrderBillID, Temp)
+            If lResult < 0 And lFailResult = 0 Then lFailResult = lResult
             rsTemp.MoveNext()
         Loop
-        ' Only the result of the last fee is returned, so an earlier fee's failure is overwritten
-        ' by a later call.
+        ' The first negative fee result is returned if any fee failed; otherwise the result of
+        ' the last fee is returned.
+        If lFailResult < 0 Then lResult = lFailResult
         MakingAccountSingle = lResult
 
     End Function
