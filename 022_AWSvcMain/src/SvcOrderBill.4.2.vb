@@ -28,7 +28,7 @@ Partial Public Class SvcOrderBill
         Dim MyAft As Decimal '应付的FEE总金额
         Dim strFeeObjectName As String
         Dim strExchRate As String
-        Dim lTaxAmount As Integer
+        Dim lTaxAmount As Double
         Dim I As Integer, I2 As Integer
         Dim MyAccCount As Integer
 
@@ -140,6 +140,7 @@ Partial Public Class SvcOrderBill
                 Dim rsMyData2 As Recordset
                 rsMyData2 = G_objService.DB_ExecSelectSQL("Select Top 1 ExchRate From TsExchRate Where CurrTo=' " & lCurrencyType & " ' Order By ExchDate Desc", False)
                 strExchRate = G_objService.SB_MyVal(rsMyData2.Fields("ExchRate").Value)
+                rsMyData2.Close()
                 oAccount.AccExchRate = CDec(strExchRate)
             End If
 
@@ -211,6 +212,7 @@ Partial Public Class SvcOrderBill
 
 Error_Handle:
         strErrorMsg = ErrorToString()
+        If Not rsMyData Is Nothing AndAlso rsMyData.State <> ObjectStateEnum.adStateClosed Then rsMyData.Close()
         G_objService.Sys_WriteDebug("OrderBillMakingAccount", strErrorMsg)
 
     End Function
