@@ -212,6 +212,7 @@ CommonErrorHandler:
                 End If
             End If
         End If
+        oRs.Close()
     End Sub
 #End Region
     ''' <summary>
