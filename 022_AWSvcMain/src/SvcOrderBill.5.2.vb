@@ -121,6 +121,12 @@ Partial Public Class SvcOrderBill
 				For iNo = 1 To G_objService.SB_SeperateGetCount(strHBills, ",")
 					If Val(G_objService.SB_SeperateGetItem(strHBills, iNo, ",")) > 0 Then
 						strSQLUpdate = strSQLUpdate & "Update SvcHBill Set OrderBillID=" & lOrderBillID & " Where HBillID=" & CInt(Val(G_objService.SB_SeperateGetItem(strHBills, iNo, ","))) & vbCrLf
+						Dim cmdPre As New ADODB.Command
+						cmdPre.ActiveConnection = G_objService.DBConnection
+						cmdPre.CommandText = "Update SvcPreOrder Set OrderBillID=? Where HBillID=?"
+						cmdPre.Parameters.Append(cmdPre.CreateParameter("@OrderBillID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lOrderBillID))
+						cmdPre.Parameters.Append(cmdPre.CreateParameter("@HBillID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, CInt(Val(G_objService.SB_SeperateGetItem(strHBills, iNo, ",")))))
+						cmdPre.Execute()
 						strSQLUpdate = strSQLUpdate & vbCrLf & AddHBLUpdateDetail(True, Val(G_objService.SB_SeperateGetItem(strHBills, iNo, ",")))
 					End If
 				Next
@@ -233,7 +239,7 @@ Partial Public Class SvcOrderBill
 		Dim objO As SvcCBWholeBill
 		Dim lFirstHBLID As Integer
 		lFirstHBLID = Val(G_objService.SB_SeperateGetItem(strHBills, 1, ","))
-		If lFirstHBLID > 1 Then
+		If lFirstHBLID > 0 Then
 			objC = New SvcCBPartBill()
 			objO = New SvcCBWholeBill()
 			objC.SetService(G_objService)
