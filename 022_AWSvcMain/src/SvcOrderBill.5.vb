@@ -101,6 +101,12 @@ Partial Public Class SvcOrderBill
                         ' Val gives 0 for a non-numeric item, and the > 0 test above skips it.
                         ' Each statement ends with CR LF so the whole list runs as one batch.
                         strSQL = strSQL & "Update SvcHBill Set OrderBillID=" & lOrderBillID & " Where HBillID=" & CInt(Val(G_objService.SB_SeperateGetItem(strHBills, lNo, ","))) & Chr(13) & Chr(10)
+                        Dim cmdPre As New ADODB.Command
+                        cmdPre.ActiveConnection = G_objService.DBConnection
+                        cmdPre.CommandText = "Update SvcPreOrder Set OrderBillID=? Where HBillID=?"
+                        cmdPre.Parameters.Append(cmdPre.CreateParameter("@OrderBillID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lOrderBillID))
+                        cmdPre.Parameters.Append(cmdPre.CreateParameter("@HBillID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, CInt(Val(G_objService.SB_SeperateGetItem(strHBills, lNo, ",")))))
+                        cmdPre.Execute()
                         strSQL = strSQL & Chr(13) & Chr(10) & AddHBLUpdateDetail(True, Val(G_objService.SB_SeperateGetItem(strHBills, lNo, ",")))
                     End If
                 Next
@@ -231,11 +237,11 @@ MakeToOBLExit:
 
     ''' <summary>
     ''' Copies header details from the first listed house bill only onto the new master, then saves
-    ''' the master. A first ID of 1 or less copies nothing.
+    ''' the master. A first ID of 0 or less copies nothing.
     ''' </summary>
     Private Function MakeHBLToOBL_CopyCotents(lOrderBillID As Integer, strHBills As String) As Boolean
         Dim lHBillID As Integer = Val(G_objService.SB_SeperateGetItem(strHBills, 1, ","))
-        If lHBillID > 1 Then
+        If lHBillID > 0 Then
             Dim objPartBill As New SvcCBPartBill()
             Dim objWholeBill As New SvcCBWholeBill()
             objPartBill.SetService(G_objService)
