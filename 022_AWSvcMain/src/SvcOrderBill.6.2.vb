@@ -125,9 +125,11 @@ Partial Public Class SvcOrderBill
         rsTmp = G_objService.DB_ExecSelectSQL("Select OrderFeeID From SvcOrderFee Where SvcOrderFee.AccountID>1 And SvcOrderFee.HBillID=" & lHBillID, False)
 
         If rsTmp.EOF = False Then
+            rsTmp.Close()
             strErrorMsg = "此分单已经有费用生成账单，不可移动!"
             Return False
         End If
+        rsTmp.Close()
         Return True
     End Function
     ''' <summary>
@@ -199,6 +201,7 @@ Partial Public Class SvcOrderBill
         If rsTmp.Fields(0).Value > 0 Then
             strErrorMsg &= "此主单已经有费用,不可删除!" & vbCrLf
             bFlag = False
+            rsTmp.Close()
             Exit Function
         End If
 
@@ -207,9 +210,10 @@ Partial Public Class SvcOrderBill
         strSql2 = "Select MBLCloseFlag,OverFlag From SvcOrderBill  Where OrderBillID= " & lKey & vbCrLf
         rsTmp = G_objService.DB_ExecSelectSQL(strSql2, False)
         ' A value above zero in either flag blocks deletion.
-        If (G_objService.SB_MyVal(rsTmp.Fields("MBLCloseFlag").Value()) > 0) Or (G_objService.SB_MyVal(rsTmp.Fields("OverFlag").Value()) > 0) Then
+        If Not rsTmp.EOF AndAlso ((G_objService.SB_MyVal(rsTmp.Fields("MBLCloseFlag").Value()) > 0) Or (G_objService.SB_MyVal(rsTmp.Fields("OverFlag").Value()) > 0)) Then
             strErrorMsg &= "此主单已经签发或者结算,不可删除!" & vbCrLf
             bFlag = False
+            rsTmp.Close()
             Exit Function
         End If
 
@@ -231,6 +235,7 @@ Partial Public Class SvcOrderBill
                 If rsHBill.RecordCount > 1 Then
                     strErrorMsg &= "此主单有多个分单,不可删除,请先删除分单!" & vbCrLf
                     bFlag = False
+                    rsHBill.Close()
                     Exit Function
                 End If
 
@@ -298,6 +303,7 @@ Partial Public Class SvcOrderBill
             End If
         Else
             strErrorMsg = strErrorMsg & "主单" & lKey & "装载未成功!" & vbCrLf
+            bFlag = False
         End If
         DeleteOrderBill = bFlag
         ' The log is written only after a successful delete and is built from the field values
