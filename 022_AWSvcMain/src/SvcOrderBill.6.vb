@@ -105,6 +105,7 @@ Partial Public Class SvcOrderBill
 		Else
 			CheckRemoveHBill = True
 		End If
+		objRec.Close()
 		
 	End Function
 	
@@ -185,6 +186,7 @@ Partial Public Class SvcOrderBill
 		' Count(*) always returns exactly one row, so reading Fields(0) needs no EOF check.
 		If objRec.Fields(0).Value > 0 Then
 			strErrorMsg = strErrorMsg & "此主单已经有费用,不可删除!" & vbCrLf
+			objRec.Close()
 			bolResult = False
 		Else
 			
@@ -193,6 +195,7 @@ Partial Public Class SvcOrderBill
 			objRec = G_objService.DB_ExecSelectSQL(strSQL, False)
 			If G_objService.SB_MyVal(objRec.Fields("MBLCloseFlag").Value) > 0 Or G_objService.SB_MyVal(objRec.Fields("OverFlag").Value) > 0 Then
 				strErrorMsg = strErrorMsg & "此主单已经签发或者结算,不可删除!" & vbCrLf
+				objRec.Close()
 				bolResult = False
 			Else
 				
@@ -216,6 +219,7 @@ Partial Public Class SvcOrderBill
                             ' first.
                             If objRec13.RecordCount > 1 Then
                                 strErrorMsg = strErrorMsg & "此主单有多个分单,不可删除,请先删除分单!" & vbCrLf
+                                objRec13.Close()
                                 bolResult = False
                                 GoTo ExitFunc
                             ElseIf objRec13.RecordCount = 1 Then
@@ -302,6 +306,7 @@ Partial Public Class SvcOrderBill
 					End If
 				Else
 					strErrorMsg = strErrorMsg & "主单" & lKey & "装载未成功!" & vbCrLf
+					bolResult = False
 				End If
 				DeleteOrderBill = bolResult
 				If bolResult Then
