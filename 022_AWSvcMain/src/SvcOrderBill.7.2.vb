@@ -29,15 +29,15 @@ Partial Public Class SvcOrderBill
 
         strSQLHBL = ""
 
-        ' This compares against the split/whole type already held in memory. Nothing below runs
+        ' The in-memory fields (split/whole type, lHBillID, share IDs) must belong to this bill
+        ' before the comparison and the share conversion read them.
+        If OrderBillID <> lOrderBillID Or lObjStatus = SysObjStatusConstants.SysStatusOriginal Then
+            Call LoadFromDB(OrderBillID)
+        End If
+        ' This compares against the split/whole type held in memory. Nothing below runs
         ' unless the type actually changes.
         lPartChange = Not (WholePart = lWholePartType)
         If lPartChange Then
-            ' The in-memory fields (lHBillID, share IDs) must belong to this bill before the share
-            ' conversion reads them.
-            If OrderBillID <> lOrderBillID Or lObjStatus = SysObjStatusConstants.SysStatusOriginal Then
-                Call LoadFromDB(OrderBillID)
-            End If
             If IsPartType(WholePart) Then
                 If lHBillID > 0 Then
                     Call ConvertHBLToPart(lHBillID)
@@ -490,7 +490,7 @@ Partial Public Class SvcOrderBill
             ' Exactly one house bill: the order bill row is deleted and the house bill is detached
             ' (OrderBillID=-1) rather than deleted. Procedure 36 is then run for it.
             If G_objService.SB_SeperateGetCount(strHBLIDs, ",") = 1 Then
-                strSQL = strSQL & "Delete SvcOrderBill Where OrderBillID=" & lKey & vbCrLf
+                strSQL = "Delete SvcOrderBill Where OrderBillID=" & lKey & vbCrLf
                 strSQL = strSQL & AddHBLUpdateDetail(False, Val(strHBLIDs))
                 strSQL = strSQL & "Update SvcHBill Set OrderBillID=-1 Where OrderBillID=" & lKey
                 G_objService.DB_ExecSelectSQL(strSQL)
