@@ -36,14 +36,14 @@ Partial Public Class SvcOrderBill
         strHBL = ""
 
         '判断是否转主单
+        ' Reload unless this same bill is already loaded, because the steps below read
+        ' lHBillID, lWholePartType and the sub-record IDs from the loaded object.
+        If OrderBillID = lOrderBillID And lObjStatus <> SysConst.SysObjStatusConstants.SysObjStatusNothing Then
+        Else
+            LoadFromDB(OrderBillID) '再次加载
+        End If
         If WholePart = lWholePartType Then
         Else
-            ' Reload unless this same bill is already loaded, because the steps below read
-            ' lHBillID, lWholePartType and the sub-record IDs from the loaded object.
-            If OrderBillID = lOrderBillID And lObjStatus <> SysConst.SysObjStatusConstants.SysObjStatusNothing Then
-            Else
-                LoadFromDB(OrderBillID) '再次加载
-            End If
             ' For a part type, the order's current house bill first gets its own copies of shared
             ' sub-records. Those calls run at once, before the batch below. The order's HBillID is
             ' then cleared to -1 in the same update.
@@ -54,7 +54,12 @@ Partial Public Class SvcOrderBill
 
             '分单转主单
             If (Not modOrderBill.IsPartType(WholePart)) And (modOrderBill.IsPartType(lWholePartType)) Then
+                strErrorMsg = ""
                 strOBL = ConvertOBLToWhole(OrderBillID)
+                If strErrorMsg <> "" Then
+                    ConvertOrderBillType = False
+                    Exit Function
+                End If
             End If
         End If
 
@@ -106,6 +111,7 @@ Partial Public Class SvcOrderBill
             lAction = rsHBL.Fields("HBillID").Value
             rsHBL.MoveNext()
         End While
+        rsHBL.Close()
 
         If i = 1 Then
             ' If the single house bill is already the order's HBillID, the order row needs no
@@ -281,6 +287,7 @@ Partial Public Class SvcOrderBill
                             strErrorMsg = strErrorMsg & G_objService.SB_MyTrim(rsTemp.Fields("OrderBillCode").Value) & "设置状态不能低于当前操作状态！" & "\n"
                         End If
                     End If
+                    rsTemp.Close()
                 Next i
 
             Case 4 '锁费
@@ -303,7 +310,7 @@ Partial Public Class SvcOrderBill
                     ' still at rate 0 are touched: currency type 1 takes that rate, and currency
                     ' type 0 takes 1.
                     If G_objService.SB_MyVal(G_objService.DB_GetSystemValue(20080)) <> 0 Then
-                        rsTemp = G_objService.DB_ExecSelectSQL("Select Top 1 ExchRate From TsExchRate Where ExchDate<'" & DateAdd(DateInterval.Day, 1, Now) & "' and  CurrTo=1 Order By ExchDate Desc", False)
+                        rsTemp = G_objService.DB_ExecSelectSQL("Select Top 1 ExchRate From TsExchRate Where ExchDate<'" & Format(DateAdd(DateInterval.Day, 1, Today), "yyyy-MM-dd") & "' and  CurrTo=1 Order By ExchDate Desc", False)
                         If Not rsTemp.EOF Then
                             G_objService.DB_ExecUpdateSQL("Update SvcAccount Set AccExchRate=" & G_objService.SB_MyVal(rsTemp.Fields("ExchRate").Value) & " Where SvcAccount.CurrencyType=1 and CreditDebitType=0 and AccExchRate=0 and SvcAccount.OrderBillID=" & lOBLID.ToString)
                             G_objService.DB_ExecUpdateSQL("Update SvcAccount Set AccExchRate=1 Where SvcAccount.CurrencyType=0 and CreditDebitType=0 and AccExchRate=0 and SvcAccount.OrderBillID=" & lOBLID.ToString)
@@ -508,13 +515,12 @@ Partial Public Class SvcOrderBill
             ' An empty list counts as 0, so an order without house bills takes the else branch and
             ' skips RemoveHBL.
             If G_objService.SB_SeperateGetCount(strHBLIDs, ",") = 1 Then
-                strSQL = strSQL & "Delete SvcOrderBill Where OrderBillID=" & lKey & vbCrLf
+                strSQL = "Delete SvcOrderBill Where OrderBillID=" & lKey & vbCrLf
                 strSQL = strSQL & AddHBLUpdateDetail(False, CInt(Val(strHBLIDs)))
                 strSQL = strSQL & "Update SvcHBill Set OrderBillID=-1 Where OrderBillID=" & lKey
-                G_objService.DB_ExecSelectSQL(strSQL)
+                blnIsSuccess = G_objService.DB_ExecUpdateSQL(strSQL)
                 ' strHBLIDs holds a single ID here, so CInt reads it directly.
                 If Val(strHBLIDs) > 0 Then ExecProcedure(G_objService, 36, 1, CInt(strHBLIDs), 0)
-                blnIsSuccess = True
             Else
                 If strHBLIDs <> "" Then
                     ' The order's HBillID is cleared only when RemoveHBL reports success.
