@@ -34,6 +34,7 @@ Partial Public Class SvcOrderBill
             G_objService.DB_ExecUpdateSQL(strSQL, False)
             strContent = G_objService.DB_GetFieldCaption(1045) & ":取消锁单" & vbCrLf
             sSNAccessSQL = GetAccLogSQL(G_objService, lMyOrderBillID, 301, strContent, strOrderBillCode, strDRCode, strSubOrderBillCode, strOPNo, 1, 0, "", "")
+            G_objService.DB_ExecUpdateSQL(sSNAccessSQL, False)
             ' The log entry is written after the update and carries the caption of field 1045.
             G_objService.LG_WriteToLog(strContent, lMyOrderBillID)
         End If
@@ -97,6 +98,7 @@ Partial Public Class SvcOrderBill
             G_objService.DB_ExecUpdateSQL(strSQL, False)
             strContent = G_objService.DB_GetFieldCaption(1048) & ":取消完成" & vbCrLf
             sSNAccessSQL = GetAccLogSQL(G_objService, lMyOrderBillID, 302, strContent, strOrderBillCode, strDRCode, strSubOrderBillCode, strOPNo, 1, 0, "", "")
+            G_objService.DB_ExecUpdateSQL(sSNAccessSQL, False)
             G_objService.LG_WriteToLog(strContent, lMyOrderBillID)
         End If
         Return True
@@ -233,6 +235,7 @@ Partial Public Class SvcOrderBill
             G_objService.DB_ExecUpdateSQL(strSQL, False)
             strContent = G_objService.DB_GetFieldCaption(1048) & ":取消完成" & vbCrLf
             sSNAccessSQL = GetAccLogSQL(G_objService, lMyOrderBillID, 302, strContent, strOrderBillCode, strDRCode, strSubOrderBillCode, strOPNo, 1, 0, "", "")
+            G_objService.DB_ExecUpdateSQL(sSNAccessSQL, False)
             G_objService.LG_WriteToLog(strContent, lMyOrderBillID)
         End If
         Return True
