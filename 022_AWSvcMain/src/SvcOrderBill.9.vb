@@ -64,16 +64,22 @@ Partial Public Class SvcOrderBill
             ' completed, no row changes.
             strSQL = strSQL & "Update SvcOrderBill Set OverFlag=0,OverDate='1900-01-01',OverPersonNo=''"
             strSQL = strSQL & " Where OverFlag=1 And (OrderBillID=" & lMyOrderBillID & ")" & vbCrLf
-            G_objService.DB_ExecUpdateSQL(strSQL, False)
+            If G_objService.DB_ExecUpdateSQL(strSQL, False) = False Then
+                strErrorMsg = "取消完成失败！"
+                Return False
+            End If
             strLog = G_objService.DB_GetFieldCaption(1048) & ":取消完成" & vbCrLf
             strMsg = GetAccLogSQL(
                     G_objService, lMyOrderBillID, 302, strLog,
-                    strOrderBillCode, strDRCode, strSubOrderBillCode, strOPNo, 1D, 0, "", ""
+                    objOrderBill.strOrderBillCode, objOrderBill.strDRCode, objOrderBill.strSubOrderBillCode, objOrderBill.strOPNo, 1D, 0, "", ""
                 )
+            G_objService.DB_ExecUpdateSQL(strMsg, False)
             G_objService.LG_WriteToLog(strLog, lMyOrderBillID)
+        Else
+            strErrorMsg = objOrderBill.ErrorMessage
+            Return False
         End If
-        ' Any ID above zero returns True here, even when the bill does not load. In that case
-        ' nothing is reset or logged.
+        ' A bill that does not load returns False, and nothing is reset or logged.
         Return True
     End Function
 
@@ -111,9 +117,11 @@ Partial Public Class SvcOrderBill
                 Dim rsTmp As Recordset
                 rsTmp = G_objService.DB_ExecSelectSQL(strSQL, False)
                 If Not rsTmp.EOF Then
+                    rsTmp.Close()
                     strErrorMsg = "与复核信息不一致，不能审核通过！"
                     Return False
                 End If
+                rsTmp.Close()
 
                 '冻结的保底库存
                 Dim objTmpO As MTObject
@@ -131,6 +139,7 @@ Partial Public Class SvcOrderBill
                             G_objService.SB_FormatSQLString(objOrderBill.Obj_Customer.CustomerNo) & "'"
                         rsTmp = G_objService.DB_ExecSelectSQL(strSQL, False)
                         If Not rsTmp.EOF Then dblTmp = G_objService.SB_MyVal(rsTmp.Fields("StkQty").Value)
+                        rsTmp.Close()
                         ' Example: stock 12000 and QuantityCount 2000 give (12000-2000)/1000 = 10.
                         ' With FreeStockDays 12, 10 is below 12, so approval is refused.
                         If (dblTmp - CDec(objOrderBill.Obj_Quantity.QuantityCount)) / 1000 < CDec(objTmpO.FreeStockDays) Then
@@ -214,13 +223,20 @@ Partial Public Class SvcOrderBill
         If objOrderBill.LoadFromDB(lMyOrderBillID) Then
             strSQL = strSQL & "Update SvcOrderBill Set OverFlag=0,OverDate='1900-01-01',OverPersonNo=''"
             strSQL = strSQL & " Where OverFlag=1 And (OrderBillID=" & lMyOrderBillID & ")" & vbCrLf
-            G_objService.DB_ExecUpdateSQL(strSQL, False)
+            If G_objService.DB_ExecUpdateSQL(strSQL, False) = False Then
+                strErrorMsg = "取消完成失败！"
+                Return False
+            End If
             strLog = G_objService.DB_GetFieldCaption(1048) & ":取消完成" & vbCrLf
             strMsg = GetAccLogSQL(
                     G_objService, lMyOrderBillID, 302, strLog,
-                    strOrderBillCode, strDRCode, strSubOrderBillCode, strOPNo, 1D, 0, "", ""
+                    objOrderBill.strOrderBillCode, objOrderBill.strDRCode, objOrderBill.strSubOrderBillCode, objOrderBill.strOPNo, 1D, 0, "", ""
                 )
+            G_objService.DB_ExecUpdateSQL(strMsg, False)
             G_objService.LG_WriteToLog(strLog, lMyOrderBillID)
+        Else
+            strErrorMsg = objOrderBill.ErrorMessage
+            Return False
         End If
         Return True
     End Function
