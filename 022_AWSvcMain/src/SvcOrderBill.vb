@@ -630,7 +630,7 @@ Partial Public Class SvcOrderBill
                     ' This line calls G_objService. A DRCode change on a nonzero-status object
                     ' with a nonblank old code therefore needs the service to be set first, for
                     ' example through SetService.
-                    strOBLChangeLog &= G_objService.DB_GetFieldCaption(1016) & "(" & strDRCode & "->" & Value.ToString & ")"
+                    strOBLChangeLog &= G_objService.DB_GetFieldCaption(1016) & "(" & strDRCode & "->" & Value & ")"
                 End If
 
                 strDRCode = Value
@@ -1004,7 +1004,7 @@ Partial Public Class SvcOrderBill
             If strDepartmentNo <> Value Then
                 '记录日志DR    2004/05/04
                 If strDepartmentNo <> "" And lObjStatus <> 0 Then
-                    strOBLChangeLog &= G_objService.DB_GetFieldCaption(1042) & "(" & strDepartmentNo & "->" & Value.ToString & ")"
+                    strOBLChangeLog &= G_objService.DB_GetFieldCaption(1042) & "(" & strDepartmentNo & "->" & Value & ")"
                 End If
 
                 strDepartmentNo = Value
