@@ -261,6 +261,7 @@ L1:
         ' Exit Function returns the default False, and LoadFromDB then clears the object.
         If rsTmp.EOF Then
             bFlag = False
+            rsTmp.Close()
             Exit Function
         End If
         bFlag = True
@@ -272,6 +273,9 @@ L1:
         Return bFlag
 L0:
         strErrorMsg &= ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State = ObjectStateEnum.adStateOpen Then
+            rsTmp.Close()
+        End If
         Return False
     End Function
 
