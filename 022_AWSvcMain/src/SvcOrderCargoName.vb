@@ -227,11 +227,12 @@ L1:
     ''' </summary>
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
         On Error GoTo L0
-        Dim rsTemp As ADODB.Recordset
+        Dim rsTemp As ADODB.Recordset = Nothing
 
         rsTemp = G_objService.DB_ExecSelectSQL("Select * From SvcOrderCargoName Where OrderCargoNameID = " & lKey, False)
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -246,6 +247,9 @@ L1:
 L0:
         Me.strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rsTemp Is Nothing Then
+            If rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
+        End If
     End Function
 
     ''' <summary>
