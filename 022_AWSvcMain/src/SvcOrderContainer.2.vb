@@ -341,6 +341,7 @@ L1:
         adoRec = G_objService.DB_ExecSelectSQL("Select * From SvcOrderContainer Where OrderContainerID = " & lKey, False)
         If adoRec.EOF Then
             LoadDataFromDB = False
+            adoRec.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -365,6 +366,7 @@ L1:
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not adoRec Is Nothing AndAlso adoRec.State = ObjectStateEnum.adStateOpen Then adoRec.Close()
         LoadDataFromDB = False
     End Function
 
@@ -690,8 +692,9 @@ L0:
             objConbill.OrderBillID = lOrderBillID
             objConbill.HBillID = lHBillID
             objConbill.PackingDate = Today()
-            If objConbill.SaveToDB(False) Then
-
+            If Not objConbill.SaveToDB(False) Then
+                strErrorMsg = "新增数据错误!"
+                Return False
             End If
             objConbill.SetConBillTotal(objConbill.ConBillID)
         Next
