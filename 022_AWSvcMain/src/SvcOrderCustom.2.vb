@@ -357,7 +357,10 @@ L1:
                         ' The owning bill is linked only after the insert, because the link needs
                         ' the new OrderCustomID. lFromType and lBillKey are used only here, so an
                         ' update or an unchanged save never touches the link.
-                        G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, CalvoBex.SysConst.SvcIDOrderBillConstants.SvcIDBillOwnerCustomID, lBillKey, lOrderCustomID), False)
+                        If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, CalvoBex.SysConst.SvcIDOrderBillConstants.SvcIDBillOwnerCustomID, lBillKey, lOrderCustomID), False) Then
+                            strErrorMsg = "关联单据错误!"
+                            GoTo L1
+                        End If
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo L1
@@ -445,6 +448,7 @@ L1:
         rsTemp = G_objService.DB_ExecSelectSQL("Select * From SvcOrderCustom Where OrderCustomID = " & lKey, False)
         ' No matching row returns False without touching the error text.
         If rsTemp.EOF Then
+            rsTemp.Close()
             LoadDataFromDB = False
             Exit Function
         Else
@@ -472,6 +476,7 @@ L1:
 
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ObjectStateEnum.adStateOpen Then rsTemp.Close()
         Return False
     End Function
 
