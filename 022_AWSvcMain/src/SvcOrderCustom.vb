@@ -355,10 +355,12 @@ Public Class SvcOrderCustom
                         SaveToDB = True
 
                         ' lFromType and lBillKey are used only on insert, to attach the new row to
-                        ' its bill. The result of this link update is not checked, so SaveToDB
-                        ' still returns True if it fails.
+                        ' its bill. If this link update fails, SaveToDB returns False.
                         strSQL = GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.SvcIDOrderBillCustom, lBillKey, lOrderCustomID)
-                        G_objService.DB_ExecUpdateSQL(strSQL, False)
+                        If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then
+                            strErrorMsg = "关联单据错误!"
+                            GoTo ErrorHandler
+                        End If
 
                     Else
                         strErrorMsg = "新增数据错误!"
@@ -446,6 +448,7 @@ Public Class SvcOrderCustom
         ' A missing row returns False with no message of its own. LoadFromDB then reports it
         ' through its error path.
         If adoRS.EOF Then
+            adoRS.Close()
             LoadDataFromDB = False
             Exit Function
         End If
