@@ -557,6 +557,7 @@ ErrorHandle:
 		rsTemp = G_objService.DB_ExecSelectSQL("Select * From SvcOrderCustomer Where OrderCustomerID = " & lKey, False)
 		' When no row matches, False is returned and no field is touched.
 		If rsTemp.EOF Then
+			rsTemp.Close()
 			LoadDataFromDB = False
 			Exit Function
 		End If
@@ -594,6 +595,9 @@ ErrorHandle:
 		
 		Exit Function
 ErrorHandle:
+		If Not rsTemp Is Nothing Then
+			If rsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTemp.Close()
+		End If
 		strErrorMsg = strErrorMsg & ErrorToString()
 		LoadDataFromDB = False
 	End Function	
@@ -831,6 +835,7 @@ ErrorHandle:
 				strFax = G_objService.SB_MyTrim(rsTemp.Fields("Fax1").Value)
 				lClassType = G_objService.SB_MyVal(rsTemp.Fields("ClassType").Value)
 			End If
+			rsTemp.Close()
 		End If
 		' This runs after the fill above. When a contact number is set, the name looked up from it
 		' always overwrites any contact name already held.
