@@ -489,7 +489,10 @@ L1:
                         ' new ID is written into bill lBillKey of type lFromType as its customer
                         ' part.
                         If lFromType >= 0 Then
-                            G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SysConst.SvcIDOrderBillConstants.SvcID_OrderCustomer, lBillKey, lOrderCustomerID), False)
+                            If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SysConst.SvcIDOrderBillConstants.SvcID_OrderCustomer, lBillKey, lOrderCustomerID), False) Then
+                                strErrorMsg = "关联单据错误!"
+                                GoTo L1
+                            End If
                         End If
 
                     Else
@@ -586,6 +589,7 @@ L1:
         ' When no row has this key, False is returned and the fields are not touched.
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         End If
 
@@ -627,6 +631,7 @@ L1:
 
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ObjectStateEnum.adStateClosed Then rsTemp.Close()
         LoadDataFromDB = False
     End Function
 
@@ -812,6 +817,7 @@ L0:
                 strFax = G_objService.SB_MyTrim(rsTemp.Fields("Fax1").Value)
                 lClassType = CInt(G_objService.SB_MyVal(rsTemp.Fields("ClassType").Value))
             End If
+            rsTemp.Close()
         End If
 
         ' A contact number always wins: the name is replaced from personnel data, even one typed
