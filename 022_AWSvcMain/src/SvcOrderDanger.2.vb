@@ -516,6 +516,7 @@ L1:
         ' object.
         If rsT.EOF Then
             LoadDataFromDB = False
+            Call rsT.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -553,6 +554,7 @@ L1:
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
         LoadDataFromDB = False
+        If Not rsT Is Nothing AndAlso rsT.State <> ADODB.ObjectStateEnum.adStateClosed Then Call rsT.Close()
     End Function
     ''' <summary>
     ''' Writes every column, not just the changed ones, and targets the current lOrderDangerID.
