@@ -583,9 +583,13 @@ L1:
 
                         ' Runs the statement that GetSetIDsString builds from lFromType, the
                         ' billOrderDangerID constant, lBillKey and the new key. By this point the
-                        ' result is already True and the status LoadOK. Updates of existing rows
-                        ' never repeat this link.
-                        G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SysConst.SvcIDOrderBillConstants.billOrderDangerID, lBillKey, lOrderDangerID))
+                        ' status is already LoadOK; a failed link makes the result False. Updates of
+                        ' existing rows never repeat this link.
+                        If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SysConst.SvcIDOrderBillConstants.billOrderDangerID, lBillKey, lOrderDangerID)) Then
+                            strErrorMsg = "关联单据错误!"
+
+                            GoTo L1
+                        End If
 
                     Else
                         strErrorMsg = "新增数据错误!"
@@ -703,6 +707,7 @@ L1:
 
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -740,6 +745,9 @@ L1:
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State = ObjectStateEnum.adStateOpen Then
+            rsTemp.Close()
+        End If
         LoadDataFromDB = False
         Exit Function
 
