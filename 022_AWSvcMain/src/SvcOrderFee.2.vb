@@ -176,7 +176,7 @@ Public Class SvcOrderFee
                 strFeeTypeNo = Value
                 ChangeObjStatus()
                 ' bContentChange marks fields the account change log cares about. It only decides
-                ' whether LogFeeUpdate writes, and save and load do not reset it.
+                ' whether LogFeeUpdate writes; a successful save resets it and load does not.
                 bContentChange = True
             End If
         End Set
@@ -839,6 +839,7 @@ L1:
                     ' this object's key for later updates.
                     If lOrderFeeID > 0 Then
                         lObjStatus = SysObjStatusConstants.SysObjStatusLoaded
+                        bContentChange = False
                         bReturn = True
                         ' Order profit and account totals are recalculated only after the row
                         ' exists.
@@ -856,6 +857,7 @@ L1:
                     Call LogFeeUpdate()
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                         lObjStatus = SysObjStatusConstants.SysObjStatusLoaded
+                        bContentChange = False
                         bReturn = True
                         UpdateOther(False, lOrderFeeID)
                     Else
@@ -1245,6 +1247,9 @@ L0:
         strFeeRcvPsnNo = ""
         lFeeChkFlag = 0
         dtFeeChkDate = "1900-01-01"
+        strFeeChkPsnNo = ""
+        strFeeOverCode = ""
+        strFeeInvoCode = ""
         lUnitType = 0
         lInitCurrType = 0
         cInitAmount = 0
@@ -1297,8 +1302,8 @@ L0:
     ''' <summary>
     ''' Refreshes data that depends on a fee: order bill profit and account totals. With bDelete, it
     ''' first deletes the fee and its FinVoucherFee rows. It reads lOrderBillID and lAccountID from
-    ''' this object, so they must hold the fee's values. A key of 0 or less returns False; any
-    ''' positive key returns True.
+    ''' this object, so they must hold the fee's values. A key of 0 or less, or a failed delete,
+    ''' returns False; otherwise it returns True.
     ''' </summary>
     Private Function UpdateOther(ByVal bDelete As Boolean, ByVal lKey As Integer) As Boolean
         If lKey <= 0 Then Return False
@@ -1306,7 +1311,7 @@ L0:
         If bDelete Then
             strSQL = "Delete SvcOrderFee Where OrderFeeID= " & lKey & vbCrLf
             strSQL = strSQL & "Delete FinVoucherFee Where OrderFeeID= " & lKey
-            G_objService.DB_ExecUpdateSQL(strSQL, False)
+            If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then Return False
         End If
         If lOrderBillID > 0 Then G_objService.SV_UpdateOrderBillProfit(lOrderBillID)
         If lAccountID > 0 Then
@@ -1339,7 +1344,8 @@ L0:
     ''' <summary>
     ''' Converts the in-memory amount to lToCurr using the order bill's rates. Currency 0 is the
     ''' base, and each rate is base units per one unit of the other currency. Converting to 0
-    ''' multiplies by the source rate; converting to another currency divides by the target rate.
+    ''' multiplies by the source rate; converting to another currency first converts to 0 and then
+    ''' divides by the target rate.
     ''' Example: 100 in currency 1 at rate 7 becomes 700 in currency 0, and 700 in currency 0
     ''' becomes 100 in currency 1. Nothing is saved here.
     ''' </summary>
@@ -1367,6 +1373,7 @@ L0:
             cExchangeRate = cRate
         Else
             cRate = GetOBLExchRate(lToCurr, lOrderBillID)
+            If lCurrencyType <> 0 Then cFeeAmount = cFeeAmount * GetOBLExchRate(lCurrencyType, lOrderBillID)
             cFeeAmount = cFeeAmount / cRate
             cExchangeRate = cRate
         End If
@@ -1377,24 +1384,26 @@ L0:
     ''' <summary>
     ''' Reads the rate for currency codes 1 USD, 2 HKD, 3 EUR and 4 JPY from the profit record
     ''' linked to the order bill. With no order bill, no linked row, or any other code, it falls
-    ''' back to GetDefTsExchRateNew, and a fallback rate of zero or less becomes 1. Rates taken from
-    ''' the order bill are returned as stored, without that check.
+    ''' back to GetDefTsExchRateNew, and a fallback rate of zero or less becomes 1. A rate of zero
+    ''' or less taken from the order bill is not used, and the fallback applies.
     ''' </summary>
     Private Function GetOBLExchRate(ByVal lToCurr As Integer, ByVal lOBLID As Long) As Decimal
         If lOBLID > 0 Then
             Dim rcdLoad As ADODB.Recordset
             rcdLoad = G_objService.DBConnection.Execute("Select USDExchangeRate,HKDExchangeRate,EURExchangeRate,JPYExchangeRate From SvcOrderBill,SvcOrderProfit Where SvcOrderBill.OrderProfitID=SvcOrderProfit.OrderProfitID And SvcOrderBill.OrderBillID=" & lOBLID)
             If Not rcdLoad.EOF Then
+                Dim cOBLRate As Decimal = 0
                 Select Case lToCurr
                     Case 1
-                        Return G_objService.SB_MyVal(rcdLoad.Fields("USDExchangeRate").Value)
+                        cOBLRate = G_objService.SB_MyVal(rcdLoad.Fields("USDExchangeRate").Value)
                     Case 3
-                        Return G_objService.SB_MyVal(rcdLoad.Fields("EURExchangeRate").Value)
+                        cOBLRate = G_objService.SB_MyVal(rcdLoad.Fields("EURExchangeRate").Value)
                     Case 2
-                        Return G_objService.SB_MyVal(rcdLoad.Fields("HKDExchangeRate").Value)
+                        cOBLRate = G_objService.SB_MyVal(rcdLoad.Fields("HKDExchangeRate").Value)
                     Case 4
-                        Return G_objService.SB_MyVal(rcdLoad.Fields("JPYExchangeRate").Value)
+                        cOBLRate = G_objService.SB_MyVal(rcdLoad.Fields("JPYExchangeRate").Value)
                 End Select
+                If cOBLRate > 0 Then Return cOBLRate
             End If
         End If
         Dim cRate As Decimal
