@@ -1251,6 +1251,9 @@ ErrorHandler:
         strFeeRcvPsnNo = ""
         lFeeChkFlag = 0
         dtFeeChkDate = CDate("1900-01-01")
+        strFeeChkPsnNo = ""
+        strFeeOverCode = ""
+        strFeeInvoCode = ""
         lUnitType = 0
         lInitCurrType = 0
         cInitAmount = 0
@@ -1377,6 +1380,8 @@ ErrorHandler:
                 cExchangeRate = cTmpRate
             Else
                 ' Other targets divide by the target's own rate, so 700 at rate 7 becomes 100.
+                ' A source other than currency 0 is first brought into currency 0.
+                If lCurrencyType <> 0 Then cFeeAmount = cFeeAmount * GetOBLExchRate(lCurrencyType, lOrderBillID)
                 cTmpRate = GetOBLExchRate(lToCurr, lOrderBillID)
                 cFeeAmount = cFeeAmount / cTmpRate
                 cExchangeRate = cTmpRate
