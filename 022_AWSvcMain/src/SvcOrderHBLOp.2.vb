@@ -224,7 +224,7 @@ L1:
         If G_objService.DB_IsConnect Then
             Dim strSQL As String
 
-            strSQL = "Delete From SvcOrderOperate Where OrderHBLOpID= " & CStr(lKey)
+            strSQL = "Delete From SvcOrderHBLOp Where OrderHBLOpID= " & CStr(lKey)
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                 lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
                 bRet = True
@@ -256,6 +256,7 @@ L1:
         rstSvcBill = G_objService.DB_ExecSelectSQL(strSQL, False)
         If rstSvcBill.EOF Then
             bRet = False
+            rstSvcBill.Close()
             Exit Function
         End If
 
