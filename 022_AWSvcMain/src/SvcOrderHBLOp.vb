@@ -244,7 +244,7 @@ L1:
 
         Dim strUpdate As String
         If G_objService.DB_IsConnect Then
-            strUpdate = "Delete From SvcOrderOperate Where OrderHBLOpID= " & lKey
+            strUpdate = "Delete From SvcOrderHBLOp Where OrderHBLOpID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strUpdate, False) Then
                 lObjStatus = 0
                 Delete = True
@@ -277,6 +277,7 @@ L1:
         ' No row: returns False without adding a message of its own.
         If rsData.EOF Then
             bBOF = False
+            rsData.Close()
             Exit Function
         Else
             bBOF = True
@@ -294,6 +295,7 @@ L1:
         rsData.Close()
         Return True
 L0:
+        If Not rsData Is Nothing AndAlso rsData.State = ObjectStateEnum.adStateOpen Then rsData.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
@@ -307,7 +309,7 @@ L0:
         CheckArray()
         For lIdx = 1 To lArrayCount
             strSQL = strSQL & ",HBLOp" & lIdx & "Flag=" & ArrayItem(lIdx - 1).lOpFlag
-            strSQL = strSQL & ",HBLOp" & lIdx & "Date='" & ArrayItem(lIdx - 1).dtOpDate & "'"
+            strSQL = strSQL & ",HBLOp" & lIdx & "Date='" & Format(ArrayItem(lIdx - 1).dtOpDate, "yyyy-MM-dd HH:mm:ss") & "'"
             strSQL = strSQL & ",HBLOp" & lIdx & "PersonNo='" & G_objService.SB_FormatSQLString(ArrayItem(lIdx - 1).strOpPersonNo) & "'"
             strSQL = strSQL & ",HBLOp" & lIdx & "Note='" & G_objService.SB_FormatSQLString(ArrayItem(lIdx - 1).strHBLOpNote) & "'"
         Next lIdx
