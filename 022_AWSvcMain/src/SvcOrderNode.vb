@@ -979,6 +979,7 @@ ErrorHandle:
         ' No matching row returns False without setting any message.
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -1029,12 +1030,15 @@ ErrorHandle:
             dtOrderNode10ActualDate = G_objService.DB_MyDate(rsTemp.Fields("OrderNode10ActualDate").Value)
         End If
 
+        rsTemp.Close()
+
         Exit Function
 
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
 
         LoadDataFromDB = False
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ObjectStateEnum.adStateClosed Then rsTemp.Close()
         Exit Function
     End Function
 
