@@ -308,6 +308,7 @@ L1:
         cnADO = G_objService.DB_ExecSelectSQL("Select * From SvcOrderOperate Where OrderOperateID = " & lKey, False)
         If cnADO.EOF Then
             bExist = False
+            cnADO.Close()
             Return bExist
         Else
             bExist = True
@@ -327,6 +328,9 @@ L1:
         Return bExist
 L0:
         strErrorMsg += ErrorToString()
+        If Not cnADO Is Nothing Then
+            If cnADO.State = ObjectStateEnum.adStateOpen Then cnADO.Close()
+        End If
         Return False
     End Function
 
@@ -338,7 +342,7 @@ L0:
         CheckArray()
         For i = 1 To lArrayCount
             GetUpdateSQL = GetUpdateSQL & ",Op" & i & "Flag=" & ArrayItem(i - 1).lOpFlag
-            GetUpdateSQL = GetUpdateSQL & ",Op" & i & "Date='" & ArrayItem(i - 1).dtOpDate & "'"
+            GetUpdateSQL = GetUpdateSQL & ",Op" & i & "Date='" & Format(ArrayItem(i - 1).dtOpDate, "yyyy-MM-dd HH:mm:ss") & "'"
             GetUpdateSQL = GetUpdateSQL & ",Op" & i & "PersonNo='" & G_objService.SB_FormatSQLString(ArrayItem(i - 1).strOpPersonNo) & "'"
             GetUpdateSQL = GetUpdateSQL & ",Op" & i & "Note='" & G_objService.SB_FormatSQLString(ArrayItem(i - 1).strOpNote) & "'"
         Next i
@@ -434,6 +438,7 @@ L0:
         Else
             strErrorMsg = "未找到对应的SvcOrderOperate!"
         End If
+        cnADO.Close()
     End Function
 
     Private Sub CheckArray()
