@@ -323,6 +323,7 @@ L1:
         ' object.
         If myRs.EOF Then
             bolRet = False
+            myRs.Close()
             Exit Function
         End If
         bolRet = True
@@ -343,6 +344,9 @@ L1:
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not (myRs Is Nothing) Then
+            If myRs.State = ObjectStateEnum.adStateOpen Then myRs.Close()
+        End If
         LoadDataFromDB = False
     End Function
 
@@ -357,7 +361,7 @@ L0:
         Call CheckArray()
         For i = 1 To lArrayCount
             strSql = strSql & ",Op" & i & "Flag=" & ArrayItem(i - 1).lOpFlag
-            strSql = strSql & ",Op" & i & "Date='" & ArrayItem(i - 1).dtOpDate & "'"
+            strSql = strSql & ",Op" & i & "Date='" & Format(ArrayItem(i - 1).dtOpDate, "yyyy-MM-dd HH:mm:ss") & "'"
             strSql = strSql & ",Op" & i & "PersonNo='" & G_objService.SB_FormatSQLString(ArrayItem(i - 1).strOpPersonNo) & "'"
             strSql = strSql & ",Op" & i & "Note='" & G_objService.SB_FormatSQLString(ArrayItem(i - 1).strOpNote) & "'"
         Next i
@@ -480,6 +484,7 @@ L0:
         Else
             strErrorMsg = "未找到对应的SvcOrderOperate!"
         End If
+        rs.Close()
     End Function
 
     Private Sub CheckArray()
