@@ -570,10 +570,10 @@ L1:
         If G_objService.DB_IsConnect Then
             Select Case lObjStatus
                 Case SysConst.SysObjStatusConstants.SysObjCreate
-                    '执行插入的SQL语句
-                    strSQL = GetInsertSQL()
                     '通过HBillID找出MBillID或通过MBillID找出HBillID
                     Call CheckHBillID()
+                    '执行插入的SQL语句
+                    strSQL = GetInsertSQL()
                     ' The new key replaces lOrderPicID before it is checked. On a result of zero
                     ' or less the object keeps that value and stays in Create, so a retry inserts
                     ' again.
