@@ -496,6 +496,7 @@ ErrorHandler:
         ' No row gives False. The caller then clears the record.
         If adoRcd.EOF Then
             LoadDataFromDB = False
+            adoRcd.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -526,6 +527,7 @@ ErrorHandler:
 
 ErrorHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not adoRcd Is Nothing AndAlso adoRcd.State = ObjectStateEnum.adStateOpen Then adoRcd.Close()
         Return False
 
     End Function
