@@ -459,6 +459,7 @@ ErrHand:
         ' them.
         If objRst.EOF Then
             LoadDataFromDB = False
+            objRst.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -490,6 +491,9 @@ ErrHand:
 
 ErrHand:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRst Is Nothing Then
+            If (objRst.State And ObjectStateEnum.adStateOpen) <> 0 Then objRst.Close()
+        End If
         Return False
     End Function
 
