@@ -674,7 +674,10 @@ ErrorHandle:
         objRds = G_objService.DB_ExecSelectSQL(strSQL, False)
 
         ' An empty result counts as "not found". It is not an error and adds no message.
-        If objRds.EOF Then Return False
+        If objRds.EOF Then
+            objRds.Close()
+            Return False
+        End If
 
         LoadDataFromDB = True
         lOrderBillID = G_objService.SB_MyVal(objRds.Fields("OrderBillID").Value)
@@ -719,6 +722,7 @@ ErrorHandle:
         Exit Function
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If objRds IsNot Nothing AndAlso objRds.State = ADODB.ObjectStateEnum.adStateOpen Then objRds.Close()
         LoadDataFromDB = False
     End Function
 
