@@ -573,6 +573,7 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lOrderProcessID And lObjStatus = SysConst.SysObjStatusConstants.lcSOC_Actived Then
+            lOrderProcessID = -1
             lObjStatus = SysConst.SysObjStatusConstants.lcSOC_NotInit
             Return True
         ElseIf Me.LoadFromDB(lKey) = True Then
@@ -693,6 +694,7 @@ L1:
         r = G_objService.DB_ExecSelectSQL("Select * From SvcOrderProcess Where OrderProcessID = " & lKey, False)
         If r.EOF Then
             LoadDataFromDB = False
+            r.Close()
             Exit Function
         End If
         ' True is set before the fields are read. An error in any read or CInt conversion still
@@ -742,6 +744,7 @@ L1:
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not r Is Nothing AndAlso r.State = ADODB.ObjectStateEnum.adStateOpen Then r.Close()
         Return False
     End Function
 
