@@ -358,8 +358,8 @@ L1:
                         lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusLoaded
 
                         SaveToDB = True
-                        ' Keys 1 and below skip linking the new profit row to the order bill.
-                        If lBillKey > 1 Then
+                        ' Keys 0 and below skip linking the new profit row to the order bill.
+                        If lBillKey > 0 Then
                             G_objService.DB_ExecUpdateSQL(modOrderBill.GetSetIDsString(G_objService, lFromType, CalvoBex.SysConst.SvcIDOrderBillConstants.IDSvcOrderBillPftID, lBillKey, lOrderProfitID), False)
                         End If
                     Else
@@ -456,7 +456,7 @@ L1:
 
         On Error GoTo L0
 
-        Dim rsTemp As ADODB.Recordset
+        Dim rsTemp As ADODB.Recordset = Nothing
         Dim strSQL As String
 
         strSQL = "Select * From SvcOrderProfit Where OrderProfitID = " & CStr(lKey)
@@ -467,6 +467,7 @@ L1:
         ' then clears them.
         If rsTemp.EOF = True Then
             LoadDataFromDB = False
+            rsTemp.Close()
         Else
             LoadDataFromDB = True
             ' SB_MyVal turns each field into a number, so NULL columns are read through it rather
@@ -494,6 +495,9 @@ L1:
 
 L0:
 
+        If Not rsTemp Is Nothing Then
+            If rsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTemp.Close()
+        End If
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
@@ -687,6 +691,7 @@ L0:
 
                 G_objService.DB_ExecUpdateSQL(strSQL, False)
             End If
+            rsTmp.Close()
 
         End If
 
@@ -706,9 +711,11 @@ L0:
         ' ExchDate<='2024-03-05'.
         strCheckData = Format(dtETD, "yyyy-MM-dd")
 
-        ' LoadDataFromDB fills the fields but sets neither lOrderProfitID nor lObjStatus. The save
-        ' below follows the status the object already had.
+        ' LoadDataFromDB fills the fields but sets neither lOrderProfitID nor lObjStatus. Both are
+        ' set here so the save below updates the given row.
         If Me.LoadDataFromDB(lPftID) Then
+            lOrderProfitID = lPftID
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusLoaded
 
             cResValue = modOrderBill.GetDefTsExchRateNew(G_objService, CalvoBex.SysConst.TSCurrencyConstants.TSCTypeUSD, " And ExchDate<='" & strCheckData & "'")
             ' Only a positive rate found for the ETD replaces the loaded one. The setters then
@@ -733,7 +740,7 @@ L0:
             End If
 
             ' TabSvcNone and -1 are passed so that no order bill gets linked. lBillKey must be
-            ' above 1 for that.
+            ' above 0 for that.
             Me.SaveToDB(CalvoBex.SysConst.SvcTabShareTypeConstants.TabSvcNone, -1)
 
         End If
