@@ -499,10 +499,11 @@ ErrorHandle:
         dblCostRMB = 0
 
 
-        ' One object is reused for every department. ClearData resets the department fields and
-        ' the status to New, so each SaveToDB inserts a new row.
+        ' A new object, with its own profit record, is made for every department and starts in
+        ' status New, so each SaveToDB inserts a new row.
         objDepProfit = New SvcOrderProfitDep
         objDepProfit.SetService(G_objService)
+        MakeProfitDep = True
 
         '先开始分解费用到分公司
         strSQL = "Select SvcOrderFee.DepartmentNo" + _
@@ -514,6 +515,8 @@ ErrorHandle:
         ' Only departments that appear in SvcOrderFee for this order get a row. A department that
         ' has car bills but no order fees is not written.
         Do While Not rsTmp.EOF
+            objDepProfit = New SvcOrderProfitDep
+            objDepProfit.SetService(G_objService)
             objDepProfit.ClearData()
 
             '头部分有效数据
@@ -540,7 +543,7 @@ ErrorHandle:
             End If
 
             objDepProfit.Obj_Profit.TotalProfit = objDepProfit.Obj_Profit.IncomeRMB - objDepProfit.Obj_Profit.CostRMB
-            objDepProfit.SaveToDB()
+            If Not objDepProfit.SaveToDB() Then MakeProfitDep = False
 
             rsTmp.MoveNext()
         Loop
@@ -605,13 +608,14 @@ ErrorHandle:
                         ' For example, income 1000 with weights 3 and 1 gives 750 and 250. The
                         ' shares are worked in Double, so their sum may differ slightly from the
                         ' total.
-                        strSQL = "Update SvcTruckBill Set TMSCarIncome=" & CStr(CDbl(dblIncomeRMB) * G_objService.SB_MyVal(rsTmp.Fields("FeeWeightCount").Value / lWeightCount)) & _
-                                 ",TMSCarCost=" & CStr(CDbl(dblCostRMB) * G_objService.SB_MyVal(rsTmp.Fields("FeeWeightCount").Value / lWeightCount)) & " From SvcTruckBill Where SvcTruckBill.TruckBillID=" & rsTmp.Fields("TruckBillID").Value
+                        strSQL = "Update SvcTruckBill Set TMSCarIncome=" & CStr(CDbl(dblIncomeRMB) * (G_objService.SB_MyVal(rsTmp.Fields("FeeWeightCount").Value) / lWeightCount)) & _
+                                 ",TMSCarCost=" & CStr(CDbl(dblCostRMB) * (G_objService.SB_MyVal(rsTmp.Fields("FeeWeightCount").Value) / lWeightCount)) & " From SvcTruckBill Where SvcTruckBill.TruckBillID=" & rsTmp.Fields("TruckBillID").Value
                         G_objService.DB_ExecUpdateSQL(strSQL, False)
                         rsTmp.MoveNext()
                     Loop
                     SubSeperateFeeCarBill = True
-                Else
+                ElseIf rsTmp.RecordCount > 0 Then
+                    rsTmp.MoveFirst()
                     strSQL = "Update SvcTruckBill Set TMSCarIncome=" & CStr(dblIncomeRMB) & _
                                                         ",TMSCarCost=" & CStr(dblCostRMB) & " From SvcTruckBill Where SvcTruckBill.TruckBillID=" & rsTmp.Fields("TruckBillID").Value
                     SubSeperateFeeCarBill = G_objService.DB_ExecUpdateSQL(strSQL, False)
