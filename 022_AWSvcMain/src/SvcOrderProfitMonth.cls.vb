@@ -270,7 +270,12 @@ Public Class SvcOrderProfitMonth
 			If LoadDataFromDB(lKey) Then
 				lOrderProfitMonthID = lKey
 				LoadFromDB = True
-				If lMonthProfitID >0 Then objProfit.LoadFromDB(lMonthProfitID)
+				If lMonthProfitID >0 Then
+					objProfit.LoadFromDB(lMonthProfitID)
+				Else
+					objProfit = New SvcOrderProfit
+					objProfit.SetService(G_objService)
+				End If
 			Else
 				GoTo L1
 			End If
@@ -312,6 +317,9 @@ L1:
 					'如果没有保存利润则需要保存利润表
 					If objProfit.SaveToDB(0, -1) Then
 						lMonthProfitID = Obj_Profit.OrderProfitID
+					Else
+						strErrorMsg = "保存利润数据错误!"
+						GoTo L1
 					End If
 					strSQL = GetInsertSQL
 					lOrderProfitMonthID = G_objService.DB_GetInsertID(strSQL, False)
@@ -594,9 +602,14 @@ L0:
         Do While Not rsTmp.EOF
             iProfitID = SubGetOrderProfitMonthID(G_objService.SB_MyVal(rsTmp.Fields("OrderBillID").Value), dtFromDate, dtToDate)
             If iProfitID > 0 Then
-                objProfit.LoadFromDB(iProfitID)
+                If Not objProfit.LoadFromDB(iProfitID) Then
+                    strErrorMsg = objProfit.ErrorMessage
+                    Return False
+                End If
             Else
                 objProfit.ClearData()
+                objProfit.objProfit = New SvcOrderProfit
+                objProfit.objProfit.SetService(G_objService)
                 objProfit.OrderBillID = G_objService.SB_MyVal(rsTmp.Fields("OrderBillID").Value)
                 objProfit.ProfitDate = G_objService.DB_MyDate(rsTmp.Fields("MaxCloseDate").Value)
                 objProfit.MakingDate = Now
@@ -617,7 +630,10 @@ L0:
             objProfit.objProfit.IncomeEUR = G_objService.SB_MyVal(rsTmp.Fields("DebitEUR").Value)
             objProfit.objProfit.CostEUR = G_objService.SB_MyVal(rsTmp.Fields("CreditEUR").Value)
             objProfit.objProfit.EURExchangeRate = G_objService.SV_GetDefTsExchRate(3, 0, " And ExchDate<='" & Format(objProfit.ProfitDate, "yyyy-MM-dd") & "'")
-            objProfit.SaveToDB()
+            If Not objProfit.SaveToDB() Then
+                strErrorMsg = objProfit.ErrorMessage
+                Return False
+            End If
             rsTmp.MoveNext()
         Loop
         Return True
