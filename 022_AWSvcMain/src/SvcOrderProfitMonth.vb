@@ -762,14 +762,18 @@ LoadDataFromDBErr:
             strSQL = strSQL & " And SvcOrderBill.DepartmentNo='" & Replace(strDepartmentNo, "'", "''") & "'"
         End If
         strSQL = strSQL & " Group By SvcAccount.OrderBillID"
-        objProfitMonth = New SvcOrderProfitMonth
-        objProfitMonth.SetService(G_objService)
 
         rsData = G_objService.DB_ExecSelectSQL(strSQL, False)
         Do While Not rsData.EOF
+            objProfitMonth = New SvcOrderProfitMonth
+            objProfitMonth.SetService(G_objService)
             lProfitMonthID = SubGetOrderProfitMonthID(G_objService.SB_MyVal(rsData.Fields("OrderBillID").Value), dtFromDate, dtToDate)
             If lProfitMonthID > 0 Then
-                objProfitMonth.LoadFromDB(lProfitMonthID)
+                If Not objProfitMonth.LoadFromDB(lProfitMonthID) Then
+                    strErrorMsg = objProfitMonth.ErrorMessage
+                    MakeProfitMonth = False
+                    Exit Function
+                End If
             Else
                 objProfitMonth.ClearData()
                 objProfitMonth.OrderBillID = G_objService.SB_MyVal(rsData.Fields("OrderBillID").Value)
@@ -793,8 +797,13 @@ LoadDataFromDBErr:
             objProfitMonth.objProfit.IncomeEUR = CDec(G_objService.SB_MyVal(rsData.Fields("DebitEUR").Value))
             objProfitMonth.objProfit.CostEUR = CDec(G_objService.SB_MyVal(rsData.Fields("CreditEUR").Value))
             objProfitMonth.objProfit.EURExchangeRate = G_objService.SV_GetDefTsExchRate((3), 0, " And ExchDate<='" & Format(objProfitMonth.ProfitDate, "yyyy-MM-dd") & "'")
+            objProfitMonth.cMonProfit = objProfitMonth.cMonProfit + (objProfitMonth.objProfit.IncomeEUR - objProfitMonth.objProfit.CostEUR) * objProfitMonth.objProfit.EURExchangeRate
 
-            objProfitMonth.SaveToDB()
+            If Not objProfitMonth.SaveToDB() Then
+                strErrorMsg = objProfitMonth.ErrorMessage
+                MakeProfitMonth = False
+                Exit Function
+            End If
 
             rsData.MoveNext()
         Loop
