@@ -392,6 +392,7 @@ L1:
 
         If rs.EOF = True Then
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         End If
 
@@ -404,6 +405,7 @@ L1:
         strMainAreaNo = G_objService.SB_MyTrim(rs.Fields("MainAreaNo").Value)
         strMainAddr = G_objService.SB_MyTrim(rs.Fields("MainAddr").Value)
         strPriTrkMainNote = G_objService.SB_MyTrim(rs.Fields("PriTrkMainNote").Value)
+        rs.Close()
 
         Exit Function
 
