@@ -330,9 +330,17 @@ L1:
                     ' detail then receives both the main ID and that fee ID.
                     If oTrkMainFee.SaveToDB Then
                         oTrkMain.PriTrkFeeOPID = oTrkMainFee.PriTrkFeeOPID
+                    Else
+                        strErrorMsg = "新增数据错误!"
+                        GoTo L1
                     End If
 
-                    If oTrkMain.SaveToDB Then lPriTrkMainID = oTrkMain.PriTrkMainID
+                    If oTrkMain.SaveToDB Then
+                        lPriTrkMainID = oTrkMain.PriTrkMainID
+                    Else
+                        strErrorMsg = "新增数据错误!"
+                        GoTo L1
+                    End If
 
                     oTrkDetail.PriTrkMainID = lPriTrkMainID
                     oTrkDetail.PriTrkFeeOPID = oTrkMain.PriTrkFeeOPID
@@ -348,8 +356,14 @@ L1:
 
                         If oTrkMainFee.SaveToDB Then
 
+                        Else
+                            strErrorMsg = "新增数据错误!"
+                            GoTo L1
                         End If
 
+                    Else
+                        strErrorMsg = "新增数据错误!"
+                        GoTo L1
                     End If
 
                     Dim strSQL As String
