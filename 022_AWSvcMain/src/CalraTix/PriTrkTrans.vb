@@ -245,9 +245,15 @@ L1:
                     ' record is saved next so its ID can go into the detail record.
                     If oTrkMainFee.SaveToDB() Then
                         oTrkMain.PriTrkFeeOPID = oTrkMainFee.PriTrkFeeOPID
+                    Else
+                        strErrorMsg = "新增数据错误!"
+                        GoTo L1
                     End If
                     If oTrkMain.SaveToDB() Then
                         lPriTrkMainID = oTrkMain.PriTrkMainID
+                    Else
+                        strErrorMsg = "新增数据错误!"
+                        GoTo L1
                     End If
                     oTrkDetail.PriTrkMainID = lPriTrkMainID
                     ' The detail record takes the main record's fee ID, not the detail fee's ID.
@@ -259,11 +265,17 @@ L1:
                         oTrkMainFee.PriTrkMainID = lPriTrkMainID
                         oTrkMainFee.PriTrkDetailID = oTrkDetail.PriTrkDetailID
                         If oTrkMainFee.SaveToDB() Then
+                        Else
+                            strErrorMsg = "新增数据错误!"
+                            GoTo L1
                         End If
+                    Else
+                        strErrorMsg = "新增数据错误!"
+                        GoTo L1
                     End If
 
-                    ' This row is inserted even when a linked save returned False. It uses
-                    ' whatever linked IDs are current at that point.
+                    ' This row is inserted only after every linked save succeeded, with the
+                    ' linked IDs gathered above.
                     Dim strSQL As String = GetInsertSQL()
                     lPriTrkTransID = G_objService.DB_GetInsertID(strSQL, False)
                     ' Only an ID above zero counts as a successful insert.
