@@ -269,9 +269,10 @@ L1:
             Exit Function
         End If
 
-        ' The held record already matches the database, so no reload is done. In this path
-        ' ToPersonID keeps the source value until the insert in SaveToDB overwrites it.
+        ' The held record already matches the database, so no reload is done. The source key
+        ' is dropped as on the reload path.
         If lKey = lToPersonID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObj_NoChange Then
+            lToPersonID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObj_CopyNew
             CopyFromDB = True
             Exit Function
