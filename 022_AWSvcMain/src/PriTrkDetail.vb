@@ -325,12 +325,13 @@ Public Function Delete(Optional ByVal lKey As Integer = -1) As Boolean
     Delete = False
     If G_objService.DB_IsConnect Then
         ' LoadDataFromDB is used instead of LoadFromDB, so a missing row does not clear the
-        ' fields. PriTrkFeeOPID is then whatever the object already held.
-        Call LoadDataFromDB(lKey)
+        ' fields. No fee record is deleted then.
+        Dim bFound As Boolean
+        bFound = LoadDataFromDB(lKey)
         strSQL = "Delete From PriTrkDetail Where PriTrkDetailID= " & CStr(lKey)
         ' The linked fee record is deleted in the same statement batch, on a new line. It is
         ' skipped when no fee ID greater than 0 is known.
-        If lPriTrkFeeOPID > 0 Then
+        If bFound And lPriTrkFeeOPID > 0 Then
             strSQL = strSQL & vbNewLine & "Delete From PriTrkFeeOP Where PriTrkFeeOPID= " & CStr(lPriTrkFeeOPID)
         End If
         If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
