@@ -159,4 +159,22 @@ Public Class AWSvcMainTests
         Assert.True(oCopy.CopyFromDB(strNo), oCopy.ErrorMessage)
         Assert.Equal("二十尺柜", oCopy.ContainerTypeNameC)
     End Sub
+
+    ' Issue 51: a copied attachment is saved with the file content of its source.
+    <Fact>
+    Public Sub DocAttachmentCopyKeepsFileContent()
+        Dim o = TestDB.Service()
+        Dim oAtt As New AWSvcMain.OADocAtt
+        Assert.True(oAtt.SetService(o))
+        oAtt.FileName = "b.txt"
+        oAtt.FileData = New Byte() {4, 5, 6}
+        Assert.True(oAtt.SaveToDB(), oAtt.ErrorMessage)
+        Dim oCopy As New AWSvcMain.OADocAtt
+        oCopy.SetService(o)
+        Assert.True(oCopy.CopyFromDB(oAtt.FileAttachID))
+        Assert.True(oCopy.SaveToDB(), oCopy.ErrorMessage)
+        Dim dt As DataTable = o.DB_ExecSelectSQLTable("Select FileData From DocFileAttach Where FileAttachID=" & oCopy.FileAttachID)
+        Assert.Equal(New Byte() {4, 5, 6}, CType(dt.Rows(0)(0), Byte()))
+    End Sub
+
 End Class
