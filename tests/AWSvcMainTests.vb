@@ -177,4 +177,26 @@ Public Class AWSvcMainTests
         Assert.Equal(New Byte() {4, 5, 6}, CType(dt.Rows(0)(0), Byte()))
     End Sub
 
+    ' Issue 51: deleting a copied truck price entry, or a key with no row, leaves the fee rule its source still links to.
+    <Fact>
+    Public Sub TruckPriceMainDeleteKeepsFeeRuleOfOtherEntry()
+        Dim o = TestDB.Service()
+        Dim oSrc As New AWSvcMain.PriTrkMain
+        Assert.True(oSrc.SetService(o))
+        oSrc.MainAddr = "上海浦东"
+        Assert.True(oSrc.SaveToDB(), oSrc.ErrorMessage)
+        Assert.True(oSrc.PriTrkFeeOPID > 0)
+        Dim oCopy As New AWSvcMain.PriTrkMain
+        oCopy.SetService(o)
+        Assert.True(oCopy.CopyFromDB(oSrc.PriTrkMainID))
+        Assert.True(oCopy.SaveToDB(), oCopy.ErrorMessage)
+        Assert.True(oCopy.Delete(), oCopy.ErrorMessage)
+        Assert.Equal(1.0, o.SB_MyVal(o.DB_ExecSelectSQL("Select Count(*) From PriTrkFeeOP Where PriTrkFeeOPID=" & oSrc.PriTrkFeeOPID).Fields(0).Value))
+
+        Dim oLoad As New AWSvcMain.PriTrkMain
+        oLoad.SetService(o)
+        Assert.True(oLoad.LoadFromDB(oSrc.PriTrkMainID), oLoad.ErrorMessage)
+        oLoad.Delete(999999999)
+        Assert.Equal(1.0, o.SB_MyVal(o.DB_ExecSelectSQL("Select Count(*) From PriTrkFeeOP Where PriTrkFeeOPID=" & oSrc.PriTrkFeeOPID).Fields(0).Value))
+    End Sub
 End Class
