@@ -199,4 +199,20 @@ Public Class AWSvcMainTests
         oLoad.Delete(999999999)
         Assert.Equal(1.0, o.SB_MyVal(o.DB_ExecSelectSQL("Select Count(*) From PriTrkFeeOP Where PriTrkFeeOPID=" & oSrc.PriTrkFeeOPID).Fields(0).Value))
     End Sub
+
+    ' Issue 51: a recipient copied from the loaded record, then deleted without a key, leaves the source row.
+    <Fact>
+    Public Sub MessageRecipientCopyDeleteKeepsSource()
+        Dim o = TestDB.Service()
+        Dim oTo As New AWSvcMain.OAMsgTo
+        Assert.True(oTo.SetService(o))
+        oTo.ToPersonNo = "U01"
+        Assert.True(oTo.SaveToDB(), oTo.ErrorMessage)
+        Dim oCopy As New AWSvcMain.OAMsgTo
+        oCopy.SetService(o)
+        Assert.True(oCopy.LoadFromDB(oTo.ToPersonID), oCopy.ErrorMessage)
+        Assert.True(oCopy.CopyFromDB(oTo.ToPersonID))
+        oCopy.Delete()
+        Assert.Equal(1.0, o.SB_MyVal(o.DB_ExecSelectSQL("Select Count(*) From MsgToPerson Where ToPersonID=" & oTo.ToPersonID).Fields(0).Value))
+    End Sub
 End Class
