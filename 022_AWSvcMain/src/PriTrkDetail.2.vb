@@ -231,11 +231,10 @@ L1:
             Exit Function
         End If
 
-        ' The same row is already loaded and unchanged, so only the status flips to New and the ID
-        ' stays set. SaveToDB later replaces the ID with the insert ID. Because the ID is still
-        ' set when it checks, the fee entry step is skipped and the copy keeps the source's fee
-        ' link.
+        ' The same row is already loaded and unchanged, so no reload is done. The ID drops to -1
+        ' as on the reload path, which lets SaveToDB create a fee entry for the copy.
         If lKey = lPriTrkDetailID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.lObjStatusSaved Then
+            lPriTrkDetailID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.lObjStatusNew
             CopyFromDB = True
             Exit Function
@@ -348,13 +347,14 @@ L1:
         If G_objService.DB_IsConnect Then
 
             ' Reads the row only to pick up its fee link. Unlike LoadFromDB, this does not clear
-            ' fields when the row is missing, so the link the object already holds is used.
-            LoadDataFromDB(lKey)
+            ' fields when the row is missing; no fee row is deleted then.
+            Dim bFound As Boolean
+            bFound = LoadDataFromDB(lKey)
 
             strSQL = "Delete From PriTrkDetail Where PriTrkDetailID= " & lKey
             ' The fee row is deleted only when the link is above zero. A link of zero or less,
             ' including ClearData's -1, leaves PriTrkFeeOP untouched.
-            If lPriTrkFeeOPID > 0 Then
+            If bFound And lPriTrkFeeOPID > 0 Then
                 strSQL = strSQL & vbCrLf & "Delete From PriTrkFeeOP Where PriTrkFeeOPID= " & lPriTrkFeeOPID
             End If
             ' Both statements are joined by a line break and sent in a single call.
