@@ -282,7 +282,7 @@ ErrHandle:
 			' the same batch. The load also replaces the current data of this object.
 			If LoadFromDB(lKey) Then
 				sSQL = "Delete PriceDisCon Where PriDisConID= " & lKey & vbCrLf
-				sSQL = sSQL & "Delete TsInputFee Where FeeGroupNo='" & G_objService.SB_FormatSQLString(strDisConFeeGrpNo) & "'" & vbCrLf
+				If strDisConFeeGrpNo <> "" Then sSQL = sSQL & "Delete TsInputFee Where FeeGroupNo='" & G_objService.SB_FormatSQLString(strDisConFeeGrpNo) & "'" & vbCrLf
 			Else
 				Delete = False
 				strErrorMsg = "装载数据错误!"
@@ -460,6 +460,7 @@ ErrHandle:
 	' <<MakingTsFeeGroupCode>>
 	Private Sub MakingTsFeeGroupCode()
 		Dim strTmpSQL As String
+		Dim lPrevFeeID As Integer = lDisFrtFeeID
 		' The fee entry is saved first so that its InputFeeID can go into DisFrtFeeID in the
 		' update below. If that save fails, lDisFrtFeeID keeps its earlier value.
 		AfterInsert()
@@ -470,7 +471,7 @@ ErrHandle:
 		' entry gets the same group number, which Delete later uses to find it.
 		strTmpSQL = "Update PriceDisCon Set DisFrtFeeID=" & lDisFrtFeeID & _
 			",DisConFeeGrpNo='" & G_objService.SB_FormatSQLString(strDisConFeeGrpNo) & "' Where PriDisConID = " & lPriDisConID & vbCrLf
-		strTmpSQL = strTmpSQL & "Update TsInputFee Set FeeGroupNo='" & G_objService.SB_FormatSQLString(strDisConFeeGrpNo) & "' Where InputFeeID=" & lDisFrtFeeID
+		If lDisFrtFeeID <> lPrevFeeID Then strTmpSQL = strTmpSQL & "Update TsInputFee Set FeeGroupNo='" & G_objService.SB_FormatSQLString(strDisConFeeGrpNo) & "' Where InputFeeID=" & lDisFrtFeeID
 		G_objService.DB_ExecUpdateSQL(strTmpSQL)
 	End Sub
 
