@@ -222,6 +222,10 @@ ErrorHandler:
                         SaveToDB = True
                         '进行后续保存
                         MakingTsFeeGroupCode()
+                        If lObjStatus <> SysConst.SysObjStatusConstants.SysObjStatusValid Then
+                            strErrorMsg = "更新数据错误!"
+                            GoTo ErrorHandler
+                        End If
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo ErrorHandler
@@ -347,7 +351,11 @@ ErrorHandler:
                     objCon.DisConTypeNo = G_objService.SB_SeperateGetItem(strContainerTypeNo, i, ",")
 
                     objCon.PriDischargeID = lPriDischargeID
-                    objCon.SaveToDB()
+                    If Not objCon.SaveToDB() Then
+                        strErrorMsg = "新增数据错误!"
+                        CopyConFromPriceMain = False
+                        Exit Function
+                    End If
                 Next
             End If
             CopyConFromPriceMain = True
@@ -467,10 +475,12 @@ ErrorHandler:
     End Sub
 
     Private Sub MakingTsFeeGroupCode()
-        ' The number depends on the new ID, so this runs only after an insert. The result of the
-        ' update is not checked.
+        ' The number depends on the new ID, so this runs only after an insert. If the update fails,
+        ' the record is left Modified so a later save writes it.
         strDestFeeGrpNo = GetFeeGroupNo(2, lPriDischargeID)
-        G_objService.DB_ExecUpdateSQL("Update PriceDischarge Set DestFeeGrpNo='" & G_objService.SB_FormatSQLString(strDestFeeGrpNo) & "' Where PriDischargeID = " & lPriDischargeID, False)
+        If Not G_objService.DB_ExecUpdateSQL("Update PriceDischarge Set DestFeeGrpNo='" & G_objService.SB_FormatSQLString(strDestFeeGrpNo) & "' Where PriDischargeID = " & lPriDischargeID, False) Then
+            lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusModified
+        End If
     End Sub
 
 End Class
