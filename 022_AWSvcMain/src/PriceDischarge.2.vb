@@ -309,7 +309,7 @@ ErrHandle:
 			If LoadFromDB(lKey) Then
 				' Both deletes are sent as one batch, split by a line break.
 				sSQL = "Delete PriceDischarge Where PriDischargeID= " & lKey & vbCrLf
-				sSQL = sSQL & "Delete TsInputFee Where FeeGroupNo='" & G_objService.SB_FormatSQLString(strDestFeeGrpNo) & "'"
+				If strDestFeeGrpNo <> "" Then sSQL = sSQL & "Delete TsInputFee Where FeeGroupNo='" & G_objService.SB_FormatSQLString(strDestFeeGrpNo) & "'"
 			Else
 				Delete = False
 				strErrorMsg = "装载数据错误!"

@@ -280,7 +280,7 @@ ErrorHandler:
             If LoadFromDB(lKey) = True Then
                 ' Both deletes go to the database as one batch, separated by a line break.
                 strSQL = "Delete PriceDischarge Where PriDischargeID= " & lKey & vbCrLf
-                strSQL = strSQL & "Delete TsInputFee Where FeeGroupNo='" & G_objService.SB_FormatSQLString(strDestFeeGrpNo) & "'"
+                If strDestFeeGrpNo <> "" Then strSQL = strSQL & "Delete TsInputFee Where FeeGroupNo='" & G_objService.SB_FormatSQLString(strDestFeeGrpNo) & "'"
             Else
                 Delete = False
                 strErrorMsg = "装载数据错误!"
