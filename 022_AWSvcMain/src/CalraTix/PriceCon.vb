@@ -361,7 +361,7 @@ L1:
             If LoadFromDB(lKey) Then
                 ' The two statements are joined with vbCrLf and sent in one DB_ExecUpdateSQL call.
                 strSql = "Delete PriceCon Where PriConID= " & CStr(lKey) & vbCrLf
-                strSql = strSql & "Delete TsInputFee Where FeeGroupNo='" & G_objService.SB_FormatSQLString(Me.strTsFeeGroupCode) & "'" & vbCrLf
+                If Me.strTsFeeGroupCode <> "" Then strSql = strSql & "Delete TsInputFee Where FeeGroupNo='" & G_objService.SB_FormatSQLString(Me.strTsFeeGroupCode) & "'" & vbCrLf
             Else
                 Delete = False
                 strErrorMsg = "装载数据错误!"
