@@ -362,7 +362,7 @@ L0:
         objRec.Close()
 
         objMain.AllVoys = strVoys
-        objMain.SaveToDB()
+        If Not objMain.SaveToDB() Then Throw New Exception("更新航次列表错误!")
       End If
     End If
 
