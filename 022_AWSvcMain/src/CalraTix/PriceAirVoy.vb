@@ -362,9 +362,8 @@ L0:
                 End While
                 rsTmp.Close()
                 objPriceMain.AllVoys = strAllVoys
-                ' The sheet's save result is not checked, so it never changes the caller's return
-                ' value.
-                objPriceMain.SaveToDB()
+                ' A failed save of the sheet raises an error, so the caller reports it.
+                If Not objPriceMain.SaveToDB() Then Throw New Exception("更新航次列表错误!")
             End If
         End If
 
