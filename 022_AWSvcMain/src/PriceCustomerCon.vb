@@ -275,6 +275,7 @@ ErrorHand:
 			' were; LoadFromDB's error path then clears them.
 			If .EOF Then
 				LoadDataFromDB = False
+				.Close()
 				Exit Function
 			Else
 				LoadDataFromDB = True
@@ -282,6 +283,7 @@ ErrorHand:
 			lPriCustomerID = G_objService.SB_MyVal(.Fields("PriCustomerID").Value)
 			strContainerTypeNo = G_objService.SB_MyTrim(.Fields("ContainerTypeNo").Value)
 			lContainerCount = G_objService.SB_MyVal(.Fields("ContainerCount").Value)
+			.Close()
 
 		End With
 		Exit Function
