@@ -1168,6 +1168,7 @@ L0:
                 bLoadData = True
             End If
         End If
+        If Not bLoadData Then Exit Function
 
         ' A quotation already linked to a house bill is not converted again. The check runs after
         ' loading, so it sees the stored HBillID.
@@ -1238,6 +1239,7 @@ L0:
                 bLoadData = True
             End If
         End If
+        If Not bLoadData Then Exit Function
 
         ' When system value 41 is zero, a quotation already linked to an order bill is refused.
         ' Any other value allows it to be converted again, and the new ID replaces the stored
@@ -1431,6 +1433,7 @@ L0:
         MakeFromSeaFreightFee(lPriSeaIndex)
         '生成其他费用
         MakeFromOtherFee(strFeeGroupNo)
+        MakeFromPrice = True
     End Function
     ''' <summary>
     ''' Pairs the quotation's containers with the price list's containers by ContainerTypeNo. Each
