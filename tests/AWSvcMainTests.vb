@@ -215,4 +215,30 @@ Public Class AWSvcMainTests
         oCopy.Delete()
         Assert.Equal(1.0, o.SB_MyVal(o.DB_ExecSelectSQL("Select Count(*) From MsgToPerson Where ToPersonID=" & oTo.ToPersonID).Fields(0).Value))
     End Sub
+    ' Issue 51: deleting a price condition, discharge container or discharge row whose fee group number is blank leaves other fee lines alone.
+    <Fact>
+    Public Sub PriceRowWithBlankFeeGroupDeletesNoOtherFeeLines()
+        Dim o = TestDB.Service()
+        Dim lFee As Integer = o.DB_GetInsertID("Insert Into TsInputFee (FeeTypeNo,FeeGroupNo,UnitPrice,Discount) Values ('OF','',10,0)", False)
+        Assert.True(lFee > 0)
+
+        Dim oCon As New AWSvcMain.PriceCon
+        Assert.True(oCon.SetService(o))
+        Dim lCon As Integer = o.DB_GetInsertID("Insert Into PriceCon (PriceID,FrtFeeID,ContainerTypeNo,TsFeeGroupCode) Values (1,-1,'20GP','')", False)
+        Assert.True(oCon.Delete(lCon), oCon.ErrorMessage)
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select InputFeeID From TsInputFee Where InputFeeID=" & lFee, False).Rows.Count)
+
+        Dim oDisCon As New AWSvcMain.PriceDisCon
+        Assert.True(oDisCon.SetService(o))
+        Dim lDisCon As Integer = o.DB_GetInsertID("Insert Into PriceDisCon (PriDischargeID,DisFrtFeeID,DisConTypeNo,DisConFeeGrpNo) Values (1,-1,'20GP','')", False)
+        Assert.True(oDisCon.Delete(lDisCon), oDisCon.ErrorMessage)
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select InputFeeID From TsInputFee Where InputFeeID=" & lFee, False).Rows.Count)
+
+        Dim oDis As New AWSvcMain.PriceDischarge
+        Assert.True(oDis.SetService(o))
+        Dim lDis As Integer = o.DB_GetInsertID("Insert Into PriceDischarge (DisPortNo,DestPortNo,DestFeeGrpNo) Values ('SHA','LAX','')", False)
+        Assert.True(oDis.Delete(lDis), oDis.ErrorMessage)
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select InputFeeID From TsInputFee Where InputFeeID=" & lFee, False).Rows.Count)
+    End Sub
+
 End Class
