@@ -241,4 +241,17 @@ Public Class AWSvcMainTests
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select InputFeeID From TsInputFee Where InputFeeID=" & lFee, False).Rows.Count)
     End Sub
 
+    ' Issue 51: an air quotation is not imported from a port entry whose price sheet has no air price.
+    <Fact>
+    Public Sub AirQuotationIsNotImportedFromPriceWithoutAirPrice()
+        Dim o = TestDB.Service()
+        Dim lPrice As Integer = o.DB_GetInsertID("Insert Into PriceMain (CarrierNo,LoadingPortNo,PriAirID) Values ('CA','PVG',-1)", False)
+        Assert.True(lPrice > 0)
+        Dim lPort As Integer = o.DB_GetInsertID("Insert Into PricePort (PriceID,DeliveryPortNo) Values (" & lPrice & ",'LAX')", False)
+        Assert.True(lPort > 0)
+        Dim oAir As New AWSvcMain.PriceCustomerAir
+        Assert.True(oAir.SetService(o))
+        Assert.False(oAir.ImportFromPrice(lPort))
+        Assert.Equal(0, o.DB_ExecSelectSQLTable("Select PriCustAirID From PriCustomerAir Where PriceID=" & lPrice, False).Rows.Count)
+    End Sub
 End Class
