@@ -165,6 +165,7 @@ Label_Default:
             Exit Function
 
         ElseIf (lKey = lOrderBillID) And (lObjStatus = SysObjStatusConstants.SysObjStatusDBCopy) Then
+            lOrderBillID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusMemory
 
             CopyFromDB = True
