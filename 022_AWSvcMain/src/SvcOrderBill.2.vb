@@ -235,15 +235,14 @@ Label_Default:
                     strSql = GetUpdateSQL() & vbCrLf
                     strSql &= GetPreOrderString()
                     If strOBLChangeLog.Length > 0 Then
-                        ' The change is also written to the log here, before the batch runs. So
-                        ' that entry exists even when the update below fails.
+                        ' The change is also written to the log, but only after the batch succeeds.
                         strSql &= vbCrLf & modSysLog.GetAccLogSQL(G_objService, lOrderBillID, 304, strOBLChangeLog, "", "", "", "", 0D, 0, "", "")
-                        G_objService.LG_WriteToLog(strOBLChangeLog, lOrderBillID)
                     End If
 
                     If G_objService.DB_ExecUpdateSQL(strSql, False) Then
                         lObjStatus = SysObjStatusConstants.SysObjStatusDBCopy
                         SaveToDB = True
+                        If strOBLChangeLog.Length > 0 Then G_objService.LG_WriteToLog(strOBLChangeLog, lOrderBillID)
                         Call UpdateToVslvoyage(lOrderBillID)
                     Else
                         strErrorMsg = "更新数据错误!" & strSql
