@@ -238,6 +238,7 @@ Error_Handle:
                 If G_objService.SB_MyTrim(rsTempData.Fields("InvoHeadNo").Value).Length > 0 Then oAcc.TitleObjectNo = G_objService.SB_MyTrim(rsTempData.Fields("InvoHeadNo").Value)
             End If
         End If
+        rsTempData.Close()
 
     End Sub
 
