@@ -545,6 +545,7 @@ Partial Public Class SvcOrderBill
             If lResult < 0 And lFailResult = 0 Then lFailResult = lResult
             rsTemp.MoveNext()
         Loop
+        rsTemp.Close()
         ' The first negative fee result is returned if any fee failed; otherwise the result of
         ' the last fee is returned.
         If lFailResult < 0 Then lResult = lFailResult
