@@ -193,7 +193,7 @@ Partial Public Class SvcOrderBill
 			objRec.Close()
 			strSQL = "Select MBLCloseFlag,OverFlag From SvcOrderBill " & " Where OrderBillID= " & lKey & vbCrLf
 			objRec = G_objService.DB_ExecSelectSQL(strSQL, False)
-			If G_objService.SB_MyVal(objRec.Fields("MBLCloseFlag").Value) > 0 Or G_objService.SB_MyVal(objRec.Fields("OverFlag").Value) > 0 Then
+			If Not objRec.EOF AndAlso (G_objService.SB_MyVal(objRec.Fields("MBLCloseFlag").Value) > 0 Or G_objService.SB_MyVal(objRec.Fields("OverFlag").Value) > 0) Then
 				strErrorMsg = strErrorMsg & "此主单已经签发或者结算,不可删除!" & vbCrLf
 				objRec.Close()
 				bolResult = False
