@@ -101,6 +101,7 @@ Partial Public Class SvcOrderBill
             lHBLID = rsHBL("HBillID").Value
             rsHBL.MoveNext()
         End While
+        rsHBL.Close()
 
         If intHBLCount = 1 Then
             ' If the only house bill is already the one this bill points to, HBillID is left
