@@ -251,6 +251,7 @@ Partial Public Class SvcOrderBill
                             strErrorMsg = strErrorMsg & G_objService.SB_MyTrim(rsTemp.Fields("OrderBillCode").Value) & "设置状态不能低于当前操作状态！\n"
                         End If
                     End If
+                    rsTemp.Close()
                 Next
 
             Case 4
