@@ -270,7 +270,7 @@ Partial Public Class SvcOrderBill
                     ' These rate updates run at once for each bill, apart from the lock batch.
                     ' Only CreditDebitType=0 rows still at AccExchRate=0 are set. CurrencyType 1
                     ' takes the latest rate dated before tomorrow, and CurrencyType 0 takes 1.
-                    rsTemp1 = G_objService.DB_ExecSelectSQL("Select Top 1 ExchRate From TsExchRate Where ExchDate<'" & DateAdd(DateInterval.Day, 1, Now()) & "' and  CurrTo=1 Order By ExchDate Desc")
+                    rsTemp1 = G_objService.DB_ExecSelectSQL("Select Top 1 ExchRate From TsExchRate Where ExchDate<'" & Format(DateAdd(DateInterval.Day, 1, Today), "yyyy-MM-dd") & "' and  CurrTo=1 Order By ExchDate Desc")
                     If Not rsTemp1.EOF Then
                         G_objService.DB_ExecUpdateSQL("Update SvcAccount Set AccExchRate=" & G_objService.SB_MyVal(rsTemp1.Fields("ExchRate").Value) & " Where SvcAccount.CurrencyType=1 and CreditDebitType=0 and AccExchRate=0 and SvcAccount.OrderBillID=" & lOrderBillID.ToString)
                         G_objService.DB_ExecUpdateSQL("Update SvcAccount Set AccExchRate=1 Where SvcAccount.CurrencyType=0 and CreditDebitType=0 and AccExchRate=0 and SvcAccount.OrderBillID=" & lOrderBillID.ToString)
