@@ -495,11 +495,10 @@ Partial Public Class SvcOrderBill
                 strSQL = "Delete SvcOrderBill Where OrderBillID=" & lKey & vbCrLf
                 strSQL = strSQL & AddHBLUpdateDetail(False, Val(strHBLIDs))
                 strSQL = strSQL & "Update SvcHBill Set OrderBillID=-1 Where OrderBillID=" & lKey
-                G_objService.DB_ExecSelectSQL(strSQL)
+                bRes = G_objService.DB_ExecUpdateSQL(strSQL)
                 If Val(strHBLIDs) > 0 Then
                     Call ExecProcedure(G_objService, 36, 1, strHBLIDs, 0)
                 End If
-                bRes = True
             Else
                 ' Otherwise the house bills are removed first. The bill's HBillID is cleared only
                 ' if that removal succeeds, and the bill itself is then deleted.
