@@ -49,10 +49,11 @@ Partial Public Class SvcOrderBill
             End If
 
             ' Split to whole. When the bill does not have exactly one house bill, this returns ""
-            ' and leaves strErrorMsg set. The type update below still runs, but without the merge
-            ' statements.
+            ' and leaves strErrorMsg set, and nothing is changed.
             If IsPartType(WholePart) = False And IsPartType(lWholePartType) Then
+                strErrorMsg = ""
                 strSQLOBL = ConvertOBLToWhole(OrderBillID)
+                If strErrorMsg <> "" Then Return False
             End If
         End If
 
