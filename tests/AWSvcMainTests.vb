@@ -254,4 +254,19 @@ Public Class AWSvcMainTests
         Assert.False(oAir.ImportFromPrice(lPort))
         Assert.Equal(0, o.DB_ExecSelectSQLTable("Select PriCustAirID From PriCustomerAir Where PriceID=" & lPrice, False).Rows.Count)
     End Sub
+
+    ' Issue 51: an order bill copied right after it was saved no longer deletes its source through Delete().
+    <Fact>
+    Public Sub OrderBillCopiedAfterASaveNoLongerDeletesItsSource()
+        Dim o = TestDB.Service()
+        Dim oBill As New AWSvcMain.SvcOrderBill
+        Assert.True(oBill.SetService(o))
+        oBill.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_New
+        oBill.VessleName = "CPY-T1"
+        Assert.True(oBill.SaveToDB(), oBill.ErrorMessage)
+        Dim lSource As Integer = oBill.OrderBillID
+        Assert.True(oBill.CopyFromDB())
+        oBill.Delete()
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select OrderBillID From SvcOrderBill Where OrderBillID=" & lSource).Rows.Count)
+    End Sub
 End Class
