@@ -286,4 +286,23 @@ Public Class AWSvcMainTests
         Assert.Equal(0, o.DB_ExecSelectSQLTable("Select OrderBillID From SvcOrderBill Where OrderBillID=" & lOBL).Rows.Count)
         Assert.Equal(-1, CInt(o.SB_MyVal(o.DB_ExecSelectSQLTable("Select OrderBillID From SvcHBill Where HBillID=" & lHBL).Rows(0)(0))))
     End Sub
+
+    ' Issue 51: cancelling a bill's inbound completion writes its access log row; a bill that does not load is refused.
+    <Fact>
+    Public Sub OrderBillCompletionCancelIsLoggedAndUnknownBillRefused()
+        Dim o = TestDB.Service()
+        Dim oBill As New AWSvcMain.SvcOrderBill
+        Assert.True(oBill.SetService(o))
+        oBill.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_New
+        oBill.VessleName = "OVR-T1"
+        Assert.True(oBill.SaveToDB(), oBill.ErrorMessage)
+        Dim lOBL As Integer = oBill.OrderBillID
+        Assert.True(o.DB_ExecUpdateSQL("Update SvcOrderBill Set OverFlag=1 Where OrderBillID=" & lOBL))
+        Dim oOp As New AWSvcMain.SvcOrderBill
+        oOp.SetService(o)
+        Assert.True(oOp.MakeWMSInOverCancel(lOBL), oOp.ErrorMessage)
+        Assert.Equal(0, CInt(o.SB_MyVal(o.DB_ExecSelectSQLTable("Select OverFlag From SvcOrderBill Where OrderBillID=" & lOBL).Rows(0)(0))))
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select AccLogID From SysAccLog Where AccLogType=302 And AccountID=" & lOBL).Rows.Count)
+        Assert.False(oOp.MakeWMSInOverCancel(lOBL + 1000000))
+    End Sub
 End Class
