@@ -305,4 +305,23 @@ Public Class AWSvcMainTests
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select AccLogID From SysAccLog Where AccLogType=302 And AccountID=" & lOBL).Rows.Count)
         Assert.False(oOp.MakeWMSInOverCancel(lOBL + 1000000))
     End Sub
+
+    ' Issue 51: a loaded order bill's DR code and department can be cleared with Nothing.
+    <Fact>
+    Public Sub LoadedOrderBillClearsDRCodeAndDepartmentWithNothing()
+        Dim o = TestDB.Service()
+        Dim oBill As New AWSvcMain.SvcOrderBill
+        Assert.True(oBill.SetService(o))
+        oBill.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_New
+        oBill.DRCode = "DR-T1"
+        oBill.DepartmentNo = "DEP-T1"
+        Assert.True(oBill.SaveToDB(), oBill.ErrorMessage)
+        Dim oLoad As New AWSvcMain.SvcOrderBill
+        oLoad.SetService(o)
+        Assert.True(oLoad.LoadFromDB(oBill.OrderBillID), oLoad.ErrorMessage)
+        oLoad.DRCode = Nothing
+        oLoad.DepartmentNo = Nothing
+        Assert.Equal("", oLoad.DRCode & "")
+        Assert.Equal("", oLoad.DepartmentNo & "")
+    End Sub
 End Class
