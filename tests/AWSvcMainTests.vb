@@ -324,4 +324,21 @@ Public Class AWSvcMainTests
         Assert.Equal("", oLoad.DRCode & "")
         Assert.Equal("", oLoad.DepartmentNo & "")
     End Sub
+
+    ' Issue 51: a fee whose tax rate has a fraction is made into an account (the grouping loop never ended on it).
+    <Fact>
+    Public Sub FeeWithFractionalTaxRateIsMadeIntoAnAccount()
+        Dim o = TestDB.Service()
+        Dim oBill As New AWSvcMain.SvcOrderBill
+        Assert.True(oBill.SetService(o))
+        oBill.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_New
+        oBill.VessleName = "ACC-T1"
+        Assert.True(oBill.SaveToDB(), oBill.ErrorMessage)
+        Dim lOBL As Integer = oBill.OrderBillID
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into SvcOrderFee (OrderBillID,HBillID,AccountID,AccountType,FeeObjectNo,CurrencyType,TaxAmount,CreditDebitType,FeeAmount) Values (" & lOBL & ",-1,-1,1,'',0,0.06,0,100)"))
+        Dim tMake = System.Threading.Tasks.Task.Run(Function() oBill.MakingAccount(lOBL))
+        Assert.True(tMake.Wait(60000))
+        Assert.True(tMake.Result > 0, oBill.ErrorMessage)
+        Assert.True(o.SB_MyVal(o.DB_ExecSelectSQLTable("Select AccountID From SvcOrderFee Where OrderBillID=" & lOBL).Rows(0)(0)) > 0)
+    End Sub
 End Class
