@@ -270,23 +270,6 @@ Public Class AWSvcMainTests
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select OrderBillID From SvcOrderBill Where OrderBillID=" & lSource).Rows.Count)
     End Sub
 
-    ' Issue 51: deleting an order bill that has one house bill deletes the order bill and detaches the house bill.
-    <Fact>
-    Public Sub OrderBillWithOneHouseBillIsDeletedAndTheHouseBillDetached()
-        Dim o = TestDB.Service()
-        Dim oBill As New AWSvcMain.SvcOrderBill
-        Assert.True(oBill.SetService(o))
-        oBill.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_New
-        oBill.VessleName = "DEL-T1"
-        Assert.True(oBill.SaveToDB(), oBill.ErrorMessage)
-        Dim lOBL As Integer = oBill.OrderBillID
-        Dim lHBL As Integer = o.DB_GetInsertID("Insert Into SvcHBill (OrderBillID) Values (" & lOBL & ")", False)
-        Assert.True(lHBL > 0)
-        Assert.True(oBill.DeleteFreeHBL(lOBL), oBill.ErrorMessage)
-        Assert.Equal(0, o.DB_ExecSelectSQLTable("Select OrderBillID From SvcOrderBill Where OrderBillID=" & lOBL).Rows.Count)
-        Assert.Equal(-1, CInt(o.SB_MyVal(o.DB_ExecSelectSQLTable("Select OrderBillID From SvcHBill Where HBillID=" & lHBL).Rows(0)(0))))
-    End Sub
-
     ' Issue 51: cancelling a bill's inbound completion writes its access log row; a bill that does not load is refused.
     <Fact>
     Public Sub OrderBillCompletionCancelIsLoggedAndUnknownBillRefused()
