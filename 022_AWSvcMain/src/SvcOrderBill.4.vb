@@ -29,7 +29,7 @@ Partial Public Class SvcOrderBill
         Dim strObjectNo As String
         Dim strObjectName As String
         Dim strExchangeRate As String
-        Dim iTaxRate As Integer
+        Dim iTaxRate As Double
         Dim decTotalFeeAmount As Decimal
         Dim decTotalFeeAmount2 As Decimal
         Dim strSQL As String
