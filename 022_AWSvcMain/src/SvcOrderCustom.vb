@@ -477,6 +477,7 @@ Public Class SvcOrderCustom
 
         ErrorHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not adoRS Is Nothing AndAlso adoRS.State = ObjectStateEnum.adStateOpen Then adoRS.Close()
         LoadDataFromDB = False
 
     End Function
