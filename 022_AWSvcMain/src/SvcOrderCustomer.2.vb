@@ -473,7 +473,10 @@ ErrorHandle:
 						' A negative lFromType skips linking the new row to its order bill. The
 						' link is written only after the insert succeeded and the state became Ok.
 						If lFromType >= 0 Then
-							G_objService.DB_ExecUpdateSQL(modOrderBill.GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.SO_CUSTOMER, lBillKey, lOrderCustomerID), False)
+							If Not G_objService.DB_ExecUpdateSQL(modOrderBill.GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.SO_CUSTOMER, lBillKey, lOrderCustomerID), False) Then
+								strErrorMsg = "关联单据错误!"
+								GoTo ErrorHandle
+							End If
 						End If
 					Else
 						strErrorMsg = "新增数据错误!"
