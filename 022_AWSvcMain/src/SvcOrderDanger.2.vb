@@ -434,9 +434,11 @@ L1:
                         lObjStatus = SysObjStatusConstants.SysObjStatusLoadFromDB
                         SaveToDB = True
                         ' The bill link is written after the insert and uses the new ID, so it
-                        ' cannot come first. Its return value does not change the result of
-                        ' SaveToDB.
-                        G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.OBOrderDangerID, lBillKey, lOrderDangerID), False)
+                        ' cannot come first. A failed link makes SaveToDB return False.
+                        If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.OBOrderDangerID, lBillKey, lOrderDangerID), False) Then
+                            strErrorMsg = "关联单据错误!"
+                            GoTo L1
+                        End If
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo L1
