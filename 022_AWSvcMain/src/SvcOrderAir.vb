@@ -504,7 +504,10 @@ L1:
                         ' Must run after the insert because it needs the new ID. It records
                         ' lOrderAirID against the bill lBillKey in the OrderAir slot for the
                         ' source type lFromType.
-                        G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.SvcIDOrderAirID, lBillKey, lOrderAirID), False)
+                        If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.SvcIDOrderAirID, lBillKey, lOrderAirID), False) Then
+                            strErrorMsg = "关联单据错误!"
+                            GoTo L1
+                        End If
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo L1
