@@ -479,11 +479,14 @@ L1:
                     ' A returned ID of zero or less is treated as a failed insert.
                     If lOrderAirID > 0 Then
                         lObjStatus = SysObjStatusConstants.SysObjStatusLoaded
-                        ' Set before the bill link below is written. The link statement's outcome
-                        ' does not change the return value.
+                        ' Set before the bill link below is written. A failed link makes the
+                        ' return value False.
                         SaveToDB = True
                         '
-                        G_objService.DB_ExecUpdateSQL(modOrderBill.GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.SvcIDOrderAir, lBillKey, lOrderAirID), False)
+                        If Not G_objService.DB_ExecUpdateSQL(modOrderBill.GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.SvcIDOrderAir, lBillKey, lOrderAirID), False) Then
+                            strErrorMsg = "关联单据错误!"
+                            GoTo L1
+                        End If
                     Else : strErrorMsg = "新增数据错误!" : GoTo L1
                     End If
                 Case SysObjStatusConstants.SysObjStatusChanged
