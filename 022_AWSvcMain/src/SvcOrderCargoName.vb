@@ -151,7 +151,10 @@ L1:
                     If Me.lOrderCargoNameID > 0 Then
                         Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OSLoad
                         SaveToDB = True
-                        G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, CalvoBex.SysConst.SvcIDOrderBillConstants.OCARGONID, lBillKey, Me.lOrderCargoNameID), False)
+                        If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, CalvoBex.SysConst.SvcIDOrderBillConstants.OCARGONID, lBillKey, Me.lOrderCargoNameID), False) Then
+                            Me.strErrorMsg = "关联单据错误!"
+                            GoTo L1
+                        End If
                     Else
                         Me.strErrorMsg = "新增数据错误!"
                         GoTo L1
