@@ -167,15 +167,17 @@ L1:
                     '新建数据
                     strSQL = GetInsertSQL()
                     ' A returned ID of zero or less counts as a failed insert. On success, the new
-                    ' ID is linked to bill lBillKey through lFromType, and the result of that link
-                    ' update is not checked.
+                    ' ID is linked to bill lBillKey through lFromType; a failed link returns False.
                     lOrderCargoNameID = G_objService.DB_GetInsertID(strSQL, False)
                     If lOrderCargoNameID > 0 Then
                         lObjStatus = SysObjStatusConstants.sound_Objstatus_Load
                         bFlag = True
-                        G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType,
+                        If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType,
                                                                       SvcIDOrderBillConstants.sys_isOrderCargoNameID,
-                                                                      lBillKey, lOrderCargoNameID), False)
+                                                                      lBillKey, lOrderCargoNameID), False) Then
+                            strErrorMsg = "关联单据错误!"
+                            GoTo L1
+                        End If
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo L1
