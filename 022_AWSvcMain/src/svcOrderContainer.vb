@@ -363,6 +363,7 @@ Delete_err:
         rs = G_objService.DB_ExecSelectSQL(strSQL)
         If rs.EOF Then
             bResult = False
+            rs.Close()
             Exit Function
         End If
         bResult = True
@@ -383,6 +384,7 @@ Delete_err:
         Exit Function
 LoadDataFromDB_err:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State = ObjectStateEnum.adStateOpen Then rs.Close()
         LoadDataFromDB = False
     End Function
     Private Function GetUpdateSQL() As String
