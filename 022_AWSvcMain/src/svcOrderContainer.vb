@@ -751,7 +751,10 @@ LoadDataFromDB_err:
             ConBill.HBillID = lHBillID
             ConBill.PackingDate = Today
 
-            If ConBill.SaveToDB(False) Then
+            If Not ConBill.SaveToDB(False) Then
+                strErrorMsg = "新增数据错误!"
+                MakingConBill = False
+                Exit Function
             End If
             ConBill.SetConBillTotal(ConBill.ConBillID)
         Next
