@@ -69,7 +69,7 @@ Public Class SvcOrderFee : Inherits SysBaseCargo
     Private lTrkCarDetailID As Integer
     ''' <summary>
     ''' Set by the setters of the amount, type, currency, rate and tax properties, and read by
-    ''' LogFeeUpdate. Nothing here resets it.
+    ''' LogFeeUpdate. A successful save resets it.
     ''' </summary>
     Private bContentChange As Boolean = False
     Public Sub New()
@@ -843,6 +843,7 @@ ErrorHandler:
                     lOrderFeeID = G_objService.DB_GetInsertID(strSql, False)
                     If lOrderFeeID > 0 Then
                         lObjStatus = SysObjStatusConstants.SvcObjNormal
+                        bContentChange = False
                         SaveToDB = True
                         ' Profit and account totals are refreshed after the write; the result of
                         ' that refresh does not affect the return value.
@@ -862,6 +863,7 @@ ErrorHandler:
                     Call LogFeeUpdate()
                     If G_objService.DB_ExecUpdateSQL(strSql, False) Then
                         lObjStatus = SysObjStatusConstants.SvcObjNormal
+                        bContentChange = False
                         SaveToDB = True
                         UpdateOther(False, lOrderFeeID)
                     Else
@@ -1311,10 +1313,13 @@ ErrorHandler:
             Exit Function
         End If
         If bDelete Then
-            ' Both deletes go in one batch, and the result of the call is not used.
+            ' Both deletes go in one batch; a failed batch returns False.
             strSql = "Delete SvcOrderFee Where OrderFeeID= " & lKey & vbCrLf
             strSql = strSql & "Delete FinVoucherFee Where OrderFeeID= " & lKey
-            G_objService.DB_ExecUpdateSQL(strSql, False)
+            If Not G_objService.DB_ExecUpdateSQL(strSql, False) Then
+                UpdateOther = False
+                Exit Function
+            End If
         End If
         ' These use this object's OrderBillID and AccountID, so those must be loaded when
         ' UpdateOther runs.
@@ -1395,8 +1400,8 @@ ErrorHandler:
     ''' <summary>
     ''' Returns the rate of lToCurr from the order bill's profit record: 1 reads the USD column, 2
     ''' HKD, 3 EUR and 4 JPY. Without an order bill, without a profit row, or for any other code,
-    ''' the rate comes from GetDefTsExchRateNew. A result from that fallback that is not positive
-    ''' becomes 1.
+    ''' or with a stored rate that is not positive, the rate comes from GetDefTsExchRateNew. A
+    ''' result from that fallback that is not positive becomes 1.
     ''' </summary>
     Private Function GetOBLExchRate(ByVal lToCurr As Integer, ByVal lOBLID As Long) As Decimal
         Dim cTmpRate As Decimal
@@ -1406,19 +1411,18 @@ ErrorHandler:
             If Not rcTmp.EOF Then
                 Select Case lToCurr
                     Case 1
-                        ' A stored rate is returned as read, without the positive check applied to
-                        ' the fallback.
+                        ' A stored rate of zero or less is not used; the fallback applies.
                         GetOBLExchRate = G_objService.SB_MyVal(rcTmp.Fields("USDExchangeRate").Value)
-                        Exit Function
+                        If GetOBLExchRate > 0 Then Exit Function
                     Case 3
                         GetOBLExchRate = G_objService.SB_MyVal(rcTmp.Fields("EURExchangeRate").Value)
-                        Exit Function
+                        If GetOBLExchRate > 0 Then Exit Function
                     Case 2
                         GetOBLExchRate = G_objService.SB_MyVal(rcTmp.Fields("HKDExchangeRate").Value)
-                        Exit Function
+                        If GetOBLExchRate > 0 Then Exit Function
                     Case 4
                         GetOBLExchRate = G_objService.SB_MyVal(rcTmp.Fields("JPYExchangeRate").Value)
-                        Exit Function
+                        If GetOBLExchRate > 0 Then Exit Function
                 End Select
             End If
         End If
