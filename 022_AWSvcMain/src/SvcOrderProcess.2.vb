@@ -539,9 +539,10 @@ ErrorHandle:
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lOrderProcessID  '读取当前值
         If lKey < 0 Then Return False
-        ' Fast path: after LoadFromDB(57), a call to CopyFromDB(57) skips the second read. Here
-        ' the ID stays 57 until the insert overwrites it.
+        ' Fast path: after LoadFromDB(57), a call to CopyFromDB(57) skips the second read. The
+        ' ID becomes -1 here too, as below.
         If lKey = lOrderProcessID And lObjStatus = 1 Then      '已经有拷贝存在 
+            lOrderProcessID = -1
             lObjStatus = 0
             Return True
         Else
