@@ -375,9 +375,9 @@ L1:
                     If Me.lOrderProfitID > 0 Then
                         lObjStatus = SysConst.SysObjStatusConstants.SCUnChanged
                         bSaved = True
-                        ' Only bill keys above 1 get linked, so the -1 passed by SetDefExchByETD
+                        ' Only bill keys above 0 get linked, so the -1 passed by SetDefExchByETD
                         ' never links a bill.
-                        If lBillKey > 1 Then
+                        If lBillKey > 0 Then
                             G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SysConst.SvcIDOrderBillConstants.SvcIDOrderProfit, lBillKey, lOrderProfitID), False)
                         End If
                     Else
@@ -704,9 +704,11 @@ L0:
         End If
 
         strDate = VB.Format(dtETD, "yyyy-MM-dd")
-        ' LoadDataFromDB fills only the value fields. The ID and status of this object are left as
-        ' they were, so the save below acts on whatever ID and status the object already had.
+        ' LoadDataFromDB fills only the value fields. The ID and status are set here, so the save
+        ' below updates the given row.
         If LoadDataFromDB(lPftID) Then
+            lOrderProfitID = lPftID
+            lObjStatus = SysConst.SysObjStatusConstants.SCUnChanged
             'US
             dblRate = GetDefTsExchRateNew(G_objService, 1, " And ExchDate<='" & strDate & "'")
             ' The property setter is used on purpose, so the status change and the rate-change
