@@ -630,6 +630,7 @@ L0:
             objProfit.objProfit.IncomeEUR = G_objService.SB_MyVal(rsTmp.Fields("DebitEUR").Value)
             objProfit.objProfit.CostEUR = G_objService.SB_MyVal(rsTmp.Fields("CreditEUR").Value)
             objProfit.objProfit.EURExchangeRate = G_objService.SV_GetDefTsExchRate(3, 0, " And ExchDate<='" & Format(objProfit.ProfitDate, "yyyy-MM-dd") & "'")
+            objProfit.cMonProfit = objProfit.cMonProfit + (objProfit.objProfit.IncomeEUR - objProfit.objProfit.CostEUR) * objProfit.objProfit.EURExchangeRate
             If Not objProfit.SaveToDB() Then
                 strErrorMsg = objProfit.ErrorMessage
                 Return False
