@@ -291,7 +291,7 @@ L0:
         lMax = lArrayCount
         For i = 1 To lMax
             strSQL += ",HBLOp" & CStr(i) & "Flag=" & CStr(ArrayItem(i - 1).lOpFlag)
-            strSQL += ",HBLOp" & CStr(i) & "Date='" & CStr(ArrayItem(i - 1).dtOpDate) & "'"
+            strSQL += ",HBLOp" & CStr(i) & "Date='" & Format(ArrayItem(i - 1).dtOpDate, "yyyy-MM-dd HH:mm:ss") & "'"
             strSQL += ",HBLOp" & CStr(i) & "PersonNo='" & G_objService.SB_FormatSQLString(ArrayItem(i - 1).strOpPersonNo) & "'"
             strSQL += ",HBLOp" & CStr(i) & "Note='" & G_objService.SB_FormatSQLString(ArrayItem(i - 1).strHBLOpNote) & "'"
         Next i
