@@ -324,4 +324,28 @@ Public Class AWSvcMainTests
         Assert.True(tMake.Result > 0, oBill.ErrorMessage)
         Assert.True(o.SB_MyVal(o.DB_ExecSelectSQLTable("Select AccountID From SvcOrderFee Where OrderBillID=" & lOBL).Rows(0)(0)) > 0)
     End Sub
+
+    ' A fee in one foreign currency converted to another goes through currency 0 (100 USD at 7 is 700, at EUR 8 is 87.5); a stored rate of 0 is not divided by.
+    <Fact>
+    Public Sub OrderFeeConvertsBetweenTwoForeignCurrencies()
+        Dim o = TestDB.Service()
+        Dim lPft As Integer = o.DB_GetInsertID("Insert Into SvcOrderProfit (USDExchangeRate,HKDExchangeRate,EURExchangeRate,JPYExchangeRate) Values (7,0.9,8,0.05)", False)
+        Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (OrderProfitID) Values (" & lPft & ")", False)
+        Dim lFee As Integer = o.DB_GetInsertID("Insert Into SvcOrderFee (OrderBillID,CurrencyType,FeeAmount) Values (" & lBill & ",1,100)", False)
+        Dim oFee As New AWSvcMain.SvcOrderFee
+        Assert.True(oFee.SetService(o))
+        Assert.True(oFee.LoadFromDB(lFee), oFee.ErrorMessage)
+        Assert.True(oFee.ConvertCurrency(3))
+        Assert.Equal(3, oFee.CurrencyType)
+        Assert.Equal(87.5D, oFee.FeeAmount)
+
+        Dim lPftZero As Integer = o.DB_GetInsertID("Insert Into SvcOrderProfit (USDExchangeRate,HKDExchangeRate,EURExchangeRate,JPYExchangeRate) Values (7,0.9,0,0.05)", False)
+        Dim lBillZero As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (OrderProfitID) Values (" & lPftZero & ")", False)
+        Dim lFeeZero As Integer = o.DB_GetInsertID("Insert Into SvcOrderFee (OrderBillID,CurrencyType,FeeAmount) Values (" & lBillZero & ",1,100)", False)
+        Dim oFeeZero As New AWSvcMain.SvcOrderFee
+        oFeeZero.SetService(o)
+        Assert.True(oFeeZero.LoadFromDB(lFeeZero), oFeeZero.ErrorMessage)
+        Assert.True(oFeeZero.ConvertCurrency(3))
+        Assert.True(oFeeZero.FeeAmount > 0D)
+    End Sub
 End Class
