@@ -348,4 +348,18 @@ Public Class AWSvcMainTests
         Assert.True(oFeeZero.ConvertCurrency(3))
         Assert.True(oFeeZero.FeeAmount > 0D)
     End Sub
+
+    ' Deleting a house bill step record removes its own row (the delete went to SvcOrderOperate).
+    <Fact>
+    Public Sub HBLStepRecordDeleteRemovesItsRow()
+        Dim o = TestDB.Service()
+        Dim oOp As New AWSvcMain.SvcOrderHBLOp
+        Assert.True(oOp.SetService(o))
+        oOp.OrderHBLOpNote = "待删除"
+        Assert.True(oOp.SaveToDB(0, -1), oOp.ErrorMessage)
+        Dim lID As Integer = oOp.OrderHBLOpID
+        Assert.True(lID > 0)
+        Assert.True(oOp.Delete(lID), oOp.ErrorMessage)
+        Assert.Equal(0, o.DB_ExecSelectSQLTable("Select OrderHBLOpID From SvcOrderHBLOp Where OrderHBLOpID=" & lID, False).Rows.Count)
+    End Sub
 End Class
