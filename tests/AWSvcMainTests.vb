@@ -362,4 +362,17 @@ Public Class AWSvcMainTests
         Assert.True(oOp.Delete(lID), oOp.ErrorMessage)
         Assert.Equal(0, o.DB_ExecSelectSQLTable("Select OrderHBLOpID From SvcOrderHBLOp Where OrderHBLOpID=" & lID, False).Rows.Count)
     End Sub
+
+    ' Setting the rates of a stored profit record by ETD on a fresh object updates that record instead of inserting another.
+    <Fact>
+    Public Sub ProfitRatesByETDUpdateTheGivenRecord()
+        Dim o = TestDB.Service()
+        Dim lPft As Integer = o.DB_GetInsertID("Insert Into SvcOrderProfit (USDExchangeRate,HKDExchangeRate,EURExchangeRate,JPYExchangeRate) Values (6.5,0.9,8,0.05)", False)
+        Dim lCount As Integer = o.DB_ExecSelectSQLTable("Select OrderProfitID From SvcOrderProfit", False).Rows.Count
+        Dim oPft As New AWSvcMain.SvcOrderProfit
+        Assert.True(oPft.SetService(o))
+        oPft.SetDefExchByETD(lPft, Today)
+        Assert.Equal(lPft, oPft.OrderProfitID)
+        Assert.Equal(lCount, o.DB_ExecSelectSQLTable("Select OrderProfitID From SvcOrderProfit", False).Rows.Count)
+    End Sub
 End Class
