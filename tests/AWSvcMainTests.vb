@@ -375,4 +375,21 @@ Public Class AWSvcMainTests
         Assert.Equal(lPft, oPft.OrderProfitID)
         Assert.Equal(lCount, o.DB_ExecSelectSQLTable("Select OrderProfitID From SvcOrderProfit", False).Rows.Count)
     End Sub
+
+    ' Department profit rows of one order each get their own profit record, and the run reports success.
+    <Fact>
+    Public Sub DepartmentProfitRowsGetTheirOwnProfitRecords()
+        Dim o = TestDB.Service()
+        Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (OrderBillNote) Values ('部门利润')", False)
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into SvcOrderFee (OrderBillID,DepartmentNo,CreditDebitType,TotalFeeAmount) Values (" & lBill & ",'D1',1,100)", False))
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into SvcOrderFee (OrderBillID,DepartmentNo,CreditDebitType,TotalFeeAmount) Values (" & lBill & ",'D2',1,50)", False))
+        Dim oDep As New AWSvcMain.SvcOrderProfitDep
+        Assert.True(oDep.SetService(o))
+        Assert.True(oDep.MakeProfitDep(lBill), oDep.ErrorMessage)
+        Dim dt As DataTable = o.DB_ExecSelectSQLTable("Select SvcOrderProfitDep.OrderProfitID,IncomeRMB From SvcOrderProfitDep,SvcOrderProfit Where SvcOrderProfitDep.OrderProfitID=SvcOrderProfit.OrderProfitID And SvcOrderProfitDep.OrderBillID=" & lBill & " Order By ProfitDepartmentNo", False)
+        Assert.Equal(2, dt.Rows.Count)
+        Assert.NotEqual(CInt(dt.Rows(0)("OrderProfitID")), CInt(dt.Rows(1)("OrderProfitID")))
+        Assert.Equal(100D, CDec(dt.Rows(0)("IncomeRMB")))
+        Assert.Equal(50D, CDec(dt.Rows(1)("IncomeRMB")))
+    End Sub
 End Class
