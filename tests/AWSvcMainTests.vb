@@ -392,4 +392,23 @@ Public Class AWSvcMainTests
         Assert.Equal(100D, CDec(dt.Rows(0)("IncomeRMB")))
         Assert.Equal(50D, CDec(dt.Rows(1)("IncomeRMB")))
     End Sub
+
+    ' A monthly profit run over two orders links each month row to its own profit record and counts euro accounts in the month's profit.
+    <Fact>
+    Public Sub MonthlyProfitKeepsOrdersApartAndCountsEuro()
+        Dim o = TestDB.Service()
+        Dim lBillA As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (OrderBillNote) Values ('月利润A')", False)
+        Dim lBillB As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (OrderBillNote) Values ('月利润B')", False)
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into SvcAccount (OrderBillID,CurrencyType,CreditDebitType,TotalFeeAmount,FinCloseFlag,FinCloseDate) Values (" & lBillA & ",0,1,100,1,'1991-03-15')", False))
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into SvcAccount (OrderBillID,CurrencyType,CreditDebitType,TotalFeeAmount,FinCloseFlag,FinCloseDate) Values (" & lBillB & ",3,1,50,1,'1991-03-15')", False))
+        Dim oMonth As New AWSvcMain.SvcOrderProfitMonth
+        Assert.True(oMonth.SetService(o))
+        Assert.True(oMonth.MakeProfitMonth(CDate("1991-03-01"), CDate("1991-03-31"), "", " And SvcAccount.OrderBillID In (" & lBillA & "," & lBillB & ")"), oMonth.ErrorMessage)
+        Dim dt As DataTable = o.DB_ExecSelectSQLTable("Select SvcOrderProfitMonth.OrderBillID,MonthProfitID,MonProfit,EURExchangeRate From SvcOrderProfitMonth,SvcOrderProfit Where SvcOrderProfitMonth.MonthProfitID=SvcOrderProfit.OrderProfitID And SvcOrderProfitMonth.OrderBillID In (" & lBillA & "," & lBillB & ") Order By SvcOrderProfitMonth.OrderBillID", False)
+        Assert.Equal(2, dt.Rows.Count)
+        Assert.NotEqual(CInt(dt.Rows(0)("MonthProfitID")), CInt(dt.Rows(1)("MonthProfitID")))
+        Assert.Equal(100D, CDec(dt.Rows(0)("MonProfit")))
+        Assert.Equal(50D * CDec(dt.Rows(1)("EURExchangeRate")), CDec(dt.Rows(1)("MonProfit")))
+        Assert.True(CDec(dt.Rows(1)("MonProfit")) > 0D)
+    End Sub
 End Class
