@@ -411,4 +411,19 @@ Public Class AWSvcMainTests
         Assert.Equal(50D * CDec(dt.Rows(1)("EURExchangeRate")), CDec(dt.Rows(1)("MonProfit")))
         Assert.True(CDec(dt.Rows(1)("MonProfit")) > 0D)
     End Sub
+
+    ' An order picture saved with only its order bill stores the house bill found for that order.
+    <Fact>
+    Public Sub OrderPictureStoresTheHouseBillFoundForItsOrder()
+        Dim o = TestDB.Service()
+        Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (WholePartType) Values (0)", False)
+        Dim lHBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (OrderBillID) Values (" & lBill & ")", False)
+        Assert.True(lBill > 1 And lHBill > 0)
+        Dim oPic As New AWSvcMain.SvcOrderPic
+        Assert.True(oPic.SetService(o))
+        oPic.OrderBillID = lBill
+        oPic.PicFileName = "提单.jpg"
+        Assert.True(oPic.SaveToDB(), oPic.ErrorMessage)
+        Assert.Equal(lHBill, CInt(o.DB_ExecSelectSQLTable("Select HBillID From SvcOrderPic Where OrderPicID=" & oPic.OrderPicID, False).Rows(0)(0)))
+    End Sub
 End Class
