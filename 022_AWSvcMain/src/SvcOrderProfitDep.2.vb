@@ -482,6 +482,7 @@ L0:
         lCreditRMB = 0
         objProfitDep = New SvcOrderProfitDep
         objProfitDep.SetService(G_objService)
+        MakeProfitDep = True
 
 
         ' A CASE without ELSE yields NULL for the other fee type, and SUM skips NULLs. A
@@ -497,9 +498,10 @@ L0:
         ' only as the owner of a truck trip gets no row.
         While (Not rsT.EOF)
 
-            ' ClearData sets the status back to CLEAR, so SaveToDB inserts a new row on each pass.
-            ' The shared Obj_Profit is not cleared, but its income, cost and total profit are all
-            ' overwritten below.
+            ' A new object, with its own Obj_Profit, is made on each pass, so SaveToDB inserts a new
+            ' row and a new profit record for every department.
+            objProfitDep = New SvcOrderProfitDep
+            objProfitDep.SetService(G_objService)
             objProfitDep.ClearData()
             objProfitDep.OrderBillID = lOBLID
             objProfitDep.MakingDate = Now
@@ -523,7 +525,7 @@ L0:
             ' - 300 = 500.
             objProfitDep.Obj_Profit.TotalProfit = objProfitDep.Obj_Profit.IncomeRMB - objProfitDep.Obj_Profit.CostRMB
 
-            objProfitDep.SaveToDB()
+            If Not objProfitDep.SaveToDB() Then MakeProfitDep = False
             rsT.MoveNext()
         End While
 
@@ -594,14 +596,15 @@ L0:
                     ' Each shipment gets the trip's fees in proportion to its weight: with 1000
                     ' income and weights 30 and 70, the shares are 300 and 700; cost is split the
                     ' same way.
-                    sqlTemp = "Update SvcTruckBill Set TMSCarIncome=" & CStr(lDebitRMB * G_objService.SB_MyVal(rsFee.Fields("FeeWeightCount").Value / lTotalValue)) & ",TMSCarCost=" & CStr(lCreditRMB * G_objService.SB_MyVal(rsFee.Fields("FeeWeightCount").Value / lTotalValue)) & " From SvcTruckBill Where SvcTruckBill.TruckBillID=" & rsFee.Fields("TruckBillID").Value
+                    sqlTemp = "Update SvcTruckBill Set TMSCarIncome=" & CStr(lDebitRMB * (G_objService.SB_MyVal(rsFee.Fields("FeeWeightCount").Value) / lTotalValue)) & ",TMSCarCost=" & CStr(lCreditRMB * (G_objService.SB_MyVal(rsFee.Fields("FeeWeightCount").Value) / lTotalValue)) & " From SvcTruckBill Where SvcTruckBill.TruckBillID=" & rsFee.Fields("TruckBillID").Value
                     G_objService.DB_ExecUpdateSQL(sqlTemp, False)
 
 
                     rsFee.MoveNext()
                 End While
                 Return True
-            Else
+            ElseIf rsFee.RecordCount > 0 Then
+                rsFee.MoveFirst()
                 sqlTemp = "Update SvcTruckBill Set TMSCarIncome=" & CStr(lDebitRMB) & ",TMSCarCost=" & CStr(lCreditRMB) & " From SvcTruckBill Where SvcTruckBill.TruckBillID=" & rsFee.Fields("TruckBillID").Value
                 Return G_objService.DB_ExecUpdateSQL(sqlTemp, False)
 
