@@ -278,8 +278,11 @@ L1:
 						SaveToDB = True
 						
 						' This links the new row to its order bill. It runs only after the insert
-						' returned a positive ID. The return value rests on the insert alone.
-						G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, CalvoBex.SysConst.SvcIDOrderBillConstants.SvcOrderbillIDSeaOrder, lBillKey, lOrderSeaID))
+						' returned a positive ID.
+						If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, CalvoBex.SysConst.SvcIDOrderBillConstants.SvcOrderbillIDSeaOrder, lBillKey, lOrderSeaID)) Then
+							strErrorMsg = "关联单据错误!"
+							GoTo L1
+						End If
 						
 					Else
 						
