@@ -395,8 +395,11 @@ L1:
                         lObjStatus = SysObjStatusConstants.SOS_Normal
                         SaveToDB = True
 
-                        G_objService.DB_ExecUpdateSQL(modOrderBill.GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.SOBC_SeaInfo, _
-                                                                lBillKey, lOrderSeaID))
+                        If Not G_objService.DB_ExecUpdateSQL(modOrderBill.GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.SOBC_SeaInfo, _
+                                                                lBillKey, lOrderSeaID)) Then
+                            strErrorMsg = "关联单据错误!"
+                            GoTo L1
+                        End If
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo L1
