@@ -349,7 +349,10 @@ L1:
                         SaveToDB = True
                         ' This must follow the insert because it writes the new OrderShipperID
                         ' into the order bill named by lFromType and lBillKey.
-                        G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SysConst.SvcIDOrderBillConstants.E_SOB_ShipperID, lBillKey, lOrderShipperID), False)
+                        If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SysConst.SvcIDOrderBillConstants.E_SOB_ShipperID, lBillKey, lOrderShipperID), False) Then
+                            strErrorMsg = "关联单据错误!"
+                            GoTo L1
+                        End If
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo L1
