@@ -390,9 +390,11 @@ lLoadFromDB_Error:
 						lObjStatus = SysConst.SysObjStatusConstants.STSTAT_CLEAN
 						SaveToDB = True
 						' The link update runs only after the row has its key, because that key is
-						' one of the arguments it needs. SaveToDB has already been set to True at
-						' this point.
-						G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, CType(lFromType, SysConst.SvcTabShareTypeConstants), SysConst.SvcIDOrderBillConstants.IDBILL_ORDER_STOCK, lBillKey, lOrderStockID), False)
+						' one of the arguments it needs.
+						If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, CType(lFromType, SysConst.SvcTabShareTypeConstants), SysConst.SvcIDOrderBillConstants.IDBILL_ORDER_STOCK, lBillKey, lOrderStockID), False) Then
+							strErrorMsg = "关联单据错误!"
+							GoTo lSaveToDB_Error
+						End If
 					Else
 						strErrorMsg = "新增数据错误!"
 						GoTo lSaveToDB_Error
