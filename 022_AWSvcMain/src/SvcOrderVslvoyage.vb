@@ -390,14 +390,16 @@ L1:
                         ' A negative lFromType skips linking, so the row is saved without being
                         ' attached to a bill. Otherwise the SQL from GetSetIDsString ties bill
                         ' lBillKey to the new ID; for example, bill 15 gets record 88. Linking
-                        ' happens only on insert, and its result is not checked, so SaveToDB stays
-                        ' True even if it fails.
+                        ' happens only on insert.
                         If CInt(lFromType) >= 0 Then
-                            Call G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService,
+                            If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService,
                                                                                lFromType,
                                                                                CalvoBex.SysConst.SvcIDOrderBillConstants.sysIDOrderVslvoyage,
                                                                                lBillKey,
-                                                                               lOrderVslvoyageID), False)
+                                                                               lOrderVslvoyageID), False) Then
+                                strErrorMsg = "关联单据错误!"
+                                GoTo L1
+                            End If
                         End If
                     Else
                         strErrorMsg = "新增数据错误!"
