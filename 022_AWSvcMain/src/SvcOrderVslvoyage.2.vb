@@ -350,9 +350,11 @@ L1:
                         lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.CONST_READY
                         SaveToDB = True
                         ' A negative lFromType skips linking the new ID to the order bill.
-                        ' SaveToDB is already True here whatever the link step does.
                         If Not (lFromType < 0) Then
-                            G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, CalvoBex.SysConst.SvcIDOrderBillConstants.CONST_OrderVslvoyageID, lBillKey, lOrderVslvoyageID), False)
+                            If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, CalvoBex.SysConst.SvcIDOrderBillConstants.CONST_OrderVslvoyageID, lBillKey, lOrderVslvoyageID), False) Then
+                                strErrorMsg = "关联单据错误!"
+                                GoTo L1
+                            End If
                         End If
                     Else
                         strErrorMsg = "新增数据错误!"
