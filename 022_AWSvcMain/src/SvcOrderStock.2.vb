@@ -382,7 +382,10 @@ ErrorHandler:
 						SaveToDB = True
 						
 						'子ID
-						Call G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.svcOrderDRStockID, lBillKey, lOrderStockID), False)
+						If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.svcOrderDRStockID, lBillKey, lOrderStockID), False) Then
+							strErrorMsg = "关联单据错误!"
+							GoTo ErrorHandler
+						End If
 					Else
 						strErrorMsg = "新增数据错误!"
 						GoTo ErrorHandler
