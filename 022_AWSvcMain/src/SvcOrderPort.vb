@@ -372,7 +372,10 @@ ErrHand:
 
                         ' Links the new OrderPortID to the parent bill. This runs only on insert,
                         ' because an updated row keeps its existing link.
-                        G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SysConst.SvcIDOrderBillConstants.SvcOrderPort, lBillKey, lOrderPortID), False)
+                        If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SysConst.SvcIDOrderBillConstants.SvcOrderPort, lBillKey, lOrderPortID), False) Then
+                            strErrorMsg = "关联单据错误!"
+                            GoTo ErrHand
+                        End If
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo ErrHand
