@@ -401,7 +401,10 @@ ErrorHandler:
                         SaveToDB = True
 
                         '通知单重新编号
-                        G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.ordIDPort, lBillKey, lOrderPortID))
+                        If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.ordIDPort, lBillKey, lOrderPortID)) Then
+                            strErrorMsg = "关联单据错误!"
+                            GoTo ErrorHandler
+                        End If
 
                     Else
                         strErrorMsg = "新增数据错误!"
