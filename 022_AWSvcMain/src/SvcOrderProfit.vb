@@ -360,7 +360,10 @@ L1:
                         SaveToDB = True
                         ' Keys 0 and below skip linking the new profit row to the order bill.
                         If lBillKey > 0 Then
-                            G_objService.DB_ExecUpdateSQL(modOrderBill.GetSetIDsString(G_objService, lFromType, CalvoBex.SysConst.SvcIDOrderBillConstants.IDSvcOrderBillPftID, lBillKey, lOrderProfitID), False)
+                            If Not G_objService.DB_ExecUpdateSQL(modOrderBill.GetSetIDsString(G_objService, lFromType, CalvoBex.SysConst.SvcIDOrderBillConstants.IDSvcOrderBillPftID, lBillKey, lOrderProfitID), False) Then
+                                strErrorMsg = "关联单据错误!"
+                                GoTo L1
+                            End If
                         End If
                     Else
                         strErrorMsg = "新增数据错误!"
