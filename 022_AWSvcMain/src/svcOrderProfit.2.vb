@@ -378,7 +378,10 @@ L1:
                         ' Only bill keys above 0 get linked, so the -1 passed by SetDefExchByETD
                         ' never links a bill.
                         If lBillKey > 0 Then
-                            G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SysConst.SvcIDOrderBillConstants.SvcIDOrderProfit, lBillKey, lOrderProfitID), False)
+                            If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, SysConst.SvcIDOrderBillConstants.SvcIDOrderProfit, lBillKey, lOrderProfitID), False) Then
+                                strErrorMsg = "关联单据错误!"
+                                GoTo L1
+                            End If
                         End If
                     Else
                         strErrorMsg = "新增数据错误!"
