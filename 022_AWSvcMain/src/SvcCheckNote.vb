@@ -446,10 +446,11 @@ ErrorHandler:
         End If
 
         ' If the key is the object already loaded and unedited, the database is not read again.
-        ' The status becomes New, but the old ID stays in the field until SaveToDB replaces it
-        ' with the new insert ID. A Modify object goes through the reload branch instead, so its
+        ' The status becomes New and the ID -1, as on the reload path, until SaveToDB sets the
+        ' new insert ID. A Modify object goes through the reload branch instead, so its
         ' unsaved edits are lost.
         If lKey = lCheckNoteID And lObjStatus = SysObjStatusConstants.SysObjStatusNormal Then
+            lCheckNoteID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) = True Then
