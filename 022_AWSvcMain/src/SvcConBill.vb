@@ -849,6 +849,7 @@ L1:
         On Error GoTo L1
         Dim sSQL As String
         Dim ds As ADODB.Recordset
+        Dim lDelOrderBillID As Integer
 
         If lKey < 0 Then
             lKey = lConBillID
@@ -869,6 +870,13 @@ L1:
                 strErrorMsg = "该箱子已配车!"
                 Exit Function
             End If
+            lDelOrderBillID = lOrderBillID
+            Dim cmdOBL As New ADODB.Command
+            cmdOBL.ActiveConnection = G_objService.DBConnection
+            cmdOBL.CommandText = "Select OrderBillID From SvcConBill Where ConBillID=?"
+            cmdOBL.Parameters.Append(cmdOBL.CreateParameter("@ConBillID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lKey))
+            ds = cmdOBL.Execute()
+            If Not ds.EOF Then lDelOrderBillID = G_objService.SB_MyVal(ds.Fields("OrderBillID").Value)
             sSQL = "Delete SvcConBill Where ConBillID= " & lKey & vbCrLf
             ' This batch is sent in one call and its order matters. The update reads the
             ' SvcConDetail rows of this container to lower SvcOrderQuantity.ConQtyCount, so it has
@@ -884,10 +892,9 @@ L1:
                 ' key.
                 OrderContainerDelete(lKey)
                 '删除成功
-                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OSTATP_ADD
-                ' This refreshes the order bill held in this object; nothing here reads the order
-                ' bill for lKey.
-                ExecProcedure(G_objService, 2, 0, lOrderBillID, -1, "", "")
+                If lKey = lConBillID Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OSTATP_ADD
+                ' This refreshes the order bill of the deleted container, read before the delete.
+                ExecProcedure(G_objService, 2, 0, lDelOrderBillID, -1, "", "")
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -898,8 +905,9 @@ L1:
             strErrorMsg = "没有数据库联结!"
             GoTo L1
         End If
-        ' After a successful delete, the object becomes a blank new record (key -1, status ADD).
-        ClearData()
+        ' After a successful delete of the loaded container, the object becomes a blank new
+        ' record (key -1, status ADD).
+        If lKey = lConBillID Then ClearData()
         Exit Function
 L1:
         strErrorMsg &= ErrorToString()
