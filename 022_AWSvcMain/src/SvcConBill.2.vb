@@ -898,7 +898,7 @@ lErrorHandle:
             strSQL = "Delete SvcConBill Where ConBillID= " & lKey & vbCrLf
             ' The quantity update reads SvcConDetail rows. It must stay ahead of the delete that
             ' removes them, or nothing would be subtracted.
-            strSQL = strSQL & "Update SvcOrderQuantity Set ConQtyCount=ConQtyCount-(Select Sum(ConQty) From SvcConDetail Where SvcConDetail.HBillID=SvcHBill.HBillID) " & _
+            strSQL = strSQL & "Update SvcOrderQuantity Set ConQtyCount=ConQtyCount-(Select Sum(D.ConQty) From SvcConDetail D Where D.HBillID=SvcHBill.HBillID And D.ConBillID=" & lKey & ") " & _
                 " From SvcConDetail,SvcHBill,SvcOrderQuantity Where SvcConDetail.HBillID=SvcHBill.HBillID And SvcHBill.OrderQuantityID=SvcOrderQuantity.OrderQuantityID And (SvcConDetail.ConBillID=" & lKey & ")" & vbCrLf
             strSQL = strSQL & "Delete SvcConDetail Where ConBillID= " & lKey & vbCrLf
             ' This procedure call is made before the batch runs, while the rows still exist. Its
