@@ -1307,6 +1307,7 @@ L0:
                 dtlCon.SaveToDB()
                 ds.MoveNext()
             End While
+            ds.Close()
 
             ' Only the key is set; the other fields of this object are not loaded, and ObjStatus
             ' is left as it was.
