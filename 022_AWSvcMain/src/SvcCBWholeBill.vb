@@ -799,11 +799,13 @@ LoadError:
             ' quotes are doubled for the SQL literal: a source code of AB'C is sent as 'AB''C-1'
             ' and stored as AB'C-1.
             G_objService.DB_ExecUpdateSQL("Update SvcOrderBill Set OrderBillCode='" & Replace(G_objService.SB_MyTrim(rsHBL.Fields("OrderBillCode").Value), "'", "''") & "-1' Where OrderBillID=" & objOrderBill.OrderBillID.ToString, False)
+            rsHBL.Close()
             rsHBL = G_objService.DB_ExecSelectSQL("Select HBillID From SvcHBill Where OrderBillID=" & lOrderBillID.ToString, False)
             Do Until rsHBL.EOF
                 objPBL.CopyHBLAll(CInt(G_objService.SB_MyVal(rsHBL.Fields("HBillID").Value)), objOrderBill.OrderBillID)
                 rsHBL.MoveNext()
             Loop
+            rsHBL.Close()
 
             rsCon = G_objService.DB_ExecSelectSQL("Select * From SvcConBill Where OrderBillID=" & lOrderBillID.ToString, False)
             ' Each source container row becomes a new row under the new bill. ClearData after each
@@ -836,6 +838,7 @@ LoadError:
                 objSvcCon.ClearData(False)
                 rsCon.MoveNext()
             Loop
+            rsCon.Close()
 
             CopyOBLAllCon = objOrderBill.OrderBillID
         Else
