@@ -837,6 +837,7 @@ ErrorHandler:
         ' were and sets no message.
         If rdsData.EOF = True Then
             LoadDataFromDB = False
+            rdsData.Close()
             Exit Function
         End If
 
@@ -888,6 +889,7 @@ ErrorHandler:
         strCustomNote = G_objService.SB_MyTrim(rdsData("CustomNote").Value)
         cWorkFee = G_objService.SB_MyVal(rdsData("WorkFee").Value)
         cMaterialFee = G_objService.SB_MyVal(rdsData("MaterialFee").Value)
+        rdsData.Close()
 
         Exit Function
 
@@ -1228,6 +1230,7 @@ ErrorHandler:
 
                     LoadDefault = True
                 End If
+                rdsData.Close()
             ' Loading from DRLoad sets no fields here. Only the lType defaults below can apply.
             Case CalvoBex.SysConst.SvcTabShareTypeConstants.sysTabShareDRLoad
                 LoadDefault = True
@@ -1303,6 +1306,7 @@ ErrorHandler:
             cNetWt = cNetWt + G_objService.SB_MyVal(rdsData("ConRealWt").Value)
             rdsData.MoveNext()
         End While
+        rdsData.Close()
         ' The sums were written straight to the fields, so this single call marks an Init record
         ' Changed. It does so even when the totals came out the same as before.
         ChangeObjStatus()
