@@ -343,6 +343,7 @@ L1:
         If (lKey < 0) Then
             Return False
         ElseIf ((lKey = lCusDetailID) And (lObjStatus = SysConst.SysObjStatusConstants.MCS_NormalStatus)) Then
+            lCusDetailID = -1
             lObjStatus = SysConst.SysObjStatusConstants.MCS_NewStatus
             Return True
         ElseIf (LoadFromDB(lKey)) Then
