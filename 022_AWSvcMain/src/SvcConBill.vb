@@ -770,6 +770,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lConBillID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OSTATP_READ Then
+            lConBillID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OSTATP_ADD
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
