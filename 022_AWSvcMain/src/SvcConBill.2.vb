@@ -739,6 +739,7 @@ lErrorHandle:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lConBillID And lObjStatus = SysObjStatusConstants.SysObjStatusLoad Then
+            lConBillID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusDefault
             CopyFromDB = True
         Else
