@@ -399,8 +399,9 @@ Error_Handle:
         End If
 
         ' The object already holds this line unedited, so the reload is skipped. lConDetailID
-        ' keeps the source key here, and SaveToDB replaces it with the new insert ID.
+        ' becomes -1 as after a reload, and SaveToDB sets the new insert ID.
         If (lKey = lConDetailID) And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.enuSysObjStatusLoaded) Then
+            lConDetailID = -1
             ' 同一记录,直接改变状态即可
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.enuSysObjStatusNew
             CopyFromDB = True
