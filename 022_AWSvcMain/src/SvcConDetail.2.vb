@@ -370,9 +370,10 @@ L1:
         If lKey < 0 Then lKey = lConDetailID
         If lKey < 0 Then Return False
 
-        ' When the object already holds this row unchanged, it is not reloaded. The ID stays as it
-        ' is, and the insert in SaveToDB replaces it with the new identity.
+        ' When the object already holds this row unchanged, it is not reloaded. The ID becomes -1
+        ' as after a reload, and the insert in SaveToDB sets the new identity.
         If lKey = lConDetailID And lObjStatus = SysConst.SysObjStatusConstants.actStatusNormal Then
+            lConDetailID = -1
             lObjStatus = SysConst.SysObjStatusConstants.actStatusNew
             Return True
         End If
