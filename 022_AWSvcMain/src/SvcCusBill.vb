@@ -687,10 +687,10 @@ ErrorHandler:
             CopyFromDB = False
             Exit Function
         End If
-        ' The object already holds this record unchanged, so nothing is re-read and only the
-        ' status flips to New. lCusBillID is kept here, but SaveToDB replaces it with the ID of
-        ' the inserted row.
+        ' The object already holds this record unchanged, so nothing is re-read. lCusBillID
+        ' becomes -1 as after a reload, and SaveToDB sets it to the ID of the inserted row.
         If lKey = lCusBillID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjStatusInit Then
+            lCusBillID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjStatusNew
             CopyFromDB = True
         Else
