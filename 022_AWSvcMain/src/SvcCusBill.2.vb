@@ -779,6 +779,7 @@ ErrorHandler:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lCusBillID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_INITIALIZE Then
+            lCusBillID = -1
             '已存在的数据
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_NEW
             CopyFromDB = True
