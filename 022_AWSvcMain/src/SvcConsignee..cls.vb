@@ -341,9 +341,10 @@ L1:
         If lKey < 0 Then Exit Function
 
         ' When the key is the record already loaded and unchanged, the fields already hold its
-        ' data, so only the status flips to new and no reload is done. The ID stays as it is, but
-        ' the insert does not use it and SaveToDB overwrites it with the new row's ID.
+        ' data, so no reload is done. The ID becomes -1 as after a reload, and SaveToDB sets it to
+        ' the new row's ID.
         If lKey = lOrderShipperID And lObjStatus = SysConst.SysObjStatusConstants.SbjStatusORG Then
+            lOrderShipperID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SbjStatusNEW
             Return True
         End If
