@@ -426,4 +426,21 @@ Public Class AWSvcMainTests
         Assert.True(oPic.SaveToDB(), oPic.ErrorMessage)
         Assert.Equal(lHBill, CInt(o.DB_ExecSelectSQLTable("Select HBillID From SvcOrderPic Where OrderPicID=" & oPic.OrderPicID, False).Rows(0)(0)))
     End Sub
+
+    ' Issue 51: a bill copied through CopyTMSOBLAll returns the new bill's key, not -1.
+    <Fact>
+    Public Sub WholeBillTMSCopyReturnsTheNewKey()
+        Dim o = TestDB.Service()
+        Dim oBill As New AWSvcMain.SvcOrderBill
+        Assert.True(oBill.SetService(o))
+        oBill.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_New
+        oBill.VessleName = "TMS COPY"
+        Assert.True(oBill.SaveToDB(), oBill.ErrorMessage)
+        Dim oWhole As New AWSvcMain.SvcCBWholeBill
+        oWhole.SetService(o)
+        Dim lNew As Integer = oWhole.CopyTMSOBLAll(oBill.OrderBillID)
+        Assert.True(lNew > 0, oWhole.ErrorMessage)
+        Assert.NotEqual(oBill.OrderBillID, lNew)
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select OrderBillID From SvcOrderBill Where VessleName='TMS COPY' And OrderBillID=" & lNew, False).Rows.Count)
+    End Sub
 End Class
