@@ -443,4 +443,25 @@ Public Class AWSvcMainTests
         Assert.NotEqual(oBill.OrderBillID, lNew)
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select OrderBillID From SvcOrderBill Where VessleName='TMS COPY' And OrderBillID=" & lNew, False).Rows.Count)
     End Sub
+
+    ' Issue 51: a loaded row copied onto itself and then deleted without a key leaves its source row in place.
+    <Fact>
+    Public Sub CopiedLoadedRowsNoLongerDeleteTheirSource()
+        Dim o = TestDB.Service()
+        Dim lDtl As Integer = o.DB_GetInsertID("Insert Into SvcCusDetail (CusBillID,CargoNameC) Values (-1,N'复制源')", False)
+        Dim oDtl As New AWSvcMain.SvcCusDetail
+        oDtl.SetService(o)
+        Assert.True(oDtl.LoadFromDB(lDtl), oDtl.ErrorMessage)
+        Assert.True(oDtl.CopyFromDB(lDtl))
+        oDtl.Delete()
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select CusDetailID From SvcCusDetail Where CusDetailID=" & lDtl, False).Rows.Count)
+
+        Dim lCon As Integer = o.DB_GetInsertID("Insert Into SvcConBill (ContainerCode) Values ('CPY-22')", False)
+        Dim oCon As New AWSvcMain.SvcConBill
+        oCon.SetService(o)
+        Assert.True(oCon.LoadFromDB(lCon), oCon.ErrorMessage)
+        Assert.True(oCon.CopyFromDB(lCon))
+        oCon.Delete()
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select ConBillID From SvcConBill Where ConBillID=" & lCon, False).Rows.Count)
+    End Sub
 End Class
