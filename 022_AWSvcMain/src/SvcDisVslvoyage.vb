@@ -434,6 +434,7 @@ L1:
         ' A missing row returns False without setting an error message.
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -452,12 +453,14 @@ L1:
             strDesFeeNote = G_objService.SB_MyTrim(rsTemp.Fields("DesFeeNote").Value)
             strDisVslNote = G_objService.SB_MyTrim(rsTemp.Fields("DisVslNote").Value)
             strDisCarrierNo = G_objService.SB_MyTrim(rsTemp.Fields("DisCarrierNo").Value)
+            rsTemp.Close()
 
             Exit Function
         End If
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTemp.Close()
     End Function
     Private Function GetUpdateSQL() As String
         Dim strTmp As String
