@@ -498,6 +498,7 @@ L1:
         objRecordset = G_objService.DB_ExecSelectSQL("Select * From SvcExpress Where ExpressID = " & lKey, False)
         ' A missing row returns False with no message of its own.
         If objRecordset.EOF Then
+            objRecordset.Close()
             Return False
         Else
             bResult = True
@@ -530,9 +531,11 @@ L1:
             strSectionNo = G_objService.SB_MyTrim(.Fields("SectionNo").Value)
             strExpressNo = G_objService.SB_MyTrim(.Fields("ExpressNo").Value)
         End With
+        objRecordset.Close()
         Return bResult
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRecordset Is Nothing AndAlso objRecordset.State = ADODB.ObjectStateEnum.adStateOpen Then objRecordset.Close()
         Return False
     End Function
 
