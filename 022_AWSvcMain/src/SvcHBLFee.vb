@@ -358,6 +358,7 @@ L1:
         ' object.
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -376,11 +377,12 @@ L1:
         cUnit = G_objService.SB_MyVal(rsData.Fields("Unit").Value)
         lFeePayType = G_objService.SB_MyVal(rsData.Fields("FeePayType").Value)
 
-
+        rsData.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rsData Is Nothing AndAlso rsData.State <> ADODB.ObjectStateEnum.adStateClosed Then rsData.Close()
     End Function
 
     Private Function GetUpdateSQL() As String
