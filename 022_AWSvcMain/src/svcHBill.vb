@@ -1531,6 +1531,7 @@ L1:
         ' No row gives False without a message, and LoadFromDB then clears the object.
         If Rs.EOF Then
             LoadDataFromDB = False
+            Rs.Close()
             Exit Function
         End If
 
@@ -1706,6 +1707,7 @@ L1:
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not Rs Is Nothing AndAlso Rs.State <> ADODB.ObjectStateEnum.adStateClosed Then Rs.Close()
     End Function
 
     '   取得修改的SQL语句
@@ -2491,6 +2493,7 @@ L0:
                             G_objService.SB_MyVal(Rs.Fields("ImExType").Value), _
                             G_objService.SB_MyVal(Rs.Fields("WholePartType").Value))
             End If
+            Rs.Close()
         End If
 
         ' This default applies whether or not an order is linked. ClearData(True) keeps
@@ -2593,6 +2596,7 @@ L0:
         If Rs.Fields(0).Value > 0 Then
             strErrorMsg = strErrorMsg & "分单" & lKey & "已经有费用,不可删除!" & vbCrLf
             DeleteHBill = False
+            Rs.Close()
             Exit Function
         End If
         Rs.Close()
@@ -2728,6 +2732,7 @@ L0:
             ' The message reports that the bill could not be loaded, and no statement was
             ' sent.
             strErrorMsg = strErrorMsg & "分单" & lKey & "装载未成功!" & vbCrLf
+            DeleteHBill = False
         End If
     End Function
 
@@ -2833,7 +2838,7 @@ L0:
         Next i
         If strSQL <> "" Then
             '   执行SQL语句
-            G_objService.DB_ExecSelectSQL(strSQL, False)
+            RemoveStkDetail = G_objService.DB_ExecUpdateSQL(strSQL, False)
         End If
     End Function
 
@@ -2852,7 +2857,7 @@ L0:
         Next i
         If strSQL <> "" Then
             '   执行SQL语句
-            G_objService.DB_ExecSelectSQL(strSQL, False)
+            AddStkDetail = G_objService.DB_ExecUpdateSQL(strSQL, False)
         End If
     End Function
 
@@ -2883,6 +2888,7 @@ L0:
                 lAirSeaType = CalvoBex.SysConst.SvcAirSeaTypeConstants.AWAIRSEATYPE_AIR
                 lImExType = CalvoBex.SysConst.SvcImExTypeConstants.AWIMEX_EXPORT
             End If
+            Rs.Close()
 
             bSubQty = False
             ' Setting 218 is checked here as well because this method is Public and can be
@@ -3001,7 +3007,7 @@ L0:
                                     & "',HBLOverPersonNo='" & G_objService.LG_GetParaStr(101) & "' Where HBLOverFlag=0 And (HBillID=" & lHBLID & ")" & vbCrLf
 
                     ' 创建日志信息，一次处理
-                    strOPString = "HBLClose:" & G_objService.DB_ConstConvert(False, 1, lValue) & vbCrLf
+                    strOPString = "HBLOver:" & G_objService.DB_ConstConvert(False, 1, lValue) & vbCrLf
                     strLogString = strLogString & GetAccLogSQL(G_objService, lHBLID, 402, strOPString _
                                 , strBLCode, strMBLCode, strMasterCode, strReferenceCode, 1, 0, "", "") & vbCrLf
 
