@@ -1137,6 +1137,7 @@ ErrHandle:
 
         If objTmpRc.EOF Then
             LoadDataFromDB = False
+            objTmpRc.Close()
             Exit Function
         End If
 
@@ -1210,13 +1211,14 @@ ErrHandle:
         strVATNote = G_objService.SB_MyTrim(objTmpRc.Fields("VATNote").Value)
         strSectionNo = G_objService.SB_MyTrim(objTmpRc.Fields("SectionNo").Value)
         strPrintFeeName = G_objService.SB_MyTrim(objTmpRc.Fields("PrintFeeName").Value)
-
+        objTmpRc.Close()
 
         Exit Function
 
 NoLoadData:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not objTmpRc Is Nothing AndAlso objTmpRc.State = ObjectStateEnum.adStateOpen Then objTmpRc.Close()
     End Function
 
     ''' <summary>
@@ -1883,9 +1885,9 @@ NoLoadData:
 
         lOperaID = 0
         If OverAccount Then
-            ' The cascade to the linked accounts runs only after the invoice update succeeds. Its
-            ' return value is ignored, but any error text it gathers is appended to strErrorMsg.
-            OverInvoAcc(lOprate, lInvoID, lOperateType, dtOpDate)
+            ' The cascade to the linked accounts runs only after the invoice update succeeds. A
+            ' failing account makes the result False, and its error text is appended to strErrorMsg.
+            OverAccount = OverInvoAcc(lOprate, lInvoID, lOperateType, dtOpDate)
 
             Select Case lOperateType
                 Case 1
@@ -2049,6 +2051,7 @@ NoLoadData:
 
             rstemp.MoveNext()
         Next i
+        rstemp.Close()
 
         ' All fee lines of the invoice are deleted before any merged line is saved. If a later
         ' save fails, the deleted lines are not restored.
@@ -2202,7 +2205,7 @@ NoLoadData:
         G_objService.DB_GetRecordSet(rs, "Select AccountID From SvcInvoAcc Where InvoiceID=" & lInvoID, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly, -1)
 
         ' One SvcAccount object is reused for every account, and the codes are set again on each
-        ' pass. The return value reflects only the last account. Errors from all accounts are
+        ' pass. The return value is False if any account fails. Errors from all accounts are
         ' appended to strErrorMsg.
         While Not rs.EOF
 
@@ -2212,15 +2215,15 @@ NoLoadData:
             objAccount.SubAccountCode = strSubAccountCode
 
             ' The operation date is passed as text through CStr and parsed again by the account.
-            bResult = objAccount.OverAccount(lOprate, CInt(rs.Fields("AccountID").Value), lOperateType, CStr(dtOpDate), -1)
-
-            If Not bResult Then
+            If Not objAccount.OverAccount(lOprate, CInt(rs.Fields("AccountID").Value), lOperateType, CStr(dtOpDate), -1) Then
+                bResult = False
                 strErrorMsg = strErrorMsg & objAccount.ErrorMessage
             End If
 
             rs.MoveNext()
 
         End While
+        rs.Close()
 
         Return bResult
     End Function
