@@ -901,9 +901,10 @@ L1:
     Public Function CopyFromDB(Optional ByVal lKey As Int32 = -1) As Boolean
         If lKey < 0 Then lKey = lInvoiceID
         If lKey < 0 Then Return False
-        ' When this invoice is already loaded and unchanged, nothing is reread and InvoiceID keeps
-        ' its value. SaveToDB replaces that ID with the new one on insert.
+        ' When this invoice is already loaded and unchanged, nothing is reread; InvoiceID becomes
+        ' -1 as below, and SaveToDB sets the new ID on insert.
         If lKey = lInvoiceID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjLoaded Then
+            lInvoiceID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.NewObj
             Return True
         End If
