@@ -438,10 +438,10 @@ ErrorHandler:
         If lKey < 0 Then Return False
 
         ' When the requested row is already loaded and unchanged, the values in memory are reused
-        ' without reading the database, and only the status changes. The key is left as it is. The
-        ' insert is not affected, because GetInsertSQL omits InvoiceFeeID and SaveToDB overwrites
-        ' the key with the new ID.
+        ' without reading the database. The key is cleared to -1 as below; GetInsertSQL omits
+        ' InvoiceFeeID and SaveToDB sets the new ID.
         If lKey = lInvoiceFeeID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.O_STATUS_NOCHG Then
+            lInvoiceFeeID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.O_STATUS_NEW
             Return True
         End If
