@@ -464,4 +464,21 @@ Public Class AWSvcMainTests
         oCon.Delete()
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select ConBillID From SvcConBill Where ConBillID=" & lCon, False).Rows.Count)
     End Sub
+
+    ' A master bill deleted takes its own customer, quantity and voyage rows with it, not only its header.
+    <Fact>
+    Public Sub MasterBillDeleteRemovesItsOwnParts()
+        Dim o = TestDB.Service()
+        Dim lCus As Integer = o.DB_GetInsertID("Insert Into SvcOrderCustomer (CustomerNo) Values ('MB-DEL')", False)
+        Dim lQty As Integer = o.DB_GetInsertID("Insert Into SvcOrderQuantity (QuantityCount) Values (3)", False)
+        Dim lVsl As Integer = o.DB_GetInsertID("Insert Into SvcOrderVslvoyage (VessleName) Values ('MB-DEL')", False)
+        Dim lMst As Integer = o.DB_GetInsertID("Insert Into SvcMasterBill (MasterCode,MstCustomerID,MasterQtyID,MasterVslvoyID) Values ('MB-DEL'," & lCus & "," & lQty & "," & lVsl & ")", False)
+        Dim oMst As New AWSvcMain.SvcMasterBill
+        Assert.True(oMst.SetService(o))
+        Assert.True(oMst.Delete(lMst), oMst.ErrorMessage)
+        Assert.Equal(0, o.DB_ExecSelectSQLTable("Select MasterBillID From SvcMasterBill Where MasterBillID=" & lMst, False).Rows.Count)
+        Assert.Equal(0, o.DB_ExecSelectSQLTable("Select OrderCustomerID From SvcOrderCustomer Where OrderCustomerID=" & lCus, False).Rows.Count)
+        Assert.Equal(0, o.DB_ExecSelectSQLTable("Select OrderQuantityID From SvcOrderQuantity Where OrderQuantityID=" & lQty, False).Rows.Count)
+        Assert.Equal(0, o.DB_ExecSelectSQLTable("Select OrderVslvoyageID From SvcOrderVslvoyage Where OrderVslvoyageID=" & lVsl, False).Rows.Count)
+    End Sub
 End Class
