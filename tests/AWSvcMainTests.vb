@@ -481,4 +481,33 @@ Public Class AWSvcMainTests
         Assert.Equal(0, o.DB_ExecSelectSQLTable("Select OrderQuantityID From SvcOrderQuantity Where OrderQuantityID=" & lQty, False).Rows.Count)
         Assert.Equal(0, o.DB_ExecSelectSQLTable("Select OrderVslvoyageID From SvcOrderVslvoyage Where OrderVslvoyageID=" & lVsl, False).Rows.Count)
     End Sub
+
+    ' A copy made from the loaded record (CopyFromDB without reload) and then deleted without a key leaves its source.
+    <Fact>
+    Public Sub LoadedRecordCopiedThenDeletedLeavesItsSource()
+        Dim o = TestDB.Service()
+        Dim lAcd As Integer = o.DB_GetInsertID("Insert Into SvcOrderAccident (OrderBillID,AcdType) Values (-1,1)", False)
+        Dim oAcd As New AWSvcMain.SvcOrderAccident
+        oAcd.SetService(o)
+        Assert.True(oAcd.LoadFromDB(lAcd), oAcd.ErrorMessage)
+        Assert.True(oAcd.CopyFromDB())
+        oAcd.Delete()
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select AccidentID From SvcOrderAccident Where AccidentID=" & lAcd, False).Rows.Count)
+
+        Dim lInvo As Integer = o.DB_GetInsertID("Insert Into SvcInvoice (InvoiceCode,CreditDebitType) Values ('CPY-INV',1)", False)
+        Dim lFee As Integer = o.DB_GetInsertID("Insert Into SvcInvoiceFee (InvoiceID,CreditDebitType,FeeAmount,FeeTypeNo) Values (" & lInvo & ",1,100,'OF')", False)
+        Dim oFee As New AWSvcMain.SvcInvoiceFee
+        oFee.SetService(o)
+        Assert.True(oFee.LoadFromDB(lFee), oFee.ErrorMessage)
+        Assert.True(oFee.CopyFromDB())
+        oFee.Delete()
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select InvoiceFeeID From SvcInvoiceFee Where InvoiceFeeID=" & lFee, False).Rows.Count)
+
+        Dim oInvo As New AWSvcMain.SvcInvoice
+        oInvo.SetService(o)
+        Assert.True(oInvo.LoadFromDB(lInvo), oInvo.ErrorMessage)
+        Assert.True(oInvo.CopyFromDB())
+        oInvo.Delete()
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select InvoiceID From SvcInvoice Where InvoiceID=" & lInvo, False).Rows.Count)
+    End Sub
 End Class
