@@ -510,4 +510,27 @@ Public Class AWSvcMainTests
         oInvo.Delete()
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select InvoiceID From SvcInvoice Where InvoiceID=" & lInvo, False).Rows.Count)
     End Sub
+
+    ' Invoice fee lines combined by type report success; combining an invoice with no lines into one is no error.
+    <Fact>
+    Public Sub InvoiceFeesCombineReportsSuccess()
+        Dim o = TestDB.Service()
+        Dim lInvo As Integer = o.DB_GetInsertID("Insert Into SvcInvoice (InvoiceCode,CreditDebitType) Values ('CMB-INV',1)", False)
+        For Each lAmount As Integer In {100, 40}
+            o.DB_GetInsertID("Insert Into SvcInvoiceFee (InvoiceID,CreditDebitType,FeeAmount,Unit,UnitPrice,FeeTypeNo) Values (" & lInvo & ",1," & lAmount & ",1," & lAmount & ",'OF')", False)
+        Next
+        Dim oInvo As New AWSvcMain.SvcInvoice
+        oInvo.SetService(o)
+        Assert.True(oInvo.LoadFromDB(lInvo), oInvo.ErrorMessage)
+        Assert.True(oInvo.CombineFee(1), oInvo.ErrorMessage)
+        Dim dt As Data.DataTable = o.DB_ExecSelectSQLTable("Select FeeAmount From SvcInvoiceFee Where InvoiceID=" & lInvo, False)
+        Assert.Equal(1, dt.Rows.Count)
+        Assert.Equal(140D, CDec(dt.Rows(0)("FeeAmount")))
+
+        Dim lEmpty As Integer = o.DB_GetInsertID("Insert Into SvcInvoice (InvoiceCode,CreditDebitType) Values ('CMB-NONE',1)", False)
+        Dim oEmpty As New AWSvcMain.SvcInvoice
+        oEmpty.SetService(o)
+        Assert.True(oEmpty.LoadFromDB(lEmpty), oEmpty.ErrorMessage)
+        Assert.True(oEmpty.CombineFee(2), oEmpty.ErrorMessage)
+    End Sub
 End Class
