@@ -297,6 +297,7 @@ L1:
         ' When the same row is already loaded, the fields are reused without another read. Being
         ' New makes the next SaveToDB insert a second row and replace the ID.
         If lKey = lOrderDisVslvoyageID And lObjStatus = SysConst.SysObjStatusConstants.sosStatusLoad Then
+            lOrderDisVslvoyageID = -1
             lObjStatus = SysConst.SysObjStatusConstants.sosStatusNew
             CopyFromDB = True
             Exit Function
