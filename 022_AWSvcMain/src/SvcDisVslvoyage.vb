@@ -307,6 +307,7 @@ L1:
             CopyFromDB = False
         ElseIf lKey = lOrderDisVslvoyageID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_SAVED Then
             '主键值相同而且状态正常
+            lOrderDisVslvoyageID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_NEW
             CopyFromDB = True
         Else
