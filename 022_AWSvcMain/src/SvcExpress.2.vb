@@ -384,9 +384,10 @@ L1:
         If lKey < 0 Then lKey = lExpressID
         If lKey < 0 Then Return False '无查找条件返回.
         ' Copying the record already loaded and unchanged needs no reload. Switching to NEWED is
-        ' enough, and SaveToDB replaces ExpressID with the inserted one. An UPDATED object with
+        ' enough once ExpressID is -1; SaveToDB sets the inserted one. An UPDATED object with
         ' this key is reloaded instead, dropping its unsaved edits.
         If lKey = lExpressID And lObjStatus = SysConst.SysObjStatusConstants.OBJ_SAVED Then
+            lExpressID = -1
             lObjStatus = SysConst.SysObjStatusConstants.OBJ_NEWED
             Return True
         End If
