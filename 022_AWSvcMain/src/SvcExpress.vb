@@ -438,6 +438,7 @@ L1:
 		If lKey < 0 Then
 			CopyFromDB = False
 		ElseIf lKey = lExpressID And lObjStatus = SysConst.SysObjStatusConstants.sOS_LOAD Then 
+			lExpressID = -1
 			lObjStatus = SysConst.SysObjStatusConstants.sOS_COPY
 			CopyFromDB = True
 		Else
