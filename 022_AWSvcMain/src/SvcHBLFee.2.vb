@@ -274,8 +274,9 @@ L1:
             Return False
         End If
 
-        ' Fast path with no reload. The ID stays at the source key until the insert replaces it.
+        ' Fast path with no reload. The ID is dropped as below; the insert sets the new one.
         If lKey = lHBLFeeID And lObjStatus = SysObjStatusConstants.Status_Saved Then
+            lHBLFeeID = -1
             lObjStatus = SysObjStatusConstants.Status_New
             Return True
         End If
