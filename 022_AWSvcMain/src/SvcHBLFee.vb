@@ -233,10 +233,11 @@ L1:
         If lKey < 0 Then Return False
 
         ' The row is already in memory, so only the status flips to New and nothing is read again.
-        ' The old HBLFeeID stays in the field, but the insert never writes it and SaveToDB
-        ' replaces it with the new key.
+        ' HBLFeeID becomes -1 as below; the insert never writes it and SaveToDB sets the new
+        ' key.
         If lKey = lHBLFeeID And lObjStatus = SysConst.SysObjStatusConstants.objStatusFull Then
             '读进来的数据已经在类中
+            lHBLFeeID = -1
             lObjStatus = SysConst.SysObjStatusConstants.objStatusNew
             Return True
         Else
