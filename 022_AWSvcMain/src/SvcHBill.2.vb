@@ -1286,6 +1286,7 @@ LABEL_LOADERROR:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lHBillID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_Original_1 Then
+            lHBillID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_New_0
             Return True
         Else
