@@ -147,9 +147,10 @@ L1:
             Return False
         End If
 
-        ' The object already holds this saved row, so it only switches to New. The old ID stays
-        ' until SaveToDB replaces it with the inserted one.
+        ' The object already holds this saved row, so it only switches to New and drops the old
+        ' ID; SaveToDB sets the inserted one.
         If lKey = lInvoAccID And lObjStatus = SysObjStatusConstants.Status_Saved Then
+            lInvoAccID = -1
             lObjStatus = SysObjStatusConstants.Status_New
             Return True
         End If
