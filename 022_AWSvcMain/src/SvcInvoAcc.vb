@@ -123,10 +123,11 @@ L1:
         '若没有指定编号，则不执行
         If lKey < 0 Then Return False
 
-        ' When this row is already held as Full, it is only marked New. InvoAccID keeps the old
-        ' key, but the insert leaves it out and SaveToDB overwrites it.
+        ' When this row is already held as Full, it is only marked New and InvoAccID becomes -1;
+        ' the insert leaves it out and SaveToDB sets it.
         If lKey = lInvoAccID And lObjStatus = SysConst.SysObjStatusConstants.objStatusFull Then
             '读进来的数据已经在类中
+            lInvoAccID = -1
             lObjStatus = SysConst.SysObjStatusConstants.objStatusNew
             Return True
         Else
