@@ -364,6 +364,7 @@ L1:
         ' Otherwise the record is loaded and its key is reset to -1 so the next save inserts a
         ' copy.
         If lKey = lMasterBillID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjLoadFromDB Then
+            lMasterBillID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjNew
             Return True
         End If
