@@ -379,9 +379,10 @@ L1:
 			CopyFromDB = False
 			Exit Function
 		End If
-		' If this key is already loaded, nothing is reread and the ID is kept. The next save still
-		' inserts, because the insert path assigns a new MasterBillID.
+		' If this key is already loaded, nothing is reread; the ID becomes -1 as below. The next
+		' save inserts, because the insert path assigns a new MasterBillID.
 		If lKey = lMasterBillID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.AW_JUSTLOADED Then
+			lMasterBillID = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.AW_JUSTCOPIED
 			CopyFromDB = True
 		Else
