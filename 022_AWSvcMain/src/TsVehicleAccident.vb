@@ -508,6 +508,7 @@ L1:
         '默认键值
         If lKey = lTsVehicleAcdID And _
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.lOST_DB Then
+            lTsVehicleAcdID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.lOST_NEW
             Return True
         End If
