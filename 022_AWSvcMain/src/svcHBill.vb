@@ -1356,10 +1356,11 @@ L1:
             CopyFromDB = False
         ElseIf lKey = lHBillID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.AWOBJSTATUS_LOADED Then
             '  已经读入的对象复制过来，这时内容没有改变过
+            lHBillID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.AWOBJSTATUS_HASSAVEDNULL
             ' The same record is already loaded and unchanged, so its fields serve as the copy
-            ' without a read. lHBillID still holds the old key, but the HASSAVEDNULL status
-            ' makes the next SaveToDB insert a row and replace the key with the new one.
+            ' without a read. lHBillID is -1 as below, and the HASSAVEDNULL status makes the
+            ' next SaveToDB insert a row and set the new key.
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
             ' After the source is loaded, its key is dropped and the status set to
