@@ -348,7 +348,10 @@ L1:
                     If lOrderDisVslvoyageID > 0 Then
                         lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_SAVED
                         SaveToDB = True
-                        G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, CalvoBex.SysConst.SvcIDOrderBillConstants.ORDER_BILL_ORDERDISVSLVOYAGE, lBillKey, lOrderDisVslvoyageID), False)
+                        If Not G_objService.DB_ExecUpdateSQL(GetSetIDsString(G_objService, lFromType, CalvoBex.SysConst.SvcIDOrderBillConstants.ORDER_BILL_ORDERDISVSLVOYAGE, lBillKey, lOrderDisVslvoyageID), False) Then
+                            strErrorMsg = "关联单据错误!"
+                            GoTo L1
+                        End If
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo L1
