@@ -331,9 +331,11 @@ L1:
                         lObjStatus = SysConst.SysObjStatusConstants.sosStatusLoad
 
                         SaveToDB = True
-                        ' The order is linked only after the new ID is known. The result of this
-                        ' update is not checked, so SaveToDB stays True even if linking fails.
-                        Call G_objService.DB_ExecUpdateSQL(modOrderBill.GetSetIDsString(G_objService, lFromType, SysConst.SvcIDOrderBillConstants.svcOrderDisVslvoyageID, lBillKey, lOrderDisVslvoyageID), False)
+                        ' The order is linked only after the new ID is known.
+                        If Not G_objService.DB_ExecUpdateSQL(modOrderBill.GetSetIDsString(G_objService, lFromType, SysConst.SvcIDOrderBillConstants.svcOrderDisVslvoyageID, lBillKey, lOrderDisVslvoyageID), False) Then
+                            strErrorMsg = "关联单据错误!"
+                            GoTo L1
+                        End If
                     Else
                         strErrorMsg = "新增数据错误!"
                         GoTo L1
