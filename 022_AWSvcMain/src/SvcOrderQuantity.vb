@@ -292,7 +292,10 @@ L1:
                                     strLinkContent = GetSetIDsString(g_objService, lFromType, bPQuantityID, lBillKey, lOrderQuantityID)
                             End Select
                             If strLinkContent <> "" Then
-                                g_objService.DB_ExecUpdateSQL(strLinkContent, False)
+                                If Not g_objService.DB_ExecUpdateSQL(strLinkContent, False) Then
+                                    strErrorMsg = "关联单据错误!"
+                                    GoTo L1
+                                End If
                             End If
                         End If
                     Else
