@@ -432,7 +432,12 @@ L1:
                                     strSQL = modOrderBill.GetSetIDsString(G_objService, lFromType, SvcIDOrderBillConstants.SOBC_NewQty, lBillKey, lOrderQuantityID)
                             End Select
 
-                            If strSQL <> "" Then G_objService.DB_ExecUpdateSQL(strSQL)
+                            If strSQL <> "" Then
+                                If Not G_objService.DB_ExecUpdateSQL(strSQL) Then
+                                    strErrorMsg = "关联单据错误!"
+                                    GoTo L1
+                                End If
+                            End If
 
                         End If
                     Else
