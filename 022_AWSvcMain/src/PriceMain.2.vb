@@ -1203,9 +1203,7 @@ ErrHandle:
                 ' only when the whole batch is sent.
                 strSQL = strSQL & GetAccLogSQL(G_objService, lPriceID, 7001, "删除", "", "", "", "", 0D, -1, "", "")
 
-                ' PriceCon rows are deleted here, one call each, before the main batch runs. If
-                ' the batch later fails, those rows are already gone.
-                Call DeleteOther()
+                ' PriceCon rows are deleted one call each, only after the main batch has run.
             Else
                 Delete = False
                 strErrorMsg = "装载数据错误!"
@@ -1217,6 +1215,7 @@ ErrHandle:
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                 ' All statements were joined with line breaks and sent in one DB_ExecUpdateSQL
                 ' call. Success is decided by that single result.
+                Call DeleteOther()
                 lObjStatus = SysObjStatusConstants.NEW_OBJ
                 Delete = True
             Else
