@@ -15,6 +15,7 @@ Public Class PricePort
 
     Private lPriPortID As Integer
     Private lPriceID As Integer
+    Private lDBPriceID As Integer
     Private strDeliveryPortNo As String
     Private strDisAgentNo As String
     Private strDaysNote As String
@@ -217,6 +218,7 @@ L1:
 
         Dim bResult As Boolean
         Dim strSQL As String
+        Dim lNewPriceID As Integer
 
         If G_objService.DB_IsConnect Then
             Select Case lObjStatus
@@ -231,6 +233,7 @@ L1:
                     If lPriPortID > 0 Then
                         lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.lObjStatusSaved
                         bResult = True
+                        lDBPriceID = lPriceID
                         ' Runs after the row is written, so the parent's lists come from a query
                         ' that already includes this port. Its outcome does not change the return
                         ' value.
@@ -248,6 +251,14 @@ L1:
                         lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.lObjStatusSaved
                         bResult = True
                         Call UpdateToPriceMain()
+                        ' A port moved to another quote also drops out of the old quote's lists.
+                        If lDBPriceID <> lPriceID Then
+                            lNewPriceID = lPriceID
+                            lPriceID = lDBPriceID
+                            Call UpdateToPriceMain()
+                            lPriceID = lNewPriceID
+                        End If
+                        lDBPriceID = lPriceID
                     Else
                         strErrorMsg = "更新数据错误!"
                         GoTo L1
@@ -358,6 +369,7 @@ L1:
         End If
 
         lPriceID = G_objService.SB_MyVal(rsSvcData.Fields("PriceID").Value)
+        lDBPriceID = lPriceID
         strDeliveryPortNo = G_objService.SB_MyTrim(rsSvcData.Fields("DeliveryPortNo").Value)
         strDisAgentNo = G_objService.SB_MyTrim(rsSvcData.Fields("DisAgentNo").Value)
         strDaysNote = G_objService.SB_MyTrim(rsSvcData.Fields("DaysNote").Value)
