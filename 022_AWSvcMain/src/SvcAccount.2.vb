@@ -1710,7 +1710,7 @@ L0:
                 If Len(strDelAccFeeSQL) > 0 Then strOpSQL = strOpSQL & vbCrLf & strDelAccFeeSQL
                 If Len(strLogSQL) > 0 Then strOpSQL = strOpSQL & vbCrLf & strLogSQL
                 bReturn = G_objService.DB_ExecUpdateSQL(strOpSQL, False)
-                Call ExecProcedure(G_objService, 2, 0, Me.lOrderBillID, -1, "", "")
+                Call ExecProcedure(G_objService, 2, 0, OrderAccount.OrderBillID, -1, "", "")
                 Call ExecProcedure(G_objService, 80, 0, lAccID, -1, "", "")
             End If
             '日志
@@ -1762,7 +1762,7 @@ L0:
                 End Select
                 G_objService.DB_ExecUpdateSQL(modSysLog.GetAccLogSQL(G_objService, lAccID, iLogType, strLogTitle, strInvoiceCode, strCallCode, strCheckCode, strSubAccountCode, cOverFeeAmount, lAccountPayType, strBankNo, ""), False)
                 Dim strLogString As String = strLogTitle & " Amount=" & cOverFeeAmount.ToString & " AccID=" & lAccID.ToString
-                G_objService.LG_WriteToLog(strLogString, lOrderBillID)
+                G_objService.LG_WriteToLog(strLogString, OrderAccount.OrderBillID)
             End If
         Else
             strErrorMsg = "帐单ID号不对!"
