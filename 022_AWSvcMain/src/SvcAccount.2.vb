@@ -2163,6 +2163,8 @@ L0:
                     RstTmp.MoveNext()
                 Loop
                 RstTmp.Close()
+            Else
+                bReturn = False
             End If
         Else
             Return False
