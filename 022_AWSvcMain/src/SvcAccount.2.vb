@@ -2246,9 +2246,9 @@ L0:
                     Return False
                 End If
             Else
-                ' Removal acts only when the fee's AccountID is above 1. It restores the fee's
+                ' Removal acts only when the fee's AccountID is above 0. It restores the fee's
                 ' initial amount and currency and sets the rate to 1.
-                If OrderFee.AccountID > 1 Then
+                If OrderFee.AccountID > 0 Then
                     OrderFee.AccountID = -1
                     OrderFee.FeeAmount = OrderFee.InitAmount
                     OrderFee.CurrencyType = OrderFee.InitCurrType
