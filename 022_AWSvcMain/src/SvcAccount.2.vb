@@ -2321,7 +2321,11 @@ L0:
             End If
             '销帐
             strSQL = "Update SvcAccount Set FinCloseFlag=1,FinCloseDate='" & Format(dtOpDate, "yyyy-MM-dd HH:mm:ss") & "',FinClosePersonNo='" & G_objService.LG_GetParaStr(101) & "' Where (AccountID=" & lAccID & ")"
-            G_objService.DB_ExecUpdateSQL(strSQL, False)
+            If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then
+                strErrorMsg = "更新数据错误!"
+                MakeAccFinClose = False
+                Exit Function
+            End If
             Call ExecProcedure(G_objService, 80, 0, lAccID, -1, "", "")
             If rstOrder.OrderBillID > 0 Then Call ExecProcedure(G_objService, 2, 0, rstOrder.OrderBillID, -1, "", "")
             '日志
