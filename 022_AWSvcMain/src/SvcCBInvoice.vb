@@ -526,7 +526,7 @@ L0:
     ''' <summary>
     ''' Needs an invoice that has been loaded or saved. The remove path sets SvcOrderFee.InvoiceID
     ''' back to -1. The add path points each fee at this invoice and then writes its invoice lines.
-    ''' The add path always returns False.
+    ''' The add path returns True once the lines are written.
     ''' </summary>
     Public Function AddOrderFee(ByVal bAdd As Boolean, ByVal strFeeIDs As String, ByVal bAccToInvo As Boolean) As Boolean
         Dim intLoop As Integer
@@ -570,7 +570,7 @@ L0:
             End If
             AddOBLFeeToInvoFee(objInvo.InvoiceID, strTmp, strOBLFeeNote)
             objInvo.CheckAccountTotalFee(objInvo.InvoiceID)
-            AddOrderFee = False
+            AddOrderFee = True
         End If
     End Function
 
