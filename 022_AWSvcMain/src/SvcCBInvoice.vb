@@ -444,6 +444,7 @@ L0:
             strSQL = strSQL + objInvoiceFee.GetInsertSQL & vbNewLine
             rsTmp.MoveNext()
         End While
+        rsTmp.Close()
         If Len(strSQL) > 0 Then G_objService.DB_ExecUpdateSQL(strSQL, True)
         Return True
     End Function
@@ -475,6 +476,7 @@ L0:
             strFeeNote = strFeeNote & G_objService.SB_MyTrim(rsTmp.Fields("CargoNameC").Value)
 
         End If
+        rsTmp.Close()
         Return strFeeNote
     End Function
 
@@ -517,6 +519,7 @@ L0:
             strSQL = strSQL & rsTmp.Fields(0).Value & ","
             rsTmp.MoveNext()
         End While
+        rsTmp.Close()
         If strSQL <> "" Then
             strSQL = Left(strSQL, Len(strSQL) - 1)
         End If
@@ -641,6 +644,7 @@ L0:
             strFeeIDs = strFeeIDs & " Or OrderFeeID=" & rsTmp.Fields(0).Value
             rsTmp.MoveNext()
         End While
+        rsTmp.Close()
         If strFeeIDs <> "" Then
             strFeeIDs = "And (" & Right(strFeeIDs, Len(strFeeIDs) - 4) & ")"
             AddOBLFeeToInvoFee(objInvo.InvoiceID, strFeeIDs, "")
@@ -673,6 +677,7 @@ L0:
             strAccIDs = strAccIDs & rsTmp.Fields("AccountID").Value.ToString & ","
             rsTmp.MoveNext()
         End While
+        rsTmp.Close()
         If strAccIDs.Length > 0 Then
             strAccIDs = Left(strAccIDs, Len(strAccIDs) - 1)
             strSQL = GetComibineAccSQL(strAccIDs)
