@@ -714,6 +714,11 @@ L0:
         ' The existing lines are deleted first. If no account carries this InvoID, nothing is
         ' re-added and the total is not rechecked.
         G_objService.DB_ExecSelectSQL(strSQL, False)
+        Dim cmdDel As New ADODB.Command
+        cmdDel.ActiveConnection = G_objService.DBConnection
+        cmdDel.CommandText = "Delete SvcInvoAcc Where InvoiceID=?"
+        cmdDel.Parameters.Append(cmdDel.CreateParameter("@InvoiceID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, objInvo.InvoiceID))
+        cmdDel.Execute()
         '添加发票下所有的单据费用
         strSQL = "Select AccountID From SvcAccount Where InvoID=" & objInvo.InvoiceID
         rd = G_objService.DB_ExecSelectSQL(strSQL, False)
