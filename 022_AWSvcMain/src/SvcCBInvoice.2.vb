@@ -246,7 +246,7 @@ L0:
             Return -1
         End If
         '检测时,可将未拆票的选择出来,得到可以拼票的条件单据.
-        If CanCombine(strAccIDs) = False Then Exit Function
+        If CanCombine(strAccIDs) = False Then Return -1
         objAcc.SetService(G_objService)
         objInvo.SetService(G_objService)
         ' With a single account, CombineOBL also copies order-specific details such as customer
