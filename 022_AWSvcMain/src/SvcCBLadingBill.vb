@@ -776,33 +776,34 @@ err_LoadFromDB:
     End Function
     ''' <summary>
     ''' Order and house bill headers are saved first, and only when they are not new. Every part is
-    ''' then asked to save in turn. The part results are not inspected, and True is returned once
-    ''' all calls have run.
+    ''' then asked to save in turn. Every call runs, and True is returned only when all of them
+    ''' succeed.
     ''' </summary>
     Public Function SaveToDB() As Boolean
+        Dim bTmp As Boolean = True
         SaveToDB = False
 
         If objHBill.ObjStatus <> SysConst.SysObjStatusConstants.osNew Then
-            If objHBill.SaveToDB(-1) = True Then
-                ''Do Nothing
+            If objHBill.SaveToDB(-1) = False Then
+                bTmp = False
             End If
         End If
         If objOrderBill.ObjStatus <> SysConst.SysObjStatusConstants.osNew Then
-            objOrderBill.SaveToDB(-1)
+            bTmp = objOrderBill.SaveToDB(-1) And bTmp
         End If
-        objCargoName.SaveToDB(0, -1)
-        objCustom.SaveToDB(0, -1)
-        objCustomer.SaveToDB(0, -1)
-        objQuantity.SaveToDB(0, -1, 0)
-        objProfit.SaveToDB(0, -1)
-        objShipper.SaveToDB(0, -1)
-        objAir.SaveToDB(0, -1)
-        objSea.SaveToDB(0, -1)
-        objPort.SaveToDB(0, -1)
-        objDanger.SaveToDB(0, -1)
-        objStock.SaveToDB(0, -1)
-        objDisVslvoyage.SaveToDB(0, -1)
-        SaveToDB = True
+        bTmp = objCargoName.SaveToDB(0, -1) And bTmp
+        bTmp = objCustom.SaveToDB(0, -1) And bTmp
+        bTmp = objCustomer.SaveToDB(0, -1) And bTmp
+        bTmp = objQuantity.SaveToDB(0, -1, 0) And bTmp
+        bTmp = objProfit.SaveToDB(0, -1) And bTmp
+        bTmp = objShipper.SaveToDB(0, -1) And bTmp
+        bTmp = objAir.SaveToDB(0, -1) And bTmp
+        bTmp = objSea.SaveToDB(0, -1) And bTmp
+        bTmp = objPort.SaveToDB(0, -1) And bTmp
+        bTmp = objDanger.SaveToDB(0, -1) And bTmp
+        bTmp = objStock.SaveToDB(0, -1) And bTmp
+        bTmp = objDisVslvoyage.SaveToDB(0, -1) And bTmp
+        SaveToDB = bTmp
     End Function
     ''' <summary>
     ''' The order of loads matters. For a house bill, the order bill is loaded second because the
