@@ -716,9 +716,6 @@ L1:
         bTmp = objDanger.SaveToDB(0, -1) And bTmp
         bTmp = objStock.SaveToDB(0, -1) And bTmp
         bTmp = objDisVslvoyage.SaveToDB(0, -1) And bTmp
-        ' This second house-bill save runs whatever the house bill's status is, unlike the guarded
-        ' call above.
-        bTmp = objHBill.SaveToDB(-1) And bTmp
         ' Returns True only when every individual save succeeds.
         Return bTmp
     End Function
