@@ -533,4 +533,34 @@ Public Class AWSvcMainTests
         Assert.True(oEmpty.LoadFromDB(lEmpty), oEmpty.ErrorMessage)
         Assert.True(oEmpty.CombineFee(2), oEmpty.ErrorMessage)
     End Sub
+
+    ' Issue 51: deleting a price copy before it is saved, or a price whose fee group code is blank or shared, leaves the other prices and their fee rows.
+    <Fact>
+    Public Sub PriceDeleteLeavesOtherPricesAndTheirFees()
+        Dim o = TestDB.Service()
+        Dim strFee As String = "PD" & (Environment.TickCount Mod 100000000).ToString
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into TsInputFee (FeeTypeNo,FeeGroupNo,UnitPrice,Discount) Values ('" & strFee & "','" & strFee & "',10,0)"))
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into TsInputFee (FeeTypeNo,FeeGroupNo,UnitPrice,Discount) Values ('" & strFee & "','',10,0)"))
+        Dim oSrc As New AWSvcMain.PriceMain
+        Assert.True(oSrc.SetService(o))
+        oSrc.LinerNo = "L1"
+        oSrc.FeeGrpCode = strFee
+        Assert.True(oSrc.SaveToDB(), oSrc.ErrorMessage)
+        Dim oCopy As New AWSvcMain.PriceMain
+        oCopy.SetService(o)
+        Assert.True(oCopy.LoadFromDB(oSrc.PriceID), oCopy.ErrorMessage)
+        Assert.True(oCopy.CopyFromDB())
+        oCopy.Delete()
+        Assert.True(oCopy.SaveToDB(), oCopy.ErrorMessage)
+        Assert.True(oCopy.Delete(), oCopy.ErrorMessage)
+        Dim oBlank As New AWSvcMain.PriceMain
+        oBlank.SetService(o)
+        Assert.True(oBlank.SaveToDB(), oBlank.ErrorMessage)
+        Assert.True(oBlank.Delete(), oBlank.ErrorMessage)
+
+        Dim oLoad As New AWSvcMain.PriceMain
+        oLoad.SetService(o)
+        Assert.True(oLoad.LoadFromDB(oSrc.PriceID), oLoad.ErrorMessage)
+        Assert.Equal(2, o.DB_ExecSelectSQLTable("Select FeeTypeNo From TsInputFee Where FeeTypeNo='" & strFee & "'", False).Rows.Count)
+    End Sub
 End Class
