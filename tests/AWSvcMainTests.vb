@@ -563,4 +563,30 @@ Public Class AWSvcMainTests
         Assert.True(oLoad.LoadFromDB(oSrc.PriceID), oLoad.ErrorMessage)
         Assert.Equal(2, o.DB_ExecSelectSQLTable("Select FeeTypeNo From TsInputFee Where FeeTypeNo='" & strFee & "'", False).Rows.Count)
     End Sub
+
+    ' Issue 51: a delivery port moved to another price drops out of the first price's port list.
+    <Fact>
+    Public Sub PricePortMovedToAnotherPriceLeavesTheFirstPortList()
+        Dim o = TestDB.Service()
+        Dim oA As New AWSvcMain.PriceMain, oB As New AWSvcMain.PriceMain
+        oA.SetService(o) : oB.SetService(o)
+        Assert.True(oA.SaveToDB(), oA.ErrorMessage)
+        Assert.True(oB.SaveToDB(), oB.ErrorMessage)
+        Dim oPort As New AWSvcMain.PricePort
+        Assert.True(oPort.SetService(o))
+        oPort.PriceID = oA.PriceID
+        oPort.DeliveryPortNo = "USLAX"
+        Assert.True(oPort.SaveToDB(), oPort.ErrorMessage)
+        Dim oMove As New AWSvcMain.PricePort
+        oMove.SetService(o)
+        Assert.True(oMove.LoadFromDB(oPort.PriPortID), oMove.ErrorMessage)
+        oMove.PriceID = oB.PriceID
+        Assert.True(oMove.SaveToDB(), oMove.ErrorMessage)
+
+        Dim oLoad As New AWSvcMain.PriceMain
+        oLoad.SetService(o)
+        Assert.True(oLoad.LoadFromDB(oB.PriceID), oLoad.ErrorMessage)
+        Assert.Equal("USLAX", Trim(oLoad.AllPortNos))
+        Assert.True(oLoad.LoadFromDB(oA.PriceID), oLoad.ErrorMessage)
+        Assert.Equal("", Trim(oLoad.AllPortNos))
 End Class
