@@ -589,4 +589,19 @@ Public Class AWSvcMainTests
         Assert.Equal("USLAX", Trim(oLoad.AllPortNos))
         Assert.True(oLoad.LoadFromDB(oA.PriceID), oLoad.ErrorMessage)
         Assert.Equal("", Trim(oLoad.AllPortNos))
+
+    End Sub
+
+    ' Issue 51: writing off the whole open amount of a negative bill, given as a positive amount, brings the written-off amount to the total.
+    <Fact>
+    Public Sub AccountWriteOffOfNegativeBillKeepsItsSign()
+        Dim o = TestDB.Service()
+        Dim lAcc As Integer = o.DB_GetInsertID("Insert Into SvcAccount (OrderBillID,TotalFeeAmount,OverFeeAmount,OverFlag,CurrencyType) Values (-1,-500,0,0,0)", False)
+        Assert.True(lAcc > 0)
+        Dim oAcc As New AWSvcMain.SvcAccount
+        oAcc.SetService(o)
+        oAcc.ClearData()
+        oAcc.OverFeeAmount = 500D
+        Assert.True(oAcc.OverAccount(2, lAcc, 3), oAcc.ErrorMessage)
+        Assert.Equal(-500D, CDec(o.DB_ExecSelectSQLTable("Select OverFeeAmount From SvcAccount Where AccountID=" & lAcc, False).Rows(0)(0)))
 End Class
