@@ -604,4 +604,21 @@ Public Class AWSvcMainTests
         oAcc.OverFeeAmount = 500D
         Assert.True(oAcc.OverAccount(2, lAcc, 3), oAcc.ErrorMessage)
         Assert.Equal(-500D, CDec(o.DB_ExecSelectSQLTable("Select OverFeeAmount From SvcAccount Where AccountID=" & lAcc, False).Rows(0)(0)))
+    End Sub
+
+    ' Issue 51: reversing a bill saves a new bill carrying its fees with the amounts negated.
+    <Fact>
+    Public Sub AccountReversalSavesTheReversingBill()
+        Dim o = TestDB.Service()
+        Dim lOBL As Integer = 900000 + Environment.TickCount Mod 90000
+        Dim lAcc As Integer = o.DB_GetInsertID("Insert Into SvcAccount (OrderBillID,TotalFeeAmount,OverFeeAmount,CurrencyType) Values (" & lOBL & ",100,0,0)", False)
+        Assert.True(lAcc > 0)
+        Assert.True(o.DB_GetInsertID("Insert Into SvcOrderFee (AccountID,OrderBillID,FeeTypeNo,FeeAmount,UnitPrice,Unit) Values (" & lAcc & "," & lOBL & ",'OF',100,100,1)", False) > 0)
+        Dim oAcc As New AWSvcMain.SvcAccount
+        oAcc.SetService(o)
+        oAcc.ClearData()
+        Assert.True(oAcc.OverAccount(1, lAcc, 6), oAcc.ErrorMessage)
+        Assert.True(oAcc.AccountID > 0 And oAcc.AccountID <> lAcc)
+        Assert.Equal(-100D, CDec(o.DB_ExecSelectSQLTable("Select FeeAmount From SvcOrderFee Where AccountID=" & oAcc.AccountID, False).Rows(0)(0)))
+    End Sub
 End Class
