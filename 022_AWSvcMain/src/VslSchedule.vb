@@ -116,8 +116,8 @@ Public Class VslSchedule
             ' Only a real change does anything. Setting Default clears every field through
             ' SetDefaultNew, including ScheduleIndex, so the next SaveToDB inserts a new row.
             If lObjStatus <> Value Then
-                lObjStatus = Value
                 ChangeObjStatus()
+                lObjStatus = Value
                 If lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_Default Then
                     '数据被清空，取得默认数据
                     SetDefaultNew()
