@@ -88,8 +88,8 @@ Public Class VslSchedule
             ' Setting OBJ_EMPTY wipes every field, including ScheduleIndex. Use CopyFromDB, not
             ' this setter, to keep the loaded values as the basis for a new record.
             If lObjStatus <> Value Then
-                lObjStatus = Value
                 Call ChangeObjStatus()
+                lObjStatus = Value
                 If lObjStatus = SysConst.SysObjStatusConstants.OBJ_EMPTY Then
                     Call SetDefaultNew()
                 End If
