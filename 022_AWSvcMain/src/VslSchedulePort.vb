@@ -66,8 +66,8 @@ Public Class VslSchedulePort
 		End Get
 		Set(ByVal Value As SysObjStatusConstants)
 			If lObjStatus <> Value Then
-				lObjStatus = Value
 				ChangeObjStatus()
+				lObjStatus = Value
 				If lObjStatus = SysObjStatusConstants.NewStatus Then
 					'建立时缺省设置
 					SetDefaultNew()
