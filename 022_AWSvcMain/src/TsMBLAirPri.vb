@@ -92,14 +92,13 @@ Public Class TsMBLAirPri
             ObjStatus = lObjStatus
         End Get
         Set(ByVal Value As CalvoBex.SysConst.SysObjStatusConstants)
-            ' The value is stored before ChangeObjStatus runs, so the stored value decides the
-            ' result. Setting OBJ_LOADED on a new object stores LOADED, and ChangeObjStatus then
-            ' turns it into OBJ_CHANGED.
+            ' The value is stored after ChangeObjStatus runs, so the object ends in the status
+            ' set. Setting OBJ_LOADED on a new object stores LOADED.
             If lObjStatus = Value Then
                 Exit Property
             End If
-            lObjStatus = Value
             ChangeObjStatus()
+            lObjStatus = Value
             ' Setting OBJ_NEW wipes every field and sets the index to 0 through ClearData, so it
             ' discards the data rather than preparing a copy. CopyFromDB sets the status field
             ' directly for that reason.
