@@ -152,8 +152,8 @@ Inherits CalvoBex.SysBaseCargo
 				End Get
 				Set(ByVal Value As CalvoBex.SysConst.SysObjStatusConstants)
 						If lObjStatus <> Value Then
-								lObjStatus = Value
 								ChangeObjStatus()
+								lObjStatus = Value
 								If lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusTemp Then
 										SetDefaultNew()
 								End If
