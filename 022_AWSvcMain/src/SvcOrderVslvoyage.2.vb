@@ -57,8 +57,8 @@ Public Class SvcOrderVslvoyage
     End Function
 
     ''' <summary>
-    ''' Because ChangeObjStatus runs after the new value is stored, setting READY through this
-    ''' property ends as CHANGED.
+    ''' Because ChangeObjStatus runs before the new value is stored, setting READY through this
+    ''' property ends as READY.
     ''' </summary>
     Public Property ObjStatus() As CalvoBex.SysConst.SysObjStatusConstants
         Get
@@ -66,8 +66,8 @@ Public Class SvcOrderVslvoyage
         End Get
         Set(ByVal Value As CalvoBex.SysConst.SysObjStatusConstants)
             If lObjStatus <> Value Then
-                lObjStatus = Value
                 ChangeObjStatus()
+                lObjStatus = Value
             End If
         End Set
     End Property
