@@ -58,8 +58,8 @@ Public Class PriceCon
         End Get
         Set(ByVal Value As SysObjStatusConstants)
             If lObjStatus <> Value Then
-                lObjStatus = Value
                 Call ChangeObjStatus()
+                lObjStatus = Value
                 If lObjStatus = SYS_CASE_STATUS_NEW Then
                     Call SetDefaultNew()
                 End If
