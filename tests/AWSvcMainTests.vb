@@ -621,4 +621,20 @@ Public Class AWSvcMainTests
         Assert.True(oAcc.AccountID > 0 And oAcc.AccountID <> lAcc)
         Assert.Equal(-100D, CDec(o.DB_ExecSelectSQLTable("Select FeeAmount From SvcOrderFee Where AccountID=" & oAcc.AccountID, False).Rows(0)(0)))
     End Sub
+
+    ' Issue 51: rebuilding an edited invoice's fee lines from its accounts keeps one link row per account.
+    <Fact>
+    Public Sub InvoiceRebuildFromAccountsKeepsOneLinkPerAccount()
+        Dim o = TestDB.Service()
+        Dim lInvo As Integer = o.DB_GetInsertID("Insert Into SvcInvoice (AccountCode,CurrencyType) Values ('IV" & Environment.TickCount & "',0)", False)
+        Assert.True(lInvo > 0)
+        Dim lAcc As Integer = o.DB_GetInsertID("Insert Into SvcAccount (OrderBillID,TotalFeeAmount,InvoID,CurrencyType) Values (-1,0," & lInvo & ",0)", False)
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into SvcInvoAcc (InvoiceID,AccountID) Values (" & lInvo & "," & lAcc & ")"))
+        Dim oCB As New AWSvcMain.SvcCBInvoice
+        Assert.True(oCB.SetService(o))
+        Assert.True(oCB.LoadFromDB(lInvo), oCB.ErrorMessage)
+        oCB.Obj_Invoice.ObjectName = "上海测试物流"
+        Assert.True(oCB.ReMakeAccFee(), oCB.ErrorMessage)
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select AccountID From SvcInvoAcc Where InvoiceID=" & lInvo, False).Rows.Count)
+    End Sub
 End Class
