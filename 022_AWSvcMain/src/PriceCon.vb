@@ -54,11 +54,10 @@ Public Class PriceCon
       ObjStatus = CType(lObjStatus, CalvoBex.SysConst.SysObjStatusConstants)
     End Get
     Set(ByVal Value As CalvoBex.SysConst.SysObjStatusConstants)
-      ' ChangeObjStatus runs after the new value is stored, so assigning OBJ_LOADED leaves the
-      ' object OBJ_UPDATED. Assigning OBJ_INIT clears every field, including PriConID.
+      ' Assigning OBJ_INIT clears every field, including PriConID.
       If lObjStatus <> Value Then
-        lObjStatus = Value
         ChangeObjStatus()
+        lObjStatus = Value
         If lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT Then SetDefaultNew()
       End If
     End Set
