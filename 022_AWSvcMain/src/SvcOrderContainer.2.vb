@@ -29,8 +29,8 @@ Partial Public Class SvcOrderContainer
         End Get
         Set(ByVal Value As SysObjStatusConstants)
             If lObjStatus <> Value Then
-                lObjStatus = Value
                 ChangeObjStatus()
+                lObjStatus = Value
             End If
         End Set
     End Property
