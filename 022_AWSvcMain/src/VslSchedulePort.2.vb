@@ -196,12 +196,11 @@ Inherits CalvoBex.SysBaseCargo
                 ObjStatus = lObjStatus
             End Get
             Set(ByVal Value As SysObjStatusConstants)
-                ' A new status also passes through ChangeObjStatus, so assigning Open ends as
-                ' Dirty and the next SaveToDB updates. Assigning New wipes every field and sets
-                ' the ID to -1. Assigning the current status does nothing.
+                ' Assigning New wipes every field and sets the ID to -1. Assigning the current
+                ' status does nothing.
                 If lObjStatus <> Value Then 
-                    lObjStatus = Value
                     ChangeObjStatus()
+                    lObjStatus = Value
                     If lObjStatus = SysObjStatusConstants.lObjStatusNew Then
                         Call SetDefaultNew()
                     End If
