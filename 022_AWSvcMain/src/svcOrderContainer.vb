@@ -50,11 +50,9 @@ Partial Public Class SvcOrderContainer
             ObjStatus = lObjStatus
         End Get
         Set(ByVal Value As SysObjStatusConstants)
-            ' Assigning DBValue here still ends as EditFromDB, because ChangeObjStatus then runs
-            ' on the new value.
             If lObjStatus <> Value Then
-                lObjStatus = Value
                 ChangeObjStatus()
+                lObjStatus = Value
             End If
         End Set
     End Property
