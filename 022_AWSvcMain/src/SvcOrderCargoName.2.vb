@@ -137,6 +137,7 @@ L1:
         ' When the same key is already loaded, only the status is reset, which turns the object
         ' into a new record holding the loaded values.
         If lKey = lOrderCargoNameID And lObjStatus = SysObjStatusConstants.sound_Objstatus_Load Then
+            lOrderCargoNameID = -1
             lObjStatus = SysObjStatusConstants.sound_NoDefine
             Return True
         End If
