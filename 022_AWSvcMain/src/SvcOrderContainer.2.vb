@@ -224,6 +224,7 @@ L1:
         If lKey < 0 Then
             Exit Function
         ElseIf lKey = lOrderContainerID And lObjStatus = SysObjStatusConstants.COM_OBJ_LOADED Then
+            lOrderContainerID = -1
             lObjStatus = SysObjStatusConstants.COM_OBJ_NEW
             CopyFromDB = True
             Exit Function
