@@ -317,6 +317,7 @@ L1:
         ' If the same record is already loaded and unchanged, the fields in memory match the row.
         ' Flipping the status to New is enough to make the next SaveToDB insert a copy.
         If lKey = lOrderCustomID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusInc Then
+            lOrderCustomID = -1
             ' 无需重新装载
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
             Return True
