@@ -432,8 +432,9 @@ ErrorHandle:
 		End If
 		If lKey < 0 Then Exit Function
 		' If the object already holds this row unchanged, it is not reloaded. It is only marked
-		' SNew, and the old ID stays until the insert in SaveToDB replaces it.
+		' SNew, and the old ID becomes -1 as below; the insert in SaveToDB sets the new one.
 		If lKey = lOrderCustomerID And lObjStatus = SysObjStatusConstants.Ok Then
+			lOrderCustomerID = -1
 			lObjStatus = SysObjStatusConstants.SNew
 			CopyFromDB = True
 			Exit Function
