@@ -448,6 +448,7 @@ L1:
         If (lKey < 0) Then
             CopyFromDB = False
         ElseIf (lKey = lOrderCustomerID And lObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_Exist) Then
+            lOrderCustomerID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SysOSCreate
             CopyFromDB = True
         Else
