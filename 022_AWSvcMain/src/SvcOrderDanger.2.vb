@@ -404,6 +404,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lOrderDangerID And lObjStatus = SysObjStatusConstants.SysObjStatusLoadFromDB Then
+            lOrderDangerID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusAppend
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
