@@ -538,6 +538,7 @@ L1:
             CopyFromDB = False
             Exit Function
         ElseIf lKey = lOrderDangerID And lObjStatus = SysConst.SysObjStatusConstants.sysObjStatusLoadOK Then
+            lOrderDangerID = -1
             lObjStatus = SysConst.SysObjStatusConstants.sysObjStatusNew
 
             CopyFromDB = True
