@@ -793,6 +793,7 @@ ErrorHandler:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lOrderFeeID And lObjStatus = SysObjStatusConstants.SvcObjNormal Then
+            lOrderFeeID = -1
             lObjStatus = SysObjStatusConstants.SvcObjBase
             CopyFromDB = True
         Else
