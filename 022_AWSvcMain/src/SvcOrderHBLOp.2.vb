@@ -154,6 +154,7 @@ L1:
         If lKey < 0 Then Return False
 
         If lKey = lOrderHBLOpID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNormal Then
+            lOrderHBLOpID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
             Return True
         End If
