@@ -811,11 +811,12 @@ ErrorHandle:
             ' With no usable key nothing is read and nothing changes.
             CopyFromDB = False
         ElseIf lKey = lOrderNodeID And lObjStatus = SysConst.SysObjStatusConstants.catObjStatusFinish Then
+            lOrderNodeID = -1
             ' 从内存中copy(最快的方式)
             lObjStatus = SysConst.SysObjStatusConstants.catObjStatusNew
 
-            ' The ID stays 42 here. That is harmless because SaveToDB in New status inserts and
-            ' then overwrites it with the new row's ID.
+            ' The ID becomes -1 as after a reload below, and SaveToDB in New status inserts and
+            ' then sets it to the new row's ID.
             CopyFromDB = True
         Else
             ' 如果不能从内存中copy,则需要读库,在设为NEW状态
