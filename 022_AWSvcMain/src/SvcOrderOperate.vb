@@ -201,6 +201,7 @@ L1:
             ' If the object already holds this saved record, it is not reloaded. Marking it
             ' unsaved makes the next SaveToDB insert a new row from the current values.
             If lKey = lOrderOperateID And lObjStatus = SysConst.SysObjStatusConstants.SysObjSaved Then
+                lOrderOperateID = -1
                 lObjStatus = SysConst.SysObjStatusConstants.SysObjNotSav
                 CopyFromDB = True
                 Exit Function
