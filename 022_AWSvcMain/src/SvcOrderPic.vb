@@ -543,6 +543,7 @@ L1:
         If lKey < 0 Then CopyFromDB = False : Exit Function
         '相同的记录
         If lKey = lOrderPicID And lObjStatus = SysConst.SysObjStatusConstants.SysObjLoad Then
+            lOrderPicID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SysObjCreate
             CopyFromDB = True
             Exit Function
