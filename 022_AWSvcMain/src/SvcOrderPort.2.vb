@@ -365,6 +365,7 @@ ErrorHandler:
         ' rereading it. An Edit record with the same key is reloaded, so its unsaved changes are
         ' lost.
         If lKey = lOrderPortID And lObjStatus = SysObjStatusConstants.ObjStat_Normal Then
+            lOrderPortID = -1
             lObjStatus = SysObjStatusConstants.ObjStat_New
             Return True
         End If
