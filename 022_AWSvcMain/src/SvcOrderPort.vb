@@ -334,6 +334,7 @@ ErrHand:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lOrderPortID And lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusLoad Then
+            lOrderPortID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
             Return True
         ElseIf LoadFromDB(lKey) Then
