@@ -316,6 +316,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lOrderProfitID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusLoaded Then
+            lOrderProfitID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
 
