@@ -220,6 +220,7 @@ L1:
         ' If this record is already loaded and unchanged, it is not read again; only the status
         ' switches to EDIT.
         If lKey = lOrderProfitDepID And lObjStatus = SysObjStatusConstants.OBJ_STATUS_BROWSE Then
+            lOrderProfitDepID = -1
             lObjStatus = SysObjStatusConstants.OBJ_STATUS_EDIT
             Return True
         End If
