@@ -241,6 +241,7 @@ ErrorHandle:
         ' When the same key is already loaded and unchanged, only the status is set to New, with
         ' no reload. SaveToDB then inserts it and replaces the ID.
         If lKey = lOrderProfitDepID And lObjStatus = SysConst.SysObjStatusConstants.Status_Normal Then
+            lOrderProfitDepID = -1
             lObjStatus = SysConst.SysObjStatusConstants.Status_New
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
