@@ -246,6 +246,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lOrderQuantityID And lObjStatus = ObjectStatusLoaded Then
+            lOrderQuantityID = -1
             lObjStatus = ObjectStatusNew
             CopyFromDB = True
         Else
