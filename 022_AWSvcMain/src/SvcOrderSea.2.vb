@@ -353,6 +353,7 @@ L1:
         ' The object already holds this row unchanged, so it is not read again and only the
         ' status is switched.
         If lKey = lOrderSeaID And lObjStatus = SysObjStatusConstants.SOS_Normal Then
+            lOrderSeaID = -1
             lObjStatus = SysObjStatusConstants.SOS_ToBeCopy
             CopyFromDB = True
             Exit Function
