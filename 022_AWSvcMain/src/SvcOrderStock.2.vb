@@ -338,6 +338,7 @@ ErrorHandler:
 		' Flipping the status to new makes the next SaveToDB insert a copy, and that insert
 		' replaces lOrderStockID with the new row's ID.
 		If lKey = lOrderStockID And lObjStatus = SysObjStatusConstants.sysObjStatusSaved Then
+			lOrderStockID = -1
 			lObjStatus = SysObjStatusConstants.sysObjStatusNewOrEmpty
 			CopyFromDB = True
 		Else
