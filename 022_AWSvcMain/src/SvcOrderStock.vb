@@ -335,9 +335,10 @@ lLoadFromDB_Error:
 		End If
 		
 		' When the requested row is already loaded and unchanged, the database is not read again.
-		' For example, if row 17 is loaded and clean, CopyFromDB(17) only sets NEW. lOrderStockID
-		' stays 17 until SaveToDB's insert replaces it with the new key.
+		' For example, if row 17 is loaded and clean, CopyFromDB(17) sets NEW and lOrderStockID
+		' becomes -1 as below, until SaveToDB's insert sets the new key.
 		If lKey = lOrderStockID And lObjStatus = SysConst.SysObjStatusConstants.STSTAT_CLEAN Then
+			lOrderStockID = -1
 			lObjStatus = SysConst.SysObjStatusConstants.STSTAT_NEW
 			CopyFromDB = True
 			Exit Function
