@@ -275,6 +275,7 @@ Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
 	If lKey < 0 Then
 		CopyFromDB = False
 	ElseIf lKey = lTraceID And lObjStatus = SysConst.SysObjStatusConstants.soReadFromDatabase Then
+		lTraceID = -1
 		lObjStatus = SysConst.SysObjStatusConstants.soNew
 		CopyFromDB = True
 	ElseIf LoadFromDB(lKey) = True Then	'通过读数据来复制
