@@ -1165,9 +1165,10 @@ LErrorProc:
       Return False
     End If
 
-    ' Already loaded with this key: the status flips to NEW without rereading, and the key is left
-    ' as it is. The next SaveToDB still inserts a new row, because it goes by status, not by key.
+    ' Already loaded with this key: the status flips to NEW without rereading, and the key becomes
+    ' -1 as below. The next SaveToDB inserts a new row, because it goes by status, not by key.
     If lKey = lPreBillID And lObjStatus = SysConst.SysObjStatusConstants.OBJ_STATUS_LOADED Then
+      lPreBillID = -1
       '如果条件是已经装载的数据
       lObjStatus = SysConst.SysObjStatusConstants.OBJ_STATUS_NEW
       Return True
