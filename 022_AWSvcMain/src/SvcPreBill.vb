@@ -1189,6 +1189,7 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lPreBillID And lObjStatus = SysObjStatusConstants.ssStatusSaved Then
+            lPreBillID = -1
             lObjStatus = SysObjStatusConstants.ssStatusNewNoSave
             Return True
         ElseIf LoadFromDB(lKey) = True Then
