@@ -155,8 +155,9 @@ EH:
 		If lKey < 0 Then Return False
 		
 		' The same row is already held unchanged, so its fields are reused without a database
-		' read. The ID stays set until SaveToDB replaces it with the inserted ID.
+		' read. The ID becomes -1 as below, and SaveToDB sets the inserted ID.
 		If lKey = lSvcPreBillConID And lObjStatus = SysConst.SysObjStatusConstants.sosLoad Then
+			lSvcPreBillConID = -1
 			lObjStatus = SysConst.SysObjStatusConstants.sosNew
 			Return True
 		End If
