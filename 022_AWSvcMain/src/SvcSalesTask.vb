@@ -248,8 +248,9 @@ EH:
 		If lKey < 0 Then Return False
 		
 		' The same row is already held unchanged, so its fields are reused without a read. The ID
-		' stays set until SaveToDB replaces it with the inserted ID.
+		' becomes -1 as below, and SaveToDB sets the inserted ID.
 		If lKey = lSalesTaskID And lObjStatus = SysConst.SysObjStatusConstants.sosLoad Then
+			lSalesTaskID = -1
 			lObjStatus = SysConst.SysObjStatusConstants.sosNew
 			Return True
 		End If
