@@ -583,6 +583,7 @@ ErrorHandler:
             If lKey < 0 Then
                 Return False
             ElseIf lKey = lTrkItemID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Loaded Then
+                lTrkItemID = -1
                 lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.NewObj
                 Return True
             End If
