@@ -1313,6 +1313,7 @@ ErrorHandle:
         If lKey < 0 Then
             Exit Function
         ElseIf lKey = lTruckBillID And lObjStatus = SysObjStatusConstants.LoadFromDB Then
+            lTruckBillID = -1
             lObjStatus = SysObjStatusConstants.CreateNew
             CopyFromDB = True
 
