@@ -1350,10 +1350,11 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lTruckBillID And lObjStatus = SysObjStatusConstants.Old Then
+            lTruckBillID = -1
             'Copy 对象不可以采用对象本身.所以要先装载到别的对象上再CopyFromDB.
             lObjStatus = SysObjStatusConstants.Copy
             ' Nothing is reloaded here. Status Old means the fields still match the stored row.
-            ' The id keeps the source row's value until SaveToDB inserts and replaces it with the
+            ' The id becomes -1 as after a reload below, and SaveToDB inserts and sets the
             ' new one.
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
