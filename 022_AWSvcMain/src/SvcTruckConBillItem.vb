@@ -264,10 +264,11 @@ L1:
         If lKey < 0 Then
             Return False
         Else
-            ' When the key is the record already held unchanged, the fields are kept and only the
-            ' status is flipped to NEW. The ID stays set, but the insert leaves the ID column out,
+            ' When the key is the record already held unchanged, the fields are kept, the status is
+            ' flipped to NEW and the ID becomes -1 as below; the insert leaves the ID column out,
             ' so SaveToDB replaces it with the new one.
             If lKey = lSvcTruckConBillItemID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SOC_NORMAL Then
+                lSvcTruckConBillItemID = -1
                 lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SOC_NEW
                 Return True
             Else
