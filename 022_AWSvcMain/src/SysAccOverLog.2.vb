@@ -460,8 +460,9 @@ DBError:
         If lKey < 0 Then lKey = lAccOverLogID
         If lKey < 0 Then Return False
         ' If the record is already loaded and unchanged, it is only marked New, with no reload.
-        ' The ID stays, but the insert path replaces it with the new one.
+        ' The ID becomes -1 as below, and the insert path sets the new one.
         If lKey = lAccOverLogID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.gc_lObjStatusIsClean Then
+            lAccOverLogID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.gc_lObjStatusIsNew
             Return True
         Else
