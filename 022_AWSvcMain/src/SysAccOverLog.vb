@@ -461,6 +461,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lAccOverLogID And lObjStatus = SysConst.SysObjStatusConstants.sbNormal Then
+            lAccOverLogID = -1
             lObjStatus = SysConst.SysObjStatusConstants.sbNew
             CopyFromDB = True
         Else
