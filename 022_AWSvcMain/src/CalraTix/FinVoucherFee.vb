@@ -590,9 +590,10 @@ ErrorHandle:
             ' 只需要把状态标记为新增
         ElseIf lKey = Me.lVoucherFeeID And Me.lObjStatus = SysConst.SysObjStatusConstants.SL_Loaded Then
             ' 已经加载(Loaded)状态时,直接改为新增(AddNEW)状态
+            Me.lVoucherFeeID = -1
             Me.lObjStatus = SysConst.SysObjStatusConstants.SL_AddNew
-            ' In this shortcut VoucherFeeID keeps the source key, but the insert does not use it:
-            ' GetInsertSQL leaves out VoucherFeeID, and SaveToDB replaces it with DB_GetInsertID's
+            ' In this shortcut VoucherFeeID becomes -1 as below; the insert does not use it:
+            ' GetInsertSQL leaves out VoucherFeeID, and SaveToDB sets it to DB_GetInsertID's
             ' result.
             CopyFromDB = True
         ElseIf Me.LoadFromDB(lKey) = True Then
