@@ -208,9 +208,10 @@ L1:
         If lKey < 0 Then Exit Function
 
         ' When the key is the record already loaded and unchanged, nothing is reread. Every object
-        ' is just marked New, so the next SaveToDB inserts fresh rows. The old ID stays until that
-        ' insert replaces it.
+        ' is just marked New, so the next SaveToDB inserts fresh rows. The ID becomes -1 as below
+        ' until that insert sets it.
         If lKey = lPriTrkTransID And lObjStatus = SysObjStatusConstants.StatusSaved Then
+            lPriTrkTransID = -1
             lObjStatus = SysObjStatusConstants.StatusNew
             oTrkMain.ObjStatus = SysObjStatusConstants.StatusNew
             oTrkDetail.ObjStatus = SysObjStatusConstants.StatusNew
