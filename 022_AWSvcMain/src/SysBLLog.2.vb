@@ -424,12 +424,13 @@ L1:
             Return False
         End If
 
-        ' When this object already holds that row unchanged, no reload is needed. Only the status
-        ' flips to ObjDisAvailable. The old BLLogID stays in memory, but the next SaveToDB inserts
-        ' and overwrites it with the new key.
+        ' When this object already holds that row unchanged, no reload is needed. The status
+        ' flips to ObjDisAvailable and BLLogID becomes -1 as below; the next SaveToDB inserts
+        ' and sets the new key.
         If lKey = Me.lBLLogID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjAvailable Then
             '   对象状态:0:不可用
             '       改变载入数为新的对象数据行
+            Me.lBLLogID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjDisAvailable
             '   返回:true
             Return True
