@@ -395,6 +395,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lBLLogID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.DBDataIsLoaded Then
+            lBLLogID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.NewEmpty
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
