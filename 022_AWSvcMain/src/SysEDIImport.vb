@@ -247,6 +247,7 @@ L1:
         ' If this key is already loaded and unchanged, no reload is needed. Flipping the status to
         ' New makes the next SaveToDB insert a copy.
         If lKey = lEDIImportID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SC_Normal Then
+            lEDIImportID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SC_New
             CopyFromDB = True
             Exit Function
