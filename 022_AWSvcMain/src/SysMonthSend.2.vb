@@ -396,9 +396,10 @@ L1:
         If lKey < 0 Then lKey = lMonthSendID
         If lKey < 0 Then Exit Function
         ' The data for this key is already loaded and unchanged, so it is not read again. The
-        ' object is only marked New, and its ID stays as lKey until SaveToDB replaces it with the
+        ' object is only marked New, and its ID becomes -1 as below until SaveToDB sets it to the
         ' inserted row's ID.
         If lKey = lMonthSendID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cnstObjUnchange Then
+            lMonthSendID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cnstObjNew
             CopyFromDB = True
             Exit Function
