@@ -376,6 +376,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lMonthSendID And lObjStatus = SysObjStatusConstants.SysObjNormal Then
+            lMonthSendID = -1
             lObjStatus = SysObjStatusConstants.SysObjNew
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
