@@ -378,6 +378,7 @@ L1:
             ' The rule already loaded under this key is reused without another read. Only its
             ' status becomes New.
             If lKey = lAutoFeeID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysOSLoadFromDB Then
+                lAutoFeeID = -1
                 lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysOSNew
                 CopyFromDB = True
             Else
