@@ -217,9 +217,10 @@ ErrHand:
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lExchRateID
         If lKey < 0 Then Return False
-        ' On this path the loaded ID is kept. SaveToDB replaces it with the new insert ID, and
+        ' On this path the ID becomes -1 as below. SaveToDB sets the new insert ID, and
         ' GetInsertSQL never writes it.
         If lKey = lExchRateID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYNCHRO_OK Then
+            lExchRateID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.NEW_OBJ
             Return True
         End If
