@@ -708,9 +708,10 @@ ErrExit:
             CopyFromDB = False
         ElseIf lKey = lInputFeeID And lObjStatus = SysObjStatusConstants.S600_ObjStatus_Read Then
             '拷贝数据
+            lInputFeeID = -1
             lObjStatus = SysObjStatusConstants.S400_ObjStatus_New
-            ' In this branch nothing is reloaded and InputFeeID keeps the source row's ID.
-            ' SaveToDB in the New state replaces it with the ID the insert returns, so the source
+            ' In this branch nothing is reloaded and InputFeeID becomes -1 as below.
+            ' SaveToDB in the New state sets it to the ID the insert returns, so the source
             ' row is not updated.
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
