@@ -252,6 +252,7 @@ LoadFromDB_Err:
 		' new row.
 		If lKey = lMBLAirFeeID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_Saved Then
 			
+			lMBLAirFeeID = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatus_Created
 			
 			' 复制成功
