@@ -253,6 +253,7 @@ L1:
         ' The record is already loaded, so it is not read again. It is only marked as new.
         ' SaveToDB then inserts it and replaces CodeID with the new key.
         If lKey = lCodeID And lObjStatus = SysObjStatusConstants.vOK Then
+            lCodeID = -1
             lObjStatus = SysObjStatusConstants.vAdd
             Return True
         End If
