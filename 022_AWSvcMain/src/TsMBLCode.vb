@@ -300,6 +300,7 @@ LoadFromDB_Err:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lCodeID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.S2_SelectOK Then
+            lCodeID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.S0_New '数据读入成功,设置对象状态为新增(准备增加到数据库)
             CopyFromDB = True
         ElseIf Me.LoadFromDB(lKey) = True Then
