@@ -263,6 +263,7 @@ ErrorHandle:
         If (lKey < 0) Then
             CopyFromDB = False
         ElseIf (lKey = lNominateID And lObjStatus = SysConst.SysObjStatusConstants.SM_OBJSTATUS_LOADED) Then
+            lNominateID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SM_OBJSTATUS_NEW
             CopyFromDB = True
         Else
