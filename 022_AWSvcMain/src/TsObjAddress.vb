@@ -740,9 +740,10 @@ Err_Rtn:
         End If
 
         ' Shortcut: the data already held is that row unchanged, so it is not read again. Flipping
-        ' to New makes the next save insert a copy. The old ID stays in the field until SaveToDB
-        ' replaces it with the new one.
+        ' to New makes the next save insert a copy. The old ID is dropped to -1 until SaveToDB
+        ' sets the new one.
         If lKey = lObjAddressID And lObjStatus = SysObjStatusConstants.sysOld Then
+            lObjAddressID = -1
             lObjStatus = SysObjStatusConstants.sysNew
             CopyFromDB = True
         Else
