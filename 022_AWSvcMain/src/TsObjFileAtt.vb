@@ -295,8 +295,8 @@ End Function
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
 
         ' There are three outcomes. No key gives False. If the same row is already loaded and
-        ' unchanged, it becomes Add without a reread and keeps its old ID until SaveToDB sets the
-        ' new one. Otherwise the row is loaded and its ID set to -1. Either success makes the next
+        ' unchanged, it becomes Add without a reread and its ID is set to -1. Otherwise the row
+        ' is loaded and its ID set to -1. Either success makes the next
         ' SaveToDB insert a new row with the held values.
         If lKey < 0 Then
             lKey = lObjFileAttID
@@ -308,6 +308,7 @@ End Function
             Exit Function
         ElseIf lKey = lObjFileAttID And lObjStatus = SysObjStatusConstants.SysObjStatus_Original Then
             '如果以前已装入且状态正常
+            lObjFileAttID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatus_Add
             CopyFromDB = True
             Exit Function
