@@ -251,6 +251,7 @@ ErrorHandle:
         End If
 
         If lKey = lShipperID And lObjStatus = SysObjStatusConstants.SOSC_Normal Then  '如果是同一个Key则可以不用刷新数据
+            lShipperID = -1
             lObjStatus = SysObjStatusConstants.SOSC_Create
             Return True
         End If
