@@ -232,8 +232,8 @@ End Function
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
 
         ' There are three outcomes. No key gives False. If this row is already loaded and
-        ' unchanged, it becomes Add without a reread and keeps its old ID until SaveToDB sets the
-        ' new one. Otherwise the row is loaded and its ID set to -1. Either success makes the next
+        ' unchanged, it becomes Add without a reread and its ID is set to -1. Otherwise the row
+        ' is loaded and its ID set to -1. Either success makes the next
         ' SaveToDB insert a copy.
         If lKey < 0 Then
             lKey = lShipperID
@@ -245,6 +245,7 @@ End Function
             Exit Function
         ElseIf lKey = lShipperID And lObjStatus = SysObjStatusConstants.SysObjStatus_Original Then
             '如果以前已装入且状态正常
+            lShipperID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatus_Add
             CopyFromDB = True
             Exit Function
