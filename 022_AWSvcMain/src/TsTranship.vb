@@ -255,6 +255,7 @@ EH_Err:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lTsTranshpID And lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusConstants_Loaded Then
+            lTsTranshpID = -1
             lObjStatus = 0
             CopyFromDB = True
         Else
