@@ -292,6 +292,7 @@ L1:
 			CopyFromDB = False
 		ElseIf (lKey = lDisScheduleID) And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_EXIST) Then 
 			'如果传入的key与当前ID一样，并且当前的ID已装载，则不用重新装载
+			lDisScheduleID = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_NEWADD
 			CopyFromDB = True
 		ElseIf LoadFromDB(lKey) Then 
