@@ -175,6 +175,7 @@ L1:
 		If lKey < 0 Then
 			CopyFromDB = False
         ElseIf lKey = lScheduleCFSID And lObjStatus = SysObjStatusConstants.ROStatus Then
+            lScheduleCFSID = -1
             lObjStatus = SysObjStatusConstants.NewStatus
 			CopyFromDB = True
 		ElseIf LoadFromDB(lKey) Then 
