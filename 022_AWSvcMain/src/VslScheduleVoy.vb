@@ -372,8 +372,9 @@ l1:
 
         ' If this key is already loaded and unchanged, the fields are not read again. Only the
         ' status flips to NEW, so the next SaveToDB inserts a second row with the same data.
-        ' lScheduleVoyID keeps the old key until that insert replaces it with the new one.
+        ' lScheduleVoyID becomes -1 as below until that insert sets the new one.
         If lKey = lScheduleVoyID And lObjStatus = SysConst.SysObjStatusConstants.DB_VALUE_FROMDB Then
+            lScheduleVoyID = -1
             lObjStatus = SysConst.SysObjStatusConstants.DB_VALUE_NEW
             Return True
         End If
