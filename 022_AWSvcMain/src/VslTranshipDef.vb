@@ -194,6 +194,7 @@ HErr:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lTranshipDefID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cstObjStored Then
+            lTranshipDefID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cstObjNew
             Return True
         ElseIf LoadFromDB(lKey) Then
