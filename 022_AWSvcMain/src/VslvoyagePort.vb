@@ -295,6 +295,7 @@ HErr:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lVslvoyagePortID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cstObjStored Then
+            lVslvoyagePortID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cstObjNew
             Return True
         ElseIf LoadFromDB(lKey) Then
