@@ -199,6 +199,7 @@ Public Class svcApplication
         ' If this key is already held in fetched state, the data is reused without reading the
         ' table again, and only the status is turned to new.
         If (lKey = lApplicationID) And (lObjStatus = SysObjStatusConstants.sysObjStatusFetched) Then
+            lApplicationID = -1
             lObjStatus = SysObjStatusConstants.sysObjstatusNew
             Return True
         End If
