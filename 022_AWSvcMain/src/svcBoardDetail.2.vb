@@ -272,6 +272,7 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = Me.lBoardDetailID And Me.lObjStatus = SysConst.SysObjStatusConstants.SysObj_Value Then
+            Me.lBoardDetailID = -1
             Me.lObjStatus = SysConst.SysObjStatusConstants.SysObj_NewDefault
             Return True
         Else
