@@ -264,6 +264,7 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = Me.lCargoNameID And Me.lObjStatus = SysConst.SysObjStatusConstants.SysObj_Value Then
+            Me.lCargoNameID = -1
             Me.lObjStatus = SysConst.SysObjStatusConstants.SysObj_NewDefault
             Return True
         Else
