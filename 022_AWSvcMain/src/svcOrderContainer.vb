@@ -247,6 +247,7 @@ LoadFromDB_err:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lOrderContainerID And (lObjStatus = SysObjStatusConstants.SysObjStatus_DBValue) Then
+            lOrderContainerID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatus_New
             CopyFromDB = True
         Else
