@@ -327,10 +327,11 @@ L1:
         End If
 
         bCopied = False
-        ' The values in memory already match the stored row, so no reload is needed. The ID stays
-        ' set here, but SaveToDB replaces it on insert.
+        ' The values in memory already match the stored row, so no reload is needed. The ID is
+        ' dropped as below, and SaveToDB sets it on insert.
         If lKey = lOrderProfitID And lObjStatus = SysConst.SysObjStatusConstants.SCUnChanged Then
             'same object
+            Me.lOrderProfitID = -1
             Me.lObjStatus = SysConst.SysObjStatusConstants.SCNewStatus
             CopyFromDB = True
             Exit Function
@@ -369,8 +370,7 @@ L1:
                     'new records
                     CheckExchangeRate()
                     strSQL = GetInsertSQL()
-                    ' The new key comes from the insert; any earlier ID (for example one kept by
-                    ' CopyFromDB) is overwritten here.
+                    ' The new key comes from the insert; any earlier ID is overwritten here.
                     Me.lOrderProfitID = G_objService.DB_GetInsertID(strSQL, False)
                     If Me.lOrderProfitID > 0 Then
                         lObjStatus = SysConst.SysObjStatusConstants.SCUnChanged
