@@ -327,6 +327,7 @@ ErrHandle:
         If lKey < 0 Then
             bResult = False
         ElseIf lKey = lVoucherItemID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusLoaded Then
+            lVoucherItemID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusNew
             bResult = True
         Else
