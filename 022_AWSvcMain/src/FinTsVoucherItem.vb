@@ -395,6 +395,7 @@ Public Class FinTsVoucherItem
         ' IsNew, so the next SaveToDB inserts a copy. If the object is IsChanged, this check fails
         ' and the row is reloaded, which discards unsaved edits.
         If lKey = lVoucherItemID And lObjStatus = SysObjStatusConstants.IsLoaded Then
+            lVoucherItemID = -1
             lObjStatus = SysObjStatusConstants.IsNew
             Return True
         End If
