@@ -240,9 +240,10 @@ CatchLoadFromDB:
         If lKey < 0 Then
             Return False
         End If
-        ' If the key is already held and the status is 1, only the status changes to New; the
-        ' database is not read.
+        ' If the key is already held and the status is 1, the ID becomes -1 and the status New;
+        ' the database is not read.
         If lKey = lVoucherMainID And lObjStatus = 1 Then
+            lVoucherMainID = -1
             lObjStatus = SysObjStatusConstants.ngStatusNew
             Return True
         End If
