@@ -213,9 +213,10 @@ L1:
             CopyFromDB = False
         ElseIf lKey = lVoucherMainID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatLoad Then
             '装入自己,只是ID置为-1 
+            lVoucherMainID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatNew
-            ' When the key is this object's own loaded ID, nothing is read and the ID is kept.
-            ' SaveToDB still inserts a new row because the status is New, and then takes the new
+            ' When the key is this object's own loaded ID, nothing is read and the ID becomes -1 as
+            ' after a reload. SaveToDB inserts a new row because the status is New, and takes the new
             ' ID.
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
