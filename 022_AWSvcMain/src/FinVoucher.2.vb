@@ -606,9 +606,10 @@ L1:
         If (lKey < 0) Then lKey = lVoucherID
         If (lKey < 0) Then Exit Function
 
-        ' When the same voucher is already loaded, only the state flips to IsNew. The old ID stays
-        ' until the insert replaces it.
+        ' When the same voucher is already loaded, it is not read again. The ID becomes -1 and the
+        ' state IsNew, as after a reload; the insert sets the new ID.
         If lKey = lVoucherID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.IsLoaded Then
+            lVoucherID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.IsNew
             Return True
         End If
