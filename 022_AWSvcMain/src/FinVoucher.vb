@@ -589,11 +589,12 @@ DataError:
         If lKey < 0 Then
             CopyFromDB = False
         Else
-            ' When the same key is already loaded, only the state flips to New and lVoucherID is
-            ' kept. The next SaveToDB inserts and replaces that ID with the new key, so the stored
-            ' source row is not changed.
+            ' When the same key is already loaded, it is not read again; lVoucherID becomes -1 and
+            ' the state New, as after a reload. The next SaveToDB inserts and sets the new key, so
+            ' the stored source row is not changed.
             If lKey = lVoucherID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Status_Exist Then
                 '当前已经加载的对象，返回已经加载的值
+                lVoucherID = -1
                 lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Status_New
                 CopyFromDB = True
             Else
