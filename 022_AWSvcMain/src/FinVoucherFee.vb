@@ -567,11 +567,12 @@ ErrH:
         If lKey < 0 Then lKey = lVoucherFeeID
         If lKey < 0 Then Exit Function
 
-        ' The object already holds this row unchanged, so there is no reload and only the status
-        ' flips to NEW. The key keeps its value until the insert in SaveToDB replaces it with the
-        ' new ID. An object in EDIT for the same key reloads instead and loses its edits.
+        ' The object already holds this row unchanged, so there is no reload. The key becomes -1
+        ' and the status NEW, as after a reload; the insert in SaveToDB sets the new ID. An object
+        ' in EDIT for the same key reloads instead and loses its edits.
         If lKey = lVoucherFeeID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.WS_STAT_LOAD Then
-            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.WS_STAT_NEW    ' 只改变对象的状态
+            lVoucherFeeID = -1
+            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.WS_STAT_NEW
             Return True
         Else
             If LoadFromDB(lKey) = True Then
