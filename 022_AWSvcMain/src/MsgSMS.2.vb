@@ -242,9 +242,10 @@ L1:
         If lKey < 0 Then Return False
 
         ' Shortcut when that row is already loaded and unedited: the state flips to NEW without a
-        ' read, and the old ID stays until the insert overwrites it. An edited record reloads
-        ' instead, losing its changes.
+        ' read, and the ID becomes -1 as after a reload. An edited record reloads instead, losing
+        ' its changes.
         If lKey = lMsgSMSID And lObjStatus = SysObjStatusConstants.SYS_SAVE Then
+            lMsgSMSID = -1
             lObjStatus = SysObjStatusConstants.SYS_NEW
             Return True
         End If
