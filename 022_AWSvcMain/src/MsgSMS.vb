@@ -238,8 +238,9 @@ L1:
         End If
 
         ' The record already held matches the database, so it is reused without a reload. Here
-        ' MsgSMSID keeps the source value until SaveToDB replaces it with the insert ID.
+        ' MsgSMSID becomes -1 as after a reload, and SaveToDB sets it to the insert ID.
         If lKey = lMsgSMSID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObj_NoChange Then
+            lMsgSMSID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObj_CopyNew
             CopyFromDB = True
             Exit Function
