@@ -770,6 +770,7 @@ ErrorHandler:
 		If lKey = lFileAttachID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusLoad Then
 
 			'如果对象已经是读出状态，复制成功，对象状态设定为新增
+			lFileAttachID = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusNew
 			bAttachChange = True
 
