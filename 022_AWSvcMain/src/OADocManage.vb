@@ -337,10 +337,11 @@ LoadFromDB_Err:
             Exit Function
         End If
 
-        ' Shortcut for the record already loaded and unchanged: there is no reload, and only
-        ' the status flips to New. The ID stays in place; SaveToDB replaces it with the new
+        ' Shortcut for the record already loaded and unchanged: there is no reload. The ID becomes
+        ' -1 and the status New, as after a reload; SaveToDB sets the new
         ' insert ID.
         If lKey = lFileManagmentID And lObjStatus = SysObjStatusConstants.SysObjStatus_NewLoaded Then
+            lFileManagmentID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatus_New
             CopyFromDB = True
             Exit Function
