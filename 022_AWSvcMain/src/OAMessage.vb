@@ -460,9 +460,10 @@ L1:
         End If
 
         ' When the wanted key is the row already held and unchanged, nothing is read. The object
-        ' is only marked Empty so the next SaveToDB inserts a copy, and lMessageID keeps its old
-        ' value until that insert replaces it.
+        ' is marked Empty so the next SaveToDB inserts a copy, and lMessageID becomes -1 as after a
+        ' reload, until that insert sets it.
         If lKey = lMessageID And lObjStatus = SysConst.SysObjStatusConstants.SysObjClean Then
+            lMessageID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SysObjEmpty
             CopyFromDB = True
             Exit Function
