@@ -705,12 +705,13 @@ L1:
         CopyFromDB = False
 
         ' There are three outcomes: a negative key fails, an unchanged object asking for its own
-        ' key skips the database, and anything else reloads from the row. In the skip case the old
-        ' ID stays in lLogiItemID until SaveToDB inserts and replaces it with the new key.
+        ' key skips the database, and anything else reloads from the row. In the skip case too
+        ' lLogiItemID becomes -1, and SaveToDB inserts and sets the new key.
         If lKey < 0 Then
             Exit Function
         ElseIf lKey = lLogiItemID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SB_UNCHANGEDOBJ Then
             'OBJ:未修改状态
+            lLogiItemID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SB_NOTSAVEDNEWOBJ 'OBJ:新建状态
             CopyFromDB = True '=> 成功
         ElseIf LoadFromDB(lKey) Then
