@@ -328,9 +328,10 @@ L1:
 
         '同一记录，而且是连结到数据库的，设置为增加状态
         If lKey = lPriTrkFeeOPID And lObjStatus = SysObjStatusConstants.OSTATUS_DBCONNECT Then
-            ' For a loaded object on the same key nothing is read again. Only the status flips, so
-            ' the next SaveToDB inserts the fields as a new row and replaces the key with the new
-            ' one.
+            ' For a loaded object on the same key nothing is read again. The key becomes -1 and the
+            ' status flips, so the next SaveToDB inserts the fields as a new row and sets the new
+            ' key.
+            lPriTrkFeeOPID = -1
             lObjStatus = SysObjStatusConstants.OSTATUS_ADDNEW
             Return True
         End If
