@@ -315,10 +315,11 @@ L1:
             Exit Function
         End If
 
-        ' Shortcut when the same row is already loaded and unchanged: nothing is re-read and only
-        ' the state flips to New. The key keeps its value here, for example 42, but SaveToDB
-        ' overwrites it with the newly inserted key.
+        ' Shortcut when the same row is already loaded and unchanged: nothing is re-read. The key
+        ' becomes -1 and the state New, as after a reload, and SaveToDB
+        ' sets the newly inserted key.
         If lKey = lPriTrkFeeOPID And lObjStatus = SysObjStatusConstants.SysObjStatusData Then
+            lPriTrkFeeOPID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
             Exit Function
