@@ -228,6 +228,7 @@ L1:
 
         '同一记录，而且是连结到数据库的，设置为增加状态
         If lKey = lPriTrkMainID And lObjStatus = SysObjStatusConstants.OSTATUS_DBCONNECT Then
+            lPriTrkMainID = -1
             ' The copy drops lPriTrkFeeOPID, so the original keeps its own fee option row and
             ' SaveToDB may create a new one for the copy.
             lPriTrkFeeOPID = -1
