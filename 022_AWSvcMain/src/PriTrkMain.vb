@@ -228,9 +228,10 @@ L1:
             Exit Function
         End If
 
-        ' When the same unchanged row is already loaded, only the state flips to New; the key
-        ' remains until SaveToDB replaces it with the inserted key.
+        ' When the same unchanged row is already loaded, the key becomes -1 and the state New;
+        ' SaveToDB sets the inserted key.
         If lKey = lPriTrkMainID And lObjStatus = SysObjStatusConstants.SysObjStatusData Then
+            lPriTrkMainID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
             Exit Function
