@@ -276,11 +276,12 @@ L1:
             Exit Function
         End If
 
-        ' When that record is already loaded and unchanged, no reread is done. Setting this object
-        ' and every child to status 0 sends the next save down the insert path, which replaces the
-        ' kept ID with the newly returned one.
+        ' When that record is already loaded and unchanged, no reread is done and the ID drops to
+        ' -1. Setting this object and every child to status 0 sends the next save down the insert
+        ' path, which sets the newly returned ID.
         If lKey = lPriTrkTransID And lObjStatus = 1 Then
 
+            lPriTrkTransID = -1
             lObjStatus = 0
             oTrkMain.ObjStatus = 0
             oTrkDetail.ObjStatus = 0
