@@ -1504,6 +1504,7 @@ L1: ' 过程错误退出
 
         ' 当前装载的数据
         If lKey = lPriAirID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusLoad Then
+            lPriAirID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
             Exit Function
