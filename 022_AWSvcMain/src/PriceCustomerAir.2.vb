@@ -292,6 +292,7 @@ L1:
 
         '根据输入参数加载数据
         If (lKey = lPriCustAirID And lObjStatus = SysConst.SysObjStatusConstants.StatusLoad) Then
+            lPriCustAirID = -1
             lObjStatus = SysConst.SysObjStatusConstants.StatusNew
             Return True
         End If
