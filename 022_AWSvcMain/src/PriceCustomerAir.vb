@@ -337,6 +337,7 @@ ErrorHand:
 		If lKey < 0 Then
 			CopyFromDB = False
 		ElseIf lKey = lPriCustAirID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusLoad Then
+			lPriCustAirID = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
 			CopyFromDB = True
 		Else
