@@ -182,9 +182,10 @@ ErrHandle:
 		If lKey < 0 Then lKey = lPriDisConID
 		If lKey < 0 Then Exit Function
 
-		' This is a shortcut for when this key is already loaded and unchanged. Only the state
-		' flips to OBJ_NEW, and the old ID stays until the next insert replaces it.
+		' This is a shortcut for when this key is already loaded and unchanged. The ID becomes -1
+		' and the state OBJ_NEW, as after a reload, until the next insert sets it.
 		If lKey = lPriDisConID And lObjStatus = SysObjStatusConstants.OBJ_INIT Then
+			lPriDisConID = -1
 			lObjStatus = SysObjStatusConstants.OBJ_NEW
 			CopyFromDB = True
 			Exit Function
