@@ -171,6 +171,7 @@ ErrorHandler:
             CopyFromDB = False
             Exit Function
         ElseIf lKey = lPriDisConID And lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusValid Then
+            lPriDisConID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
             Exit Function
