@@ -156,6 +156,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lPriDisDestID And lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusFlag Then
+            lPriDisDestID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
         Else
