@@ -201,9 +201,10 @@ ErrHandle:
 		If lKey < 0 Then Exit Function
 
 		' This is a shortcut for when this key is already loaded and unchanged. The fields are
-		' reused and only the state flips to OBJ_NEW, so the next save inserts a new row. The old
-		' ID stays until SaveToDB replaces it with the inserted one.
+		' reused, the ID becomes -1 and the state flips to OBJ_NEW, so the next save inserts a new
+		' row. SaveToDB sets the inserted ID.
 		If lKey = lPriDischargeID And lObjStatus = SysObjStatusConstants.OBJ_INIT Then
+			lPriDischargeID = -1
 			lObjStatus = SysObjStatusConstants.OBJ_NEW
 			CopyFromDB = True
 			Exit Function
