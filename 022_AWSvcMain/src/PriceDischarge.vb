@@ -191,6 +191,7 @@ ErrorHandler:
             CopyFromDB = False
             Exit Function
         ElseIf lKey = lPriDischargeID And lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusValid Then
+            lPriDischargeID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
             Exit Function
