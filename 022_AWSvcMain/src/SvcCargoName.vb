@@ -293,8 +293,9 @@ ErrorHandle:
 
         ElseIf (lKey = lCargoNameID And lObjStatus = SysConst.SysObjStatusConstants.sysLoad) Then
 
-            ' The object already holds that row unchanged, so it is not reread. The key keeps its
-            ' value, e.g. 42, until SaveToDB inserts and replaces it.
+            ' The object already holds that row unchanged, so it is not reread. The key drops to -1
+            ' as below, until SaveToDB inserts and sets it.
+            lCargoNameID = -1
             lObjStatus = SysConst.SysObjStatusConstants.sysNew
 
             CopyFromDB = True
