@@ -237,6 +237,7 @@ L1:
         If lKey < 0 Then
             Return (False)
         ElseIf lKey = Me.lExpressDtlID And Me.lObjStatus = SysObjStatusConstants.OBJ_Loaded Then
+            Me.lExpressDtlID = -1
             Me.lObjStatus = SysObjStatusConstants.OBJ_Add
             Return (True)
         Else
