@@ -228,11 +228,12 @@ Err_Rtn:
         If lKey < 0 Then lKey = lOrderArriveID
         If lKey < 0 Then Return False
 
-        ' When this object already holds the stored row for lKey, nothing is reread; only the
-        ' status turns new. The insert leaves out OrderArriveID, so SaveToDB replaces the kept ID
-        ' with the one the database returns.
+        ' When this object already holds the stored row for lKey, nothing is reread; the ID becomes
+        ' -1 and the status new. The insert leaves out OrderArriveID, and SaveToDB sets the ID
+        ' the database returns.
         If lKey = lOrderArriveID And lObjStatus = SysConst.SysObjStatusConstants.SS_CONSTDB Then
             '已经是本数据，关联的数据保留，其他数据全部清空
+            lOrderArriveID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SS_NEWOBJ
             Return True
         End If
