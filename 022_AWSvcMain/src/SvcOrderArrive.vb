@@ -255,10 +255,11 @@ L1:
         '由数据库复制
         If lKey < 0 Then lKey = lOrderArriveID
         If lKey < 0 Then Return False
-        ' If the object already holds this key and is unchanged, the database read is skipped and
-        ' only the state flips to SysNew. OrderArriveID keeps its value on this path, but
-        ' GetInsertSQL does not use it and SaveToDB replaces it after the insert.
+        ' If the object already holds this key and is unchanged, the database read is skipped.
+        ' OrderArriveID becomes -1 and the state SysNew, as after a reload; GetInsertSQL does not use
+        ' the ID and SaveToDB sets it after the insert.
         If lKey = lOrderArriveID And lObjStatus = SysObjStatusConstants.SysUnChange Then
+            lOrderArriveID = -1
             lObjStatus = SysObjStatusConstants.SysNew
             Return True
         End If
