@@ -800,6 +800,7 @@ L1:
         ' result go on with that data.
         If rsTmp.EOF = True Then
             bReturn = False
+            rsTmp.Close()
             Exit Function
         Else
             bReturn = True
@@ -876,10 +877,12 @@ L1:
         lAccountID = G_objService.SB_MyVal(rsTmp.Fields("AccountID").Value)
         cPrePayAmount = g_objservice.sb_myval(rsTmp.Fields("PrePayAmount").Value)
         lVBankFeeCurrType = g_objservice.sb_myval(rsTmp.Fields("VBankFeeCurrType").Value)
+        rsTmp.Close()
         Return bReturn
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State <> ObjectStateEnum.adStateClosed Then rsTmp.Close()
         Return False
     End Function
 
