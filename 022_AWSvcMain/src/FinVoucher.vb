@@ -763,6 +763,7 @@ DataError:
         rsData = G_objService.DB_ExecSelectSQL("Select * From FinVoucher Where VoucherID = " & CStr(lKey))
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
 
@@ -806,10 +807,12 @@ DataError:
         lAccountID = G_objService.SB_MyVal(rsData.Fields("AccountID").Value)
         cPrePayAmount = G_objService.SB_MyVal(rsData.Fields("PrePayAmount").Value)
         lVBankFeeCurrType = G_objService.SB_MyVal(rsData.Fields("VBankFeeCurrType").Value)
+        rsData.Close()
         Exit Function
 
 DataError:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State <> ObjectStateEnum.adStateClosed Then rsData.Close()
         LoadDataFromDB = False
     End Function
 
