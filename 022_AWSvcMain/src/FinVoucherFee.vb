@@ -708,6 +708,7 @@ ErrH:
         rstTemp = G_objService.DB_ExecSelectSQL("Select * From FinVoucherFee Where VoucherFeeID = " & CStr(lKey), False)
         If rstTemp.EOF Then
             LoadDataFromDB = False
+            rstTemp.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -746,10 +747,12 @@ ErrH:
         lAccOverLogID = G_objService.SB_MyVal(rstTemp.Fields("AccOverLogID").Value)
         lVouFeeCurrType = G_objService.SB_MyVal(rstTemp.Fields("VouFeeCurrType").Value)
         lVouSourceType = G_objService.SB_MyVal(rstTemp.Fields("VouSourceType").Value)
+        rstTemp.Close()
         Exit Function
 
 ErrH:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rstTemp Is Nothing AndAlso rstTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rstTemp.Close()
         Return False
     End Function
 
