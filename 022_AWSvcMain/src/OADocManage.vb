@@ -471,6 +471,7 @@ Delete_Err:
         ' object.
         If objRs.EOF Then
             LoadDataFromDB = False
+            objRs.Close()
             Exit Function
         End If
 
@@ -501,9 +502,11 @@ Delete_Err:
         strClassNo = G_objService.SB_MyTrim(objRs.Fields("ClassNo").Value)
         lManagmentType = CInt(G_objService.SB_MyVal(objRs.Fields("ManagmentType").Value))
         strFileObjectNo = G_objService.SB_MyTrim(objRs.Fields("FileObjectNo").Value)
+        objRs.Close()
         Exit Function
 LoadDataFromDB_Err:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRs Is Nothing AndAlso objRs.State <> ADODB.ObjectStateEnum.adStateClosed Then objRs.Close()
         LoadDataFromDB = False
     End Function
 
