@@ -410,6 +410,7 @@ L1:
         rsAdoDB = G_objService.DB_ExecSelectSQL("Select * From MsgToPerson Where ToPersonID = " & lKey, False)
         If rsAdoDB.EOF Then
             LoadDataFromDB = False
+            rsAdoDB.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -437,11 +438,13 @@ L1:
         strSMSName = G_objService.SB_MyTrim(rsAdoDB.Fields("SMSName").Value)
         '读取日期时间
         dtReadDate = G_objService.DB_MyDate(rsAdoDB.Fields("ReadDate").Value)
+        rsAdoDB.Close()
 
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsAdoDB Is Nothing AndAlso rsAdoDB.State <> ObjectStateEnum.adStateClosed Then rsAdoDB.Close()
 
     End Function
 
