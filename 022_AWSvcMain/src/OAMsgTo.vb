@@ -396,6 +396,7 @@ L1:
 
         If rdData.EOF = True Then
             LoadDataFromDB = False
+            rdData.Close()
             Exit Function
         End If
 
@@ -412,11 +413,13 @@ L1:
         lSMSFlag = G_objService.SB_MyVal(rdData.Fields("SMSFlag").Value)
         strSMSName = G_objService.SB_MyTrim(rdData.Fields("SMSName").Value)
         dtReadDate = G_objService.DB_MyDate(rdData.Fields("ReadDate").Value)
+        rdData.Close()
 
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rdData Is Nothing AndAlso rdData.State <> ADODB.ObjectStateEnum.adStateClosed Then rdData.Close()
         LoadDataFromDB = False
         Exit Function
 
