@@ -401,6 +401,7 @@ L1:
 
         If rsSvcData.EOF Then
             bResult = False
+            rsSvcData.Close()
             Exit Function
         Else
             bResult = True
@@ -415,11 +416,13 @@ L1:
         strDtlAreaNo = G_objService.SB_MyTrim(rsSvcData.Fields("DtlAreaNo").Value)
         strDtlAddr = G_objService.SB_MyTrim(rsSvcData.Fields("DtlAddr").Value)
         strPriTrkDetailNote = G_objService.SB_MyTrim(rsSvcData.Fields("PriTrkDetailNote").Value)
+        rsSvcData.Close()
         LoadDataFromDB = bResult
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsSvcData Is Nothing AndAlso rsSvcData.State <> ObjectStateEnum.adStateClosed Then rsSvcData.Close()
         LoadDataFromDB = False
         Exit Function
 
