@@ -373,6 +373,7 @@ Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
     If rs.EOF Then
         LoadDataFromDB = False
         
+        rs.Close()
         Exit Function
     End If
 
@@ -387,10 +388,12 @@ Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
     strDtlAreaNo = G_objService.SB_MyTrim(rs.Fields!DtlAreaNo.Value)          '6区,DtlAreaNo
     strDtlAddr = G_objService.SB_MyTrim(rs.Fields!DtlAddr.Value)          '7主要乘车点或地址,DtlAddr
     strPriTrkDetailNote = G_objService.SB_MyTrim(rs.Fields!PriTrkDetailNote.Value)          '8歺车Note,PriTrkDetailNote
+    rs.Close()
     
     Exit Function
 err_LoadDataFromDB:
     strErrorMsg = strErrorMsg & ErrorToString()
+    If Not rs Is Nothing AndAlso rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
     LoadDataFromDB = False
 End Function
     
