@@ -467,6 +467,7 @@ L1:
         If adoRcd.EOF Then
             '数据不存在
             LoadDataFromDB = False
+            adoRcd.Close()
             Exit Function
         End If
 
@@ -488,9 +489,11 @@ L1:
         lPriTrkMainID = G_objService.SB_MyVal(adoRcd.Fields("PriTrkMainID").Value)
         lPriTrkDetailID = G_objService.SB_MyVal(adoRcd.Fields("PriTrkDetailID").Value)
         strTrkFeeGroupNo = G_objService.SB_MyTrim(adoRcd.Fields("TrkFeeGroupNo").Value)
+        adoRcd.Close()
         Return bRtnValue
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not adoRcd Is Nothing AndAlso adoRcd.State <> ObjectStateEnum.adStateClosed Then adoRcd.Close()
         Return False
     End Function
     '==========================================
