@@ -448,6 +448,7 @@ L1:
 
         If rs.EOF = True Then
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         End If
 
@@ -468,11 +469,13 @@ L1:
         lPriTrkMainID = G_objService.SB_MyVal(rs.Fields("PriTrkMainID").Value)
         lPriTrkDetailID = G_objService.SB_MyVal(rs.Fields("PriTrkDetailID").Value)
         strTrkFeeGroupNo = G_objService.SB_MyTrim(rs.Fields("TrkFeeGroupNo").Value)
+        rs.Close()
 
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
         LoadDataFromDB = False
     End Function
 
