@@ -824,6 +824,7 @@ L1:
         rd = G_objService.DB_ExecSelectSQL("Select * From PriCustomer Where PriCustomerID = " & CStr(lKey), False)
         If rd.EOF Then
             LoadDataFromDB = False
+            rd.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -878,9 +879,11 @@ L1:
         dtCheckDate = G_objService.DB_MyDate(rd.Fields("CheckDate").Value)
         strCheckNote = G_objService.SB_MyTrim(rd.Fields("CheckNote").Value)
         lCheckFlag = G_objService.SB_MyVal(rd.Fields("CheckFlag").Value)
+        rd.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rd Is Nothing AndAlso rd.State <> ObjectStateEnum.adStateClosed Then rd.Close()
         Return False
     End Function
     ''' <summary>
