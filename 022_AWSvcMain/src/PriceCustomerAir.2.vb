@@ -421,6 +421,7 @@ L1:
 
         If rdData.EOF = True Then
             LoadDataFromDB = False
+            rdData.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -439,10 +440,12 @@ L1:
         cWeiLess1000Count = G_objService.SB_MyVal(rdData.Fields("WeiLess1000Count").Value)
         cWeiLess2000Count = G_objService.SB_MyVal(rdData.Fields("WeiLess2000Count").Value)
         cWeiMore2000Count = G_objService.SB_MyVal(rdData.Fields("WeiMore2000Count").Value)
+        rdData.Close()
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rdData Is Nothing AndAlso rdData.State <> ADODB.ObjectStateEnum.adStateClosed Then rdData.Close()
         LoadDataFromDB = False
 
     End Function
