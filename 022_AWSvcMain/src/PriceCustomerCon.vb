@@ -290,6 +290,7 @@ ErrorHand:
 
 ErrorHand:
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not rsTmp Is Nothing AndAlso rsTmp.State <> ObjectStateEnum.adStateClosed Then rsTmp.Close()
 		LoadDataFromDB = False
 		Exit Function
 	End Function
