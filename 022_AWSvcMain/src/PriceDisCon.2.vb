@@ -321,6 +321,7 @@ ErrHandle:
 		rs = G_objService.DB_ExecSelectSQL("Select * From PriceDisCon Where PriDisConID = " & lKey)
 		If rs.EOF Then
 			LoadDataFromDB = False
+			rs.Close()
 			Exit Function
 		Else
 			LoadDataFromDB = True
@@ -329,11 +330,13 @@ ErrHandle:
 			strDisConTypeNo = G_objService.SB_MyTrim(rs.Fields("DisConTypeNo").Value)
 			strDisConFeeGrpNo = G_objService.SB_MyTrim(rs.Fields("DisConFeeGrpNo").Value)
 			strPriDisConNote = G_objService.SB_MyTrim(rs.Fields("PriDisConNote").Value)
+			rs.Close()
 		End If
 		Exit Function
 
 ErrHandle:
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not rs Is Nothing AndAlso rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
 		LoadDataFromDB = False
 
 	End Function
