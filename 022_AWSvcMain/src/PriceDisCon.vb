@@ -299,6 +299,7 @@ ErrorHandler:
 
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -310,11 +311,13 @@ ErrorHandler:
         strDisConTypeNo = G_objService.SB_MyTrim(rsTmp.Fields("DisConTypeNo").Value)
         strDisConFeeGrpNo = G_objService.SB_MyTrim(rsTmp.Fields("DisConFeeGrpNo").Value)
         strPriDisConNote = G_objService.SB_MyTrim(rsTmp.Fields("PriDisConNote").Value)
+        rsTmp.Close()
 
         Exit Function
 
 ErrorHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTmp.Close()
         LoadDataFromDB = False
     End Function
 
