@@ -465,6 +465,7 @@ L1:
         Dim myRs As Recordset = G_objService.DB_ExecSelectSQL("Select * From SvcBoard Where BoardID = " & lKey, False)
         If myRs.EOF Then
             LoadDataFromDB = False
+            myRs.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -488,9 +489,11 @@ L1:
         strOverPersonNo = G_objService.SB_MyTrim(myRs.Fields("OverPersonNo").Value)
         strBoardNote = G_objService.SB_MyTrim(myRs.Fields("BoardNote").Value)
         lOrderBillID = G_objService.SB_MyVal(myRs.Fields("OrderBillID").Value)
+        myRs.Close()
         Exit Function
 L0:
         strErrorMsg &= ErrorToString()
+        If Not myRs Is Nothing AndAlso myRs.State <> ObjectStateEnum.adStateClosed Then myRs.Close()
         Return False
     End Function
 
