@@ -488,6 +488,7 @@ ErrorHand:
         ' No row was found. False is returned without setting a message.
         If rs.EOF Then
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         End If
 
@@ -511,10 +512,12 @@ ErrorHand:
         strOverPersonNo = G_objService.SB_MyTrim(rs.Fields("OverPersonNo").Value)
         strBoardNote = G_objService.SB_MyTrim(rs.Fields("BoardNote").Value)
         lOrderBillID = G_objService.SB_MyVal(rs.Fields("OrderBillID").Value)
+        rs.Close()
 
         Exit Function
 ErrorHand:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
         LoadDataFromDB = False
     End Function
 
