@@ -449,6 +449,7 @@ ErrorHandle:
             If .EOF Then
                 LoadDataFromDB = False
 
+                .Close()
                 Exit Function
             Else
                 LoadDataFromDB = True
@@ -463,12 +464,14 @@ ErrorHandle:
             strMark = g_objService.SB_MyTrim(.Fields("Mark").Value)
             strCustomerNo = g_objService.SB_MyTrim(.Fields("CustomerNo").Value)
             strConsigneeNo = g_objService.SB_MyTrim(.Fields("ConsigneeNo").Value)
+            .Close()
 
         End With
         Exit Function
 ErrorHandle:
 
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsSQL Is Nothing AndAlso rsSQL.State <> ObjectStateEnum.adStateClosed Then rsSQL.Close()
 
         LoadDataFromDB = False
 
