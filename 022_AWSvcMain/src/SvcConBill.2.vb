@@ -943,6 +943,7 @@ lErrorHandle:
         rsTmp = g_objService.DB_ExecSelectSQL("Select * From SvcConBill Where ConBillID = " & lKey, False)
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -997,10 +998,12 @@ lErrorHandle:
         dtEDIDate = g_objService.DB_MyDate(rsTmp.Fields("EDIDate").Value)
         strEDIPersonNo = g_objService.SB_MyTrim(rsTmp.Fields("EDIPersonNo").Value)
         lSOCFlag = g_objService.SB_MyVal(rsTmp.Fields("SOCFlag").Value)
+        rsTmp.Close()
 
         Exit Function
 lErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State <> ObjectStateEnum.adStateClosed Then rsTmp.Close()
         LoadDataFromDB = False
     End Function
     ''' <summary>
