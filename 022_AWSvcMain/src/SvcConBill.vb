@@ -928,6 +928,7 @@ L1:
         ds = G_objService.DB_ExecSelectSQL(sSQL, False)
         If ds.EOF Then
             LoadDataFromDB = False
+            ds.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -983,9 +984,11 @@ L1:
         dtEDIDate = G_objService.DB_MyDate(ds.Fields("EDIDate").Value)
         strEDIPersonNo = G_objService.SB_MyTrim(ds.Fields("EDIPersonNo").Value)
         lSOCFlag = G_objService.SB_MyVal(ds.Fields("SOCFlag").Value)
+        ds.Close()
         Exit Function
 L0:
         strErrorMsg &= ErrorToString()
+        If Not ds Is Nothing AndAlso ds.State <> ObjectStateEnum.adStateClosed Then ds.Close()
         LoadDataFromDB = False
         Exit Function
     End Function
