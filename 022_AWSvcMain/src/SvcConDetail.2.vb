@@ -497,6 +497,7 @@ L1:
         objRec = G_objService.DB_ExecSelectSQL("Select * From SvcConDetail Where ConDetailID = " & lKey, False)
         If objRec.EOF Then
             LoadDataFromDB = False
+            objRec.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -524,10 +525,12 @@ L1:
         cItemLength = G_objService.SB_MyVal(objRec.Fields("ItemLength").Value)
         cItemWidth = G_objService.SB_MyVal(objRec.Fields("ItemWidth").Value)
         cItemHeight = G_objService.SB_MyVal(objRec.Fields("ItemHeight").Value)
+        objRec.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRec Is Nothing AndAlso objRec.State <> ObjectStateEnum.adStateClosed Then objRec.Close()
     End Function
 
     ''' <summary>
