@@ -542,6 +542,7 @@ Error_Handle:
         ' clears them.
         If adrTemp.EOF Then
             LoadDataFromDB = False
+            adrTemp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -569,11 +570,13 @@ Error_Handle:
         cItemHeight = G_objService.SB_MyVal((adrTemp.Fields("ItemHeight").Value))
         strOrderCode = G_objService.SB_MyTrim((adrTemp.Fields("OrderCode").Value))
         strHSCode = G_objService.SB_MyTrim((adrTemp.Fields("HSCode").Value))
+        adrTemp.Close()
 
         Exit Function
 
 Error_Handle:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not adrTemp Is Nothing AndAlso adrTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then adrTemp.Close()
         LoadDataFromDB = False
     End Function
 
