@@ -481,6 +481,7 @@ L1:
         ' No row for this key leaves the fields untouched, and LoadFromDB then clears them.
         If ADOList.EOF Then
             LoadDataFromDB = False
+            ADOList.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -506,9 +507,11 @@ L1:
 
         lSubQtyCount = CInt(G_objService.SB_MyVal(ADOList.Fields("SubQtyCount").Value))
         strSubPackageNo = G_objService.SB_MyTrim(ADOList.Fields("SubPackageNo").Value)
+        ADOList.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not ADOList Is Nothing AndAlso ADOList.State <> ADODB.ObjectStateEnum.adStateClosed Then ADOList.Close()
         Return False
     End Function
 
