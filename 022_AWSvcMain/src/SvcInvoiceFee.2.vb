@@ -444,6 +444,7 @@ L1:
 
         If rs.EOF Then
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -467,9 +468,11 @@ L1:
         strPrintFeeName = G_objService.SB_MyTrim(rs.Fields.Item("PrintFeeName").Value)
         strBLCode = G_objService.SB_MyTrim(rs.Fields.Item("BLCode").Value)
         lUnitType = G_objService.SB_MyVal(rs.Fields.Item("UnitType").Value)
+        rs.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
         Return False
     End Function
 
