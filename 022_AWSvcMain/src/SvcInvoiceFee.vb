@@ -634,6 +634,7 @@ ErrorHandler:
 
             LoadDataFromDB = False
 
+            m_rs.Close()
             Exit Function
         End If
 
@@ -658,10 +659,12 @@ ErrorHandler:
         strPrintFeeName = G_objService.SB_MyTrim(m_rs.Fields("PrintFeeName").Value)
 		strBLCode = G_objService.SB_MyTrim(m_rs.Fields("BLCode").Value)
 		lUnitType = G_objService.SB_MyVal(m_rs.Fields("UnitType").Value)
+		m_rs.Close()
 		
 		Exit Function
 ErrorHandler: 
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not m_rs Is Nothing AndAlso m_rs.State <> ADODB.ObjectStateEnum.adStateClosed Then m_rs.Close()
 		Return False
 		
 	End Function
