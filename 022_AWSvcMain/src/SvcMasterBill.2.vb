@@ -515,6 +515,7 @@ L1:
         Rs = G_objService.DB_ExecSelectSQL("Select * From SvcMasterBill Where MasterBillID = " & lKey, False)
         If Rs.EOF = True Then
             LoadDataFromDB = False
+            Rs.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -537,10 +538,12 @@ L1:
         lMstCheckFlag = G_objService.SB_MyVal(Rs.Fields("MstCheckFlag").Value)
         dtMstCheckDate = G_objService.DB_MyDate(Rs.Fields("MstCheckDate").Value)
         strMstCheckPersonNo = G_objService.SB_MyTrim(Rs.Fields("MstCheckPersonNo").Value)
+        Rs.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not Rs Is Nothing AndAlso Rs.State <> ADODB.ObjectStateEnum.adStateClosed Then Rs.Close()
         Return False
     End Function
 
