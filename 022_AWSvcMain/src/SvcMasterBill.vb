@@ -520,6 +520,7 @@ L1:
 		' No matching row returns False and leaves every field as it was.
 		If rsData.EOF = True Then
 			LoadDataFromDB = False
+			rsData.Close()
 			Exit Function
 		End If
 		LoadDataFromDB = True
@@ -541,9 +542,11 @@ L1:
 		lMstCheckFlag = G_objService.SB_MyVal(rsData.Fields("MstCheckFlag").Value)
 		dtMstCheckDate = G_objService.DB_MyDate(rsData.Fields("MstCheckDate").Value)
 		strMstCheckPersonNo = G_objService.SB_MyTrim(rsData.Fields("MstCheckPersonNo").Value)
+		rsData.Close()
 		Exit Function
 L0: 
 		strErrorMsg = strErrorMsg & ErrorToString
+		If Not rsData Is Nothing AndAlso rsData.State <> ObjectStateEnum.adStateClosed Then rsData.Close()
 		LoadDataFromDB = False
 	End Function
 	
