@@ -629,6 +629,7 @@ L1:
         rsTemp = G_objService.DB_ExecSelectSQL("Select * From SvcOrderAccident Where AccidentID = " & lKey, False)
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -663,10 +664,12 @@ L1:
         dtMakingDate = G_objService.DB_MyDate(rsTemp.Fields("MakingDate").Value)
         cAcdOpPoint = CType(G_objService.SB_MyVal(rsTemp.Fields("AcdOpPoint").Value), Decimal)
         lAcdFromCompObj = CType(G_objService.SB_MyVal(rsTemp.Fields("AcdFromCompObj").Value), Integer)
+        rsTemp.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ObjectStateEnum.adStateClosed Then rsTemp.Close()
         Exit Function
     End Function
 
