@@ -939,6 +939,7 @@ L1:
         rcdLoad = G_objService.DB_ExecSelectSQL("Select * From SvcOrderFee Where OrderFeeID = " & lKey, False)
         If rcdLoad.EOF Then
             LoadDataFromDB = False
+            rcdLoad.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -999,9 +1000,11 @@ L1:
         lInMainID = G_objService.SB_MyVal(rcdLoad.Fields("InMainID").Value)
         lTrkCarBillID = G_objService.SB_MyVal(rcdLoad.Fields("TrkCarBillID").Value)
         lTrkCarDetailID = G_objService.SB_MyVal(rcdLoad.Fields("TrkCarDetailID").Value)
+        rcdLoad.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rcdLoad Is Nothing AndAlso rcdLoad.State <> ADODB.ObjectStateEnum.adStateClosed Then rcdLoad.Close()
         Return False
     End Function
 
