@@ -946,6 +946,7 @@ ErrorHandler:
 
         ' A missing row returns False without a message, and the caller then clears the object.
         If adoRc.EOF Then
+            adoRc.Close()
             LoadDataFromDB = False
             Exit Function
         Else
@@ -1008,10 +1009,12 @@ ErrorHandler:
         lInMainID = G_objService.SB_MyVal(adoRc.Fields("InMainID").Value)
         lTrkCarBillID = G_objService.SB_MyVal(adoRc.Fields("TrkCarBillID").Value)
         lTrkCarDetailID = G_objService.SB_MyVal(adoRc.Fields("TrkCarDetailID").Value)
+        adoRc.Close()
 
         Exit Function
 ErrorHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not adoRc Is Nothing AndAlso adoRc.State <> ADODB.ObjectStateEnum.adStateClosed Then adoRc.Close()
         LoadDataFromDB = False
         Exit Function
     End Function
