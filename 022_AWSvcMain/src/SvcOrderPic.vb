@@ -651,6 +651,7 @@ L1:
         ' No matching row ends the read with False and no message of its own. The caller treats
         ' this like any other failure.
         If rst.EOF = True Then
+            rst.Close()
             bolBOF = False
             Exit Function
         Else
@@ -693,11 +694,13 @@ L1:
         cPicLatitude = G_objService.SB_MyVal(rst.Fields("PicLatitude").Value)
         cPicLongitude = G_objService.SB_MyVal(rst.Fields("PicLongitude").Value)
         strPicLocation = G_objService.SB_MyTrim(rst.Fields("PicLocation").Value)
+        rst.Close()
 
         LoadDataFromDB = bolBOF
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rst Is Nothing AndAlso rst.State <> ADODB.ObjectStateEnum.adStateClosed Then rst.Close()
         LoadDataFromDB = False
         Exit Function
     End Function
