@@ -336,6 +336,7 @@ L1:
 
         recTemp = G_objService.DB_ExecSelectSQL("Select * From SvcOrderProfitDep Where OrderProfitDepID = " & lKey, False)
         If recTemp.EOF Then
+            recTemp.Close()
             LoadDataFromDB = False
             Exit Function
         Else
@@ -351,11 +352,13 @@ L1:
         strProfitSectionNo = G_objService.SB_MyTrim(recTemp.Fields("ProfitSectionNo").Value)
         dtMakingDate = G_objService.DB_MyDate(recTemp.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(recTemp.Fields("MakingPersonNo").Value)
+        recTemp.Close()
 
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not recTemp Is Nothing AndAlso recTemp.State <> ObjectStateEnum.adStateClosed Then recTemp.Close()
         LoadDataFromDB = False
     End Function
 
