@@ -355,6 +355,7 @@ ErrorHandle:
         Dim rsTmp As ADODB.Recordset
         rsTmp = G_objService.DB_ExecSelectSQL("Select * From SvcOrderProfitDep Where OrderProfitDepID = " & CStr(lKey), False)
         If rsTmp.EOF Then
+            rsTmp.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -371,9 +372,11 @@ ErrorHandle:
         strProfitSectionNo = G_objService.SB_MyTrim(rsTmp.Fields("ProfitSectionNo").Value)
         dtMakingDate = G_objService.DB_MyDate(rsTmp.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rsTmp.Fields("MakingPersonNo").Value)
+        rsTmp.Close()
         Exit Function
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTmp.Close()
         LoadDataFromDB = False
     End Function
 
