@@ -399,6 +399,7 @@ L1:
 		Dim strSQL As String = "Select * From SvcOrderProfitMonth Where OrderProfitMonthID = " & lKey
 		rsTmp = G_objService.DB_ExecSelectSQL(strSQL, False)
 		If rsTmp.EOF Then
+			rsTmp.Close()
 			LoadDataFromDB = False
 			Exit Function
 		End If
@@ -417,9 +418,11 @@ L1:
 		cUSDExchangeRate = G_objService.SB_MyVal(rsTmp.Fields("USDExchangeRate").Value)
 		strInvoiceCode = G_objService.SB_MyTrim(rsTmp.Fields("InvoiceCode").Value)
 		lMonthProfitID = G_objService.SB_MyVal(rsTmp.Fields("MonthProfitID").Value)
+		rsTmp.Close()
 		Exit Function
 L0:
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not rsTmp Is Nothing AndAlso rsTmp.State <> ObjectStateEnum.adStateClosed Then rsTmp.Close()
 		LoadDataFromDB = False
 	End Function
 	'Make Update SQL String
