@@ -512,6 +512,7 @@ DeleteErr:
         rsData = G_objService.DB_ExecSelectSQL("Select * From SvcOrderProfitMonth Where OrderProfitMonthID = " & lKey, False)
 
         If rsData.EOF Then
+            rsData.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -534,11 +535,13 @@ DeleteErr:
         cUSDExchangeRate = CDec(G_objService.SB_MyVal(rsData.Fields("USDExchangeRate").Value))    '汇率(美元)
         strInvoiceCode = G_objService.SB_MyTrim(rsData.Fields("InvoiceCode").Value)               '发票号码
         lMonthProfitID = G_objService.SB_MyVal(rsData.Fields("MonthProfitID").Value)              '月利润表格编号
+        rsData.Close()
 
         Exit Function
 
 LoadDataFromDBErr:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State <> ADODB.ObjectStateEnum.adStateClosed Then rsData.Close()
         LoadDataFromDB = False
         Exit Function
 
