@@ -507,6 +507,7 @@ L1:
 
         With objData
             If .EOF = True Then
+                .Close()
                 LoadDataFromDB = False
                 Exit Function
             Else
@@ -539,6 +540,7 @@ L1:
 
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not objData Is Nothing AndAlso objData.State <> ObjectStateEnum.adStateClosed Then objData.Close()
         Return False
     End Function
 
