@@ -384,6 +384,7 @@ L1:
        rs = G_objService.DB_ExecSelectSQL("Select * From SvcOrderTrace Where TraceID = " & lKey & "", False)
        With rs
            If .EOF Then
+               .Close()
                LoadDataFromDB = False
                Exit Function
            End If
@@ -401,10 +402,12 @@ L1:
            dtMakingDate = G_objService.DB_MyDate(.Fields("MakingDate").Value)
            lShowFlag = G_objService.SB_MyVal(.Fields("ShowFlag").Value)
            strDepartmentNo = G_objService.SB_MyTrim(.Fields("DepartmentNo").Value)
+           .Close()
        End With
        Exit Function
 L0:
        strErrorMsg = strErrorMsg & ErrorToString()
+       If Not rs Is Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
        LoadDataFromDB = False
    End Function
 
