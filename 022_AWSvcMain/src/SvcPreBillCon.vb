@@ -284,6 +284,7 @@ EH:
 		oRs = G_objService.DB_ExecSelectSQL(strSQL, False)
 		' No matching row returns False before any field is overwritten.
 		If oRs.EOF Then
+			oRs.Close()
 			bResult = False
 			Exit Function
 		End If
@@ -295,11 +296,13 @@ EH:
 		strContainerTypeNo = G_objService.SB_MyTrim(oRs.Fields("ContainerTypeNo").Value)
 		
 		lContainerCount = G_objService.SB_MyVal(oRs.Fields("ContainerCount").Value)
+		oRs.Close()
 		
 		Return bResult
 EH: 
 		
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not oRs Is Nothing AndAlso oRs.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs.Close()
 		
 		Return False
 		
