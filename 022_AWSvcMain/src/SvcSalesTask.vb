@@ -376,6 +376,7 @@ EH:
 		oRs = G_objService.DB_ExecSelectSQL(strSQL, False)
 		' No matching row returns False before any field is overwritten.
 		If oRs.EOF Then
+			oRs.Close()
 			bResult = False
 			Exit Function
 		End If
@@ -401,11 +402,13 @@ EH:
 		strMakingPersonNo = G_objService.SB_MyTrim(oRs.Fields("MakingPersonNo").Value)
 		
 		strSectionNo = G_objService.SB_MyTrim(oRs.Fields("SectionNo").Value)
+		oRs.Close()
 		
 		Return bResult
 EH: 
 		
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not oRs Is Nothing AndAlso oRs.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs.Close()
 		
 		Return False
 		
