@@ -706,7 +706,7 @@ ErrorHandler:
 
             objRes = G_objService.DB_ExecSelectSQL("Select * From SvcTrkItem Where TrkItemID = " & CStr(lKey), False)
             ' No matching row returns False with no message; LoadFromDB then clears the object.
-            If objRes.EOF Then LoadDataFromDB = False : Exit Function
+            If objRes.EOF Then objRes.Close() : LoadDataFromDB = False : Exit Function
             LoadDataFromDB = True
 
             '根据strPrototype=SvcTrkItem.vbLoadDB
@@ -740,12 +740,14 @@ ErrorHandler:
             strTrkItemCargoName = G_objService.SB_MyTrim(objRes.Fields("TrkItemCargoName").Value)
             lConDetailID = G_objService.SB_MyVal(objRes.Fields("ConDetailID").Value)
             lTrkCargoItemID = G_objService.SB_MyVal(objRes.Fields("TrkCargoItemID").Value)
+            objRes.Close()
 
 
             Exit Function
 
 ErrorHandler:
             strErrorMsg = strErrorMsg & ErrorToString()
+            If Not objRes Is Nothing AndAlso objRes.State <> ADODB.ObjectStateEnum.adStateClosed Then objRes.Close()
             Return False
         End Function
 
