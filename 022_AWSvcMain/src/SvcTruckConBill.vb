@@ -421,6 +421,7 @@ L1:
             "Select * From SvcTruckConBill Where SvcTruckConBillID = " & lKey, False)
         ' No row for the key: this returns False and the caller treats it as a failed load.
         If rs.EOF Then
+            rs.Close()
             Return False
         End If
         LoadDataFromDB = True
@@ -440,11 +441,13 @@ L1:
         lTruckConBillStatus = G_objService.SB_MyVal(rs.Fields("TruckConBillStatus").Value)
         dtMakingDate = G_objService.DB_MyDate(rs.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rs.Fields("MakingPersonNo").Value)
+        rs.Close()
 
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
         Return False
 
     End Function
