@@ -371,6 +371,7 @@ L1:
         ' EOF on the first read means no row has this key, and the held fields are left untouched.
         objrs = G_objService.DB_ExecSelectSQL("Select * From SvcTruckConBillItem Where SvcTruckConBillItemID = " & CStr(lKey), False)
         If objrs.EOF Then
+            objrs.Close()
             LoadDataFromDB = False
             Exit Function
         Else
@@ -391,9 +392,11 @@ L1:
         lTruckConBillItemStatus = G_objService.SB_MyVal(objrs.Fields("TruckConBillItemStatus").Value)
         dtMakingDate = G_objService.DB_MyDate(objrs.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(objrs.Fields("MakingPersonNo").Value)
+        objrs.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objrs Is Nothing AndAlso objrs.State <> ObjectStateEnum.adStateClosed Then objrs.Close()
         Return False
     End Function
     '自定义的方法 Start
