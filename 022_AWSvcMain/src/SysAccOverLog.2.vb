@@ -594,6 +594,7 @@ DBError:
         RecLoad = G_objService.DB_ExecSelectSQL("Select * From SysAccOverLog Where AccOverLogID = " & lKey, False)
         ' With no row it returns False and leaves the fields untouched; the caller clears them.
         If RecLoad.EOF Then
+            RecLoad.Close()
             Success = False
             Return Success
         Else
@@ -628,11 +629,13 @@ DBError:
         cInitExchRate = G_objService.SB_MyVal(RecLoad.Fields("InitExchRate").Value)
         cExchAmount = G_objService.SB_MyVal(RecLoad.Fields("ExchAmount").Value)
         cFinAmount = G_objService.SB_MyVal(RecLoad.Fields("FinAmount").Value)
+        RecLoad.Close()
 
         Return Success
 
 DBError:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not RecLoad Is Nothing AndAlso RecLoad.State <> ADODB.ObjectStateEnum.adStateClosed Then RecLoad.Close()
         Return False
     End Function
     Private Function GetUpdateSQL() As String
