@@ -585,6 +585,7 @@ L1:
         rsTmp = G_objService.DB_ExecSelectSQL("Select * From SysAccOverLog Where AccOverLogID = " & lKey, False)
         ' A missing row returns False without adding any error text.
         If rsTmp.EOF Then
+            rsTmp.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -617,9 +618,11 @@ L1:
         cInitExchRate = G_objService.SB_MyVal(rsTmp.Fields("InitExchRate").Value)   '销账时汇率:原始汇率
         cExchAmount = G_objService.SB_MyVal(rsTmp.Fields("ExchAmount").Value)   '销帐汇兑差异（收据本位币）
         cFinAmount = G_objService.SB_MyVal(rsTmp.Fields("FinAmount").Value)   '实际销帐收入
+        rsTmp.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTmp.Close()
         LoadDataFromDB = False
     End Function
 
