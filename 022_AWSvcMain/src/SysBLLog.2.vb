@@ -581,6 +581,7 @@ L1:
 
         '如果有数据
         If rsTemp.EOF Then
+            rsTemp.Close()
             '   返回:false
             LoadDataFromDB = False
             ' A missing row returns False without a message. LoadFromDB then clears the object.
@@ -628,9 +629,11 @@ L1:
         dtConfirmDate = G_objService.DB_MyDate(rsTemp.Fields("ConfirmDate").Value)
         'Fields键
         strConfirmNote = G_objService.SB_MyTrim(rsTemp.Fields("ConfirmNote").Value)
+        rsTemp.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ObjectStateEnum.adStateClosed Then rsTemp.Close()
         LoadDataFromDB = False
     End Function
     ''' <summary>
