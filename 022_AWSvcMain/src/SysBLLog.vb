@@ -518,6 +518,7 @@ L1:
         Rst = G_objService.DB_ExecSelectSQL("Select * From SysBLLog Where BLLogID = " & lKey, False)
         ' A missing row returns False without error text; LoadFromDB then clears the object.
         If Rst.EOF Then
+            Rst.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -547,9 +548,11 @@ L1:
         strConfirmPersonNo = G_objService.SB_MyTrim(Rst.Fields("ConfirmPersonNo").Value)
         dtConfirmDate = G_objService.DB_MyDate(Rst.Fields("ConfirmDate").Value)
         strConfirmNote = G_objService.SB_MyTrim(Rst.Fields("ConfirmNote").Value)
+        Rst.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not Rst Is Nothing AndAlso Rst.State <> ADODB.ObjectStateEnum.adStateClosed Then Rst.Close()
         LoadDataFromDB = False
     End Function
 
