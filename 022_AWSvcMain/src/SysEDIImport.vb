@@ -353,6 +353,7 @@ L1:
         With rs
             ' No matching row returns False, and LoadFromDB then clears the object.
             If .EOF Then
+                .Close()
                 LoadDataFromDB = False
                 Exit Function
             Else
@@ -379,11 +380,13 @@ L1:
                 ' keeps whatever it held before.
                 oEDIData = .Fields.Item("EDIData").GetChunk(20000000)
             End If
+            .Close()
 
         End With
         Exit Function
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
         LoadDataFromDB = False
     End Function
 
