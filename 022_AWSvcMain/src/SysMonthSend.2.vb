@@ -528,6 +528,7 @@ L1:
         rs = G_objService.DB_ExecSelectSQL("Select * From SysMonthSend Where MonthSendID = " & lKey, AddLog)
         ' No row for this key returns False. LoadFromDB then clears the data.
         If rs.EOF = True Then
+            rs.Close()
             bResult = False
             LoadDataFromDB = bResult
             Exit Function
@@ -558,11 +559,13 @@ L1:
         lSysPrtFileID = G_objService.SB_MyVal(rs.Fields("SysPrtFileID").Value)
         strSendTitle = G_objService.SB_MyTrim(rs.Fields("SendTitle").Value)
         strSendContent = G_objService.SB_MyTrim(rs.Fields("SendContent").Value)
+        rs.Close()
 
         LoadDataFromDB = bResult
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
         LoadDataFromDB = False
     End Function
     '
