@@ -487,6 +487,7 @@ L1:
 		' changing any field.
 		rsData = G_objService.DB_ExecSelectSQL("Select * From SysMonthSend " & "Where MonthSendID = " & lKey, False)
 		If rsData.EOF Then
+			rsData.Close()
 			LoadDataFromDB = False : Exit Function
 		End If
 
@@ -514,10 +515,12 @@ L1:
 		lSysPrtFileID = G_objService.SB_MyVal(rsData.Fields("SysPrtFileID").Value)
 		strSendTitle = G_objService.SB_MyTrim(rsData.Fields("SendTitle").Value)
 		strSendContent = G_objService.SB_MyTrim(rsData.Fields("SendContent").Value)
+		rsData.Close()
 		Exit Function
 
 L0:
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not rsData Is Nothing AndAlso rsData.State <> ADODB.ObjectStateEnum.adStateClosed Then rsData.Close()
 	End Function
 
 	'生成更新字符串
