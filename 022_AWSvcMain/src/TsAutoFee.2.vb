@@ -516,6 +516,7 @@ L1:
         objADORs = G_objService.DB_ExecSelectSQL("Select * From TsAutoFee Where AutoFeeID = " & lKey, False)
 
         If objADORs.EOF Then
+            objADORs.Close()
             LoadDataFromDB = False
             Exit Function
         Else
@@ -538,10 +539,12 @@ L1:
         lAirSeaType = CInt(G_objService.SB_MyVal(objADORs("AirSeaType").Value))
         lPriceID = CInt(G_objService.SB_MyVal(objADORs("PriceID").Value))
         lWeekType = CInt(G_objService.SB_MyVal(objADORs("WeekType").Value))
+        objADORs.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objADORs Is Nothing AndAlso objADORs.State <> ADODB.ObjectStateEnum.adStateClosed Then objADORs.Close()
         LoadDataFromDB = False
     End Function
 
