@@ -475,6 +475,7 @@ L1:
 
         objRecord = G_objService.DB_ExecSelectSQL("Select * From TsAutoFee Where AutoFeeID = " & lKey, False)
         If objRecord.EOF Then
+            objRecord.Close()
             LoadDataFromDB = False
             Exit Function
         Else
@@ -510,10 +511,12 @@ L1:
         lPriceID = G_objService.SB_MyVal(objRecord.Fields("PriceID").Value)
 
         lWeekType = G_objService.SB_MyVal(objRecord.Fields("WeekType").Value)
+        objRecord.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRecord Is Nothing AndAlso objRecord.State <> ObjectStateEnum.adStateClosed Then objRecord.Close()
         LoadDataFromDB = False
     End Function
 
