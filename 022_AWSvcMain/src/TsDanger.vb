@@ -417,6 +417,7 @@ ErrHand:
         ' A missing row returns False without setting strErrorMsg, so the caller's error path adds
         ' only the error text. If several rows match, only the first is read.
         If rsTemp.EOF Then
+            rsTemp.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -434,10 +435,12 @@ ErrHand:
         strTransName = G_objService.SB_MyTrim(rsTemp.Fields("TransName").Value)
         strIMDGCode = G_objService.SB_MyTrim(rsTemp.Fields("IMDGCode").Value)
         strFlashPoint = G_objService.SB_MyTrim(rsTemp.Fields("FlashPoint").Value)
+        rsTemp.Close()
 
         Exit Function
 ErrHand:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTemp.Close()
         Return False
 
     End Function
