@@ -353,6 +353,7 @@ ErrHand:
         ' A missing row returns False without setting strErrorMsg. If several rows match, only the
         ' first is read.
         If rsTemp.EOF Then
+            rsTemp.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -367,10 +368,12 @@ ErrHand:
         strExchNote = G_objService.SB_MyTrim(rsTemp.Fields("ExchNote").Value)
         strDepartmentNo = G_objService.SB_MyTrim(rsTemp.Fields("DepartmentNo").Value)
         strBaseCurrText = G_objService.SB_MyTrim(rsTemp.Fields("BaseCurrText").Value)
+        rsTemp.Close()
 
         Exit Function
 ErrHand:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTemp.Close()
         Return False
 
     End Function
