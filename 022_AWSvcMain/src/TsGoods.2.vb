@@ -326,9 +326,11 @@ L1:
             strChkCondition = G_objService.SB_MyTrim(rstData.Fields("ChkCondition").Value)
             strGoodsNote = G_objService.SB_MyTrim(rstData.Fields("GoodsNote").Value)
         End If
+        rstData.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rstData Is Nothing AndAlso rstData.State <> ADODB.ObjectStateEnum.adStateClosed Then rstData.Close()
         LoadDataFromDB = False
     End Function
 
