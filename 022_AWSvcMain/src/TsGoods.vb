@@ -325,6 +325,7 @@ L1:
 
         rsMyData = G_objService.DB_ExecSelectSQL("Select * From TsGoods Where GoodsIndex = '" & G_objService.SB_FormatSQLString(strKey) & "'", False)
         If rsMyData.EOF Then
+            rsMyData.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -339,9 +340,11 @@ L1:
         cTaxRateAdd = G_objService.SB_MyVal(rsMyData.Fields("TaxRateAdd").Value)
         strChkCondition = G_objService.SB_MyTrim(rsMyData.Fields("ChkCondition").Value)
         strGoodsNote = G_objService.SB_MyTrim(rsMyData.Fields("GoodsNote").Value)
+        rsMyData.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsMyData Is Nothing AndAlso rsMyData.State <> ObjectStateEnum.adStateClosed Then rsMyData.Close()
         LoadDataFromDB = False
     End Function
 
