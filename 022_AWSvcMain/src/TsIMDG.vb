@@ -684,6 +684,7 @@ L1:
         ' same applies to every value in the statements built below.
         Dim objrs As Recordset = G_objService.DB_ExecSelectSQL("Select * From TsIMDG Where UNIndex = '" & G_objService.SB_FormatSQLString(strKey) & "'", False)
         If objrs.EOF Then
+            objrs.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -730,10 +731,12 @@ L1:
         strOtherruleSrilanka = G_objService.SB_MyTrim(objrs.Fields("OtherruleSrilanka").Value)
         strOtherruleRemark = G_objService.SB_MyTrim(objrs.Fields("OtherruleRemark").Value)
         strIMDGCode = G_objService.SB_MyTrim(objrs.Fields("IMDGCode").Value)
+        objrs.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objrs Is Nothing AndAlso objrs.State <> ObjectStateEnum.adStateClosed Then objrs.Close()
         Return False
     End Function
 
