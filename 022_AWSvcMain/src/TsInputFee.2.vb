@@ -639,6 +639,7 @@ L1:
         ' A missing row returns False without setting a message. LoadFromDB then reaches its
         ' failure path with only the ErrorToString text.
         If rsTemp.EOF Then
+            rsTemp.Close()
             bSucceed = False
             Exit Function
         Else
@@ -678,12 +679,14 @@ L1:
         lStkToDayCount = G_objService.SB_MyVal(rsTemp.Fields("StkToDayCount").Value)
         lCarType = G_objService.SB_MyVal(rsTemp.Fields("CarType").Value)
         cMaxFee = G_objService.SB_MyVal(rsTemp.Fields("MaxFee").Value)
+        rsTemp.Close()
 
         Return bSucceed
 
 L0:
 
         strErrorMsg &= ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTemp.Close()
         Return False
 
     End Function
