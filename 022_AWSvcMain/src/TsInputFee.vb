@@ -994,9 +994,11 @@ ErrExit:
             lFCLFlag = G_objService.SB_MyVal(rsData.Fields("FCLFlag").Value)
 
         End If
+        rsData.Close()
         Exit Function
 ErrExit:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State <> ObjectStateEnum.adStateClosed Then rsData.Close()
         LoadDataFromDB = False
     End Function
 
