@@ -396,6 +396,7 @@ Delete_Err:
 		
 		' No matching row makes the load fail, and LoadFromDB then takes its error path.
 		If objRs.EOF = True Then
+			objRs.Close()
 			LoadDataFromDB = False
 			Exit Function
 			
@@ -410,12 +411,14 @@ Delete_Err:
 		lValidFlag = G_objService.SB_MyVal(objRs.Fields("ValidFlag").Value)
 		dtValidFromDate = G_objService.DB_MyDate(objRs.Fields("ValidFromDate").Value)
 		dtValieToDate = G_objService.DB_MyDate(objRs.Fields("ValieToDate").Value)
+		objRs.Close()
 		
 		Exit Function
 		
 LoadDataFromDB_Err: 
 		
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not objRs Is Nothing AndAlso objRs.State <> ADODB.ObjectStateEnum.adStateClosed Then objRs.Close()
 	End Function
 	
 	Private Function GetUpdateSQL() As String
