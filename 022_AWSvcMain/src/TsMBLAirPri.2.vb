@@ -505,6 +505,7 @@ ErrorHandler:
         objRS = G_objService.DB_ExecSelectSQL("Select * From TsMBLAirPri Where MBLAirPriIndex = " & lKey, False)
         ' A missing row returns False without setting a message.
         If objRS.EOF Then
+            objRS.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -525,9 +526,11 @@ ErrorHandler:
         cWeiMore2000Count = G_objService.SB_MyVal(objRS.Fields("WeiMore2000Count").Value)
         strMBLAirPriNote = G_objService.SB_MyTrim(objRS.Fields("MBLAirPriNote").Value)
         strAllDelPortNos = G_objService.SB_MyTrim(objRS.Fields("AllDelPortNos").Value)
+        objRS.Close()
         Exit Function
 ErrorHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRS Is Nothing AndAlso objRS.State <> ADODB.ObjectStateEnum.adStateClosed Then objRS.Close()
         LoadDataFromDB = False
     End Function
 	''' <summary>
