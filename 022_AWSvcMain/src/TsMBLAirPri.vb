@@ -469,6 +469,7 @@ L1:
         ' A missing row returns False without adding an error message. LoadFromDB then jumps to
         ' its error path and clears the object.
         If rsData.EOF = True Then
+            rsData.Close()
             Return False
         End If
         LoadDataFromDB = True
@@ -492,9 +493,11 @@ L1:
         ' AllDelPortNos is read from its own column even though it is absent from the attribute
         ' list.
         strAllDelPortNos = G_objService.SB_MyTrim(rsData.Fields("AllDelPortNos").Value)
+        rsData.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State <> ObjectStateEnum.adStateClosed Then rsData.Close()
         LoadDataFromDB = False
     End Function
 
