@@ -356,7 +356,7 @@ L1:
 
         strSQL = "Select * From TsMBLCode Where CodeID = " & lKey
         ds = G_objService.DB_ExecSelectSQL(strSQL, False)
-        If ds.EOF Then Return False
+        If ds.EOF Then ds.Close() : Return False
         LoadDataFromDB = True
 
         '数据装入对象
@@ -373,10 +373,12 @@ L1:
         strDepartmentNo = G_objService.SB_MyTrim(ds.Fields("DepartmentNo").Value)
         strCarrierNo = G_objService.SB_MyTrim(ds.Fields("CarrierNo").Value)
         strWareHouseNo = G_objService.SB_MyTrim(ds.Fields("WareHouseNo").Value)
+        ds.Close()
 
         Exit Function
 L0:
         strErrorMsg += ErrorToString()
+        If Not ds Is Nothing AndAlso ds.State <> ADODB.ObjectStateEnum.adStateClosed Then ds.Close()
         Return False
     End Function
 
