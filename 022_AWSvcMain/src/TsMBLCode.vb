@@ -421,6 +421,7 @@ Delete_Err:
 
         ' No matching row returns False with no message. LoadFromDB then clears the object.
         If rcd.EOF Then
+            rcd.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -438,12 +439,14 @@ Delete_Err:
         strDepartmentNo = G_objService.SB_MyTrim(rcd.Fields("DepartmentNo").Value)
         strCarrierNo = G_objService.SB_MyTrim(rcd.Fields("CarrierNo").Value)
         strWareHouseNo = G_objService.SB_MyTrim(rcd.Fields("WareHouseNo").Value)
+        rcd.Close()
         LoadDataFromDB = bResult
         Exit Function
 
 LoadDataFromDB_Err:
 
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rcd Is Nothing AndAlso rcd.State <> ADODB.ObjectStateEnum.adStateClosed Then rcd.Close()
         LoadDataFromDB = False
     End Function
     'End DB Function 
