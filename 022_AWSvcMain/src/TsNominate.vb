@@ -399,6 +399,7 @@ ErrorHandle:
         ' row of the result is read.
         If (rsTemp.EOF) Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -417,11 +418,13 @@ ErrorHandle:
         strNomiNote = G_objService.SB_MyTrim(rsTemp.Fields("NomiNote").Value)
         lBLAgentFlag = G_objService.SB_MyVal(rsTemp.Fields("BLAgentFlag").Value)
         lBLNoteFlag = G_objService.SB_MyVal(rsTemp.Fields("BLNoteFlag").Value)
+        rsTemp.Close()
 
         Exit Function
 
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTemp.Close()
         Return False
 
     End Function
