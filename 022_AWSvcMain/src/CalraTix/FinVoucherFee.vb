@@ -740,6 +740,7 @@ ErrorHandle:
         ' touching any field.
         If myRec.EOF Then
             LoadDataFromDB = False
+            myRec.Close()
             Exit Function
         Else
             ' True is set before the columns are read. A failure while reading jumps to
@@ -784,9 +785,11 @@ ErrorHandle:
         Me.lAccOverLogID = G_objService.SB_MyVal(myRec.Fields("AccOverLogID").Value)
         Me.lVouFeeCurrType = G_objService.SB_MyVal(myRec.Fields("VouFeeCurrType").Value)
         Me.lVouSourceType = G_objService.SB_MyVal(myRec.Fields("VouSourceType").Value)
+        myRec.Close()
         Exit Function
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not myRec Is Nothing AndAlso myRec.State <> ObjectStateEnum.adStateClosed Then myRec.Close()
         LoadDataFromDB = False
     End Function
     '///////////////////////////////////////////////
