@@ -439,6 +439,7 @@ L1:
         RdTmp = G_objService.DB_ExecSelectSQL("Select * From MTPort Where PortNo = '" & G_objService.SB_FormatSQLString(strKey) & "'", False)
         If RdTmp.EOF Then
             LoadDataFromDB = False
+            RdTmp.Close()
             Exit Function
         End If
 
@@ -465,10 +466,12 @@ L1:
         strPortNameCFS = G_objService.SB_MyTrim(RdTmp.Fields("PortNameCFS").Value)
         strPortNameCY = G_objService.SB_MyTrim(RdTmp.Fields("PortNameCY").Value)
         strClassNo = G_objService.SB_MyTrim(RdTmp.Fields("ClassNo").Value)
+        RdTmp.Close()
 
         Exit Function
 L0:
         strErrorMsg &= ErrorToString()
+        If Not RdTmp Is Nothing AndAlso RdTmp.State <> ADODB.ObjectStateEnum.adStateClosed Then RdTmp.Close()
         Return False
     End Function
 
