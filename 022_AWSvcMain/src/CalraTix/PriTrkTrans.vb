@@ -358,7 +358,7 @@ L1:
         Dim rsTemp As ADODB.Recordset
         rsTemp = G_objService.DB_ExecSelectSQL("Select * From PriTrkTrans Where PriTrkTransID = " & lKey, False)
         ' A missing row returns False without setting an error message.
-        If rsTemp.EOF Then LoadDataFromDB = False : Exit Function
+        If rsTemp.EOF Then rsTemp.Close() : LoadDataFromDB = False : Exit Function
 
         lRes = True
         ' Fields are set directly, not through the properties, so loading never marks the record
@@ -369,10 +369,12 @@ L1:
         strLinerNo = G_objService.SB_MyTrim(rsTemp.Fields("LinerNo").Value)
         cDistanceCount = CDec(G_objService.SB_MyVal(rsTemp.Fields("DistanceCount").Value))
         cUseOilCount = CDec(G_objService.SB_MyVal(rsTemp.Fields("UseOilCount").Value))
+        rsTemp.Close()
 
         Return lRes
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTemp.Close()
         LoadDataFromDB = False
     End Function
 
