@@ -842,6 +842,7 @@ L1:
         ' cleared object.
         If adoPrimaryRst.EOF Then
             LoadDataFromDB = False
+            adoPrimaryRst.Close()
             Exit Function
         Else
             blnLoadDataFromDB = True
@@ -889,11 +890,13 @@ L1:
         strCusServiceTel = G_objService.SB_MyTrim(adoPrimaryRst.Fields("CusServiceTel").Value)
         strArgPrnNo = G_objService.SB_MyTrim(adoPrimaryRst.Fields("ArgPrnNo").Value)
         strArgTel = G_objService.SB_MyTrim(adoPrimaryRst.Fields("ArgTel").Value)
+        adoPrimaryRst.Close()
 
         LoadDataFromDB = blnLoadDataFromDB
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not adoPrimaryRst Is Nothing AndAlso adoPrimaryRst.State <> ADODB.ObjectStateEnum.adStateClosed Then adoPrimaryRst.Close()
         LoadDataFromDB = False
     End Function
     '|-------------------------------------------------------------------------------------------------------------------
