@@ -899,6 +899,7 @@ Err_Rtn:
         ' status.
         If rs.EOF = True Then
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -948,10 +949,12 @@ Err_Rtn:
         strCusServiceTel = G_objService.SB_MyTrim(rs.Fields("CusServiceTel").Value)
         strArgPrnNo = G_objService.SB_MyTrim(rs.Fields("ArgPrnNo").Value)
         strArgTel = G_objService.SB_MyTrim(rs.Fields("ArgTel").Value)
+        rs.Close()
 
         Exit Function
 Err_Rtn:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
         Exit Function
     End Function
 
