@@ -512,6 +512,7 @@ ErrorHandle:
 
         If rsRecordset.EOF Then
             LoadDataFromDB = False
+            rsRecordset.Close()
             Exit Function
         End If
 
@@ -531,12 +532,14 @@ ErrorHandle:
 
         ' GetChunk reads at most 20,000,000 bytes. Content beyond that count is not loaded.
         oFileData = rsRecordset.Fields("FileData").GetChunk(20000000)
+        rsRecordset.Close()
 
 
         Exit Function
 
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsRecordset Is Nothing AndAlso rsRecordset.State <> ADODB.ObjectStateEnum.adStateClosed Then rsRecordset.Close()
         Return False
     End Function
 
