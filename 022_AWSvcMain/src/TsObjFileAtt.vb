@@ -435,6 +435,7 @@ L1:
         ' No matching row gives False without a message; LoadFromDB then clears the object.
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         End If
 
@@ -454,10 +455,12 @@ L1:
         lFileLevel = G_objService.SB_MyVal(rsTmp.Fields("FileLevel").Value)
         ' GetChunk reads at most 20,000,000 bytes of FileData.
         oFileData = rsTmp.Fields("FileData").GetChunk(20000000)
+        rsTmp.Close()
 
 Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State <> ObjectStateEnum.adStateClosed Then rsTmp.Close()
         LoadDataFromDB = False
     End Function
 
