@@ -382,6 +382,7 @@ ErrorHandle:
 
         If rsRecordset.EOF Then
             LoadDataFromDB = False
+            rsRecordset.Close()
             Exit Function
         End If
 
@@ -395,11 +396,13 @@ ErrorHandle:
         strNotifier = G_objService.SB_MyTrim(rsRecordset.Fields("Notifier").Value)                   '通知人
         strBLAgent = G_objService.SB_MyTrim(rsRecordset.Fields("BLAgent").Value)                     '提单代理
         lShipperType = G_objService.SB_MyVal(rsRecordset.Fields("ShipperType").Value)            '物主类型 0=委托人,1=forward,2=代理
+        rsRecordset.Close()
 
         Exit Function
 
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsRecordset Is Nothing AndAlso rsRecordset.State <> ADODB.ObjectStateEnum.adStateClosed Then rsRecordset.Close()
         Return False
     End Function
 
