@@ -364,6 +364,7 @@ L1:
         ' No matching row gives False with no message; LoadFromDB then clears the object.
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         End If
 
@@ -378,10 +379,12 @@ L1:
         strNotifier = G_objService.SB_MyTrim(rsTmp.Fields("Notifier").Value)
         strBLAgent = G_objService.SB_MyTrim(rsTmp.Fields("BLAgent").Value)
         lShipperType = G_objService.SB_MyVal(rsTmp.Fields("ShipperType").Value)
+        rsTmp.Close()
 
 Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State <> ObjectStateEnum.adStateClosed Then rsTmp.Close()
         LoadDataFromDB = False
     End Function
 
