@@ -221,14 +221,17 @@ L1:
         ' read.
         If rrTemp.EOF Then
             LoadDataFromDB = False
+            rrTemp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
         End If
         strCompanyName = G_objService.SB_MyTrim(rrTemp.Fields("CompanyName").Value)
+        rrTemp.Close()
         Exit Function
 L0: 
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rrTemp Is Nothing AndAlso rrTemp.State <> ObjectStateEnum.adStateClosed Then rrTemp.Close()
         Return False
     End Function
 
