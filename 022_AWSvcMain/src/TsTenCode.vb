@@ -256,17 +256,20 @@ EH_Err:
         ' Only the first row is read. No row gives False with no message added.
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
         End If
 
         strCompanyName = G_objService.SB_MyTrim(rsTmp.Fields("CompanyName").Value)
+        rsTmp.Close()
 
         Exit Function
 
 EH_Err:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTmp.Close()
         LoadDataFromDB = False
     End Function
 
