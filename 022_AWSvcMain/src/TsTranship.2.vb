@@ -327,6 +327,7 @@ L1:
         ' read.
         If rrTemp.EOF Then
             LoadDataFromDB = False
+            rrTemp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -343,9 +344,11 @@ L1:
         lOrderIdx = CInt(G_objService.SB_MyVal(rrTemp.Fields("OrderIdx").Value))
         cKMS = CDec(G_objService.SB_MyVal(rrTemp.Fields("KMS").Value))
         cTimes = CDec(G_objService.SB_MyVal(rrTemp.Fields("Times").Value))
+        rrTemp.Close()
         Exit Function
 L0: 
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rrTemp Is Nothing AndAlso rrTemp.State <> ObjectStateEnum.adStateClosed Then rrTemp.Close()
         Return False
     End Function
 
