@@ -388,6 +388,7 @@ EH_Err:
         ' Only the first row is read. No row gives False with no message added.
         If rsTmp.EOF = True Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -405,11 +406,13 @@ EH_Err:
         lOrderIdx = G_objService.SB_MyVal(rsTmp.Fields("OrderIdx").Value)
         cKMS = G_objService.SB_MyVal(rsTmp.Fields("KMS").Value)
         cTimes = G_objService.SB_MyVal(rsTmp.Fields("Times").Value)
+        rsTmp.Close()
 
         Exit Function
 
 EH_Err:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTmp.Close()
         LoadDataFromDB = False
     End Function
 
