@@ -648,6 +648,7 @@ L1:
         ' object.
         If mrsTemp.EOF Then
             LoadDataFromDB = False
+            mrsTemp.Close()
             Exit Function
         End If
 
@@ -674,10 +675,12 @@ L1:
         strAcdNote = G_objService.SB_MyTrim(mrsTemp.Fields("AcdNote").Value)
         lInnerType = G_objService.SB_MyVal(mrsTemp.Fields("InnerType").Value)
         lAccidentType = G_objService.SB_MyVal(mrsTemp.Fields("AccidentType").Value)
+        mrsTemp.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not mrsTemp Is Nothing AndAlso mrsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then mrsTemp.Close()
         Return False
     End Function
 
