@@ -401,6 +401,7 @@ L1:
             "Where DisScheduleID = " & lKey, False)
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -418,12 +419,14 @@ L1:
         ' CInt raises on a value outside the Integer range, which ends at L0 and returns False.
         lOrderBillID = CInt(G_objService.SB_MyVal(rsData.Fields("OrderBillID").Value))
         strDisCode = G_objService.SB_MyTrim(rsData.Fields("DisCode").Value)
+        rsData.Close()
 
 
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State <> ADODB.ObjectStateEnum.adStateClosed Then rsData.Close()
         Return False
     End Function
 
