@@ -437,6 +437,7 @@ L1:
 		' A missing row returns False here without adding a message.
 		If rsData.EOF Then
 			LoadDataFromDB = False
+			rsData.Close()
 			Exit Function
 		Else
 			LoadDataFromDB = True
@@ -456,9 +457,11 @@ L1:
 		strDisAgentNo = G_objService.SB_MyTrim(rsData.Fields("DisAgentNo").Value)
 		lOrderBillID = CInt(G_objService.SB_MyVal(rsData.Fields("OrderBillID").Value))
 		strDisCode = G_objService.SB_MyTrim(rsData.Fields("DisCode").Value)
+		rsData.Close()
 		Exit Function
 L0: 
 		strErrorMsg = strErrorMsg & ErrorToString
+		If Not rsData Is Nothing AndAlso rsData.State <> ObjectStateEnum.adStateClosed Then rsData.Close()
 		LoadDataFromDB = False
 	End Function
 	
