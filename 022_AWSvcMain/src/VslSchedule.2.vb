@@ -729,6 +729,7 @@ L1:
         rsData = G_objService.DB_ExecSelectSQL("Select * From VslSchedule Where ScheduleIndex = " & lKey, False)
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
 
@@ -769,10 +770,12 @@ L1:
         dtArriveDate = G_objService.DB_MyDate(rsData.Fields("ArriveDate").Value)
         dtLocalArrDate = G_objService.DB_MyDate(rsData.Fields("LocalArrDate").Value)
         strCFSCompanyNo = G_objService.SB_MyTrim(rsData.Fields("CFSCompanyNo").Value)
+        rsData.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State <> ObjectStateEnum.adStateClosed Then rsData.Close()
         LoadDataFromDB = False
     End Function
 
