@@ -769,6 +769,7 @@ L1:
         ' An empty result returns False without adding to the error message.
         If objRs.EOF Then
             LoadDataFromDB = False
+            objRs.Close()
             Exit Function
         End If
 
@@ -813,11 +814,13 @@ L1:
         dtArriveDate = G_objService.DB_MyDate(objRs.Fields("ArriveDate").Value)
         dtLocalArrDate = G_objService.DB_MyDate(objRs.Fields("LocalArrDate").Value)
         strCFSCompanyNo = G_objService.SB_MyTrim(objRs.Fields("CFSCompanyNo").Value)
+        objRs.Close()
 
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRs Is Nothing AndAlso objRs.State <> ADODB.ObjectStateEnum.adStateClosed Then objRs.Close()
         LoadDataFromDB = False
         Exit Function
     End Function
