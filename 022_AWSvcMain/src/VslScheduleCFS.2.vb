@@ -307,6 +307,7 @@ L1:
         ' When no row matches, the result is False, because bNoRecord is never set.
         If objRs.EOF Then
             LoadDataFromDB = bNoRecord
+            objRs.Close()
             Exit Function
         End If
         ' The fields are written directly, not through the properties, so loading never calls
@@ -315,10 +316,12 @@ L1:
         strStockCompanyNo = G_objService.SB_MyTrim(objRs.Fields("StockCompanyNo").Value)
         dtStockCutDate = G_objService.DB_MyDate(objRs.Fields("StockCutDate").Value)
         strStockCutTime = G_objService.SB_MyTrim(objRs.Fields("StockCutTime").Value)
+        objRs.Close()
         LoadDataFromDB = True
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRs Is Nothing AndAlso objRs.State <> ADODB.ObjectStateEnum.adStateClosed Then objRs.Close()
         LoadDataFromDB = False
     End Function
 
