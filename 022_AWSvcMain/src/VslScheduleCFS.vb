@@ -309,6 +309,7 @@ L1:
             ' its own.
             If .EOF = True Then
                 LoadDataFromDB = False
+                rsTemp.Close()
                 Exit Function
             End If
             LoadDataFromDB = True
@@ -317,10 +318,12 @@ L1:
             strStockCompanyNo = G_objService.SB_MyTrim(.Fields("StockCompanyNo").Value)
             dtStockCutDate = G_objService.DB_MyDate(.Fields("StockCutDate").Value)
             strStockCutTime = G_objService.SB_MyTrim(.Fields("StockCutTime").Value)
+            rsTemp.Close()
         End With
         Exit Function
 L0: 
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTemp.Close()
         LoadDataFromDB = False
     End Function
 	
