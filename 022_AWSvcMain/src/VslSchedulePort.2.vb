@@ -399,6 +399,7 @@ L1:
         ' When no row matches, the result is False, because bNoRecord is never set.
         If objRs.EOF Then
             LoadDataFromDB = bNoRecord
+            objRs.Close()
             Exit Function
         End If
 
@@ -415,10 +416,12 @@ L1:
         dtLeaveDate = G_objService.DB_MyDate(objRs.Fields("LeaveDate").Value)
         strPortRegionNo = G_objService.SB_MyTrim(objRs.Fields("PortRegionNo").Value)
         lOrderIdx = G_objService.SB_MyVal(objRs.Fields("OrderIdx").Value)
+        objRs.Close()
         LoadDataFromDB = True
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRs Is Nothing AndAlso objRs.State <> ADODB.ObjectStateEnum.adStateClosed Then objRs.Close()
         LoadDataFromDB = False
     End Function
 
