@@ -402,6 +402,7 @@ L1:
 			' its own.
 			If .EOF = True Then
 				LoadDataFromDB = False
+				rsTemp.Close()
 				Exit Function
 			End If
 			LoadDataFromDB = True
@@ -417,10 +418,12 @@ L1:
 			dtLeaveDate = G_objService.DB_MyDate(.Fields("LeaveDate").Value)
 			strPortRegionNo = G_objService.SB_MyTrim(.Fields("PortRegionNo").Value)
             lOrderIdx = G_objService.SB_MyVal(.Fields("OrderIdx").Value)
+			rsTemp.Close()
 		End With
 		Exit Function
 L0: 
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not rsTemp Is Nothing AndAlso rsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTemp.Close()
 		LoadDataFromDB = False
 	End Function
 	
