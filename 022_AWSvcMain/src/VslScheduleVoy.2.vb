@@ -482,6 +482,7 @@ L1:
         ' No matching row, so it returns False and leaves the fields unchanged.
         If rsTable.EOF Then
             bResult = False
+            rsTable.Close()
             Exit Function
         Else
             bResult = True
@@ -507,9 +508,11 @@ L1:
         lVilidFlag = CInt(G_objService.SB_MyVal(rsTable.Fields("VilidFlag").Value))
         lVoyDaysIdx = CInt(G_objService.SB_MyVal(rsTable.Fields("VoyDaysIdx").Value))
         strDeliveryNo = G_objService.SB_MyTrim(rsTable.Fields("DeliveryNo").Value)
+        rsTable.Close()
         Return bResult
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTable Is Nothing AndAlso rsTable.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTable.Close()
         Return False
     End Function
 
