@@ -508,6 +508,7 @@ l1:
         ' a read error.
         If rsTmp.EOF() = True Then
             bReturn = False
+            rsTmp.Close()
             Return bReturn
         End If
 
@@ -531,10 +532,12 @@ l1:
         lVilidFlag = G_objService.SB_MyVal(rsTmp.Fields("VilidFlag").Value)
         lVoyDaysIdx = G_objService.SB_MyVal(rsTmp.Fields("VoyDaysIdx").Value)
         strDeliveryNo = G_objService.SB_MyTrim(rsTmp.Fields("DeliveryNo").Value)
+        rsTmp.Close()
 
         Return bReturn
 l0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTmp.Close()
         Return False
     End Function
 
