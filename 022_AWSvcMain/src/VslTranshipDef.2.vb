@@ -351,6 +351,7 @@ errproc:
         ' column is not read here; LoadFromDB sets it.
         If tbTmp.EOF Then
             LoadDataFromDB = False
+            tbTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -364,10 +365,12 @@ errproc:
             strTranshipNote = G_objService.SB_MyTrim(.Fields("TranshipNote").Value)
             strDestAgentNo = G_objService.SB_MyTrim(.Fields("DestAgentNo").Value)
             cFeeLCL = G_objService.SB_MyVal(.Fields("FeeLCL").Value)
+            tbTmp.Close()
         End With
         Exit Function
 errproc:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not tbTmp Is Nothing AndAlso tbTmp.State <> ObjectStateEnum.adStateClosed Then tbTmp.Close()
         LoadDataFromDB = False
     End Function
 
