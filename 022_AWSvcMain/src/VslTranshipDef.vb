@@ -305,6 +305,7 @@ HErr:
             ' LoadFromDB then clears them.
             If .EOF Then
                 bolResult = False
+                objRs.Close()
                 Exit Function
             Else
                 bolResult = True
@@ -318,12 +319,14 @@ HErr:
             strTranshipNote = G_objService.SB_MyTrim(.Fields("TranshipNote").Value)
             strDestAgentNo = G_objService.SB_MyTrim(.Fields("DestAgentNo").Value)
             cFeeLCL = CDec(G_objService.SB_MyVal(.Fields("FeeLCL").Value))
+            objRs.Close()
         End With
 
         LoadDataFromDB = bolResult
         Exit Function
 HErr:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRs Is Nothing AndAlso objRs.State <> ADODB.ObjectStateEnum.adStateClosed Then objRs.Close()
         Return False
     End Function
     ''' <summary>
