@@ -457,6 +457,7 @@ errproc:
         ' column is not read here; LoadFromDB sets it.
         If tbTmp.EOF Then
             LoadDataFromDB = False
+            tbTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -478,10 +479,12 @@ errproc:
             strCarrierNo = G_objService.SB_MyTrim(.Fields("CarrierNo").Value)
             strCarrierCode = G_objService.SB_MyTrim(.Fields("CarrierCode").Value)
             strBKAgentName = G_objService.SB_MyTrim(.Fields("BKAgentName").Value)
+            tbTmp.Close()
         End With
         Exit Function
 errproc:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not tbTmp Is Nothing AndAlso tbTmp.State <> ObjectStateEnum.adStateClosed Then tbTmp.Close()
         LoadDataFromDB = False
     End Function
 
