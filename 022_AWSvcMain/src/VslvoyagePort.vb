@@ -404,6 +404,7 @@ HErr:
             ' No row means False with the fields as they were; LoadFromDB clears them next.
             If .EOF Then
                 bolResult = False
+                objRs.Close()
                 Exit Function
             Else
                 bolResult = True
@@ -426,12 +427,14 @@ HErr:
             strCarrierNo = G_objService.SB_MyTrim(.Fields("CarrierNo").Value)
             strCarrierCode = G_objService.SB_MyTrim(.Fields("CarrierCode").Value)
             strBKAgentName = G_objService.SB_MyTrim(.Fields("BKAgentName").Value)
+            objRs.Close()
         End With
 
         LoadDataFromDB = bolResult
         Exit Function
 HErr:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRs Is Nothing AndAlso objRs.State <> ADODB.ObjectStateEnum.adStateClosed Then objRs.Close()
         Return False
     End Function
     ''' <summary>
