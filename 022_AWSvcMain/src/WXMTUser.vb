@@ -651,6 +651,7 @@ ErrExit:
 
         If Rec.EOF Then    '查无资料
             LoadDataFromDB = False
+            Rec.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -687,11 +688,13 @@ ErrExit:
         lTMSStatus = G_objService.SB_MyVal(Rec.Fields("TMSStatus").Value)
         lFMSStatus = G_objService.SB_MyVal(Rec.Fields("FMSStatus").Value)
         lWMSStatus = G_objService.SB_MyVal(Rec.Fields("WMSStatus").Value)
+        Rec.Close()
 
         Exit Function
 
 ErrExit:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not Rec Is Nothing AndAlso Rec.State <> ADODB.ObjectStateEnum.adStateClosed Then Rec.Close()
         LoadDataFromDB = False
     End Function
 
