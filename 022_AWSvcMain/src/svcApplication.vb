@@ -319,6 +319,8 @@ Public Class svcApplication
             ' Read errors go to the debug log, not to ErrorMessage.
             G_objService.Sys_WriteDebug("svcApplication.LoadDataFromDB", objException.Message)
             Return False
+        Finally
+            If Not objRs Is Nothing AndAlso objRs.State <> ObjectStateEnum.adStateClosed Then objRs.Close()
         End Try
     End Function
 
