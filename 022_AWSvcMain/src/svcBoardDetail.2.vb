@@ -413,6 +413,7 @@ L1:
         ' afterwards.
         If rs.EOF = True Then
             bResult = False
+            rs.Close()
             Exit Function
         Else
             bResult = True
@@ -426,10 +427,12 @@ L1:
         Me.cWTCount = G_objService.SB_MyVal(rs.Fields("WTCount").Value)
         Me.cVolCount = G_objService.SB_MyVal(rs.Fields("VolCount").Value)
         Me.cFeeWTCount = G_objService.SB_MyVal(rs.Fields("FeeWTCount").Value)
+        rs.Close()
         Return bResult
 
 L0:
         Me.strErrorMsg = Me.strErrorMsg & ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
         Return False
     End Function
 
