@@ -416,6 +416,7 @@ L1:
         ' An empty result returns False without touching the fields; LoadFromDB then clears them.
         If rs.EOF = True Then
             bResult = False
+            rs.Close()
             Exit Function
         Else
             bResult = True
@@ -428,10 +429,12 @@ L1:
         strMark = G_objService.SB_MyTrim(rs.Fields("Mark").Value)
         strCustomerNo = G_objService.SB_MyTrim(rs.Fields("CustomerNo").Value)
         strConsigneeNo = G_objService.SB_MyTrim(rs.Fields("ConsigneeNo").Value)
+        rs.Close()
         Return bResult
 
 L0:
         Me.strErrorMsg = Me.strErrorMsg & ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
         Return False
     End Function
 
