@@ -449,6 +449,7 @@ L1:
         ' When no row matches the key, this returns False without touching the fields, and
         ' LoadFromDB then clears them.
         If (rsInfo.EOF) Then
+            rsInfo.Close()
             Return False
         Else
             LoadDataFromDB = True
@@ -474,10 +475,12 @@ L1:
         cConGlossWt = G_objService.SB_MyVal(rsInfo.Fields("ConGlossWt").Value)
         lSubQtyCount = G_objService.SB_MyVal(rsInfo.Fields("SubQtyCount").Value)
         strSubPackageNo = G_objService.SB_MyTrim(rsInfo.Fields("SubPackageNo").Value)
+        rsInfo.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rsInfo Is Nothing AndAlso rsInfo.State <> ObjectStateEnum.adStateClosed Then rsInfo.Close()
         Return False
     End Function
 
