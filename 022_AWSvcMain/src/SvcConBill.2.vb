@@ -894,6 +894,7 @@ lErrorHandle:
             cmdOBL.Parameters.Append(cmdOBL.CreateParameter("@ConBillID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lKey))
             rsTmp = cmdOBL.Execute()
             If Not rsTmp.EOF Then lDelOrderBillID = g_objService.SB_MyVal(rsTmp.Fields("OrderBillID").Value)
+            rsTmp.Close()
             ' The three statements run as one batch, in this order. The container row goes first,
             ' then the quantity update, then the detail rows.
             strSQL = "Delete SvcConBill Where ConBillID= " & lKey & vbCrLf

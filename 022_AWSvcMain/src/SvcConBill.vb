@@ -878,6 +878,7 @@ L1:
             cmdOBL.Parameters.Append(cmdOBL.CreateParameter("@ConBillID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lKey))
             ds = cmdOBL.Execute()
             If Not ds.EOF Then lDelOrderBillID = G_objService.SB_MyVal(ds.Fields("OrderBillID").Value)
+            ds.Close()
             sSQL = "Delete SvcConBill Where ConBillID= " & lKey & vbCrLf
             ' This batch is sent in one call and its order matters. The update reads the
             ' SvcConDetail rows of this container to lower SvcOrderQuantity.ConQtyCount, so it has
