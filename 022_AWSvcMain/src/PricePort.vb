@@ -210,7 +210,6 @@ End Function
 '如果对象状态是其他状态,则返回错误
 Public Function SaveToDB() As Boolean
     Dim strSQL As String
-    Dim lOldPriceID As Integer
     Dim lNewPriceID As Integer
     '出错处理转向
     On Error GoTo err_SaveToDB
@@ -237,15 +236,14 @@ Public Function SaveToDB() As Boolean
                 End If
             Case SysObjStatusConstants.SysObjStatus_UpdateFromDB_Changed
                 strSQL = GetUpdateSQL
-                lOldPriceID = lDBPriceID
                 If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                     lObjStatus = SysObjStatusConstants.SysObjStatus_UpdateFromDB
                     SaveToDB = True
                     
                     Call UpdateToPriceMain()
-                    If lOldPriceID <> lPriceID Then
+                    If lDBPriceID <> lPriceID Then
                         lNewPriceID = lPriceID
-                        lPriceID = lOldPriceID
+                        lPriceID = lDBPriceID
                         Call UpdateToPriceMain()
                         lPriceID = lNewPriceID
                     End If
