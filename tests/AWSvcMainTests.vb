@@ -637,4 +637,18 @@ Public Class AWSvcMainTests
         Assert.True(oCB.ReMakeAccFee(), oCB.ErrorMessage)
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select AccountID From SvcInvoAcc Where InvoiceID=" & lInvo, False).Rows.Count)
     End Sub
+    ' Issue 53: a quantity whose package name was cleared to Nothing still saves.
+    <Fact>
+    Public Sub OrderQuantityWithClearedPackageSaves()
+        Dim o = TestDB.Service()
+        Dim oQty As New AWSvcMain.SvcOrderQuantity
+        Assert.True(oQty.SetService(o))
+        oQty.ObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SOS_ToBeInsert
+        oQty.QuantityCount = 12
+        oQty.Package = "CTNS"
+        oQty.Package = Nothing
+        Assert.True(oQty.SaveToDB(-1, 0, 0), oQty.ErrorMessage)
+        Assert.True(oQty.OrderQuantityID > 0)
+    End Sub
+
 End Class

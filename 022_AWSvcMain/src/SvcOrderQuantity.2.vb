@@ -707,6 +707,7 @@ L0:
             strCargoNameNo = ""
             ' Assigning Nothing to these Integer and Decimal fields sets them to zero.
             lQuantityCount = Nothing
+            lConQtyCount = Nothing
             cWeightCount = Nothing
             cVolumnCount = Nothing
             cFeeWeightCount = Nothing
@@ -756,10 +757,8 @@ L0:
     Private Sub ConvertData()
 
         ' The name is looked up only when a code is set and the name is empty, so an existing
-        ' name is kept even if the code has changed. Because And does not short-circuit,
-        ' strPackage.Length is read in every case, and a Nothing name raises an error that
-        ' SaveToDB reports as a failed save.
-        If Len(strPackageNo) > 0 And strPackage.Length = 0 Then
+        ' name is kept even if the code has changed. Len counts a Nothing name as empty.
+        If Len(strPackageNo) > 0 And Len(strPackage) = 0 Then
             strPackage = G_objService.MT_GetFieldContent(MaintainTypeConstants.MTC_Package, strPackageNo)
         End If
 
