@@ -385,6 +385,7 @@ L1:
         rsTmp = g_objService.DB_ExecSelectSQL("Select * From SvcOrderQuantity Where OrderQuantityID = " & lKey, False)
         ' No matching row counts as not found, and the caller clears the data.
         If rsTmp.EOF Then
+            rsTmp.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -407,6 +408,7 @@ L1:
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTmp.Close()
         LoadDataFromDB = False
     End Function
 
@@ -468,6 +470,7 @@ L0:
             strCargoNameC = ""
             strCargoNameNo = ""
             lQuantityCount = 0
+            lConQtyCount = 0
             cWeightCount = 0
             cVolumnCount = 0
             cFeeWeightCount = 0
