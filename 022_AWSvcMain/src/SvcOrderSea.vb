@@ -380,6 +380,7 @@ L1:
 		objRs = G_objService.DB_ExecSelectSQL("Select * From SvcOrderSea" & " Where OrderSeaID" & "=" & "" & lKey & "")
 		If objRs.EOF Then
 			LoadDataFromDB = False
+			objRs.Close()
 			Exit Function
 		End If
 		
@@ -401,6 +402,7 @@ L1:
 		Exit Function
 L0: 
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not objRs Is Nothing AndAlso objRs.State = ADODB.ObjectStateEnum.adStateOpen Then objRs.Close()
 	End Function
 	
 	Private Function GetUpdateSQL() As String
