@@ -471,6 +471,7 @@ ErrorHandler:
 		rsTmp = G_objService.DB_ExecSelectSQL("Select * From SvcOrderStock Where OrderStockID = " & CStr(lKey), False)
 		' No matching row returns False without setting a message.
 		If rsTmp.EOF Then
+			rsTmp.Close()
 			LoadDataFromDB = False
 			Exit Function
 		End If
@@ -498,6 +499,9 @@ ErrorHandler:
 		Exit Function
 ErrorHandler: 
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not rsTmp Is Nothing Then
+			If rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTmp.Close()
+		End If
 		LoadDataFromDB = False
 	End Function
 	
