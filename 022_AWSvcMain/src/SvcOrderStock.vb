@@ -495,6 +495,7 @@ lDelete_Error:
 		objRS = G_objService.DB_ExecSelectSQL("Select * From SvcOrderStock Where OrderStockID = " & lKey, False)
 		If objRS.EOF Then
 			LoadDataFromDB = False
+			objRS.Close()
 			Exit Function
 		End If
 		LoadDataFromDB = True
@@ -525,6 +526,9 @@ lDelete_Error:
 lLoadDataFromDB_Error: 
 		strErrorMsg = strErrorMsg & ErrorToString
 		LoadDataFromDB = False
+		If Not objRS Is Nothing AndAlso objRS.State = ADODB.ObjectStateEnum.adStateOpen Then
+			objRS.Close()
+		End If
 		
 	End Function
 	
