@@ -438,6 +438,7 @@ L1:
         ' No matching row returns False. LoadFromDB then treats that as a failure and clears the
         ' object.
         If rsTemp.EOF Then
+            rsTemp.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -466,6 +467,7 @@ L1:
         Return bFlag
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTemp Is Nothing AndAlso (rsTemp.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then rsTemp.Close()
         LoadDataFromDB = False
     End Function
 
