@@ -1332,6 +1332,7 @@ LErrorProc:
     ' A missing row returns False without raising an error. LoadFromDB then clears the object.
     If objRs.EOF Then   '如果没有
       bResultValue = False
+      objRs.Close()
       Return bResultValue
     End If
 
@@ -1426,6 +1427,9 @@ LErrorProc:
 
     Return bResultValue
 LErrorProc:
+    If Not objRs Is Nothing AndAlso (objRs.State And ObjectStateEnum.adStateOpen) <> 0 Then
+      objRs.Close()
+    End If
     strErrorMsg = strErrorMsg & ErrorToString()
     Return False
   End Function
@@ -1942,14 +1946,13 @@ LErrorProc:
     bllMake.Obj_Vslvoyage.CarrierNo = strCarrierNo
     bllMake.Obj_Vslvoyage.OrderAgentNo = strOrderAgentNo
 
-    ' Only the new house bill's own save decides the result. When it fails, this method returns
+    ' The new house bill's save and the booking update below decide the result. When it fails, this method returns
     ' False and sets no message of its own.
     If bllMake.SaveToDB Then
       ' Container lines are copied only after the bill is saved, because they need the bill's
       ' OrderBillID and HBillID. Status 10 and both ids are then set through the properties, which
       ' moves a LOADED booking to CHANGED, so the SaveToDB call below writes all three in one
-      ' update. That update's result is not checked: the method returns True once the house bill
-      ' is saved.
+      ' update. The method returns True only when that update also succeeds.
       SavePreBillCon(bllMake.Obj_HBill.OrderBillID, bllMake.Obj_HBill.HBillID)
       ' 10 is the 已生成分单 value in the list above PreBillStatus.
       PreBillStatus = 10
@@ -1957,8 +1960,9 @@ LErrorProc:
       ' makes a later MakeToMBL refuse to run.
       Me.OrderBillID = bllMake.Obj_HBill.OrderBillID
       Me.HBillID = bllMake.Obj_HBill.HBillID
-      Me.SaveToDB()
-      bResultValue = True
+      If Me.SaveToDB() Then
+        bResultValue = True
+      End If
     End If
 
 LEndCopy:
@@ -2085,11 +2089,12 @@ LEndCopy:
       PreBillStatus = 10
       Me.OrderBillID = bllMake.Obj_OrderBill.OrderBillID
       Me.HBillID = bllMake.Obj_OrderBill.HBillID
-      Me.SaveToDB()
-      Me.strOrderBillCode = bllMake.Obj_OrderBill.OrderBillCode
-      Me.strMasterCode = bllMake.Obj_HBill.MasterCode
+      If Me.SaveToDB() Then
+        Me.strOrderBillCode = bllMake.Obj_OrderBill.OrderBillCode
+        Me.strMasterCode = bllMake.Obj_HBill.MasterCode
 
-      bResultValue = True
+        bResultValue = True
+      End If
     End If
 
 LEndCopy:
@@ -2129,6 +2134,7 @@ LEndCopy:
       ' SvcPreBillCon rows produce three SaveToDB calls on the container object.
       objRs.MoveNext()
     End While
+    objRs.Close()
 
   End Sub
 
