@@ -1463,10 +1463,12 @@ ErrorHandle:
             rsMyRecordset = G_objService.DB_ExecSelectSQL(strSQL, False)
 
             If Not rsMyRecordset.EOF Then
+                rsMyRecordset.Close()
                 Delete = False
                 strErrorMsg = "该集卡已配车!"
                 Exit Function
             End If
+            rsMyRecordset.Close()
 
             ' The bill is loaded first so GetLogString writes the deleted bill's own values, not
             ' whatever this object held before.
@@ -1524,6 +1526,7 @@ ErrorHandle:
 
         ' With no row, the caller's error path clears the object.
         If rsMyRecordset.EOF Then
+            rsMyRecordset.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -1627,6 +1630,7 @@ ErrorHandle:
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rsMyRecordset Is Nothing AndAlso rsMyRecordset.State = ADODB.ObjectStateEnum.adStateOpen Then rsMyRecordset.Close()
 
         Exit Function
     End Function
@@ -2071,6 +2075,7 @@ ErrorHandle:
                 If strTkSealCode = "" Then strTkSealCode = G_objService.SB_MyTrim(rsMyRecordset.Fields("AllSealCode").Value)
                 If strTkContainerCode = "" Then strTkContainerCode = G_objService.SB_MyTrim(rsMyRecordset.Fields("AllContainerCode").Value)
             End If
+            rsMyRecordset.Close()
         End If
 
     End Sub
@@ -2115,6 +2120,7 @@ ErrorHandle:
             If rsMyRecordset.EOF = False Then
                 lTruckBLID = G_objService.SB_MyVal(rsMyRecordset.Fields("TruckBillID").Value)
             End If
+            rsMyRecordset.Close()
         End If
 
         objTruckBill.SetService(G_objService)
@@ -2272,7 +2278,7 @@ ErrorHandle:
                                         ' saved as new.
                                         objCarDetail.SaveToDB()
                                     End If
-                                    If Not rsConFee.EOF Then
+                                    If lStatus1 AndAlso Not rsConFee.EOF Then
                                         For k = 1 To rsConFee.RecordCount
                                             Dim n As Boolean
                                             n = objConDetail.LoadFromDB(G_objService.SB_MyVal(rsConFee.Fields("ConDetailID").Value))
@@ -2292,6 +2298,7 @@ ErrorHandle:
                                             rsConFee.MoveNext()
                                         Next
                                     End If
+                                    rsConFee.Close()
                                 End If
 
                             End If
@@ -2299,6 +2306,7 @@ ErrorHandle:
                             rsCar.MoveNext()
                         Next
                     End If
+                    rsCar.Close()
                 End If
                 ' The result only reflects whether the source order and truck bill loaded; the
                 ' saves above do not change it.
