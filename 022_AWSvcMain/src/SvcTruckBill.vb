@@ -1613,6 +1613,7 @@ L1:
 
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
 
             Exit Function
 
@@ -1717,6 +1718,9 @@ L1:
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then
+            rsData.Close()
+        End If
 
     End Function
 
@@ -2186,6 +2190,7 @@ L0:
                     strTkContainerCode = G_objService.SB_MyTrim(rsOrder.Fields("AllContainerCode").Value)
                 End If
             End If
+            rsOrder.Close()
         End If
 
     End Sub
@@ -2230,6 +2235,7 @@ L0:
             If Not rsData.EOF Then
                 lTruckBillID = G_objService.SB_MyVal(rsData.Fields("TruckBillID").Value)
             End If
+            rsData.Close()
         End If
 
         ' The helper gets the same service, but its own constructor has cleared it. Only a
