@@ -651,4 +651,24 @@ Public Class AWSvcMainTests
         Assert.True(oQty.OrderQuantityID > 0)
     End Sub
 
+    ' Issue 53: an EDI import object that saved its data and then loads and saves another import leaves that import's data as it was.
+    <Fact>
+    Public Sub EDIImportDataIsNotWrittenOverAnotherImport()
+        Dim o = TestDB.Service()
+        Dim oOther As New AWSvcMain.SysEDIImport
+        Assert.True(oOther.SetService(o))
+        oOther.EDINote = "B"
+        oOther.EDIData = "BBB"
+        Assert.True(oOther.SaveToDB(), oOther.ErrorMessage)
+
+        Dim oImp As New AWSvcMain.SysEDIImport
+        oImp.SetService(o)
+        oImp.EDINote = "A"
+        oImp.EDIData = "AAA"
+        Assert.True(oImp.SaveToDB(), oImp.ErrorMessage)
+        Assert.True(oImp.LoadFromDB(oOther.EDIImportID), oImp.ErrorMessage)
+        oImp.EDINote = "B2"
+        Assert.True(oImp.SaveToDB(), oImp.ErrorMessage)
+        Assert.Equal("BBB", CStr(o.DB_ExecSelectSQLTable("Select EDIData From SysEDIImport Where EDIImportID=" & oOther.EDIImportID, False).Rows(0)(0)))
+    End Sub
 End Class

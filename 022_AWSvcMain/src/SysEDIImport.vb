@@ -23,7 +23,7 @@ Public Class SysEDIImport
     Private strErrorDesc As String
     Private lImpDataID As Integer
     ''' <summary>
-    ''' Set only by the EDIData setter and cleared by ClearData. It decides whether SavePicData
+    ''' Set only by the EDIData setter and cleared by ClearData, a load or a blob write. It decides whether SavePicData
     ''' touches the blob.
     ''' </summary>
     Private bAttachChange As Boolean = False
@@ -230,6 +230,7 @@ Public Class SysEDIImport
         ' Set directly rather than through ChangeObjStatus, so freshly loaded values count as
         ' unchanged.
         lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SC_Normal
+        bAttachChange = False
         LoadFromDB = bSuccess
         Exit Function
 L1:
@@ -275,6 +276,7 @@ L1:
                     strSQL = GetInsertSQL()
                     lEDIImportID = G_objService.DB_GetInsertID(strSQL, False)
                     If lEDIImportID > 0 Then
+                        lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SC_ToBeUpdate
                         Call SavePicData()
                         lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SC_Normal
                         SaveToDB = True
@@ -508,8 +510,8 @@ L0:
     End Sub
     ''' <summary>
     ''' Writes EDIData in a separate step, because the blob is not part of the insert or update text
-    ''' and needs the row's ID. It does nothing unless EDIData was assigned. Any failure is only
-    ''' logged, so SaveToDB still reports success.
+    ''' and needs the row's ID. It does nothing unless EDIData was assigned. A failure is logged
+    ''' and raised again, so SaveToDB reports it.
     ''' </summary>
     Private Sub SavePicData()
         Dim rsEDIData As New ADODB.Recordset
@@ -523,10 +525,14 @@ L0:
                     rsEDIData.Fields("EDIData").AppendChunk(oEDIData)
                     rsEDIData.Update()
                     rsEDIData.Close()
+                    bAttachChange = False
                 End If
 
             Catch ex As Exception
                 G_objService.Sys_WriteDebug("SysEDIImport", ex.Message)
+                Throw
+            Finally
+                If rsEDIData.State <> ADODB.ObjectStateEnum.adStateClosed Then rsEDIData.Close()
             End Try
         End If
     End Sub
