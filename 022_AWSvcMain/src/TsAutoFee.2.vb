@@ -480,7 +480,16 @@ L1:
             Dim strSQL As String
 
             '删除目的港下的费用
-            strSQL = "Delete TsInputFee From TsInputFee,TsAutoFee Where TsInputFee.FeeGroupNo=TsAutoFee.FeeGroupNo and TsAutoFee.AutoFeeID= " & lKey & vbCrLf
+            Dim cmdGrp As New ADODB.Command
+            Dim rsGrp As ADODB.Recordset
+            cmdGrp.ActiveConnection = G_objService.DBConnection
+            cmdGrp.CommandText = "Select 1 From TsAutoFee A,TsAutoFee B Where B.FeeGroupNo=A.FeeGroupNo And A.AutoFeeID=? And B.AutoFeeID<>?"
+            cmdGrp.Parameters.Append(cmdGrp.CreateParameter("@AutoFeeID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lKey))
+            cmdGrp.Parameters.Append(cmdGrp.CreateParameter("@OtherID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lKey))
+            rsGrp = cmdGrp.Execute()
+            strSQL = ""
+            If rsGrp.EOF Then strSQL = "Delete TsInputFee From TsInputFee,TsAutoFee Where TsInputFee.FeeGroupNo=TsAutoFee.FeeGroupNo and TsAutoFee.AutoFeeID= " & lKey & vbCrLf
+            rsGrp.Close()
 
             strSQL = strSQL & "Delete From TsAutoFee Where AutoFeeID= " & lKey
 
