@@ -671,4 +671,17 @@ Public Class AWSvcMainTests
         Assert.True(oImp.SaveToDB(), oImp.ErrorMessage)
         Assert.Equal("BBB", CStr(o.DB_ExecSelectSQLTable("Select EDIData From SysEDIImport Where EDIImportID=" & oOther.EDIImportID, False).Rows(0)(0)))
     End Sub
+
+    ' Issue 53 (Ts*): a dangerous-goods entry loaded by its index and deleted without a key is the row removed.
+    <Fact>
+    Public Sub ImdgDeleteWithoutKeyRemovesTheLoadedRow()
+        Dim o = TestDB.Service()
+        Dim strIdx As String = "IX" & Environment.TickCount
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into TsIMDG (UNIndex,UnNo,ProperShpName) Values ('" & strIdx & "','1203','GASOLINE')"))
+        Dim oImdg As New AWSvcMain.TsIMDG
+        Assert.True(oImdg.SetService(o))
+        Assert.True(oImdg.LoadFromDB(strIdx), oImdg.ErrorMessage)
+        Assert.True(oImdg.Delete(), oImdg.ErrorMessage)
+        Assert.Equal(0, o.DB_ExecSelectSQLTable("Select UNIndex From TsIMDG Where UNIndex='" & strIdx & "'", False).Rows.Count)
+    End Sub
 End Class

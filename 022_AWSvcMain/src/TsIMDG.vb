@@ -547,14 +547,14 @@ L1:
     ''' the insert reuses the key of the source row.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal strKey As String = "") As Boolean
-        ' The fallback here is the UnNo value, not UnIndex as in LoadFromDB.
-        If strKey = "" Then strKey = strUnNo    'If Key is empty
+        ' The fallback here is the UnIndex value, as in LoadFromDB.
+        If strKey = "" Then strKey = strUnIndex    'If Key is empty
         If strKey = "" Then
             Return False
         End If
 
         'If the key is the same and the object is already loaded. Do not reload
-        If strKey = strUnNo And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysOBJ_STATUS_LOADED Then
+        If strKey = strUnIndex And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysOBJ_STATUS_LOADED Then
             ' No reload is done. Only the status flips, and any unsaved edits already in the
             ' object are carried into the copy.
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysOBJ_STATUS_NEW
@@ -631,13 +631,13 @@ L1:
     End Function
 
     ''' <summary>
-    ''' Deletes by UNIndex. When strKey is omitted, the UnNo value is used as that key. An empty key
+    ''' Deletes by UNIndex. When strKey is omitted, the current UnIndex is used as that key. An empty key
     ''' sets the message (replacing, not appending) and returns False.
     ''' </summary>
     Public Function Delete(Optional ByVal strKey As String = "") As Boolean
         On Error GoTo L1
 
-        If strKey = "" Then strKey = strUnNo
+        If strKey = "" Then strKey = strUnIndex
         If strKey = "" Then
             Delete = False
             strErrorMsg = "请输入编号!"
