@@ -96,7 +96,7 @@ Module modAddToDest
         objHBLFee.PerType = oAFee.UnitType1       '计费数量单位 
         objHBLFee.FeeAmount = oAFee.FeeAmount
         objHBLFee.CurrencyType = oAFee.CurrencyType
-        objHBLFee.PerType = oAFee.FeePayType
+        objHBLFee.FeePayType = oAFee.FeePayType
         Return objHBLFee.SaveToDB
     End Function
 End Module
