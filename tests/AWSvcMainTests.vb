@@ -684,4 +684,26 @@ Public Class AWSvcMainTests
         Assert.True(oImdg.Delete(), oImdg.ErrorMessage)
         Assert.Equal(0, o.DB_ExecSelectSQLTable("Select UNIndex From TsIMDG Where UNIndex='" & strIdx & "'", False).Rows.Count)
     End Sub
+
+    ' Issue 53: a fee added to a truck bill keeps its unit in PerType and its pay type in FeePayType.
+    <Fact>
+    Public Sub FeeAddedToTruckBillKeepsUnitAndPayType()
+        Dim o = TestDB.Service()
+        Dim lTruck As Integer = o.DB_GetInsertID("Insert Into SvcTruckBill (OrderBillID) Values (-1)", False)
+        Assert.True(lTruck > 0)
+        Dim oMake As New AWSvcMain.FunMakeFee
+        Assert.True(oMake.SetService(o))
+        Dim oFee As New AWSvcMain.FunFeeItem
+        oFee.FeeObjectNo = "C1"
+        oFee.FeeTypeNo = "OF"
+        oFee.FeeAmount = 100D
+        oFee.UnitType1 = 2
+        oFee.FeePayType = 1
+        oFee.Selected = True
+        oMake.PriceFeeItems.Add(oFee)
+        Assert.True(oMake.AddToDest(CalvoBex.SysConst.SvcTabShareTypeConstants.svTabShareType07TruckBill, lTruck), oMake.ErrorMessage)
+        Dim oRow = o.DB_ExecSelectSQLTable("Select PerType,FeePayType From SvcHBLFee Where HBillID=" & lTruck, False).Rows(0)
+        Assert.Equal(2, CInt(oRow(0)))
+        Assert.Equal(1, CInt(oRow(1)))
+    End Sub
 End Class

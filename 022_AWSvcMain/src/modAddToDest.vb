@@ -106,7 +106,7 @@ Module modAddToDest
         oHBLFee.PerType = oTempFee.UnitType1
         oHBLFee.FeeAmount = oTempFee.FeeAmount
         oHBLFee.CurrencyType = oTempFee.CurrencyType
-        oHBLFee.PerType = oTempFee.FeePayType
+        oHBLFee.FeePayType = oTempFee.FeePayType
         AddToHBLFee = oHBLFee.SaveToDB()
     End Function
 
