@@ -133,12 +133,14 @@ Module modExToU8
 
     ''' <summary>
     ''' Trims the value with SB_MyTrim, then removes CRLF, lone CR and lone LF without putting a
-    ''' space in their place, so "a" CRLF "b" becomes "ab".
+    ''' space in their place, so "a" CRLF "b" becomes "ab". A comma becomes a full-width comma
+    ''' so that the value stays in one column.
     ''' </summary>
     Private Function U8_Trim(ByVal G_objservice As CalvoBex.SysServer, ByVal oStr As Object) As String
         U8_Trim = G_objservice.SB_MyTrim(oStr)
         U8_Trim = U8_Trim.Replace(vbCrLf, "")
         U8_Trim = U8_Trim.Replace(Chr(13), "")
         U8_Trim = U8_Trim.Replace(Chr(10), "")
+        U8_Trim = U8_Trim.Replace(",", "，")
     End Function
 End Module
