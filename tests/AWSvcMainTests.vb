@@ -706,4 +706,21 @@ Public Class AWSvcMainTests
         Assert.Equal(2, CInt(oRow(0)))
         Assert.Equal(1, CInt(oRow(1)))
     End Sub
+
+    ' Issue 53: the U8 export writes the book column for every department, so a voucher of another department has as many columns as one of SHA.
+    <Fact>
+    Public Sub U8ExportWritesTheBookColumnForEveryDepartment()
+        Dim o = TestDB.Service()
+        ' MakeEDIU8 exports no voucher of ID 1, so that one is taken first.
+        o.DB_GetInsertID("Insert Into FinVoucher (VoucherDate) Values ('2024-03-05')", False)
+        Dim lSHA As Integer = o.DB_GetInsertID("Insert Into FinVoucher (VoucherDate,DepartmentNo) Values ('2024-03-05','SHA')", False)
+        Dim lBJS As Integer = o.DB_GetInsertID("Insert Into FinVoucher (VoucherDate,DepartmentNo) Values ('2024-03-05','BJS')", False)
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into FinVoucherFee (VoucherID,FeeNote,CurrencyType) Values (" & lSHA & ",'OF',0)"))
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into FinVoucherFee (VoucherID,FeeNote,CurrencyType) Values (" & lBJS & ",'OF',0)"))
+        Dim oVou As New AWSvcMain.FinVoucher
+        oVou.SetService(o)
+        Dim aRows() As String = oVou.MakeEDIU8(lSHA & "," & lBJS).Split(New String() {vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Equal(3, aRows.Length)
+        Assert.Equal(aRows(1).Split(","c).Length, aRows(2).Split(","c).Length)
+    End Sub
 End Class

@@ -122,6 +122,8 @@ Module modExToU8
                     ' Only department "SHA" is mapped to a book name here.
                     Case "SHA"
                         mstrTemp = mstrTemp & "上海" & ","
+                    Case Else
+                        mstrTemp = mstrTemp & "" & ","
                 End Select
                 '== 76 年度   
                 mstrTemp = mstrTemp & oVoucher.VoucherDate.Year & ","
@@ -186,6 +188,7 @@ Module modExToU8
                 mstrTemp = mstrTemp & vbCrLf
                 oRs.MoveNext()
             Loop
+            oRs.Close()
         End If
 
         ExU8_Voucher = mstrTemp
