@@ -67,7 +67,7 @@ Module modFeeSea
                             oAFee.UnitPriceReal = objTsInputFee.UnitPriceCC
                     End Select
                 End If
-                oAFee.FeeAmount = objTsInputFee.UnitPrice * oAFee.Unit
+                oAFee.FeeAmount = objTsInputFee.UnitPrice * dUnit
                 oAFee.CreditDebitType = objTsInputFee.CreditDebitType
                 oAFee.CurrencyType = objTsInputFee.CurrencyType
                 oAFee.AccountType = objTsInputFee.AccountType
