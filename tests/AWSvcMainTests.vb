@@ -723,4 +723,16 @@ Public Class AWSvcMainTests
         Assert.Equal(3, aRows.Length)
         Assert.Equal(aRows(1).Split(","c).Length, aRows(2).Split(","c).Length)
     End Sub
+
+    ' Issue 53: fees loaded from a fee group for three units carry the amount of three units.
+    <Fact>
+    Public Sub FeeGroupLoadedForUnitsCarriesTheirAmount()
+        Dim o = TestDB.Service()
+        Dim strGroup As String = "FS-T" & Environment.TickCount
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into TsInputFee (FeeTypeNo,FeeGroupNo,UnitPrice,Discount) Values ('OF','" & strGroup & "',10,0)"))
+        Dim oFees As New AWSvcMain.FunFeeItems
+        Assert.True(AWSvcMain.modFeeSea.LoadFrmFeeGrp(o, strGroup, oFees, 3))
+        Assert.Equal(1, oFees.Count)
+        Assert.Equal(30D, oFees(0).FeeAmount)
+    End Sub
 End Class

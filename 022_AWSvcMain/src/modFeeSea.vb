@@ -70,7 +70,7 @@ Public Module modFeeSea
                 End If
 
 
-                oTempFee.FeeAmount = oInputFee.UnitPrice * oTempFee.Unit
+                oTempFee.FeeAmount = oInputFee.UnitPrice * dUnit
                 oTempFee.CreditDebitType = oInputFee.CreditDebitType
                 oTempFee.CurrencyType = oInputFee.CurrencyType
                 oTempFee.AccountType = oInputFee.AccountType
