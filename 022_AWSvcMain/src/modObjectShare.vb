@@ -214,7 +214,11 @@ Module modObjectShare
             Case CalvoBex.SysConst.SvcTabShareTypeConstants.SVC_TABSHARE_HOUSE
                 strKeyName = "HBillID"
             Case CalvoBex.SysConst.SvcTabShareTypeConstants.SVC_TABSHARE_OPERATE
+                GetOrderDeleteDetailSQL = ""
+                Exit Function
             Case Else
+                GetOrderDeleteDetailSQL = ""
+                Exit Function
         End Select
         strSQL = strSQL & "Delete SvcOrderCustomDoc Where " & strKeyName & "=" & lBillKey & vbNewLine
         strSQL = strSQL & "Delete SvcOrderProcess Where " & strKeyName & "=" & lBillKey & vbNewLine
