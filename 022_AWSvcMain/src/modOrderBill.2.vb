@@ -197,6 +197,7 @@ Module modOrderBill
                     lHBLID = G_objService.SB_MyVal(rsTemp.Fields("HBillID").Value)
                 End If
             End If
+            rsTemp.Close()
         End If
         GetMBLToHBLID = lHBLID
     End Function
