@@ -23,16 +23,16 @@ Module modSvcAccount
                     dtLastCutDate = dtOpDate
                     dtLastCutDate = CDate(Year(dtLastCutDate) & "-" & Month(dtLastCutDate) & "-" & GetDay(Year(dtLastCutDate), Month(dtLastCutDate), G_objService.SB_MyVal(rsObject.Fields("AccCutDay").Value)))
                     dtLastPayDay = dtOpDate
-                    dtLastPayDay = CDate(Year(dtLastPayDay) & "-" & Month(dtLastPayDay) & "-" & GetDay(Year(dtLastPayDay), Month(dtLastPayDay), G_objService.SB_MyVal(rsObject.Fields("AccPayDay").Value)))
                     If DateDiff("d", dtOpDate, dtLastCutDate) < 0 Then dtLastPayDay = DateAdd("m", 1, dtLastPayDay)
+                    dtLastPayDay = CDate(Year(dtLastPayDay) & "-" & Month(dtLastPayDay) & "-" & GetDay(Year(dtLastPayDay), Month(dtLastPayDay), G_objService.SB_MyVal(rsObject.Fields("AccPayDay").Value)))
                 Else
                     ' Shift the month before clamping the day, so month-end is taken from the
                     ' target month.
-                    dtLastPayDay = DateAdd("m", G_objService.SB_MyVal(rsObject.Fields("AccPayMonType").Value), dtOpDate)
-                    dtLastPayDay = CDate(Year(dtLastPayDay) & "-" & Month(dtLastPayDay) & "-" & GetDay(Year(dtLastPayDay), Month(dtLastPayDay), G_objService.SB_MyVal(rsObject.Fields("AccPayDay").Value)))
                     dtLastCutDate = dtOpDate
                     dtLastCutDate = CDate(Year(dtLastCutDate) & "-" & Month(dtLastCutDate) & "-" & GetDay(Year(dtLastCutDate), Month(dtLastCutDate), G_objService.SB_MyVal(rsObject.Fields("AccCutDay").Value)))
+                    dtLastPayDay = DateAdd("m", G_objService.SB_MyVal(rsObject.Fields("AccPayMonType").Value), dtOpDate)
                     If DateDiff("d", dtOpDate, dtLastCutDate) < 0 Then dtLastPayDay = DateAdd("m", 1, dtLastPayDay)
+                    dtLastPayDay = CDate(Year(dtLastPayDay) & "-" & Month(dtLastPayDay) & "-" & GetDay(Year(dtLastPayDay), Month(dtLastPayDay), G_objService.SB_MyVal(rsObject.Fields("AccPayDay").Value)))
                 End If
             End If
         End If
@@ -48,11 +48,11 @@ Module modSvcAccount
         Dim dtNew As Date
 
         '取月底
-        If lDay >= 30 Then
+        If lDay >= 29 Then
             dtNew = CDate(Trim(lYear) & "-" & Trim(lMon) & "-01")
             dtNew = DateAdd("m", 1, dtNew)
             dtNew = DateAdd("d", -1, dtNew)
-            lDay = Day(dtNew)
+            If lDay >= 30 Or lDay > Day(dtNew) Then lDay = Day(dtNew)
         End If
         GetDay = lDay
     End Function
