@@ -52,8 +52,8 @@ Module modSvcAccount
     End Function
 
     ''' <summary>
-    ''' Makes a configured day usable as a day of the month: 0 becomes 1, and 30 or more becomes the
-    ''' month's last day, so 30 in January gives 31 and 31 in February 2024 gives 29.
+    ''' Makes a configured day usable as a day of the month: 0 becomes 1, and 30 or more, or a day past
+    ''' the month's end, becomes the month's last day, so 30 in January gives 31 and 31 in February 2024 gives 29.
     ''' </summary>
     Private Function GetDay(ByVal lYear As Long, _
                             ByVal lMon As Long, _
@@ -63,12 +63,12 @@ Module modSvcAccount
 
         If lDay = 0 Then lDay = 1
 
-        If lDay >= 30 Then
+        If lDay >= 29 Then
             ' First of the month, plus one month, minus one day gives the last day of that month.
             dtotmp = CDate(Trim(lYear) & "-" & Trim(lMon) & "-01")
             dtotmp = DateAdd("m", 1, dtotmp)
             dtotmp = DateAdd("d", -1, dtotmp)
-            lDay = Microsoft.VisualBasic.Day(dtotmp)
+            If lDay >= 30 Or lDay > Microsoft.VisualBasic.Day(dtotmp) Then lDay = Microsoft.VisualBasic.Day(dtotmp)
         End If
         GetDay = lDay
     End Function
