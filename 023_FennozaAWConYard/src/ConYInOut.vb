@@ -11,6 +11,8 @@ Public Class ConYInOut
 
     Private lObjStatus As CalvoBex.SysConst.SysObjStatusConstants  '当前对象状态
     Private strErrorMsg As String '最后一次错误信息
+    ' Set on the helper instance inside CheckConTainerUp, so its own save does not link and post again.
+    Private bSkipConTainerUp As Boolean
 
     Private lConYInOutID As Integer
     ''' <summary>
@@ -1067,11 +1069,12 @@ L1:
                     ' This runs after the insert because CheckConTainerUp reloads the row by the
                     ' ID the insert just returned.
                     Call CheckConTainerUp(lConYInOutID)
+                    Call LoadDataFromDB(lConYInOutID)
                     lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.stObject
                     SaveToDB = True
                     ' Both order IDs use -1 for "none" (see ClearData), so only positive IDs get
-                    ' their summary rebuilt. These are this instance's values, not any link that
-                    ' CheckConTainerUp has just written to the row.
+                    ' their summary rebuilt. These are the stored values, reloaded after
+                    ' CheckConTainerUp may have written a link to the row.
                     If lOrderBillID > 0 Then
                         Call MakeFactConTainerCount(lOrderBillID)
                     End If
@@ -1088,6 +1091,7 @@ L1:
                 If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                     lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.stObject
                     Call CheckConTainerUp(lConYInOutID)
+                    Call LoadDataFromDB(lConYInOutID)
                     SaveToDB = True
                     If lOrderBillID > 0 Then
                         Call MakeFactConTainerCount(lOrderBillID)
@@ -1118,6 +1122,8 @@ L2:
     ''' </summary>
     Public Function Delete(Optional ByVal lKey As Integer = -1) As Boolean
         Dim lOldOBLID As Integer
+        Dim lOldOutOBLID As Integer
+        Dim objOld As New ConYInOut
         Dim strSQL As String
         On Error GoTo L1
         If lKey < 0 Then lKey = lConYInOutID
@@ -1131,14 +1137,20 @@ L2:
             ' This must run before the Delete. CheckConTainerClear reloads the row by lKey to find
             ' the container line that was claimed for it, and that row is gone afterwards.
             Call CheckConTainerClear(lKey)
-            ' The order to recount comes from this instance's fields. It is the deleted row's
-            ' order only when lKey is the ID these fields were loaded for.
-            lOldOBLID = lOrderBillID
+            ' The orders to recount are read from the stored row named by lKey.
+            objOld.SetService(G_objService)
+            objOld.LoadFromDB(lKey)
+            lOldOBLID = objOld.OrderBillID
+            lOldOutOBLID = objOld.OutOrderBillID
             strSQL = "Delete From ConYInOut Where ConYInOutID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                 lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.stNew
+                lOutOrderBillID = lOldOutOBLID
                 If lOldOBLID > 0 Then
                     Call MakeFactConTainerCount(lOldOBLID)
+                End If
+                If lOldOutOBLID > 0 Then
+                    Call MakeFactConTainerCount(lOldOutOBLID)
                 End If
                 Delete = True
             Else
@@ -1702,14 +1714,14 @@ L0:
     ''' loaded.
     ''' </summary>
     Private Sub CheckConTainerUp(ByVal lConYID As Integer)
+        If bSkipConTainerUp Then Exit Sub
         Dim lTempObrdID As Integer
         Dim objConT As AWSvcMain.SvcOrderContainer
         ' The row is reloaded into a separate instance so the matching works on what is stored.
-        ' Values written through objConY are not copied back into Me. After SaveToDB, this
-        ' instance's OrderBillID, OutOrderBillID and OrderBillCode can differ from the stored row
-        ' until LoadFromDB is called again.
+        ' Values written through objConY reach Me when SaveToDB reloads the row afterwards.
         Dim objConY As New ConYInOut
         objConY.SetService(G_objService)
+        objConY.bSkipConTainerUp = True
         objConT = New AWSvcMain.SvcOrderContainer
         objConT.SetService(G_objService)
         If objConY.LoadFromDB(lConYID) Then
@@ -1779,8 +1791,8 @@ L0:
                     End If
                     objConY.OrderBillCode = G_objService.SB_MyTrim(recTemp.Fields("OrderBillCode").Value)
                     ' The link fields assigned above move objConY to stUpdate, so this save takes
-                    ' SaveToDB's update path. That path runs CheckConTainerUp, CheckConYFeeNo and
-                    ' MakeFactConTainerCount again for the same row.
+                    ' SaveToDB's update path. That path runs MakeFactConTainerCount; its
+                    ' CheckConTainerUp returns at once, so fees are posted once below.
                     objConY.SaveToDB()
                 End If
             Else
@@ -1873,7 +1885,7 @@ L0:
     ''' Builds one debit fee line for a single slot. The quantity is 1, so unit price, amount and
     ''' printed amount all equal FeeAmount: a slot of 150 gives 1 × 150 = 150. The fee goes to the
     ''' row's in order (OrderBillID) and to CustomerNo, even for an out movement. With no in order
-    ''' linked, the -1 value is passed through.
+    ''' linked, the out order is used.
     ''' </summary>
     Private Sub CheckConYInsertFee(ByVal lConYID As Integer, ByVal strFeeType As String, ByVal FeeAmount As Decimal)
         Dim objConY As New ConYInOut
@@ -1883,6 +1895,7 @@ L0:
         If objConY.LoadFromDB(lConYID) Then
             objFee.ClearData(False)
             objFee.OrderBillID = objConY.OrderBillID
+            If objConY.OrderBillID < 0 Then objFee.OrderBillID = objConY.OutOrderBillID
             objFee.FeeObjectNo = objConY.CustomerNo
             objFee.FeeTypeNo = strFeeType
             objFee.Unit = 1.0#
@@ -1950,11 +1963,9 @@ L0:
         strTotalConNote = ""
         strConNoteC = ""
         Dim strSQL As String
-        ' The branch is chosen by this instance's lOutOrderBillID, not by lOBLID. When both order
-        ' IDs are set, both of SaveToDB's calls count rows whose OutOrderBillID equals the ID
-        ' passed. The OrderBillID grouping further down runs only while lOutOrderBillID is -1 or
-        ' 0.
-        If lOutOrderBillID > 0 Then
+        ' The branch is chosen by comparing lOBLID with this instance's lOutOrderBillID: the out
+        ' order is counted by OutOrderBillID, and any other order by OrderBillID.
+        If lOutOrderBillID > 0 And lOBLID = lOutOrderBillID Then
             ' Grouping yields one row per container type. The Count(*) below then counts that
             ' type's rows for the same order.
             strSQL = "Select ContainerTypeNo from ConYInOut where OutOrderBillID=" & lOBLID & " Group by ContainerTypeNo"
@@ -1976,14 +1987,20 @@ L0:
                         strTotalConNote = strTotalConNote & strConNoteC
                     End If
                 Next
-                ' Nothing is saved when no rows match, so the bill keeps its previous ArgNote. For
-                ' example, after the last yard row of an order is deleted, the old summary stays.
+                ' Nothing is saved when no summary was built here, so the bill keeps its previous
+                ' ArgNote.
                 If Not (strTotalConNote = "") Then
                     If objOBL.LoadFromDB(lOBLID) Then
                         ' The whole note is replaced, not appended to.
                         objOBL.Obj_Sea.ArgNote = strTotalConNote
                         objOBL.SaveToDB()
                     End If
+                End If
+            Else
+                ' No yard row is linked to this order, so its summary is emptied.
+                If objOBL.LoadFromDB(lOBLID) Then
+                    objOBL.Obj_Sea.ArgNote = ""
+                    objOBL.SaveToDB()
                 End If
             End If
         Else
@@ -2008,6 +2025,12 @@ L0:
                         objOBL.Obj_Sea.ArgNote = strTotalConNote
                         objOBL.SaveToDB()
                     End If
+                End If
+            Else
+                ' No yard row is linked to this order, so its summary is emptied.
+                If objOBL.LoadFromDB(lOBLID) Then
+                    objOBL.Obj_Sea.ArgNote = ""
+                    objOBL.SaveToDB()
                 End If
             End If
         End If
