@@ -500,7 +500,7 @@ L1:
         objRec = G_objService.DB_ExecSelectSQL("Select * From ConYMTRepairType Where RepairTypeNo = '" & G_objService.SB_FormatSQLString(strKey) & "'", False)
         ' No matching row returns False without setting a message. LoadFromDB then clears the
         ' buffer.
-        If objRec.EOF Then LoadDataFromDB = False : Exit Function
+        If objRec.EOF Then objRec.Close() : LoadDataFromDB = False : Exit Function
         LoadDataFromDB = True
         ' Fields are assigned directly rather than through the properties. Loading therefore never
         ' triggers ChangeObjStatus.
@@ -520,9 +520,11 @@ L1:
         dtMakingDate = G_objService.DB_MyDate(objRec.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(objRec.Fields("MakingPersonNo").Value)
         strClassNo = G_objService.SB_MyTrim(objRec.Fields("ClassNo").Value)
+        objRec.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRec Is Nothing AndAlso (objRec.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then objRec.Close()
         LoadDataFromDB = False
     End Function
 
@@ -657,6 +659,7 @@ L0:
         Else
             CheckKeyExist = True
         End If
+        objRec.Close()
     End Function
 
 End Class
