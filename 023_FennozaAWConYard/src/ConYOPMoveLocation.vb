@@ -452,6 +452,7 @@ ErrorHandler:
         ' Only the first row of the result is read; the key is expected to match at most one row.
         rsData = G_objService.DB_ExecSelectSQL("Select * From ConYOPMoveLocation Where MoveLocationID = " & lKey, False)
         If rsData.EOF Then
+            rsData.Close()
             Return False    '没有这项数据
         Else
             ' The result is set before the fields are read. A failing field read jumps to the
@@ -476,9 +477,13 @@ ErrorHandler:
         strOverPersonNo = G_objService.SB_MyTrim(rsData.Fields("OverPersonNo").Value)
         strMoveCode = G_objService.SB_MyTrim(rsData.Fields("MoveCode").Value)
         strWareHouseNo = G_objService.SB_MyTrim(rsData.Fields("WareHouseNo").Value)
+        rsData.Close()
         Exit Function
 ErrorHandler:
         strErrorMsg &= ErrorToString()
+        If Not rsData Is Nothing Then
+            If (rsData.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then rsData.Close()
+        End If
         Return False
     End Function
 #End Region
