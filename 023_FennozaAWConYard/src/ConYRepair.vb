@@ -510,6 +510,7 @@ Delete_Error:
         '判断有没有记录：
         If rs.EOF Then
             ' No row for the key counts as a failure, and LoadFromDB then clears the object.
+            rs.Close()
             Return False
         End If
 
@@ -570,6 +571,8 @@ Delete_Error:
         '检修人员,
         strRepairPersonNo = G_objService.SB_MyTrim(rs.Fields("RepairPersonNo").Value)
 
+        rs.Close()
+
         ' Returns True, set above. The fields were written straight to the backing variables, so
         ' no setter ran and the status was not touched here.
         Exit Function
@@ -579,6 +582,9 @@ LoadData_Error:
         ' LoadFromDB overwrites this message with the service's LastErrMsg when this function
         ' returns False.
         strErrorMsg = ErrorToString()
+        If rs IsNot Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then
+            rs.Close()
+        End If
         Return False
 
     End Function
