@@ -481,7 +481,7 @@ ErrorHandler:
 			If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
 				' The status becomes NEW rather than DELETED, so a later save would insert the
 				' remaining values as a new row.
-				lObjStatus = SysConst.SysObjStatusConstants.SS_OBJ_NEW
+				If lKey = lConYRepairDtlID Then lObjStatus = SysConst.SysObjStatusConstants.SS_OBJ_NEW
 				Delete = True
 			Else
 				strErrorMsg = "删除数据错误!"
@@ -493,9 +493,8 @@ ErrorHandler:
 			GoTo ErrorHandler
 		End If
 		
-		' This clears this object even when a different key was passed in, so a loaded row is lost
-		' after deleting some other row.
-		ClearData(False)
+		' This clears this object only when its own row was deleted.
+		If lKey = lConYRepairDtlID Then ClearData(False)
 		
 		Exit Function
 		
@@ -527,6 +526,7 @@ ErrorHandler:
 		' object.
 		If objRS.EOF Then
 			LoadDataFromDB = False
+			objRS.Close()
 			Exit Function
 		Else
 			LoadDataFromDB = True
@@ -548,12 +548,15 @@ ErrorHandler:
 		lMaterialCount = G_objService.SB_MyVal(objRS.Fields("MaterialCount").Value)
 		cMaterialTotal = G_objService.SB_MyVal(objRS.Fields("MaterialTotal").Value)
 		strRetailDtlNote = G_objService.SB_MyTrim(objRS.Fields("RetailDtlNote").Value)
+		objRS.Close()
 		
 		Exit Function
 		
 ErrorHandler: 
 		
+		LoadDataFromDB = False
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not objRS Is Nothing AndAlso objRS.State = ObjectStateEnum.adStateOpen Then objRS.Close()
 		
 		Exit Function
 	End Function
