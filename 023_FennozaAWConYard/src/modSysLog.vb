@@ -45,7 +45,7 @@ Module modSysLog
         strSQL += "'" & G_objService.SB_FormatSQLString(strCheckCode) & "',"
         strSQL += "'" & G_objService.SB_FormatSQLString(strSubAccountCode) & "',"
 
-        strSQL += cOverFeeAmount & ","
+        strSQL += cOverFeeAmount.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         strSQL += "'" & G_objService.SB_FormatSQLString(strNote) & "',"
         strSQL += "'" & G_objService.SB_FormatSQLString(strBankNo) & "',"
         strSQL += CStr(lAccountPayType) + ","
