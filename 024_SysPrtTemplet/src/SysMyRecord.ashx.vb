@@ -33,6 +33,7 @@ Public Class SysMyRecord
             Else
                 response.Write(HttpUtility.UrlEncode(adoStream.ReadText(-1)))
             End If
+            adoRst.Close()
             response.End()
         End If
         response.End()
