@@ -117,4 +117,21 @@ Public Class PrtTempletTests
         Assert.Equal({"Item", "Qty"}, oGrid.GetRow(0).GetTableCells().Select(Function(c) c.GetText()))
         Assert.Equal({"Carton", "30"}, oGrid.GetRow(2).GetTableCells().Select(Function(c) c.GetText()))
     End Sub
+
+    <Fact>
+    Public Sub CopyOfASavedTempletIsSavedWithItsData()
+        Dim oFile As New SysPrtTemplet.SysPrtFile
+        Assert.True(oFile.SetService(TestDB.Service()))
+        oFile.TempletIdx = 3
+        oFile.InnerName = "C-1"
+        oFile.TempletData = conTemplet
+        Assert.True(oFile.SaveToDB())
+        Dim lID As Integer = oFile.SysPrtFileID
+        Assert.True(oFile.CopyFromDB())
+        Assert.True(oFile.SaveToDB())
+        Assert.NotEqual(lID, oFile.SysPrtFileID)
+        Dim oCopy As New SysPrtTemplet.SysPrtFile
+        Assert.True(oCopy.LoadFromDB(oFile.SysPrtFileID))
+        Assert.Equal(conTemplet, oCopy.TempletData)
+    End Sub
 End Class

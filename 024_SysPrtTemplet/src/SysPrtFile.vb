@@ -224,6 +224,7 @@ Public Class SysPrtFile
         Dim bFlag As Boolean
 
         On Error GoTo ErrorHandle
+        strErrorMsg = ""
         If lKey < 0 Then lKey = lSysPrtFileID
         If lKey < 0 Then
             Return False
@@ -262,6 +263,7 @@ ErrorHandle:
         bFlag = (lKey = lSysPrtFileID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusAfterLoad)
         If bFlag Then
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusNew
+            bDataChange = True
             Return True
         End If
 
@@ -269,6 +271,7 @@ ErrorHandle:
         If bFlag Then
             lSysPrtFileID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusNew
+            bDataChange = True
             Return True
         Else
             Return False
@@ -369,6 +372,7 @@ ErrorHandle:
         adoRst = G_objService.DB_ExecSelectSQL("Select * From SysPrtFile Where SysPrtFileID = " & lKey, False)
         If adoRst.EOF Then
             LoadDataFromDB = False
+            adoRst.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -379,6 +383,8 @@ ErrorHandle:
         strInnerName = G_objService.SB_MyTrim(adoRst.Fields("InnerName").Value)
         If adoRst.Fields("TempletData").ActualSize > 0 Then
             strTempletData = G_objService.SB_MyTrim(adoRst.Fields("TempletData").GetChunk(adoRst.Fields("TempletData").ActualSize))
+        Else
+            strTempletData = ""
         End If
         strFileNote = G_objService.SB_MyTrim(adoRst.Fields("FileNote").Value)
         dtMakingDate = G_objService.DB_MyDate(adoRst.Fields("MakingDate").Value)
@@ -388,10 +394,12 @@ ErrorHandle:
         strDepartmentNo = G_objService.SB_MyTrim(adoRst.Fields("DepartmentNo").Value)
         lEditFlag = G_objService.SB_MyVal(adoRst.Fields("EditFlag").Value)
         strExpFileName = G_objService.SB_MyTrim(adoRst.Fields("ExpFileName").Value)
+        adoRst.Close()
 
         Exit Function
 ErrorHandle:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not adoRst Is Nothing AndAlso adoRst.State = ObjectStateEnum.adStateOpen Then adoRst.Close()
         Return False
     End Function
 
@@ -493,12 +501,16 @@ ErrorHandle:
         If bFlag Then
             strSQL = "Select TempletData From SysPrtFile Where SysPrtFileID=" & lKey
             adoRst.Open(strSQL, G_objService.DBConnection, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
-            bFlag = Not adoRst.EOF()
-            If bFlag Then
-                adoRst.Fields("TempletData").AppendChunk(strTempletData)
-                adoRst.Update()
+            Try
+                bFlag = Not adoRst.EOF()
+                If bFlag Then
+                    adoRst.Fields("TempletData").AppendChunk(strTempletData)
+                    adoRst.Update()
+                End If
+            Finally
+                If adoRst.EditMode <> EditModeEnum.adEditNone Then adoRst.CancelUpdate()
                 adoRst.Close()
-            End If
+            End Try
             bDataChange = False
         End If
     End Sub
