@@ -427,9 +427,13 @@ L1:
             LoadDataFromDB = False
         End If
 
+        objRs.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRs Is Nothing Then
+            If objRs.State <> ObjectStateEnum.adStateClosed Then objRs.Close()
+        End If
         LoadDataFromDB = False
 
     End Function
