@@ -134,4 +134,20 @@ Public Class PrtTempletTests
         Assert.True(oCopy.LoadFromDB(oFile.SysPrtFileID))
         Assert.Equal(conTemplet, oCopy.TempletData)
     End Sub
+
+    <Fact>
+    Public Sub MessageReadTimeIsKeptByTheUpdate()
+        Dim oSend As New SysPrtTemplet.SysPrtSend
+        Assert.True(oSend.SetService(TestDB.Service()))
+        oSend.JIDFrom = "U1"
+        oSend.JIDTo = "U2"
+        oSend.SendData = "<Msg>T-024</Msg>"
+        Assert.True(oSend.SaveToDB())
+        oSend.ReadFlag = 1
+        oSend.ReadDate = #3/4/2026 3:16:17 PM#
+        Assert.True(oSend.SaveToDB())
+        Dim oLoad As New SysPrtTemplet.SysPrtSend
+        Assert.True(oLoad.LoadFromDB(oSend.SysPrtSendID))
+        Assert.Equal(#3/4/2026 3:16:17 PM#, oLoad.ReadDate)
+    End Sub
 End Class

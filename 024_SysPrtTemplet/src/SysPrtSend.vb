@@ -26,8 +26,8 @@ Public Class SysPrtSend
     Dim dtReadDate As Date
 
     ''' <summary>
-    ''' Set only by the SendData setter and cleared once SaveAttachData has run for a positive key.
-    ''' ClearData and LoadFromDB do not reset it.
+    ''' Set by the SendData setter and by CopyFromDB, and cleared once SaveAttachData has run for a positive key.
+    ''' ClearData also resets it; LoadFromDB does not.
     ''' </summary>
     Private bDataChange As Boolean = False
 
@@ -184,12 +184,14 @@ L1:
 
         If lKey = lSysPrtSendID And lObjStatus = SysConst.SysObjStatusConstants.OnDB Then
             lObjStatus = SysConst.SysObjStatusConstants.ToDB
+            bDataChange = True
             CopyFromDB = True
         Else
             bOK = LoadFromDB(lKey)
             If bOK Then
                 lSysPrtSendID = -1
                 lObjStatus = SysConst.SysObjStatusConstants.ToDB
+                bDataChange = True
                 CopyFromDB = True
             Else
                 CopyFromDB = False
@@ -208,6 +210,7 @@ L1:
                     If lSysPrtSendID > 0 Then
                         ' The SendData write runs after the row exists. If it raises, SaveToDB
                         ' returns False even though the row is already stored and the ID is set.
+                        lObjStatus = 2
                         SaveAttachData(lSysPrtSendID)
                         lObjStatus = 1
                         SaveToDB = True
@@ -284,8 +287,8 @@ L1:
 
     End Function
     ''' <summary>
-    ''' GetChunk with ActualSize reads the whole long field in one call. An empty field leaves
-    ''' strSendData as it was.
+    ''' GetChunk with ActualSize reads the whole long field in one call. An empty field sets
+    ''' strSendData to an empty string.
     ''' </summary>
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
 
@@ -305,30 +308,36 @@ L1:
             dtReadDate = G_objService.DB_MyDate(objRs.Fields("ReadDate").Value)
             If objRs.Fields("SendData").ActualSize > 0 Then
                 strSendData = G_objService.SB_MyTrim(objRs.Fields("SendData").GetChunk(objRs.Fields("SendData").ActualSize))
+            Else
+                strSendData = ""
             End If
         Else
             LoadDataFromDB = False
         End If
+        objRs.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not objRs Is Nothing Then
+            If objRs.State <> ObjectStateEnum.adStateClosed Then objRs.Close()
+        End If
 
     End Function
     ''' <summary>
-    ''' Both dates are written as yyyy-MM-dd, so any time of day is lost on update.
+    ''' Both dates are written as yyyy-MM-dd HH:mm:ss, so the time of day is kept on update.
     ''' </summary>
     Private Function GetUpdateSQL() As String
 
         Dim strSQL As String
 
         strSQL = "Update SysPrtSend Set "
-        strSQL = strSQL & "MakingDate='" & Format(dtMakingDate, "yyyy-MM-dd") & "',"
+        strSQL = strSQL & "MakingDate='" & Format(dtMakingDate, "yyyy-MM-dd HH:mm:ss") & "',"
         strSQL = strSQL & "JIDFrom='" & G_objService.SB_FormatSQLString(strJIDFrom) & "',"
         strSQL = strSQL & "JIDTo='" & G_objService.SB_FormatSQLString(strJIDTo) & "',"
         strSQL = strSQL & "ReadFlag=" & lReadFlag & ","
-        strSQL = strSQL & "ReadDate='" & Format(dtReadDate, "yyyy-MM-dd") & "'"
+        strSQL = strSQL & "ReadDate='" & Format(dtReadDate, "yyyy-MM-dd HH:mm:ss") & "'"
         strSQL = strSQL & " Where SysPrtSendID=" & lSysPrtSendID
 
         Return strSQL
@@ -359,7 +368,7 @@ L0:
 
     End Function
     ''' <summary>
-    ''' SendData and bDataChange are not reset, so a pending SendData write carries over.
+    ''' SendData and bDataChange are also reset, so no pending SendData write carries over.
     ''' </summary>
     Public Sub ClearData(Optional ByVal bCopy As Boolean = False)
 
@@ -370,6 +379,8 @@ L0:
         strJIDTo = ""
         lReadFlag = 0
         dtReadDate = "1900-01-01"
+        strSendData = ""
+        bDataChange = False
 
     End Sub
 
@@ -401,11 +412,17 @@ L0:
 
             strSQL = "Select SendData From SysPrtSend Where SysPrtSendID=" & lKey
             objRs.Open(strSQL, G_objService.DBConnection, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
-            If Not objRs.EOF Then
-                objRs.Fields("SendData").AppendChunk(strSendData)
-                objRs.Update()
+            Try
+                If Not objRs.EOF Then
+                    objRs.Fields("SendData").AppendChunk(strSendData)
+                    objRs.Update()
+                End If
+            Catch
+                If objRs.EditMode <> EditModeEnum.adEditNone Then objRs.CancelUpdate()
+                Throw
+            Finally
                 objRs.Close()
-            End If
+            End Try
             bDataChange = False
         End If
     End Sub
