@@ -86,6 +86,7 @@ Public Class TempPicList
 
             rdPrtFile.MoveNext()
         Loop
+        rdPrtFile.Close()
 
         '加入节点记录数
         xmlAttr_Templet = xmlDoc.CreateAttribute("StdCnt")
@@ -105,6 +106,9 @@ Public Class TempPicList
 
 NOLIST_RETURN:
         G_objService.Sys_WriteDebug("RequestTempletList", Err.Description)
+        If Not rdPrtFile Is Nothing AndAlso (rdPrtFile.State And ObjectStateEnum.adStateOpen) <> 0 Then
+            rdPrtFile.Close()
+        End If
 
     End Sub
 
