@@ -50,8 +50,13 @@ Public Class TempPicUpload
             If Not strFolder.StartsWith(strBaseFolder, StringComparison.OrdinalIgnoreCase) Then
                 Throw New IOException("Invalid file name: " & strParaFileName)
             End If
+            Dim strExt As String = Path.GetExtension(strFolder).ToLowerInvariant()
+            If Array.IndexOf(New String() {".bmp", ".jpg", ".jpeg", ".png", ".gif", ".tif", ".tiff", ".ico", ".wmf", ".emf"}, strExt) < 0 Then
+                Throw New IOException("Invalid file type: " & strParaFileName)
+            End If
 
             fs = New FileStream(strFolder, FileMode.Create) '创建用于存储图片的文件;
+            Try
             '写入将用于前台显示的文件时，以保存的文件名为前台的名称，后台不做处理
             G_objService.Sys_WriteDebug("strFolder", strFolder)
             '读取内容写入时，当网站重新发布到服务器，已有文件被删除时引起系统错误
@@ -62,7 +67,9 @@ Public Class TempPicUpload
                 iStreamLen = req.InputStream.Read(arByte, 0, 1024)
             End While
 
-            fs.Close()
+            Finally
+                fs.Close()
+            End Try
 
             objPic = New SysPrtPic
             objPic.SetService(G_objService)
