@@ -57,6 +57,7 @@ Public Class TempletDelete
         Dim rsTemp As ADODB.Recordset
 
         rsTemp = G_objService.DB_ExecSelectSQL("Select EditFlag From SysPrtFile where SysPrtFileID=" & lSysPrtFileID.ToString)
+        Try
 
         If rsTemp.EOF = False Then
             If G_objService.SB_MyVal(rsTemp.Fields("EditFlag").Value) = 1 Then
@@ -67,6 +68,9 @@ Public Class TempletDelete
         Else
             Return False
         End If
+        Finally
+            rsTemp.Close()
+        End Try
     End Function
 
     Private Function DeleteTempletSetStatus(ByVal lSysPrtFileID As Integer) As Boolean
