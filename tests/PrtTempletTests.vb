@@ -150,4 +150,16 @@ Public Class PrtTempletTests
         Assert.True(oLoad.LoadFromDB(oSend.SysPrtSendID))
         Assert.Equal(#3/4/2026 3:16:17 PM#, oLoad.ReadDate)
     End Sub
+
+    <Fact>
+    Public Sub TempletListShowsTheDepartmentOfTheTemplet()
+        Dim strDep As String = "PD" & Now.Ticks
+        Assert.True(TestDB.Service().DB_ExecUpdateSQL("Insert Into MTDepartment (DepartmentNo,DepartmentNameC) Values ('" & strDep & "','Print Room')"))
+        Dim oRet As New Xml.XmlDocument
+        oRet.LoadXml(Run(New SysPrtTemplet.TempletSave, "TempletSave.ashx", "SysPrtFileID=-1&TempletIdx=3&OrderIdx=0&FileName=D.xml&InnerName=D-1&CurrUserNo=U1&CurrPwd=&CurrDepNo=" & strDep, conTemplet))
+        Dim strID As String = oRet.DocumentElement.GetAttribute("SysPrtFileID")
+        Dim oList As New Xml.XmlDocument
+        oList.LoadXml(Run(New SysPrtTemplet.TempletList, "TempletList.ashx", "TempletIdx=3&PrvOhterDep=0&CurrUserNo=U1&CurrPwd=&CurrDepNo=" & strDep, ""))
+        Assert.Equal("Print Room", CType(oList.SelectSingleNode("SysPrtFile/*[@SysPrtFileID='" & strID & "']"), Xml.XmlElement).GetAttribute("DEP"))
+    End Sub
 End Class

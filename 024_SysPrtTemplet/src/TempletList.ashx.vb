@@ -45,7 +45,7 @@ Public Class TempletList
 
 
         strSQL = "Select SysPrtFile.SysPrtFileID,SysPrtFile.TempletIdx,SysPrtFile.FileName,SysPrtFile.InnerName,SysPrtFile.EditFlag,SysPrtFile.MakingDate,SysPrtFile.LatestDate,MTDepartment.DepartmentNameC,MKPerson.EmployeeNameC AS MKPSN,LastPerson.EmployeeNameC AS LastPSN "
-        strSQL = strSQL & " From SysPrtFile LEFT JOIN MTDepartment ON SysPrtFile.DepartmentNo = MTDepartment.DepartmentNameC"
+        strSQL = strSQL & " From SysPrtFile LEFT JOIN MTDepartment ON SysPrtFile.DepartmentNo = MTDepartment.DepartmentNo"
         strSQL = strSQL & " LEFT JOIN MTEmployee as MKPerson ON SysPrtFile.MakingPersonNo = MKPerson.EmployeeNo"
         strSQL = strSQL & " LEFT JOIN MTEmployee as LastPerson ON SysPrtFile.LatestPersonNo = LastPerson.EmployeeNo"
 
@@ -123,6 +123,7 @@ Public Class TempletList
 
             rdPrtFile.MoveNext()
         Loop
+        rdPrtFile.Close()
 
         '加入节点记录数
         xmlAttr_Templet = xmlDoc.CreateAttribute("StdCnt")
@@ -142,6 +143,9 @@ Public Class TempletList
 
 NOLIST_RETURN:
         G_objService.Sys_WriteDebug("RequestTempletList", Err.Description)
+        If Not rdPrtFile Is Nothing AndAlso rdPrtFile.State = ObjectStateEnum.adStateOpen Then
+            rdPrtFile.Close()
+        End If
 
     End Sub
 
