@@ -49,7 +49,7 @@ Public Class TempletLoad
     End Sub
 
     Private Function GetTempletData(ByVal lTempletID As Integer) As String
-        Dim rdPrtFile As Recordset
+        Dim rdPrtFile As Recordset = Nothing
         GetTempletData = ""
 
 
@@ -74,6 +74,8 @@ Public Class TempletLoad
 
         Catch ex As Exception
             G_objService.Sys_WriteDebug("TempletLoad", ex.Message & " TempletID=" & lTempletID.ToString)
+        Finally
+            If rdPrtFile IsNot Nothing AndAlso rdPrtFile.State = ObjectStateEnum.adStateOpen Then rdPrtFile.Close()
         End Try
 
     End Function
