@@ -119,6 +119,7 @@ SendError:
         Dim rdtemp As Recordset
 
         rdtemp = G_objService.DB_ExecSelectSQL("Select EditFlag From SysPrtFile where SysPrtFileID=" & lSysPrtFileID.ToString)
+        Try
 
         If rdtemp.EOF = False Then
             If G_objService.SB_MyVal(rdtemp.Fields("EditFlag").Value) = 1 Then
@@ -129,6 +130,9 @@ SendError:
         Else
             Return False
         End If
+        Finally
+            rdtemp.Close()
+        End Try
     End Function
 
 
