@@ -31,7 +31,6 @@ Module modCommon
             End If
         End If
 
-        bOK = True
         If bOK = True Then
             '有错误存在，需要重新初始化连接
             objConn = New ADODB.Connection()
