@@ -21,7 +21,7 @@ Module modTemplet
         Case RGConstCurrentTime
             strValue = Format(Now, "HH:mm:ss")
         Case RGConstCurrentWeek
-            strValue = "星期" & CStr(CInt(Now.DayOfWeek))
+            strValue = "星期" & Mid("日123456", CInt(Now.DayOfWeek) + 1, 1)
         Case RGConstCurrentUserNo
             strValue = G_objService.LG_GetParaStr(101)
         Case RGConstCurrentUserNameC
