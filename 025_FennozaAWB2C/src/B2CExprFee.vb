@@ -475,14 +475,14 @@ L1:
 
     Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
         On Error GoTo L0
-        Dim mrc As Recordset
+        Dim mrc As Recordset = Nothing
 
         mrc = G_objService.DB_ExecSelectSQL("Select * From B2CExprFee Where B2CFeeID = " & lKey, False)
 
         LoadDataFromDB = False
         ' No row for the key returns False without setting a message. LoadFromDB then clears the
         ' record, so ErrorMessage may not explain the failure.
-        If mrc.EOF Then LoadDataFromDB = False : Exit Function
+        If mrc.EOF Then mrc.Close() : LoadDataFromDB = False : Exit Function
         LoadDataFromDB = True
 
         lExpressID = G_objService.SB_MyVal(mrc.Fields("ExpressID").Value)
@@ -507,10 +507,12 @@ L1:
         StrB2CFee9Note = G_objService.SB_MyTrim(mrc.Fields("B2CFee9Note").Value)
         StrB2CFee10Note = G_objService.SB_MyTrim(mrc.Fields("B2CFee10Note").Value)
 
+        mrc.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If mrc IsNot Nothing AndAlso mrc.State <> ObjectStateEnum.adStateClosed Then mrc.Close()
     End Function
 
     ''' <summary>
