@@ -791,7 +791,7 @@ L0:
                 CvtToMaterialNo = ""
             End If
         Else
-            strSQL = "Select MaterialNo From B2CShopItem Where ShopItemCode='" & G_objService.SB_FormatSQLString(strSkuCode) & "'"
+            strSQL = "Select MaterialNo From B2CShopItem Where ShopItemCode='" & G_objService.SB_FormatSQLString(strItemCode) & "'"
             recShopItemDtl = G_objService.DB_ExecSelectSQL(strSQL, False)
             If Not recShopItemDtl.EOF Then
                 strMaterialNo = G_objService.SB_MyTrim(recShopItemDtl.Fields("MaterialNo").Value)
@@ -809,7 +809,7 @@ L0:
     End Function
     Private Sub MakeSubSetErrFlag(ByVal lExprID As Integer, ByVal strErr As String)
         Dim strSQL As String
-        If lExprID > 1 Then
+        If lExprID > 0 Then
             strSQL = "Update B2CExpress Set ImpResultType=1,ImpResulteDate=GetDate(),ImpResultNote='" & G_objService.SB_FormatSQLString(strErr) & "' Where ExpressID=" & lExprID
             G_objService.DB_ExecUpdateSQL(strSQL, False)
         End If
