@@ -51,4 +51,32 @@ Public Class B2CTests
         Assert.Equal(lID2, CInt(o.DB_ExecSelectSQLTable("Select ExpressID From B2CExprStkCode Where StkBarCode='" & strCorp & "SC2'").Rows(0)(0)))
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select * From B2CExprStkCode Where UseFlag=0 And ExpressCorpNo='" & strCorp & "'").Rows.Count)
     End Sub
+    <Fact>
+    Public Sub CancellingOrderOutWithoutPlanDeletesItsOutboundOrder()
+        Dim o = TestDB.Service()
+        Dim lOut = o.DB_GetInsertID("Insert Into WMSOutMain (WareHouseNo,OutCustomerNo,OutMainDate) Values ('WH-B2C','C001','2026-01-10')")
+        Dim lID = o.DB_GetInsertID("Insert Into B2CExpress (B2CBarCode,OutPreMainID,OutMainID) Values ('',-1," & lOut & ")")
+        Dim oExp As New Fennoza.AWB2C.B2CExpress
+        oExp.SetService(o)
+        Assert.True(oExp.MakeWMSOutCancel(lID), oExp.ErrorMessage)
+        Assert.Equal(-1, CInt(o.DB_ExecSelectSQLTable("Select OutMainID From B2CExpress Where ExpressID=" & lID).Rows(0)(0)))
+        Assert.Equal(0, o.DB_ExecSelectSQLTable("Select OutMainID From WMSOutMain Where OutMainID=" & lOut).Rows.Count)
+    End Sub
+    <Fact>
+    Public Sub RemovingOrdersFromPlanSubtractsOnlyItsOwnOrders()
+        Dim o = TestDB.Service()
+        Dim strCargo As String = "RC" & Guid.NewGuid.ToString("N").Substring(0, 10)
+        Dim lPlan = o.DB_GetInsertID("Insert Into WMSOutPreMain (OutMainID) Values (-1)")
+        Dim lOther = o.DB_GetInsertID("Insert Into WMSOutPreMain (OutMainID) Values (-1)")
+        Dim lA = o.DB_GetInsertID("Insert Into B2CExpress (B2CBarCode,OutPreMainID,OutMainID) Values (''," & lPlan & ",-1)")
+        Dim lB = o.DB_GetInsertID("Insert Into B2CExpress (B2CBarCode,OutPreMainID,OutMainID) Values (''," & lOther & ",-1)")
+        o.DB_ExecUpdateSQL("Insert Into WMSOutPreItem (OutPreMainID,ExpressID,OutPreItemCargoNo,OutPreItemQty,ReadyItemQty) Values (-1," & lA & ",'" & strCargo & "',2,0)")
+        o.DB_ExecUpdateSQL("Insert Into WMSOutPreItem (OutPreMainID,ExpressID,OutPreItemCargoNo,OutPreItemQty,ReadyItemQty) Values (-1," & lB & ",'" & strCargo & "',3,0)")
+        Dim lComb = o.DB_GetInsertID("Insert Into WMSOutPreItem (OutPreMainID,ExpressID,OutPreItemCargoNo,OutPreItemQty,ReadyItemQty) Values (" & lPlan & ",-1,'" & strCargo & "',10,0)")
+        Dim oExp As New Fennoza.AWB2C.B2CExpress
+        oExp.SetService(o)
+        Assert.True(oExp.MaketAddExpress(lPlan, False, lA & "," & lB), oExp.ErrorMessage)
+        Assert.Equal(8D, CDec(o.DB_ExecSelectSQLTable("Select OutPreItemQty From WMSOutPreItem Where OutPreItemID=" & lComb).Rows(0)(0)))
+        Assert.Equal(lOther, CInt(o.DB_ExecSelectSQLTable("Select OutPreMainID From B2CExpress Where ExpressID=" & lB).Rows(0)(0)))
+    End Sub
 End Class

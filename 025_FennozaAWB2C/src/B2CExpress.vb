@@ -3407,7 +3407,7 @@ L0:
             lOutPreMainID = G_objService.SB_MyVal(rsMy.Fields("OutPreMainID").Value)
             lOutMainID = G_objService.SB_MyVal(rsMy.Fields("OutMainID").Value)
 
-            If lOutPreMainID < 0 And lOutPreMainID < 0 Then
+            If lOutPreMainID < 0 And lOutMainID < 0 Then
                 strErrorMsg = "未出库，不可取消!"
                 Return False
             Else
@@ -3577,6 +3577,7 @@ L0:
                 strSQL = "Select WMSOutPreItem.OutPreItemCargoNo,SUM(WMSOutPreItem.OutPreItemQty) AS TotalQty,RealOutPreItem.OutPreItemID,RealOutPreItem.OutPreItemQty,RealOutPreItem.ReadyItemQty From WMSOutPreItem,B2CExpress,WMSOutPreItem AS RealOutPreItem Where WMSOutPreItem.ExpressID=B2CExpress.ExpressID"
                 strSQL = strSQL & " And RealOutPreItem.OutPreItemCargoNo=WMSOutPreItem.OutPreItemCargoNo"
                 strSQL = strSQL & " And RealOutPreItem.OutPreMainID=" & lMyOutPreMainID
+                strSQL = strSQL & " And B2CExpress.OutPreMainID=" & lMyOutPreMainID
                 strSQL = G_objService.SB_AddSQLString(strSQL, strAttSQL)
                 strSQL = strSQL & " Group by WMSOutPreItem.OutPreItemCargoNo,RealOutPreItem.OutPreItemID,RealOutPreItem.OutPreItemQty,RealOutPreItem.ReadyItemQty"
                 rsMy = New ADODB.Recordset
@@ -4034,14 +4035,16 @@ L0:
         strSQL = strSQL & " Order By B2CExpress.ExpressID"
 
         rsMy = G_objService.DB_ExecSelectSQL(strSQL, False)
+        strB2CIDs = "," & strB2CIDs.Replace(" ", "") & ","
         Do Until rsMy.EOF
-            ' Three replacements remove the ID whether it stands before a comma, after one, or
-            ' alone. With "12,34,56" and 34 short, the list becomes "12,56".
-            strB2CIDs = strB2CIDs.Replace(G_objService.SB_MyTrim(rsMy.Fields("ExpressID").Value) & ",", "")
-            strB2CIDs = strB2CIDs.Replace("," & G_objService.SB_MyTrim(rsMy.Fields("ExpressID").Value), "")
-            strB2CIDs = strB2CIDs.Replace(G_objService.SB_MyTrim(rsMy.Fields("ExpressID").Value), "")
+            ' The list is wrapped in commas so that only whole IDs are removed. With "12,34,56"
+            ' and 34 short, the list becomes "12,56".
+            Do While strB2CIDs.Contains("," & G_objService.SB_MyTrim(rsMy.Fields("ExpressID").Value) & ",")
+                strB2CIDs = strB2CIDs.Replace("," & G_objService.SB_MyTrim(rsMy.Fields("ExpressID").Value) & ",", ",")
+            Loop
             rsMy.MoveNext()
         Loop
+        strB2CIDs = strB2CIDs.Trim(","c)
 
         If strB2CIDs.Length > 0 Then
             For i = 1 To G_objService.SB_SeperateGetCount(strB2CIDs, ",")
