@@ -800,7 +800,7 @@ Public Class B2CFunMain
 
             G_MakeLogB2C(G_objService, SysLogType.Log_B2C_Express, "订单出库成功!", lExpressID, -1, -1)
 
-            SubExecScript(G_objService, 98031, lExpressID, SysConst.SysB2CStatus.conB2CStatusWT, -1)
+            SubExecScript(G_objService, 98031, lExpressID, SysConst.SysB2CStatus.conB2CStatusOut, -1)
 
             Return True
         Else
