@@ -463,6 +463,7 @@ ErrHand:
         ' ErrorToString adds.
         If rc.EOF Then
             LoadDataFromDB = False
+            rc.Close()
             Exit Function
         End If
 
@@ -484,11 +485,13 @@ ErrHand:
         strClassNo = G_objService.SB_MyTrim(rc.Fields("ClassNo").Value)
         strDepartmentNo = G_objService.SB_MyTrim(rc.Fields("DepartmentNo").Value)
         strSectionNo = G_objService.SB_MyTrim(rc.Fields("SectionNo").Value)
+        rc.Close()
 
         Exit Function
 
 ErrHand:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rc Is Nothing AndAlso rc.State = ADODB.ObjectStateEnum.adStateOpen Then rc.Close()
         LoadDataFromDB = False
         Exit Function
 
@@ -630,6 +633,7 @@ ErrHand:
         Else
             CheckKeyExist = True
         End If
+        rc.Close()
 
     End Function
 End Class
