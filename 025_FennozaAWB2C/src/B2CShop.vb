@@ -506,18 +506,22 @@ L1:
     Dim rsTemp As ADODB.Recordset = Me.G_objService.DB_ExecSelectSQL("Select ShopID From B2CShop Where SID='" & Me.G_objService.SB_FormatSQLString(strSID) & "'", False)
     ' Only the first row is used when several rows share the SID.
     If rsTemp.EOF = False Then
-      If Me.LoadDataFromDB(Me.G_objService.SB_MyVal(rsTemp.Fields("ShopID").Value)) Then
-        Me.lShopID = Me.G_objService.SB_MyVal(rsTemp.Fields("ShopID").Value)
+      Dim lFoundID As Integer = Me.G_objService.SB_MyVal(rsTemp.Fields("ShopID").Value)
+      rsTemp.Close()
+      If Me.LoadDataFromDB(lFoundID) Then
+        Me.lShopID = lFoundID
         Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.enuLoadCompleted
         Return True
       End If
     Else
       ' When no row matches, the method returns False and the current data is kept. ClearData runs
       ' only on an error.
+      rsTemp.Close()
       Return False
     End If
     Exit Function
 L0:
+    If rsTemp IsNot Nothing AndAlso rsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTemp.Close()
     Call Me.ClearData()
     Me.strErrorMsg = Me.strErrorMsg & ErrorToString()
     Return False
@@ -650,6 +654,7 @@ L1:
     On Error GoTo L0
     Dim rsTemp As ADODB.Recordset = Me.G_objService.DB_ExecSelectSQL("Select * From B2CShop Where ShopID = " & lKey, False)
     If rsTemp.EOF Then
+      rsTemp.Close()
       Return False
     End If
     ' The result is set to True before the fields are read. A read error still ends at L0 and
@@ -683,8 +688,10 @@ L1:
     Me.strPromoteNo = Me.G_objService.SB_MyTrim(rsTemp.Fields("PromoteNo").Value)
     Me.strWareHouseNo = Me.G_objService.SB_MyTrim(rsTemp.Fields("WareHouseNo").Value)
     Me.strB2CFromPhone = Me.G_objService.SB_MyTrim(rsTemp.Fields("B2CFromPhone").Value)
+    rsTemp.Close()
     Exit Function
 L0:
+    If rsTemp IsNot Nothing AndAlso rsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTemp.Close()
     Me.strErrorMsg = Me.strErrorMsg & ErrorToString()
     Return False
   End Function
