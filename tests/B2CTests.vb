@@ -79,4 +79,16 @@ Public Class B2CTests
         Assert.Equal(8D, CDec(o.DB_ExecSelectSQLTable("Select OutPreItemQty From WMSOutPreItem Where OutPreItemID=" & lComb).Rows(0)(0)))
         Assert.Equal(lOther, CInt(o.DB_ExecSelectSQLTable("Select OutPreMainID From B2CExpress Where ExpressID=" & lB).Rows(0)(0)))
     End Sub
+    <Fact>
+    Public Sub DeletedShopItemLeavesNoRow()
+        Dim o = TestDB.Service()
+        Dim oItem As New Fennoza.AWB2C.B2CShopItem
+        oItem.SetService(o)
+        oItem.ShopItemCode = "D" & Guid.NewGuid.ToString("N").Substring(0, 10)
+        oItem.ShopItemName = "Tea"
+        Assert.True(oItem.SaveToDB(), oItem.ErrorMessage)
+        Dim lID As Integer = oItem.ShopItemID
+        Assert.True(oItem.Delete(), oItem.ErrorMessage)
+        Assert.Equal(0, o.DB_ExecSelectSQLTable("Select ShopItemID From B2CShopItem Where ShopItemID=" & lID).Rows.Count)
+    End Sub
 End Class

@@ -677,7 +677,7 @@ SaveErr:
 
             strSQL = "Delete From B2CShopItem Where ShopItemID= " & CStr(lKey) & vbNewLine
 
-            strSQL = "Delete From B2CShopItemDtl Where ShopItemID= " & CStr(lKey)
+            strSQL = strSQL & "Delete From B2CShopItemDtl Where ShopItemID= " & CStr(lKey)
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                 lObjStatus = SysObjStatusConstants.SysObjStatus_New
                 bolRet = True
