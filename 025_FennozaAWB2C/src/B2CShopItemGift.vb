@@ -345,6 +345,7 @@ ErrorHandler:   '错误处理
 
         ADOR = G_objService.DB_ExecSelectSQL("Select * From B2CShopItemGift Where ShopItemGiftID = " & CStr(lKey), False)
         If ADOR.EOF Then          '根据关键字没有对象存在, 属于逻辑错误
+            ADOR.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -355,6 +356,7 @@ ErrorHandler:   '错误处理
         lValidFlag = G_objService.SB_MyVal(ADOR.Fields("ValidFlag").Value)
         dtValidToDate = G_objService.DB_MyDate(ADOR.Fields("ValidToDate").Value)
         strGiftNote = G_objService.SB_MyTrim(ADOR.Fields("GiftNote").Value)
+        ADOR.Close()
         Exit Function
 
 ErrorHandler:   '错误处理
