@@ -91,4 +91,11 @@ Public Class B2CTests
         Assert.True(oItem.Delete(), oItem.ErrorMessage)
         Assert.Equal(0, o.DB_ExecSelectSQLTable("Select ShopItemID From B2CShopItem Where ShopItemID=" & lID).Rows.Count)
     End Sub
+    <Fact>
+    Public Sub ShopMaterialLookupOfUnknownNumIidFails()
+        Dim o = TestDB.Service()
+        Dim oMat As New Fennoza.AWB2C.B2CShopMaterial
+        oMat.SetService(o)
+        Assert.False(oMat.LoadFromDB("N" & Guid.NewGuid.ToString("N").Substring(0, 10)))
+    End Sub
 End Class

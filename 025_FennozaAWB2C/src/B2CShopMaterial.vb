@@ -367,11 +367,10 @@ L1:
         If Not rs.EOF Then
             lShopMaterialID = CInt(G_objService.SB_MyVal(rs("ShopMaterialID").Value))
             lngRtnVal = True
+            lObjStatus = SysConst.SysObjStatusConstants.Stored
         End If
 
-        lObjStatus = SysConst.SysObjStatusConstants.Stored
-
-		Return True
+		Return lngRtnVal
 L0:
 		ClearData()
 		strErrorMsg += ErrorToString()
