@@ -459,7 +459,7 @@ L0:
         dtValidDate = CDate("1900-01-01")
         strPromoteNote = ""
         dtValidFromDate = CDate("1900-01-01")
-        dtValidToDate = CDate("1990-01-01")
+        dtValidToDate = CDate("1900-01-01")
         cFromQty = 0
         cToQty = 0
     End Sub
