@@ -154,10 +154,14 @@ EndError:
                 SaveToDB = True
             Else
                 strErrorMsg = objImEx.ErrorMessage
+                Exit Function
             End If
         Else
             'first false  [0:not new]
-            objImEx.SaveToDB()
+            If Not objImEx.SaveToDB() Then
+                strErrorMsg = objImEx.ErrorMessage
+                Exit Function
+            End If
             'Con status saveing
             objConStatus.SaveToDB(1, objImEx.ConMImExID)
             'Save
@@ -253,7 +257,10 @@ EndError:
         If objConStatus.SaveToDB(1, objImEx.ConMImExID) Then objImEx.ConStatusID = objConStatus.ConMStatusID
         'set order  bill info
         'ver 1.0.18.228 add for VIP on 2008-1-16
-        If objImEx.OrderBillID <= 0 Then Exit Sub
+        If objImEx.OrderBillID <= 0 Then
+            objImEx.SaveToDB()
+            Exit Sub
+        End If
         'ver 1.0.40.03 add on 2008-12-22
         ' R003 导入动态数据时,系统自动产生的数据要自动带入对应的打单信息。
         '
