@@ -161,25 +161,28 @@ EndError:
                 SaveToDB = True
             Else
                 strErrorMsg = objConMain.ErrorMessage
+                Exit Function
             End If
         Else 'ver 1.0.18.225 start add for bug on 2008-01-14
             'first false  [0:not new]
-            objConMain.SaveToDB()
+            Dim bOK As Boolean = objConMain.SaveToDB()
+            If Not bOK Then strErrorMsg = objConMain.ErrorMessage
             'Save
             '
-            objImport.SaveToDB()
-            objExport.SaveToDB()
+            bOK = objImport.SaveToDB() And bOK
+            bOK = objExport.SaveToDB() And bOK
             'Con status saveing
             If objImOP.Obj_ConOP.objStatus <> CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusDel Then
                 ' Operations still new (SysObjStatusDel) are skipped. Import and export are always passed to their
                 ' own SaveToDB, which checks their status itself.
-                objImOP.SaveToDB()
+                bOK = objImOP.SaveToDB() And bOK
             End If
             If objExOP.Obj_ConOP.objStatus <> CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusDel Then
-                objExOP.SaveToDB()
+                bOK = objExOP.SaveToDB() And bOK
             End If
-            objConStatus.SaveToDB(0, objConMain.ConMConID)
+            bOK = objConStatus.SaveToDB(0, objConMain.ConMConID) And bOK
             'ver 1.0.18.225 end
+            If Not bOK Then Exit Function
             SaveToDB = True
         End If
 
@@ -340,5 +343,6 @@ EndError:
         Else
             GetPortRegionNo = ""
         End If
+        objRs.Close()
     End Function                  'ver 1.0.18.201 add
 End Class
