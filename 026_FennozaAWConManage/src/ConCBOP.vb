@@ -126,15 +126,16 @@ L1:
                 strErrorMsg = objOP.ErrorMessage
             End If
         Else
-            objOP.SaveToDB()
+            Dim bOK As Boolean = objOP.SaveToDB()
+            If Not bOK Then strErrorMsg = objOP.ErrorMessage
             ' Existing records use the same type codes as a new save: 2 for the hand-out
             ' status and 3 for the return status.
-            objConGetStatus.SaveToDB(2, objOP.ConMOpID)
-            objConBackStatus.SaveToDB(3, objOP.ConMOpID)
-            SaveToDB = True
+            If Not objConGetStatus.SaveToDB(2, objOP.ConMOpID) Then bOK = False
+            If Not objConBackStatus.SaveToDB(3, objOP.ConMOpID) Then bOK = False
+            SaveToDB = bOK
         End If
 
-        Return True
+        Return SaveToDB
     End Function
     Public Function CopyFromDB(ByVal bNewOBL As Boolean, Optional ByVal lBillKey As Integer = -1) As Boolean
         Return False
