@@ -16,4 +16,19 @@ Public Class ConManageTests
         Assert.Equal("P01", dt.Rows(0)("Op1PersonNo"))
         Assert.Equal("提箱 done", dt.Rows(0)("OperateNote"))
     End Sub
+
+    ' An import/export record with no bill owns its voyage row, and deleting the record deletes that row too.
+    <Fact>
+    Public Sub DeletingAnImExWithoutBillDeletesItsVoyageRow()
+        Dim o = TestDB.Service()
+        Dim lVoy As Integer = o.DB_GetInsertID("Insert Into SvcOrderVslvoyage (VessleName,Voyage) Values ('MV TEST','026E')", False)
+        Dim oImEx As New Fennoza.AWConManage.ConMImEx
+        Assert.True(oImEx.SetService(o))
+        oImEx.OrderVslvoyageID = lVoy
+        Assert.True(oImEx.SaveToDB(), oImEx.ErrorMessage)
+        Dim lKey As Integer = oImEx.ConMImExID
+        Assert.True(oImEx.Delete(lKey), oImEx.ErrorMessage)
+        Assert.Equal(0, o.DB_ExecSelectSQLTable("Select ConMImExID From ConMImEx Where ConMImExID=" & lKey).Rows.Count)
+        Assert.Equal(0, o.DB_ExecSelectSQLTable("Select OrderVslvoyageID From SvcOrderVslvoyage Where OrderVslvoyageID=" & lVoy).Rows.Count)
+    End Sub
 End Class

@@ -600,7 +600,7 @@ L1:
                 If lOrderVslvoyageID > 0 Then
                     strSql = strSql & "Delete From " & _
                             "SvcOrderVslvoyage" & _
-                            " Where OrderVslvoyage=" & _
+                            " Where OrderVslvoyageID=" & _
                             lOrderVslvoyageID & vbCrLf
                 End If
                 If lOrderCustomerID > 0 Then
