@@ -460,7 +460,7 @@ L1:
         Dim rdSet As ADODB.Recordset
         rdSet = G_objService.DB_ExecSelectSQL("Select * From ConMOP Where ConMOpID = " & lKey, False)
         ' No matching row gives False, and LoadFromDB then clears the object.
-        If rdSet.EOF Then LoadDataFromDB = False : Exit Function
+        If rdSet.EOF Then LoadDataFromDB = False : rdSet.Close() : Exit Function
         LoadDataFromDB = True
         ' Fields are set directly rather than through the properties, so reading a row does
         ' not call ChangeObjStatus and mark the object modified.
@@ -483,8 +483,10 @@ L1:
         strBackNote = G_objService.SB_MyTrim(rdSet.Fields("BackNote").Value)
         dtBackMakingDate = G_objService.DB_MyDate(rdSet.Fields("BackMakingDate").Value)
         strBackMakingPersonNo = G_objService.SB_MyTrim(rdSet.Fields("BackMakingPersonNo").Value)
+        rdSet.Close()
         Exit Function
 L0:
+        If Not rdSet Is Nothing AndAlso rdSet.State = ADODB.ObjectStateEnum.adStateOpen Then rdSet.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
