@@ -136,9 +136,12 @@ L1:
           If lConMOperateID > 0 Then
             lObjStatus = SysObjStatusConstants.SysObj_WellLoaded
             SaveToDB = True
-            ' Links the new record to its ConMCon row; the result of this update is not checked.
+            ' Links the new record to its ConMCon row; a failed update fails the save.
             sSQL = "Update ConMCon Set ConOperateID=" & lConMOperateID & " Where ConMConID=" & lBillKey
-            G_objService.DB_ExecUpdateSQL(sSQL, False)
+            If Not G_objService.DB_ExecUpdateSQL(sSQL, False) Then
+              strErrorMsg = "更新数据错误!"
+              GoTo L1
+            End If
           Else
             strErrorMsg = "新增数据错误!"
             GoTo L1
@@ -213,12 +216,14 @@ L1:
 
     If rsTemp.EOF Then
       LoadDataFromDB = False
+      rsTemp.Close()
       Exit Function
     Else
       LoadDataFromDB = True
       dtBeginDate = G_objService.DB_MyDate(rsTemp.Fields("BeginDate").Value)
       dtEndDate = G_objService.DB_MyDate(rsTemp.Fields("EndDate").Value)
       strOperateNote = G_objService.SB_MyTrim(rsTemp.Fields("OperateNote").Value)
+      rsTemp.Close()
     End If
     Exit Function
 L0:
@@ -304,9 +309,8 @@ L0:
     If bOver = True Then
       lFlag = 1
       If strOpPersonNo = "" Then strOpPersonNo = G_objService.LG_GetParaStr(101)
-      ' Today is turned into a string by the current culture, not by the yyyy-MM-dd format used
-      ' elsewhere.
-      If strOpDate = "" Then strOpDate = Today
+      ' Today is turned into a string by the yyyy-MM-dd format used elsewhere.
+      If strOpDate = "" Then strOpDate = Format(Today, "yyyy-MM-dd")
       If strOpTime = "" Then strOpTime = Format(Now, "HH:mm")
     Else
       lFlag = 0
@@ -411,6 +415,7 @@ L0:
     Else
       strErrorMsg = "未找到对应的箱子!"
     End If
+    rsTemp.Close()
     GetDayLong = lDayLong
   End Function
 
