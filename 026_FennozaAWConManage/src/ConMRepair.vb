@@ -501,6 +501,7 @@ L1:
       rsData = G_objService.DB_ExecSelectSQL(strSQL, False)
       ' A missing row returns False without a message, and LoadFromDB treats that as failure.
       If rsData.EOF Then
+        rsData.Close()
         Return False
       End If
       ' Fields are set directly, bypassing the property setters, so loading does not call
@@ -530,9 +531,11 @@ L1:
       strYardNo = G_objService.SB_MyTrim(rsData.Fields("YardNo").Value)
 
 
+      rsData.Close()
       Return True
 L0:
       strErrorMsg = strErrorMsg & Err.Description
+      If rsData IsNot Nothing AndAlso rsData.State = ObjectStateEnum.adStateOpen Then rsData.Close()
       Return False
    End Function
 
