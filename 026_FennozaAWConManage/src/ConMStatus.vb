@@ -538,12 +538,16 @@ ErrorHandler:
               ' A returned ID of 0 or less counts as a failed insert.
               If lConMStatusID > 0 Then
                   ' The ID must exist before the owner row can point at it, so the link is written
-                  ' after the insert. SaveToDB is already True at this point; the result of the
-                  ' owner update doesn't change that.
+                  ' after the insert. A failed owner update makes SaveToDB return False.
                   lObjStatus = SysObjStatusConstants.SysObjSaved
                   SaveToDB = True
                   strSQL = GetUdtFatherSQL(lFromType, lBillKey)
-                  Call G_objService.DB_ExecUpdateSQL(strSQL, False)
+                  If strSQL <> CStr(True) Then
+                      If Not G_objService.DB_ExecUpdateSQL(strSQL, False) Then
+                          strErrorMsg = "更新关联数据错误!"
+                          GoTo ErrorHandler
+                      End If
+                  End If
               Else
                   strErrorMsg = "新增数据错误!"
                   GoTo ErrorHandler
@@ -636,6 +640,7 @@ ErrorHandler:
         ' handler.
         If rs.EOF Then
             LoadDataFromDB = False
+            rs.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -666,11 +671,15 @@ ErrorHandler:
         strPreOperatePersonNo = G_objService.SB_MyTrim(rs.Fields("PreOperatePersonNo").Value)
         strPreStatusNote = G_objService.SB_MyTrim(rs.Fields("PreStatusNote").Value)
         lPreCurrStatusType = CInt(G_objService.SB_MyVal(rs.Fields("PreCurrStatusType").Value))
+        rs.Close()
         Exit Function
 
 ErrorHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rs Is Nothing Then
+            If rs.State = ObjectStateEnum.adStateOpen Then rs.Close()
+        End If
     End Function
 
     ''' <summary>
