@@ -1642,10 +1642,9 @@ ErrorHandler:
             strSQL = "Delete ConMTContainer Where ContainerCode= '" & G_objService.SB_FormatSQLString(strKey) & "'"
 
             If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
-                ' After any successful delete this object goes to state 0 and ClearData runs
-                ' below. This happens even when strKey named another record, so the object's own
-                ' unsaved data is lost as well.
-                lObjStatus = 0
+                ' When strKey is this object's own key, it goes to state 0 and ClearData runs
+                ' below. A delete of another record leaves this object's data and state as they were.
+                If strKey = strContainerCode Then lObjStatus = 0
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -1660,7 +1659,7 @@ ErrorHandler:
 
         ' Reached only after a successful delete. The failure and no-connection branches leave
         ' early and keep the data.
-        Call ClearData()
+        If strKey = strContainerCode Then Call ClearData()
         Exit Function
 
 ErrorHandler:
@@ -1686,6 +1685,7 @@ ErrorHandler:
         ' the old values.
         If rds.EOF = True Then
             LoadDataFromDB = False
+            rds.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -1831,11 +1831,13 @@ ErrorHandler:
         lEngineInsurance = G_objService.SB_MyVal(rds.Fields("EngineInsurance").Value)
         lEngineCryogenic = G_objService.SB_MyVal(rds.Fields("EngineCryogenic").Value)
         lPreConStatusID = G_objService.SB_MyVal(rds.Fields("PreConStatusID").Value)
+        rds.Close()
         Exit Function
 
 ErrorHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rds Is Nothing AndAlso rds.State = ADODB.ObjectStateEnum.adStateOpen Then rds.Close()
 
 
     End Function
@@ -2387,7 +2389,10 @@ ErrorHandler:
         ' this statement changes only the database row, and this object's StatusType keeps its old
         ' value. If the object is in state 2, a later SaveToDB writes that old value back over the
         ' change made here.
-        G_objService.DB_ExecUpdateSQL("Update ConMTContainer Set StatusType=" & lStatusType & " where ContainerCode='" & G_objService.SB_FormatSQLString(strContainerCode) & "'", False)
+        If G_objService.DB_ExecUpdateSQL("Update ConMTContainer Set StatusType=" & lStatusType & " where ContainerCode='" & G_objService.SB_FormatSQLString(strContainerCode) & "'", False) = False Then
+            strErrorMsg = "更新数据错误!"
+            Exit Sub
+        End If
 
         ' Old and new status both go through DB_ConstConvert with the same two leading arguments.
         ' The two results are joined by " 变成 ", and that text becomes OperateNote.
@@ -2396,8 +2401,8 @@ ErrorHandler:
         ' so it lands in the InvoiceCode column of SysAccLog. The other code, bank and fee-type
         ' columns get empty strings, the pay type gets -1 and the amount gets zero.
         strSQL = GetAccLogSQL(G_objService, -1, 500, strAccLog, strContainerCode, "", "", "", Decimal.Zero, -1, "", "")
-        ' Neither DB_ExecUpdateSQL result is looked at. The log insert runs even when the status
-        ' update before it did not succeed, and nothing here reacts to either outcome.
+        ' The log insert runs only after the status update succeeded. Its own result is not
+        ' looked at.
         G_objService.DB_ExecUpdateSQL(strSQL, False)
 
     End Sub
