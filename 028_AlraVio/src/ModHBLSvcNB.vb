@@ -47,6 +47,7 @@ Module ModHBLSvcNB
         ' order row missing returns no row and produces no segments.
         objRs = G_objService.DBConnection.Execute(strSQL)
 
+        Try
         If Not objRs.EOF Then
             '10 N/M Bill of lading number                   HBL# ( 14 )
             If bShow10 Then
@@ -96,6 +97,9 @@ Module ModHBLSvcNB
                 strHBL = strHBL & Get71(objRs)
             End If
         End If
+        Finally
+            objRs.Close()
+        End Try
 
         GetHBillNB = strHBL
     End Function
@@ -133,6 +137,7 @@ Module ModHBLSvcNB
                     " And (SvcOrderBill.OrderBillID=" & rs.Fields("OrderBillID").Value & ")")
         ' If the order bill itself is missing, the org code field and its ":" are both left out
         ' and the segment ends right after "SHTDNB:".
+        Try
         If Not rsPre.EOF Then
             If G_objService.SB_MyTrim(rsPre.Fields("orgcode").Value) <> "" Then
                 l00Rcd = l00Rcd & FormatField(G_objService.SB_MyTrim(rsPre.Fields("orgcode").Value), 35) & ":"
@@ -142,6 +147,9 @@ Module ModHBLSvcNB
                 l00Rcd = l00Rcd & "PENNBO" & ":"
             End If
         End If
+        Finally
+            rsPre.Close()
+        End Try
 
         l00Rcd = l00Rcd & "'"
 
@@ -193,18 +201,26 @@ Module ModHBLSvcNB
 
         ' Field positions after this point depend on this row. Without it the code, the name and
         ' the "::" after them are all left out.
+        Try
         If Not rsPre.EOF Then
             s12Rcd = s12Rcd & FormatField(G_objService.SB_MyTrim(rsPre.Fields("PortNo").Value), 35) & ":"
             s12Rcd = s12Rcd & FormatField(G_objService.SB_MyTrim(rsPre.Fields("PortNameC").Value), 35) & "::"
         End If
+        Finally
+            rsPre.Close()
+        End Try
 
         'destination
         rsPre = G_objService.DBConnection.Execute("Select MTPort.PortNameC From MTPort,SvcOrderPort,SvcOrderBill Where  SvcOrderBill.OrderPortID=SvcOrderPort.OrderPortID and SvcOrderPort.DeliveryPortNo *= MTPort.PortNo And (SvcOrderBill.OrderBillID=" & rs.Fields("OrderBillID").Value & ")")
+        Try
         If Not rsPre.EOF Then
             s12Rcd = s12Rcd & FormatField(G_objService.SB_MyTrim(rsPre.Fields("PortNameC").Value), 70) & "::"
 
             s12Rcd = s12Rcd & FormatField(G_objService.SB_MyTrim(rsPre.Fields("PortNameC").Value), 70)
         End If
+        Finally
+            rsPre.Close()
+        End Try
 
         s12Rcd = s12Rcd & "'"
 
@@ -506,6 +522,7 @@ Module ModHBLSvcNB
         ' it, one type spread over the result would produce several 40 segments.
         rs7405 = G_objService.DBConnection.Execute(
             "Select StandarCode From SvcConBill,SvcConDetail,MTContainerType Where  SvcConBill.ConBillID=SvcConDetail.ConBillID and SvcConBill.ContainerTypeNo *= MTContainerType.ContainerTypeNo And (SvcConDetail.HBillID=" & G_objService.SB_MyVal(rs.Fields("HBillID").Value) & ") order by StandarCode")
+        Try
         Do While Not rs7405.EOF
             If lastCode = "google" Then lastCode = G_objService.SB_MyTrim(rs7405.Fields("StandarCode").Value)
             ' A change of code closes the previous run: its code and count j are written, and the
@@ -533,8 +550,12 @@ Module ModHBLSvcNB
             End If
             rs7405.MoveNext()
         Loop
+        Finally
+            rs7405.Close()
+        End Try
 
         ' The last run is never closed inside the loop, so it is written here.
+        If j > 0 Then
         s40Rcd = s40Rcd & "40:"
         s40Rcd = s40Rcd & FormatField(lastCode, 35) & ":"
         s40Rcd = s40Rcd & FormatField(j, 6) & ":"
@@ -544,6 +565,7 @@ Module ModHBLSvcNB
             s40Rcd = s40Rcd & "F'"
         End If
         s40Rcd = s40Rcd & vbCrLf
+        End If
         Get40 = s40Rcd
     End Function
 
