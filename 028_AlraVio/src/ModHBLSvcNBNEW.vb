@@ -95,6 +95,7 @@ Module ModHBLSvcNBNEW
 
 
         End If
+        rs.Close()
 
     End Function
 
@@ -140,6 +141,7 @@ Module ModHBLSvcNBNEW
                 Get00NBNEW = Get00NBNEW & ":"
             End If
         End If
+        rsTemp.Close()
 
 
         '此位置是预留给校验码
@@ -186,6 +188,7 @@ Module ModHBLSvcNBNEW
             Get12NEW = Get12NEW & FormatField$(G_objService.SB_MyTrim(rsTemp.Fields("PortNameC").Value), 35)
             Get12NEW = Get12NEW & "::"
         End If
+        rsTemp.Close()
 
         sSQL = "Select MTPort.PortNameC From MTPort,SvcOrderPort,SvcOrderBill Where  SvcOrderBill.OrderPortID=SvcOrderPort.OrderPortID and SvcOrderPort.DeliveryPortNo *= MTPort.PortNo And (SvcOrderBill.OrderBillID=" & rs.Fields("OrderBillID").Value & ")"
         rsTemp = G_objService.DBConnection.Execute(sSQL)
@@ -200,6 +203,7 @@ Module ModHBLSvcNBNEW
             Get12NEW = Get12NEW & FormatField$(G_objService.SB_MyTrim(rsTemp.Fields("PortNameC").Value), 70)
 
         End If
+        rsTemp.Close()
 
 
         Get12NEW = Get12NEW & "'"
@@ -371,6 +375,7 @@ Module ModHBLSvcNBNEW
 
             rsTemp.MoveNext()
         Loop
+        rsTemp.Close()
         ' The loop writes a group only when the code changes, so the last group is always written
         ' here. For example, the codes 20GP, 20GP, 40HQ give a 20GP line with count 2 and then a
         ' 40HQ line with count 1. With no rows, this line still goes out with "google" as the code
@@ -494,7 +499,7 @@ Module ModHBLSvcNBNEW
         Dim rsTemp As ADODB.Recordset
         ' One 48 line per container of the bill. No containers means an empty result. The outer
         ' join keeps a container whose type has no MTContainerType entry.
-        rsTemp = G_objService.DBConnection.Execute("Select MTContainerType.ContainerTypeNo,MTContainerType.StandarCode,SvcConBill.ConWt,SvcConBill.TotalQty,SvcConBill.TotalWt,SvcConBill.TotalVol,SvcConBill.ContainerTypeNo,SvcConBill.ContainerCode,SvcConBill.SealCode From SvcConBill,MTContainerType Where SvcConBill.ContainerTypeNo *= MTContainerType.ContainerTypeNo and SvcConBill.HBillID=" & rs.Fields("HBillID").Value)
+        rsTemp = G_objService.DBConnection.Execute("Select MTContainerType.ContainerTypeNo As MTContainerTypeNo,MTContainerType.StandarCode,SvcConBill.ConWt,SvcConBill.TotalQty,SvcConBill.TotalWt,SvcConBill.TotalVol,SvcConBill.ContainerTypeNo,SvcConBill.ContainerCode,SvcConBill.SealCode From SvcConBill,MTContainerType Where SvcConBill.ContainerTypeNo *= MTContainerType.ContainerTypeNo and SvcConBill.HBillID=" & rs.Fields("HBillID").Value)
         Do While Not rsTemp.EOF
             Get48NEW = Get48NEW & "48:"
 
@@ -525,6 +530,7 @@ Module ModHBLSvcNBNEW
             Get48NEW = Get48NEW & vbCrLf
             rsTemp.MoveNext()
         Loop
+        rsTemp.Close()
     End Function
 
     ''' <summary>
