@@ -16,4 +16,39 @@ Public Class AlraVioTests
         Assert.Equal("123.50", oRow.Attributes("JSXMJEXJ").Value)
         Assert.Equal("MB" & strKey, oRow.Attributes("TDH").Value)
     End Sub
+
+    ' Issue 53: each house bill of the master becomes its own CNI group with its own code and
+    ' parties; the dates carry the century that format 102 names; UNZ counts the one message; a
+    ' "?" in party text is doubled.
+    <Fact>
+    Public Sub APCExportWritesEachHouseBillInItsOwnGroup()
+        Dim o = TestDB.Service()
+        Dim strKey As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim lMstShp = o.DB_GetInsertID("Insert Into SvcOrderShipper (Shipper,Consignee) Values ('MASTER SHIPPER','MASTER CONSIGNEE')")
+        Dim lOrder = o.DB_GetInsertID("Insert Into SvcOrderBill (DRCode,AirSeaType,ImExType,ShippingDate,OrderShipperID) Values ('MB" & strKey & "',0,0,'2025-03-01'," & lMstShp & ")")
+        Dim lShp1 = o.DB_GetInsertID("Insert Into SvcOrderShipper (Shipper,Consignee) Values ('HOUSE ONE?','CONSIGNEE ONE')")
+        Dim lShp2 = o.DB_GetInsertID("Insert Into SvcOrderShipper (Shipper,Consignee) Values ('HOUSE TWO','CONSIGNEE TWO')")
+        o.DB_GetInsertID("Insert Into SvcHBill (OrderBillID,BLCode,OrderShipperID) Values (" & lOrder & ",'HA" & strKey & "'," & lShp1 & ")")
+        o.DB_GetInsertID("Insert Into SvcHBill (OrderBillID,BLCode,OrderShipperID) Values (" & lOrder & ",'HB" & strKey & "'," & lShp2 & ")")
+        Dim oEDI As New AlraVio.SysEDI
+        Assert.True(oEDI.SetService(o))
+        Dim strMsg As String = oEDI.GetOBL(0, CStr(lOrder))
+        Assert.Contains("DTM+189:20250301:102'", strMsg)
+        Assert.Contains("NAD+CZ++HOUSE ONE??'NAD+CN++CONSIGNEE ONE'", strMsg)
+        Assert.Contains("CNI+2+HB" & strKey & "'NAD+CZ++HOUSE TWO'NAD+CN++CONSIGNEE TWO'", strMsg)
+        Assert.DoesNotContain("MASTER", strMsg)
+        Assert.EndsWith("UNZ+1+SHA" & lOrder & "'", strMsg)
+    End Sub
+
+    ' Issue 53: a master bill without house bills fills its one CNI group from its own parties.
+    <Fact>
+    Public Sub APCExportWithoutHouseBillsUsesTheMasterParties()
+        Dim o = TestDB.Service()
+        Dim strKey As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim lMstShp = o.DB_GetInsertID("Insert Into SvcOrderShipper (Shipper,Consignee) Values ('MASTER SHIPPER','MASTER CONSIGNEE')")
+        Dim lOrder = o.DB_GetInsertID("Insert Into SvcOrderBill (DRCode,AirSeaType,ImExType,OrderShipperID) Values ('MB" & strKey & "',0,0," & lMstShp & ")")
+        Dim oEDI As New AlraVio.SysEDI
+        Assert.True(oEDI.SetService(o))
+        Assert.Contains("'NAD+CZ++MASTER SHIPPER'NAD+CN++MASTER CONSIGNEE'", oEDI.GetOBL(0, CStr(lOrder)))
+    End Sub
 End Class

@@ -55,8 +55,8 @@ Module modAPC
         strTemp = strTemp & "LOC+5+" & Microsoft.VisualBasic.Right(objSvcCBWholeBill.Obj_Port.LoadingPortNo, 3) & "'"
         strTemp = strTemp & "LOC+8+" & Microsoft.VisualBasic.Right(objSvcCBWholeBill.Obj_Port.DeliveryPortNo, 3) & "'"
 
-        strTemp = strTemp & "DTM+189:" & Format(objSvcCBWholeBill.Obj_OrderBill.ShippingDate, "yyMMdd") & ":102'"
-        strTemp = strTemp & "DTM+232:" & Format(objSvcCBWholeBill.Obj_OrderBill.ArriveDate, "yyMMdd") & ":102'"
+        strTemp = strTemp & "DTM+189:" & Format(objSvcCBWholeBill.Obj_OrderBill.ShippingDate, "yyyyMMdd") & ":102'"
+        strTemp = strTemp & "DTM+232:" & Format(objSvcCBWholeBill.Obj_OrderBill.ArriveDate, "yyyyMMdd") & ":102'"
 
         strTemp = strTemp & "NAD+MS+APCSH'"
         strTemp = strTemp & "CTA+IC+AIREXPORT:" & G_objService.MT_GetFieldContent(CalvoBex.SysConst.MaintainTypeConstants.encOfficeNo, objSvcCBWholeBill.Obj_OrderBill.OPNo) & "'"
@@ -76,34 +76,35 @@ Module modAPC
             While Not (rsTemp.EOF)
                 If (objSvcCBPartBill.LoadFromDB(rsTemp.Fields("HBillID").Value)) Then
                     lngNo = lngNo + 1
-                    strTemp = strTemp & "CNI+" & lngNo & "+" & objSvcCBWholeBill.Obj_HBill.BLCode & "'"
-                    strTemp = strTemp & "NAD+CZ++" & FormatShipper(objSvcCBWholeBill.Obj_Shipper.Shipper) & "'"
-                    strTemp = strTemp & "NAD+CN++" & FormatShipper(objSvcCBWholeBill.Obj_Shipper.Consignee) & "'"
-                    strTemp = strTemp & "NAD+NI++" & FormatShipper(objSvcCBWholeBill.Obj_Shipper.Notifier) & "'"
-                    strTemp = strTemp & "GID++" & objSvcCBWholeBill.Obj_Quantity.QuantityCount & ":CTNS'"
-                    strTemp = strTemp & "FTX+AAA+++" & FormatShipper(objSvcCBWholeBill.Obj_CargoName.CargoName) & "'"
-                    strTemp = strTemp & "MEA+WT+G+KGM:" & objSvcCBWholeBill.Obj_Quantity.WeightCount & "'"
-                    strTemp = strTemp & "MEA+WT+G+MTQ:" & objSvcCBWholeBill.Obj_Quantity.VolumnCount & "'"
-                    strTemp = strTemp & "MEA+WT+G+KGM:" & objSvcCBWholeBill.Obj_Quantity.FeeWeightCount & "'"
+                    strTemp = strTemp & "CNI+" & lngNo & "+" & objSvcCBPartBill.Obj_HBill.BLCode & "'"
+                    strTemp = strTemp & "NAD+CZ++" & FormatShipper(objSvcCBPartBill.Obj_Shipper.Shipper) & "'"
+                    strTemp = strTemp & "NAD+CN++" & FormatShipper(objSvcCBPartBill.Obj_Shipper.Consignee) & "'"
+                    strTemp = strTemp & "NAD+NI++" & FormatShipper(objSvcCBPartBill.Obj_Shipper.Notifier) & "'"
+                    strTemp = strTemp & "GID++" & objSvcCBPartBill.Obj_Quantity.QuantityCount & ":CTNS'"
+                    strTemp = strTemp & "FTX+AAA+++" & FormatShipper(objSvcCBPartBill.Obj_CargoName.CargoName) & "'"
+                    strTemp = strTemp & "MEA+WT+G+KGM:" & objSvcCBPartBill.Obj_Quantity.WeightCount & "'"
+                    strTemp = strTemp & "MEA+WT+G+MTQ:" & objSvcCBPartBill.Obj_Quantity.VolumnCount & "'"
+                    strTemp = strTemp & "MEA+WT+G+KGM:" & objSvcCBPartBill.Obj_Quantity.FeeWeightCount & "'"
                 End If
                 rsTemp.MoveNext()
             End While
         Else
             'there is no HBL under this cbwholebill
             lngNo = lngNo + 1
-            strTemp = strTemp & "CNI+1+" & objSvcCBPartBill.Obj_HBill.BLCode & "'"
-            strTemp = strTemp & "NAD+CZ++" & FormatShipper(objSvcCBPartBill.Obj_Shipper.Shipper) & "'"
-            strTemp = strTemp & "NAD+CN++" & FormatShipper(objSvcCBPartBill.Obj_Shipper.Consignee) & "'"
-            strTemp = strTemp & "NAD+NI++" & FormatShipper(objSvcCBPartBill.Obj_Shipper.Notifier) & "'"
-            strTemp = strTemp & "GID++" & objSvcCBPartBill.Obj_Quantity.QuantityCount & ":CTNS'"
-            strTemp = strTemp & "FTX+AAA+++" & FormatShipper(objSvcCBPartBill.Obj_CargoName.CargoName) & "'"
-            strTemp = strTemp & "MEA+WT+G+KGM:" & objSvcCBPartBill.Obj_Quantity.WeightCount & "'"
-            strTemp = strTemp & "MEA+WT+G+MTQ:" & objSvcCBPartBill.Obj_Quantity.VolumnCount & "'"
-            strTemp = strTemp & "MEA+WT+G+KGM:" & objSvcCBPartBill.Obj_Quantity.FeeWeightCount & "'"
+            strTemp = strTemp & "CNI+1+" & objSvcCBWholeBill.Obj_HBill.BLCode & "'"
+            strTemp = strTemp & "NAD+CZ++" & FormatShipper(objSvcCBWholeBill.Obj_Shipper.Shipper) & "'"
+            strTemp = strTemp & "NAD+CN++" & FormatShipper(objSvcCBWholeBill.Obj_Shipper.Consignee) & "'"
+            strTemp = strTemp & "NAD+NI++" & FormatShipper(objSvcCBWholeBill.Obj_Shipper.Notifier) & "'"
+            strTemp = strTemp & "GID++" & objSvcCBWholeBill.Obj_Quantity.QuantityCount & ":CTNS'"
+            strTemp = strTemp & "FTX+AAA+++" & FormatShipper(objSvcCBWholeBill.Obj_CargoName.CargoName) & "'"
+            strTemp = strTemp & "MEA+WT+G+KGM:" & objSvcCBWholeBill.Obj_Quantity.WeightCount & "'"
+            strTemp = strTemp & "MEA+WT+G+MTQ:" & objSvcCBWholeBill.Obj_Quantity.VolumnCount & "'"
+            strTemp = strTemp & "MEA+WT+G+KGM:" & objSvcCBWholeBill.Obj_Quantity.FeeWeightCount & "'"
         End If
+        rsTemp.Close()
         strTemp = strTemp & "UNT++" & strSndr & "'"
-        ' The UNZ count reuses the GetHBLCount value rather than lngNo.
-        strTemp = strTemp & "UNZ+" & Trim(Str(lngCount)) & "+" & strSndr & "'"
+        ' The UNZ count is the number of messages, which is always one here.
+        strTemp = strTemp & "UNZ+1+" & strSndr & "'"
 
         GetAPCXML = strTemp
     End Function
@@ -122,6 +123,7 @@ Module modAPC
             lngCount = lngCount + 1
             rsTemp.MoveNext()
         End While
+        rsTemp.Close()
 
         If (lngCount > 0) Then
             GetHBLCount = lngCount
@@ -147,6 +149,7 @@ Module modAPC
 
         ' Escaping runs before splitting so the added "?" marks count toward the 35-character
         ' limit.
+        strShipper = Replace(strShipper, "?", "??")
         strShipper = Replace(strShipper, ":", "?:")
         strShipper = Replace(strShipper, "'", "?'")
         strShipper = Replace(strShipper, "+", "?+")
@@ -158,9 +161,9 @@ Module modAPC
 
         While Rname_Num > 0
             RName = Mid(strShipper, char_Num, 35)
-            ' A chunk ending in the release character "?" is cut to 34 characters. The "?" then
+            ' A chunk ending in an unpaired release character "?" is cut to 34 characters. The "?" then
             ' starts the next chunk together with the character it escapes.
-            temp = Microsoft.VisualBasic.Right(RName, 1)
+            temp = Microsoft.VisualBasic.Right(RName, (Len(RName) - Len(RName.TrimEnd("?"c))) Mod 2)
             Select Case temp
                 Case "?"
                     RName = Mid(RName, 1, 34)
