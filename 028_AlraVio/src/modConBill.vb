@@ -473,7 +473,11 @@ Module modConBill
         ' volume, with 0, 1, 1 and 3 decimal places passed to FormatNum.
         strTemp = strTemp & FormatNum(G_objService.SB_MyVal(rs.Fields("TotalQty").Value), 0) & ":"
         rs_tmp = G_objService.DBConnection.Execute("Select ConWeight From MTContainerType Where  (MTContainerType.ContainerTypeNo='" & Replace("" & rs.Fields("ContainerTypeNo").Value, "'", "''") & " ')")
-        strTemp = strTemp & FormatNum(G_objService.SB_MyVal(rs_tmp.Fields("ConWeight").Value), 1) & ":"
+        If rs_tmp.EOF = False Then
+            strTemp = strTemp & FormatNum(G_objService.SB_MyVal(rs_tmp.Fields("ConWeight").Value), 1) & ":"
+        Else
+            strTemp = strTemp & ":"
+        End If
 
         strTemp = strTemp & FormatNum(G_objService.SB_MyVal(rs.Fields("TotalWt").Value), 1) & ":"
         strTemp = strTemp & FormatNum(G_objService.SB_MyVal(rs.Fields("TotalVol").Value), 3) & "'"
@@ -501,7 +505,11 @@ Module modConBill
             ' The ConWeight lookup uses the main bill's ContainerTypeNo. Every detail row in the
             ' loop has the same ConBillID, so it is the same container type.
             rs_tmpb = G_objService.DBConnection.Execute("Select ConWeight From MTContainerType Where  (MTContainerType.ContainerTypeNo='" & Replace("" & rs.Fields("ContainerTypeNo").Value, "'", "''") & " ')")
-            strTemp = strTemp & FormatNum(G_objService.SB_MyVal(rs_tmpb.Fields("ConWeight").Value), 1) & ":"
+            If rs_tmpb.EOF = False Then
+                strTemp = strTemp & FormatNum(G_objService.SB_MyVal(rs_tmpb.Fields("ConWeight").Value), 1) & ":"
+            Else
+                strTemp = strTemp & ":"
+            End If
 
             strTemp = strTemp & FormatNum(G_objService.SB_MyVal(rs_tmp.Fields("TotalWt").Value), 1) & ":"
             strTemp = strTemp & FormatNum(G_objService.SB_MyVal(rs_tmp.Fields("TotalVol").Value), 3) & "'"
