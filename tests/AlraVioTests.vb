@@ -51,4 +51,19 @@ Public Class AlraVioTests
         Assert.True(oEDI.SetService(o))
         Assert.Contains("'NAD+CZ++MASTER SHIPPER'NAD+CN++MASTER CONSIGNEE'", oEDI.GetOBL(0, CStr(lOrder)))
     End Sub
+
+    ' Issue 53: each U8 entry names its partner by the fee object's number, as the header does.
+    <Fact>
+    Public Sub U8ExportNamesTheEntryPartnerByItsNumber()
+        Dim o = TestDB.Service()
+        Dim strKey As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into MTDepartment (DepartmentNo,StandarCode) Values ('D" & strKey & "','SC1')"))
+        Dim lVou = o.DB_GetInsertID("Insert Into FinVoucher (VoucherCode,VoucherObjNo) Values ('V" & strKey & "','C" & strKey & "')")
+        o.DB_GetInsertID("Insert Into FinVoucherFee (VoucherID,FeeObjectNo,FeeOjbectName,FeeAmount,VouDebitFee,VouCreditFee) Values (" & lVou & ",'C" & strKey & "','Partner Name Ltd',100,100,0)")
+        Dim oEDI As New AlraVio.SysEDI
+        Assert.True(oEDI.SetService(o))
+        Dim oDoc As New Xml.XmlDocument
+        oDoc.LoadXml(oEDI.ExU8(0, CStr(lVou), "D" & strKey, 1))
+        Assert.Equal("C" & strKey, oDoc.SelectSingleNode("//body/entry/cust_vendor_code").InnerText)
+    End Sub
 End Class

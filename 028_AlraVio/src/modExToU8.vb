@@ -176,7 +176,7 @@ Module modExToU8
             lFeeID = G_objService.SB_MyVal(RsTmp.Fields("VoucherFeeID").Value)
             If oFeeObj.LoadFromDB(lFeeID) = True Then
                 Call XMLMakeItem(oXML, oRoot4, "headid", G_objService.SB_MyTrim(oFeeObj.VoucherID))
-                Call XMLMakeItem(oXML, oRoot4, "cust_vendor_code", oFeeObj.FeeOjbectName)
+                Call XMLMakeItem(oXML, oRoot4, "cust_vendor_code", oFeeObj.FeeObjectNo)
                 Call XMLMakeItem(oXML, oRoot4, "deptcode", strDepCode)
                 Call XMLMakeItem(oXML, oRoot4, "personcode", G_objService.MT_GetFieldContent(SysConst.MaintainTypeConstants.MTUsers, oFeeObj.MakingPersonNo))
                 Call XMLMakeItem(oXML, oRoot4, "item_classcode", "")
