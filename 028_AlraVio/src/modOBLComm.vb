@@ -43,7 +43,7 @@ Module modOBLComm
             If (c(i) = CChar(" ")) Then
                 c(i) = "　"
 
-            ElseIf (AscW(c(i)) < 127) Then
+            ElseIf (AscW(c(i)) > 32 AndAlso AscW(c(i)) < 127) Then
                 ' Offset 65248 moves ASCII into the full-width block, e.g. 'A' (65) becomes 65313.
                 c(i) = ChrW(AscW(c(i)) + 65248)
 
