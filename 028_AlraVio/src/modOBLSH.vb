@@ -296,7 +296,7 @@ Module modOBLSH
         ' Shipper text is written free-form. Line breaks become spaces so that a multi-line
         ' address stays inside one record line.
         strTemp = "20" & "::"
-        strTemp = strTemp & G_objService.SB_MyTrim(rs.Fields("SHIPPER").Value) & ":"
+        strTemp = strTemp & G_objService.SB_MyTrim(rs.Fields("SHIPPER").Value) & ":'"
         strTemp = Replace(strTemp, vbCrLf, " ")
         Return strTemp & vbCrLf
     End Function
@@ -307,7 +307,7 @@ Module modOBLSH
         Dim strTemp As String
 
         strTemp = "21" & "::"
-        strTemp = strTemp & G_objService.SB_MyTrim(rs.Fields("Consignee").Value) & ":"
+        strTemp = strTemp & G_objService.SB_MyTrim(rs.Fields("Consignee").Value) & ":'"
         strTemp = Replace(strTemp, vbCrLf, " ")
         Return strTemp & vbCrLf
     End Function
@@ -318,7 +318,7 @@ Module modOBLSH
         Dim strTemp As String
 
         strTemp = "22" & "::"
-        strTemp = strTemp & G_objService.SB_MyTrim(rs.Fields("Notifier").Value) & ":"
+        strTemp = strTemp & G_objService.SB_MyTrim(rs.Fields("Notifier").Value) & ":'"
         strTemp = Replace(strTemp, vbCrLf, " ")
 
         Return strTemp & vbCrLf
@@ -328,6 +328,7 @@ Module modOBLSH
         Dim rsTemp As ADODB.Recordset
 
         rsTemp = G_objService.DBConnection.Execute("Select UNCode,ClassCode From SvcOrderBill,SvcOrderDanger Where  SvcOrderBill.OrderDangerID = SvcOrderDanger.OrderDangerID And (SvcOrderBill.OrderBillID=" & rs.Fields("OrderBillID").Value & ")")
+        strTemp = "41" & "::" & "GP" & ":S:"
         If rsTemp.EOF = False Then
             ' The cargo counts as dangerous (DC) only when both the class and the UN code are
             ' present. If either is blank it is written as general (GP). Get43SH uses the same
@@ -363,6 +364,7 @@ Module modOBLSH
         If rsQty.EOF = False Then
             Dim rsTemp As ADODB.Recordset
             rsTemp = G_objService.DBConnection.Execute("Select UNCode,ClassCode From SvcOrderBill,SvcOrderDanger Where  SvcOrderBill.OrderDangerID = SvcOrderDanger.OrderDangerID And (SvcOrderBill.OrderBillID=" & rs.Fields("OrderBillID").Value & ")")
+            strTemp = "41" & "::" & "GP" & ":S:"
             If rsTemp.EOF = False Then
                 If G_objService.SB_MyTrim(rsTemp.Fields("ClassCode").Value) = "" Or G_objService.SB_MyTrim(rsTemp.Fields("UNCode").Value) = "" Then
                     strTemp = "41" & "::" & "GP" & ":S:"
@@ -415,7 +417,7 @@ Module modOBLSH
         Dim strTemp As String
 
         strTemp = "44" & ":"
-        strTemp = strTemp & G_objService.SB_MyTrim(rs.Fields("Mark").Value) & ":"
+        strTemp = strTemp & G_objService.SB_MyTrim(rs.Fields("Mark").Value) & ":'"
         strTemp = Replace(strTemp, vbCrLf, " ")
 
         Return strTemp & vbCrLf
@@ -428,7 +430,7 @@ Module modOBLSH
         Dim strTemp As String
 
         strTemp = "47" & ":"
-        strTemp = strTemp & G_objService.SB_MyTrim(rs.Fields("CargoName").Value) & ":"
+        strTemp = strTemp & G_objService.SB_MyTrim(rs.Fields("CargoName").Value) & ":'"
         strTemp = Replace(strTemp, vbCrLf, " ")
 
         Return strTemp & vbCrLf
@@ -483,6 +485,7 @@ Module modOBLSH
             End If
             rsTemp.MoveNext()
         Loop
+        If strTemp1 <> "google" Then
         If rs.Fields("WholePartType").Value = 1001 Or rs.Fields("WholePartType").Value = 1 Then
             strTemp = strTemp & "48" & ":"
             strTemp = strTemp & modOBLSvc.FormatField(strTemp1, 35) & ":"
@@ -499,6 +502,7 @@ Module modOBLSH
             strTemp = strTemp & "::::" & "N" & "'"
         End If
         strTemp = strTemp & vbCrLf
+        End If
         ' The type codes are rewritten only after grouping. Types that map to the same code, such
         ' as 20PART and 20GP, still produce separate lines.
         strTemp = Replace(strTemp, "20HDPART", "20HD")
