@@ -49,6 +49,7 @@ Function GetOrderBill(ByVal lID As Long, Optional ByVal strCode As String = "") 
                    & Get48(objOrderBill) & vbNewLine _
                    & Get60(objOrderBill) & vbNewLine _
                    & Get71(objOrderBill)
+    objOrderBill.Close()
                    
 End Function
 
@@ -87,6 +88,7 @@ Dim strSQL As String
                    & Get44(objOrderBill) & vbNewLine _
                    & Get47(objOrderBill) & vbNewLine _
                    & Get48(objOrderBill) & vbNewLine
+    objOrderBill.Close()
 
 End Function
 
@@ -100,6 +102,7 @@ Dim strOBL As String
 
     ' The shipper name is queried again by OrderBillID instead of being read from rs.
     strOBL = "00:" & strType & ":" & strTypeDes & ":9:" & "SHTDNB" & ":" & FormatField(G_objService.SB_MyTrim(G_objService.DBConnection.Execute("Select ShipperNameC From SvcOrderShipper,SvcOrderBill Where SvcOrderBill.OrderShipperID=SvcOrderShipper.OrderShipperID And SvcOrderBill.OrderBillID=" & rs("OrderBillID").Value)("ShipperNameC").Value), 35) & ":" & Format(Now(), "yyyyMMddHHmm") & "::2.0'"
+    Get00 = strOBL
 
 End Function
 
@@ -122,15 +125,16 @@ Dim strOBL As String
     If Not objTmp.EOF Then
         If G_objService.SB_MyTrim(objTmp("orgcode").Value) <> "" Then
             strOBL = strOBL & FormatField(G_objService.SB_MyTrim(objTmp("orgcode").Value), 35) & ":"
-            strOBL = strOBL & Format(Now(), "yyyyMMddHHmm") & ":"
+            strOBL = strOBL & Format(Now(), "yyyyMMddHHmm")
         Else
             strOBL = strOBL & "PENNBO:"
-            strOBL = strOBL & Format(Now(), "yyyyMMddHHmm") & ":"
+            strOBL = strOBL & Format(Now(), "yyyyMMddHHmm")
         End If
     End If
     
 
     ' Every header ends with the version field 2.0.
+    objTmp.Close()
     GetSHTDNB = strOBL & "::2.0'"
 
 End Function
@@ -155,6 +159,7 @@ Dim strOBL As String
         End If
     End If
     
+    objTmp.Close()
     GetOrgCode = strOBL & "::2.0'"
 
 End Function
@@ -190,15 +195,17 @@ Dim strOBL As String
     ' well as one in the voyage. For example "012WW" becomes "012W".
     strOBL = Replace(strOBL, "WW", "W")
     
+    objTmp.Close()
     ' The carrier orgcode is looked up through CarrierNo, and an empty code is sent as STD.
     objTmp = G_objService.DBConnection.Execute("Select MTObject.orgcode From MTObject,SvcOrderBill Where SvcOrderBill.CarrierNo*=MTObject.ObjectNo  And (SvcOrderBill.OrderBillID=" & rs("OrderBillID").Value & ")")
     If Not objTmp.EOF Then
         If G_objService.SB_MyTrim(objTmp("orgcode").Value) <> "" Then
-            strOBL = strOBL & FormatField(G_objService.SB_MyTrim(objTmp("orgcode").Value), 35) & "'"
+            strOBL = strOBL & ":" & FormatField(G_objService.SB_MyTrim(objTmp("orgcode").Value), 35) & "'"
         Else
             strOBL = strOBL & ":STD'"
         End If
     End If
+    objTmp.Close()
     Get10 = strOBL & vbCrLf
 
 End Function
@@ -221,6 +228,7 @@ Dim strOBL As String
         strOBL = strOBL & FormatField(G_objService.SB_MyTrim(objTmp("PortNameC").Value), 35) & "::"
     End If
 
+    objTmp.Close()
     objTmp = G_objService.DBConnection.Execute("Select MTPort.PortNameC From MTPort,SvcOrderPort,SvcOrderBill Where  SvcOrderBill.OrderPortID=SvcOrderPort.OrderPortID and SvcOrderPort.DeliveryPortNo *= MTPort.PortNo And (SvcOrderBill.OrderBillID=" & rs("OrderBillID").Value & ")")
     If Not objTmp.EOF Then
         ' The same delivery port name fills two fields in a row.
@@ -229,6 +237,7 @@ Dim strOBL As String
 
     End If
 
+    objTmp.Close()
     Get12 = strOBL & "'" & vbCrLf
 
 End Function
@@ -257,6 +266,7 @@ Dim strOBL As String
     Else
         strOBL = strOBL & ":P:::::::::'"
     End If
+    objTmp.Close()
     Get14 = strOBL & vbCrLf
 
 End Function
@@ -285,6 +295,7 @@ Dim strOBL As String
         
         Get14NBOL = strOBL & vbCrLf
     End If
+    objTmp.Close()
 
 End Function
 
@@ -313,6 +324,7 @@ Dim strNBOL As String
         strNBOL = strNBOL & FormatShipper1("20::", G_objService.SB_MyTrim(objTmp("SHIPPER").Value), 200) & "'"
         Get20NBOL = strNBOL & vbCrLf
     End If
+    objTmp.Close()
 End Function
 
 ''' <summary>
@@ -337,6 +349,7 @@ Dim strNBOL As String
         strNBOL = strNBOL & FormatShipper1("21::", G_objService.SB_MyTrim(objTmp("Consignee").Value), 200) & "'"
         Get21NBOL = strNBOL & vbCrLf
     End If
+    objTmp.Close()
 
 End Function
 
@@ -362,6 +375,7 @@ Dim strNBOL As String
         strNBOL = strNBOL & FormatShipper1("22:0::", G_objService.SB_MyTrim(objTmp("Notifier").Value), 200) & "'"
         Get22NBOL = strNBOL & vbCrLf
     End If
+    objTmp.Close()
 
 
 End Function
@@ -383,7 +397,7 @@ lNum = 1
     lQty = 0
         objTmp = G_objService.DBConnection.Execute("Select StandarCode,ContainerCount,MTContainerType.ContainerTypeNo From SvcOrderContainer,MTContainerType Where  SvcOrderContainer.ContainerTypeNo *= MTContainerType.ContainerTypeNo And (OrderBillID=" & rs("OrderBillID").Value & ") order by StandarCode")
     Do While Not objTmp.EOF
-        If strStandarCode = "google" Then strStandarCode = G_objService.SB_MyTrim(objTmp("ContainerTypeNo").Value)
+        If strStandarCode = "" Then strStandarCode = G_objService.SB_MyTrim(objTmp("ContainerTypeNo").Value)
         ' When the type changes, the group accumulated so far is written out. The new group then
         ' starts with this row's ContainerCount.
         If strStandarCode <> G_objService.SB_MyTrim(objTmp("ContainerTypeNo").Value) Then
@@ -419,6 +433,7 @@ lNum = 1
     End If
 
     strOBL = strOBL & vbCrLf
+    objTmp.Close()
     Get40 = strOBL
 
 End Function
@@ -440,7 +455,7 @@ Dim lNum As Integer = 1
     
     objTmp = G_objService.DBConnection.Execute("Select StandarCode,MTContainerType.ContainerTypeNo From SvcConBill,SvcConDetail,MTContainerType Where  SvcConBill.ConBillID=SvcConDetail.ConBillID and SvcConBill.ContainerTypeNo *= MTContainerType.ContainerTypeNo And (SvcConDetail.HBillID=" & lhbillid & ") order by StandarCode")
     Do While Not objTmp.EOF
-        If strStandarCode = "google" Then strStandarCode = G_objService.SB_MyTrim(objTmp("ContainerTypeNo").Value)
+        If strStandarCode = "" Then strStandarCode = G_objService.SB_MyTrim(objTmp("ContainerTypeNo").Value)
         If strStandarCode <> G_objService.SB_MyTrim(objTmp("ContainerTypeNo").Value) Then
             strOBL = strOBL & "40:a:"
             strOBL = strOBL & FormatField(strStandarCode, 35) & ":"
@@ -461,7 +476,7 @@ Dim lNum As Integer = 1
         objTmp.MoveNext
     Loop
 
-    strOBL = strOBL & "40:a"
+    strOBL = strOBL & "40:a:"
     strOBL = strOBL & FormatField(strStandarCode, 35) & ":"
     strOBL = strOBL & FormatField(lQty, 6) & ":"
     If rs("WholePartType").Value = 1001 Then
@@ -472,6 +487,7 @@ Dim lNum As Integer = 1
 
     strOBL = strOBL & vbCrLf
 
+    objTmp.Close()
     Get40NBOL = strOBL
 
 End Function
@@ -523,6 +539,7 @@ Private Function Get41NBOL(ByVal rs As ADODB.Recordset, ByVal lHBillid As Long) 
         
         Get41NBOL = strOBL & vbCrLf
     End If
+    objTmp.Close()
 
 End Function
  
@@ -550,6 +567,7 @@ Dim strNBOL As String
         strNBOL = strNBOL & FormatShipper1("44:", G_objService.SB_MyTrim(rs("Mark").Value), 200) & "'"
         Get44NBOL = strNBOL & vbCrLf
     End If
+    objTmp.Close()
 
 End Function
 
@@ -575,6 +593,7 @@ Dim strNBOL As String
         strNBOL = strNBOL & FormatShipper3("47:", G_objService.SB_MyTrim(objTmp("CargoName").Value), 200) & "'"
         Get47NBOL = strNBOL & vbCrLf
     End If
+    objTmp.Close()
 End Function
 
 
@@ -616,6 +635,7 @@ Private Function Get48(ByRef rs As ADODB.Recordset) As String
         objTmp.MoveNext
     Loop
     
+    objTmp.Close()
     Get48 = strOBL
 
 End Function
@@ -654,6 +674,7 @@ Private Function Get48NBOL(ByRef rs As ADODB.Recordset, ByVal lHBillID As Long) 
         objTmp.MoveNext
     Loop
     
+    objTmp.Close()
     Get48NBOL = strOBL
 
 End Function
