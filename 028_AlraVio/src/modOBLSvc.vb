@@ -56,6 +56,7 @@ Module modOBLSvc
                             GetOrderBill = GetOrderBill & Get71(rs)
                             .MoveNext()
                         Loop
+                        .Close()
                     End With
                 Else
 
@@ -668,7 +669,7 @@ Module modOBLSvc
 
         If Not rsTMP.EOF Then
             If G_objService.SB_MyTrim(rsTMP.Fields("orgcode").Value) <> "" Then
-                Get10 = Get10 & FormatField(G_objService.SB_MyTrim(rsTMP.Fields("orgcode").Value), 35) & "'"
+                Get10 = Get10 & ":" & FormatField(G_objService.SB_MyTrim(rsTMP.Fields("orgcode").Value), 35) & "'"
             Else
                 ' A blank carrier code writes ":STD" instead.
                 Get10 = Get10 & ":STD'"
@@ -935,17 +936,19 @@ Module modOBLSvc
             rsTMP.MoveNext()
         Loop
 
-        ' The last group is written after the loop. With no container rows, the marker text
-        ' and a count of 0 are written.
-        Get40 = Get40 & "40:"
-        Get40 = Get40 & FormatField(strGoogle, 35) & ":"
-        Get40 = Get40 & FormatField(lCount, 6) & ":"
-        If rs.Fields("WholePartType").Value = 1001 Then
-            Get40 = Get40 & "L'"
-        Else
-            Get40 = Get40 & "F'"
+        ' The last group is written after the loop. With no container rows, no 40 line is
+        ' written.
+        If strGoogle <> "google" Then
+            Get40 = Get40 & "40:"
+            Get40 = Get40 & FormatField(strGoogle, 35) & ":"
+            Get40 = Get40 & FormatField(lCount, 6) & ":"
+            If rs.Fields("WholePartType").Value = 1001 Then
+                Get40 = Get40 & "L'"
+            Else
+                Get40 = Get40 & "F'"
+            End If
+            Get40 = Get40 & vbCrLf
         End If
-        Get40 = Get40 & vbCrLf
     End Function
 
     Private Function Get40NBOL(ByVal rs As Recordset, ByVal lhbillid As Integer) As String
@@ -982,15 +985,17 @@ Module modOBLSvc
             rsTMP.MoveNext()
         Loop
 
-        Get40NBOL = Get40NBOL & "40:"
-        Get40NBOL = Get40NBOL & FormatField(strGoogle, 35) & ":"
-        Get40NBOL = Get40NBOL & FormatField(lCount, 6) & ":"
-        If rs.Fields("WholePartType").Value = 1001 Then
-            Get40NBOL = Get40NBOL & "L'"
-        Else
-            Get40NBOL = Get40NBOL & "F'"
+        If strGoogle <> "google" Then
+            Get40NBOL = Get40NBOL & "40:"
+            Get40NBOL = Get40NBOL & FormatField(strGoogle, 35) & ":"
+            Get40NBOL = Get40NBOL & FormatField(lCount, 6) & ":"
+            If rs.Fields("WholePartType").Value = 1001 Then
+                Get40NBOL = Get40NBOL & "L'"
+            Else
+                Get40NBOL = Get40NBOL & "F'"
+            End If
+            Get40NBOL = Get40NBOL & vbCrLf
         End If
-        Get40NBOL = Get40NBOL & vbCrLf
     End Function
 
     Private Function Get41(ByVal rs As Recordset) As String
