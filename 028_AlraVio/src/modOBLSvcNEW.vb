@@ -173,7 +173,7 @@ Module modOBLSvcNEW
         objTmp = G_objService.DBConnection.Execute("Select MTObject.orgcode From MTObject,SvcOrderBill Where SvcOrderBill.CarrierNo*=MTObject.ObjectNo  And (SvcOrderBill.OrderBillID=" & rs("OrderBillID").Value & ")")
         If Not objTmp.EOF Then
             If G_objService.SB_MyTrim(objTmp("orgcode").Value) <> "" Then
-                strOBL = strOBL & FormatField(G_objService.SB_MyTrim(objTmp("orgcode").Value), 35) & "'"
+                strOBL = strOBL & ":" & FormatField(G_objService.SB_MyTrim(objTmp("orgcode").Value), 35) & "'"
             Else
                 strOBL = strOBL & ":STD'"
             End If
@@ -226,15 +226,15 @@ Module modOBLSvcNEW
             strOBL = strOBL & ":::"
             strOBL = strOBL & FormatField(G_objService.CO_ConvertToString(AllConstants.TransModeType, rs("TransModeType").Value), 9) & ""
 
+            ' MstPayModeType 1 gives C, for collect. Any other value gives P, for prepaid, matching
+            ' segment 60.
+            If G_objService.SB_MyVal(rs("MstPayModeType").Value) = 1 Then
+                strOBL = strOBL & ":C:::::::::'"
+            Else
+                strOBL = strOBL & ":P:::::::::'"
+            End If
+            Get14NEW = strOBL & vbCrLf
         End If
-        ' MstPayModeType 1 gives C, for collect. Any other value gives P, for prepaid, matching
-        ' segment 60.
-        If G_objService.SB_MyVal(rs("MstPayModeType").Value) = 1 Then
-            strOBL = strOBL & ":C:::::::::'"
-        Else
-            strOBL = strOBL & ":P:::::::::'"
-        End If
-        Get14NEW = strOBL & vbCrLf
 
     End Function
 
@@ -389,16 +389,18 @@ Module modOBLSvcNEW
         Loop
 
         ' The group still open when the rows run out is written here.
-        strOBL = strOBL & "40:a:"
-        strOBL = strOBL & FormatField(strStandarCode, 35) & ":"
-        strOBL = strOBL & FormatField(lQty, 6) & ":"
-        If rs("WholePartType").Value = 1001 Then
-            strOBL = strOBL & "L'"
-        Else
-            strOBL = strOBL & "F'"
-        End If
+        If strStandarCode <> "google" Then
+            strOBL = strOBL & "40:a:"
+            strOBL = strOBL & FormatField(strStandarCode, 35) & ":"
+            strOBL = strOBL & FormatField(lQty, 6) & ":"
+            If rs("WholePartType").Value = 1001 Then
+                strOBL = strOBL & "L'"
+            Else
+                strOBL = strOBL & "F'"
+            End If
 
-        strOBL = strOBL & vbCrLf
+            strOBL = strOBL & vbCrLf
+        End If
         Get40NEW = strOBL
 
     End Function
@@ -444,16 +446,18 @@ Module modOBLSvcNEW
             objTmp.MoveNext()
         Loop
 
-        strOBL = strOBL & "40:a:"
-        strOBL = strOBL & FormatField(strStandarCode, 35) & ":"
-        strOBL = strOBL & FormatField(lQty, 6) & ":"
-        If rs("WholePartType").Value = 1001 Then
-            strOBL = strOBL & "L'"
-        Else
-            strOBL = strOBL & "F'"
-        End If
+        If strStandarCode <> "google" Then
+            strOBL = strOBL & "40:a:"
+            strOBL = strOBL & FormatField(strStandarCode, 35) & ":"
+            strOBL = strOBL & FormatField(lQty, 6) & ":"
+            If rs("WholePartType").Value = 1001 Then
+                strOBL = strOBL & "L'"
+            Else
+                strOBL = strOBL & "F'"
+            End If
 
-        strOBL = strOBL & vbCrLf
+            strOBL = strOBL & vbCrLf
+        End If
 
         Get40NBOLNEW = strOBL
 
