@@ -59,6 +59,7 @@ Module modOBLSvc_Back
             sMessage = sMessage & Get47(rsShipment)
             sMessage = sMessage & Get60(rsShipment)
         End If
+        rsShipment.Close()
 
         Return sMessage
 
@@ -138,6 +139,7 @@ Module modOBLSvc_Back
         Dim sTemp As String
 
         ' Colons are escaped before line breaks become ':', so ':' then marks only line breaks.
+        strShipper = Replace(strShipper, "?", "??")
         strShipper = Replace(strShipper, ":", "?")
         strShipper = Replace(strShipper, "'", "~")
         strShipper = Replace(strShipper, vbNewLine, ":")
@@ -159,7 +161,7 @@ Module modOBLSvc_Back
             ElseIf lLen > 35 Then
                 ' Long lines are cut into 35-character pieces, e.g. 80 characters give 35, 35 and
                 ' 10.
-                lPos = Int(Len(strTmp(i)) / 35) + 1
+                lPos = Int((Len(strTmp(i)) + 34) / 35)
                 For j = 0 To lPos - 1
                     If lCount > 29 Then
                         Exit For
@@ -193,7 +195,7 @@ Module modOBLSvc_Back
         ' The pending record drops its trailing separator; if nothing is pending, a header-only
         ' record is still written, so empty text yields 20::' for record 20.
         If sTemp <> "" Then
-            If Right(sTemp, 1) = SEPERATE_SHIPPER Then
+            If sTemp <> strHeader And Right(sTemp, 1) = SEPERATE_SHIPPER Then
                 sResult = sResult & Left(sTemp, Len(sTemp) - 1) & "'"
             Else
                 sResult = sResult & sTemp & "'"
@@ -324,6 +326,7 @@ Module modOBLSvc_Back
             Loop
 
         End If
+        rsDet.Close()
         Return sMessage
 
     End Function
