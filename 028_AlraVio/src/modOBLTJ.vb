@@ -7,9 +7,9 @@ Module modOBLTJ
         ByVal strTypeDes As String) As String
         Dim str As String
         If lType = 100 Then
-            Get00TJ = "00D/RSHIPPING DOCUMENT   YAKE    PENTJG                          " & Format(Now, "yyMMyyHHMM") & "        2.0" & vbCrLf
+            Get00TJ = "00D/RSHIPPING DOCUMENT   YAKE    PENTJG                          " & Format(Now, "yyMMddHHmm") & "        2.0" & vbCrLf
         Else
-            Get00TJ = "00D/RSHIPPING DOCUMENT   YAKE    PENTJG                          " & Format(Now, "yyMMyyHHMM") & "        3.0" & vbCrLf
+            Get00TJ = "00D/RSHIPPING DOCUMENT   YAKE    PENTJG                          " & Format(Now, "yyMMddHHmm") & "        3.0" & vbCrLf
         End If
     End Function
 
@@ -26,6 +26,7 @@ Module modOBLTJ
         ' back null.
         rs1 = G_objService.DBConnection.Execute("Select MTVessle.VessleNameC From MTVessle,SvcOrderBill Where  SvcOrderBill.VessleNo *= MTVessle.VessleNo And (OrderBillID=" & rs.Fields("OrderBillID").Value & ")")
         str = str & FormatField2(G_objService.SB_MyTrim(rs1.Fields("VessleNameC").Value), 20)
+        rs1.Close()
 
         str = str & "V." & FormatField2(G_objService.SB_MyTrim(rs.Fields("VOYAGE").Value), 5)
         ' Stops a voyage that already starts with "V." from showing the prefix twice, so "V.V.123"
@@ -106,6 +107,7 @@ Module modOBLTJ
                     str = str & Get51TJ1(rs, lHBillID)
                     rs1.MoveNext()
                 Loop
+                rs1.Close()
             Else
                 ' Both branches write the records in the same order: 12, 13, 16, 21, 26, 41, 43,
                 ' 44, 47, 51.
@@ -123,6 +125,7 @@ Module modOBLTJ
         End If
         ' vbNarrow turns full-width characters into half-width ones, so the text matches the
         ' single-width layout that the fixed field widths assume.
+        rs.Close()
         GetOrderBillTJ = StrConv(str, vbNarrow)
 
     End Function
@@ -147,7 +150,7 @@ Module modOBLTJ
                 str = str & "CY/CY    "
             End If
             If G_objService.SB_MyVal(rs.Fields("TransModeType").Value) = 3 Then
-                str = str & "CFC/CY   "
+                str = str & "CFS/CY   "
             End If
             If G_objService.SB_MyVal(rs.Fields("TransModeType").Value) = 1 Then
                 str = str & "CY/CFS   "
@@ -178,7 +181,7 @@ Module modOBLTJ
                 str = str & "CY/CY    "
             End If
             If G_objService.SB_MyVal(rs.Fields("TransModeType").Value) = 3 Then
-                str = str & "CFC/CY   "
+                str = str & "CFS/CY   "
             End If
             If G_objService.SB_MyVal(rs.Fields("TransModeType").Value) = 1 Then
                 str = str & "CY/CFS   "
@@ -210,6 +213,7 @@ Module modOBLTJ
 
         End If
 
+        rs1.Close()
         str = str & ""
 
         rs1 = G_objService.DBConnection.Execute("Select MTPort.TJEDICode,MTPort.PortNo,MTPort.PortNameC,MTPort.TJPortNameC From MTPort,SvcOrderPort,SvcOrderBill Where  SvcOrderBill.OrderPortID=SvcOrderPort.OrderPortID and SvcOrderPort.DeliveryPortNo *= MTPort.PortNo And (SvcOrderBill.OrderBillID=" & rs.Fields("OrderBillID").Value & ")")
@@ -218,6 +222,7 @@ Module modOBLTJ
             str = str & FormatField2(G_objService.SB_MyTrim(rs1.Fields("TJPortNameC").Value), 20)
 
         End If
+        rs1.Close()
         Get13TJ = str & vbCrLf
     End Function
 
@@ -286,6 +291,7 @@ Module modOBLTJ
             str = Replace(str, ".", "")
             str = str & FormatField2(G_objService.SB_MyTrim(rs1.Fields("PackageNo").Value), 8)
         End If
+        rs1.Close()
         Get41TJ1 = str & vbCrLf
     End Function
     Private Function Get43TJ(ByRef rs As ADODB.Recordset) As String
@@ -324,6 +330,7 @@ Module modOBLTJ
         If Not rs1.EOF Then
             str = FormatShipper6("47   1", G_objService.SB_MyTrim(rs1.Fields("CargoName").Value), 200)
         End If
+        rs1.Close()
         Get47TJ1 = str & vbCrLf
     End Function
 
@@ -367,6 +374,7 @@ Module modOBLTJ
             str = str & vbCrLf
             rs1.MoveNext()
         Loop
+        rs1.Close()
         Get51TJ = str
     End Function
 
@@ -441,6 +449,7 @@ Module modOBLTJ
             n = 1
             rs1.MoveNext()
         Loop
+        rs1.Close()
 
         ' Writes the last open group, which the loop never closes itself.
         If n = 1 Then
