@@ -7,7 +7,7 @@ Module modOBLTJNew
 
         ' The embedded spaces are fixed-width padding. The timestamp is taken from the clock at
         ' call time.
-        strTemp = "00D/RSHIPPING DOCUMENT   YAKE    PENTJG                          " & Format(Now, "yyMMyyHHMM") & "        3.0"
+        strTemp = "00D/RSHIPPING DOCUMENT   YAKE    PENTJG                          " & Format(Now, "yyMMddHHmm") & "        3.0"
 
         Get00TJNew = strTemp & vbCrLf
     End Function
@@ -122,7 +122,7 @@ Module modOBLTJNew
         End If
 
         If G_objService.SB_MyVal(rs.Fields("TransModeType").Value) = 3 Then
-            strTemp = strTemp & "CFC/CY   "
+            strTemp = strTemp & "CFS/CY   "
         End If
 
         If G_objService.SB_MyVal(rs.Fields("TransModeType").Value) = 1 Then
@@ -157,7 +157,7 @@ Module modOBLTJNew
         End If
 
         If G_objService.SB_MyVal(rs.Fields("TransModeType").Value) = 3 Then
-            strTemp = strTemp & "CFC/CY   "
+            strTemp = strTemp & "CFS/CY   "
         End If
 
         If G_objService.SB_MyVal(rs.Fields("TransModeType").Value) = 1 Then
@@ -270,9 +270,10 @@ Module modOBLTJNew
             strTemp = strTemp & modOBLSvc.FormatField2(G_objService.SB_MyTrim(tmprs.Fields("PackageNo").Value), 8)
             strTemp = strTemp & modOBLSvc.FormatField1(modOBLSvc.FormatNum(G_objService.SB_MyTrim(tmprs.Fields("WeightCount").Value), 2), 12)
             strTemp = strTemp & modOBLSvc.FormatField1(modOBLSvc.FormatNum(G_objService.SB_MyTrim(tmprs.Fields("VolumnCount").Value), 3), 9)
-            strTemp = Replace(strTemp, ".", "")
+            strTemp = Replace(strTemp, ".", "") & vbCrLf
         End If
-        Get41TJNew1 = strTemp & vbCrLf
+        tmprs.Close()
+        Get41TJNew1 = strTemp
     End Function
 
     Private Function Get43TJNew(ByRef rs As ADODB.Recordset) As String
@@ -314,10 +315,11 @@ Module modOBLTJNew
 
         tmprs = G_objService.DBConnection.Execute("Select SvcOrderCargoName.* From SvcHBill,SvcOrderCargoName Where SvcHBill.OrderCargoNameID=SvcOrderCargoName.OrderCargoNameID and SvcHBill.HBillID = " & lHBillID)
         If Not tmprs.EOF Then
-            strTemp = strTemp & modOBLSvc.FormatShipper6("47   1", G_objService.SB_MyTrim(tmprs.Fields("CargoName").Value), 200)
+            strTemp = strTemp & modOBLSvc.FormatShipper6("47   1", G_objService.SB_MyTrim(tmprs.Fields("CargoName").Value), 200) & vbCrLf
         End If
+        tmprs.Close()
 
-        Get47TJNew1 = strTemp & vbCrLf
+        Get47TJNew1 = strTemp
     End Function
 
     Private Function Get51TJNew(ByRef rs As ADODB.Recordset) As String
