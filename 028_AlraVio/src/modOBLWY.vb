@@ -74,6 +74,7 @@ Module modOBLWY
         objRs = modCommon.G_objService.DBConnection.Execute(strSql)
         ' The joins are inner joins, so a bill that lacks any one of the six linked rows yields no
         ' record. The function then returns Nothing.
+        Try
         If Not objRs.EOF Then
             ' The vessel segment 10 is written only when bShow10 is set. The 00 header and the 99
             ' trailer are never written here, so the caller adds them.
@@ -94,6 +95,9 @@ Module modOBLWY
             strResult = strResult & Get51WY(objRs)
 
         End If
+        Finally
+            objRs.Close()
+        End Try
 
         Return strResult
     End Function
@@ -136,6 +140,8 @@ Module modOBLWY
         Dim strFullName As String
         If modCommon.G_objService.MT_ExactSearch(SysConst.MaintainTypeConstants.TYPE_Customer, modCommon.G_objService.SB_MyTrim(rs.Fields("DeliveryPortNo").Value), strNo, strChineseName, strFullName) Then
             strResult = strResult & FormatField(modCommon.G_objService.SB_MyTrim(strChineseName), 35) & "::'"
+        Else
+            strResult = strResult & FormatField("", 35) & "::'"
         End If
         Dim strTmp As String
         strTmp = strResult & vbCrLf
@@ -237,6 +243,7 @@ Module modOBLWY
 
             objRs.MoveNext()
         Loop
+        objRs.Close()
 
         Return strResult
 
