@@ -446,6 +446,7 @@ L1:
         ' No row for the key means failure. The fields keep whatever they held before.
         If rd.EOF Then
             LoadDataFromDB = False
+            rd.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -474,6 +475,7 @@ L1:
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rd Is Nothing AndAlso rd.State = ObjectStateEnum.adStateOpen Then rd.Close()
 
     End Function
 
