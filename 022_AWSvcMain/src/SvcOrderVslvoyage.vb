@@ -65,8 +65,8 @@ Public Class SvcOrderVslvoyage
             ' Comparing first means that assigning the value already held never runs
             ' ChangeObjStatus.
             If (lObjStatus <> nValue) Then
-                lObjStatus = nValue
                 Call ChangeObjStatus()
+                lObjStatus = nValue
             End If
         End Set
     End Property
@@ -347,10 +347,10 @@ L1:
         If (lKey < 0) Then
             CopyFromDB = False
         ElseIf ((lKey = lOrderVslvoyageID) And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjStatusCurrent)) Then
-            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjStatusNew
+            Call ClearData(True)
             CopyFromDB = True
         ElseIf (LoadFromDB(lKey) = True) Then
-            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjStatusNew
+            Call ClearData(True)
             CopyFromDB = True
         Else
             CopyFromDB = False
@@ -496,6 +496,7 @@ L1:
         ' No row: the function returns False without setting a message, and LoadFromDB treats this
         ' like any other failure by clearing the object.
         If (rsTmp.EOF = True) Then
+            rsTmp.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -527,6 +528,7 @@ L1:
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If (rsTmp IsNot Nothing) AndAlso (rsTmp.State = ADODB.ObjectStateEnum.adStateOpen) Then rsTmp.Close()
         LoadDataFromDB = False
         Exit Function
 
