@@ -91,6 +91,7 @@ Partial Public Class SvcPreBill
     Private strHMstPayModeName As String
     Private lHBLOriCount As Integer
     Private strIssuePlaceNo As String
+    Private blnPreBillConFailed As Boolean
 
     Public Sub New()
         SetDefaultNew()
@@ -1323,6 +1324,7 @@ L1:
         rdData = G_objService.DB_ExecSelectSQL(strSQL, False)
         ' No row for the key: returns False, and LoadFromDB then clears the object.
         If rdData.EOF = True Then
+            rdData.Close()
             Return False
         End If
 
@@ -1416,6 +1418,9 @@ L1:
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rdData Is Nothing Then
+            If rdData.State <> ObjectStateEnum.adStateClosed Then rdData.Close()
+        End If
         Return False
     End Function
 
@@ -1945,8 +1950,8 @@ L0:
             OrderBillID = svcHBill.Obj_HBill.OrderBillID
             HBillID = svcHBill.Obj_HBill.HBillID
             ' MakeToHBL reports what this SaveToDB returns, so a booking left without the new
-            ' bill's IDs is not reported as done.
-            MakeToHBL = SaveToDB()
+            ' bill's IDs, or a bill missing a container line, is not reported as done.
+            MakeToHBL = SaveToDB() And Not blnPreBillConFailed
         End If
 
     End Function
@@ -2074,8 +2079,8 @@ L0:
             ' The house bill ID comes from Obj_OrderBill, not Obj_HBill, so it is whatever the
             ' saved master bill reports.
             HBillID = svcOBL.Obj_OrderBill.HBillID
-            ' As in MakeToHBL, the result of this update is the return value.
-            MakeToMBL = SaveToDB()
+            ' As in MakeToHBL, the result of this update and of the container lines is the return value.
+            MakeToMBL = SaveToDB() And Not blnPreBillConFailed
 
             ' Both codes are captured only after a successful save. They stay available through
             ' the default MHBLCode property until the next MakeToMBL.
@@ -2094,6 +2099,7 @@ L0:
         Dim svcBuffer As SvcOrderContainer
         Dim rdData As Recordset
 
+        blnPreBillConFailed = False
         svcBuffer = New SvcOrderContainer
         svcBuffer.SetService(G_objService)
 
@@ -2114,8 +2120,8 @@ L0:
             svcBuffer.ContainerCount = G_objService.SB_MyVal(rdData.Fields("ContainerCount").Value)
             svcBuffer.OrderBillID = lOBLID
             svcBuffer.HBillID = lHBLID
-            ' The result is not checked, so a failed line does not stop the copy of the rest.
-            svcBuffer.SaveToDB()
+            ' A failed line is noted, but does not stop the copy of the rest.
+            If svcBuffer.SaveToDB() = False Then blnPreBillConFailed = True
             rdData.MoveNext()
         Loop
         rdData.Close()
