@@ -735,4 +735,27 @@ Public Class AWSvcMainTests
         Assert.Equal(1, oFees.Count)
         Assert.Equal(30D, oFees(0).FeeAmount)
     End Sub
+    ' Issue 53: a write-off line moved to another voucher leaves the first voucher's bank fee total without it.
+    <Fact>
+    Public Sub AccOverLogMovedToAnotherVoucherUpdatesBothTotals()
+        Dim o = TestDB.Service()
+        Dim lVouA As Integer = o.DB_GetInsertID("Insert Into FinVoucher (VoucherCode,VCdtDbtType) Values ('OA" & Environment.TickCount & "',0)", False)
+        Dim lVouB As Integer = o.DB_GetInsertID("Insert Into FinVoucher (VoucherCode,VCdtDbtType) Values ('OB" & Environment.TickCount & "',0)", False)
+        Assert.True(lVouA > 0 And lVouB > 0)
+        Dim oLog As New AWSvcMain.SysAccOverLog
+        oLog.SetService(o)
+        oLog.VoucherID = lVouA
+        oLog.FinAmount = 80D
+        Assert.True(oLog.SaveToDB(), oLog.ErrorMessage)
+        Assert.Equal(80D, CDec(o.DB_ExecSelectSQLTable("Select VBankFeeAmount From FinVoucher Where VoucherID=" & lVouA, False).Rows(0)(0)))
+
+        Dim oMove As New AWSvcMain.SysAccOverLog
+        oMove.SetService(o)
+        Assert.True(oMove.LoadFromDB(oLog.AccOverLogID), oMove.ErrorMessage)
+        oMove.VoucherID = lVouB
+        Assert.True(oMove.SaveToDB(), oMove.ErrorMessage)
+        Assert.Equal(80D, CDec(o.DB_ExecSelectSQLTable("Select VBankFeeAmount From FinVoucher Where VoucherID=" & lVouB, False).Rows(0)(0)))
+        Assert.Equal(0D, CDec(o.SB_MyVal(o.DB_ExecSelectSQLTable("Select VBankFeeAmount From FinVoucher Where VoucherID=" & lVouA, False).Rows(0)(0))))
+    End Sub
+
 End Class
