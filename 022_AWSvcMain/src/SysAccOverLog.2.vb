@@ -507,10 +507,26 @@ DBError:
                     End If
                 Case CalvoBex.SysConst.SysObjStatusConstants.gc_lObjStatusHasModified
                     CheckExchRateEdit()
+                    ' The stored voucher and account are read before the update, so a moved entry
+                    ' also rechecks the totals it leaves.
+                    Dim lOldVouID As Int32 = -1
+                    Dim lOldAccID As Int32 = -1
+                    Dim cmdOld As New ADODB.Command
+                    cmdOld.ActiveConnection = G_objService.DBConnection
+                    cmdOld.CommandText = "Select VoucherID,AccountID From SysAccOverLog Where AccOverLogID=?"
+                    cmdOld.Parameters.Append(cmdOld.CreateParameter("@AccOverLogID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lAccOverLogID))
+                    Dim rsOld As ADODB.Recordset = cmdOld.Execute()
+                    If Not rsOld.EOF Then
+                        lOldVouID = G_objService.SB_MyVal(rsOld.Fields("VoucherID").Value)
+                        lOldAccID = G_objService.SB_MyVal(rsOld.Fields("AccountID").Value)
+                    End If
+                    rsOld.Close()
                     strSQL = GetUpdateSQL()
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                         CheckVoucher(lVoucherID)
                         CheckAccount(lAccountID)
+                        If lOldVouID <> lVoucherID Then CheckVoucher(lOldVouID)
+                        If lOldAccID <> lAccountID Then CheckAccount(lOldAccID)
                         lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.gc_lObjStatusIsClean
                         Success = True
                     Else
