@@ -3037,7 +3037,7 @@ L0:
                     ' 创建日志信息，一次处理
                     strOPString = "HBLStatus:" & G_objService.DB_ConstConvert(False, 94, lValue) & vbCrLf
                     strLogString = strLogString & GetAccLogSQL(G_objService, lHBLID, 403, strOPString _
-                                , strBLCode, strMBLCode, strMasterCode, strReferenceCode, StatusHBillType, 0, "", "") & vbCrLf
+                                , strBLCode, strMBLCode, strMasterCode, strReferenceCode, lValue, 0, "", "") & vbCrLf
 
                     ' 记录操作记录
                     strOPString = strOPString & " HBLID=" & lHBLID.ToString
