@@ -767,9 +767,9 @@ LoadDataFromDB_err:
         MakingConBill = True
     End Function
     Private Sub CheckHBillID()
-        ' Looks up the house bill only when an order bill above 1 is set and no house bill is
+        ' Looks up the house bill only when an order bill is set and no house bill is
         ' linked yet. An existing HBillID is never replaced.
-        If lOrderBillID > 1 And lHBillID < 1 Then
+        If lOrderBillID > 0 And lHBillID < 1 Then
             lHBillID = GetMBLToHBLID(G_objService, lOrderBillID)
         End If
     End Sub
