@@ -713,7 +713,7 @@ L0:
     Private Sub CheckHBillID()
         ' HBillID is filled from the order bill only when none is set, so an existing link is
         ' kept.
-        If lOrderBillID > 1 And lHBillID < 1 Then
+        If lOrderBillID > 0 And lHBillID < 1 Then
             lHBillID = GetMBLToHBLID(G_objService, lOrderBillID)
         End If
     End Sub
