@@ -905,11 +905,11 @@ L0:
     End Function
 
     ''' <summary>
-    ''' Fills HBillID through GetMBLToHBLID only when OrderBillID is above 1 and HBillID below 1;
+    ''' Fills HBillID through GetMBLToHBLID only when OrderBillID is above 0 and HBillID below 1;
     ''' otherwise HBillID is kept.
     ''' </summary>
     Private Sub CheckHBillID()
-        If lOrderBillID > 1 And lHBillID < 1 Then
+        If lOrderBillID > 0 And lHBillID < 1 Then
             lHBillID = GetMBLToHBLID(G_objService, lOrderBillID)
         End If
     End Sub
