@@ -1677,10 +1677,10 @@ L0:
     End Function
 
     ''' <summary>
-    ''' Only fills the house bill when the order bill id is above 1 and no house bill is set.
+    ''' Only fills the house bill when the order bill id is above 0 and no house bill is set.
     ''' </summary>
     Private Sub CheckHBillID()
-        If lOrderBillID > 1 And lHBillID < 1 Then
+        If lOrderBillID > 0 And lHBillID < 1 Then
             lHBillID = GetMBLToHBLID(G_objService, lOrderBillID)
         End If
 
