@@ -1700,7 +1700,7 @@ ErrorHandler:
         End If
     End Function
     Private Sub CheckHBillID()
-        If lOrderBillID > 1 And lHBillID < 1 Then
+        If lOrderBillID > 0 And lHBillID < 1 Then
             lHBillID = GetMBLToHBLID(G_objService, lOrderBillID)
         End If
     End Sub
