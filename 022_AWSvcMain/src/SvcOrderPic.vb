@@ -910,11 +910,11 @@ L0:
     End Sub
 
     ''' <summary>
-    ''' This runs only when OrderBillID is 2 or more and HBillID is 0 or less, for example
+    ''' This runs only when OrderBillID is 1 or more and HBillID is 0 or less, for example
     ''' OrderBillID 57 with HBillID -1. A record that already has an HBillID keeps it.
     ''' </summary>
     Private Sub CheckHBillID()
-        If lOrderBillID > 1 And lHBillID < 1 Then
+        If lOrderBillID > 0 And lHBillID < 1 Then
             ' The looked-up value replaces HBillID directly and does not go through
             ' ChangeObjStatus.
             lHBillID = modOrderBill.GetMBLToHBLID(G_objService, lOrderBillID)
