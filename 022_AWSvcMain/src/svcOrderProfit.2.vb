@@ -480,6 +480,7 @@ L1:
 
         If adoRecSour.EOF Then
             bLoadData = False
+            adoRecSour.Close()
             Exit Function
         End If
         bLoadData = True
@@ -690,6 +691,7 @@ L0:
                 G_objService.DB_ExecUpdateSQL(strSQL, False)
 
             End If
+            RecProfit.Close()
 
         End If
     End Sub
