@@ -614,8 +614,10 @@ L0:
                 ' The parent invoice keeps the duty mode in a column named CutModeNo.
                 Me.strDutyModeNo = G_objService.SB_MyTrim(rsInfo.Fields("CutModeNo").Value)
                 Me.strDestCountryNo = G_objService.SB_MyTrim(rsInfo.Fields("DestCountryNo").Value)
+                rsInfo.Close()
                 Return True
             End If
+            rsInfo.Close()
         End If
         Return False
     End Function
@@ -651,6 +653,7 @@ L0:
                 ' value.
                 Me.ConGlossWt = G_objService.SB_MyVal(rsInfo.Fields("WeightCount").Value)
             End If
+            rsInfo.Close()
         End If
         ' Also returns True when no bill is given or the bill has no matching row.
         Return True
