@@ -662,8 +662,10 @@ L0:
                 ' this fill.
                 strDutyModeNo = G_objService.SB_MyTrim(ADOList.Fields("CutModeNo").Value)
                 strDestCountryNo = G_objService.SB_MyTrim(ADOList.Fields("DestCountryNo").Value)
+                ADOList.Close()
                 Return True
             End If
+            ADOList.Close()
         End If
         ' A key of zero or less, or no declaration row, returns False and leaves the fields
         ' unchanged.
@@ -706,6 +708,7 @@ L0:
                 CargoNameNo = G_objService.SB_MyTrim(ADOList.Fields("CargoNameNo").Value)
                 ConGlossWt = CDec(G_objService.SB_MyVal(ADOList.Fields("WeightCount").Value))
             End If
+            ADOList.Close()
         End If
 
         Return True
