@@ -521,6 +521,7 @@ L1:
 L0:
 		strErrorMsg = strErrorMsg & ErrorToString()
 		If Not rsData Is Nothing AndAlso rsData.State <> ADODB.ObjectStateEnum.adStateClosed Then rsData.Close()
+		LoadDataFromDB = False
 	End Function
 
 	'生成更新字符串
