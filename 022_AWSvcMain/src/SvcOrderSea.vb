@@ -403,6 +403,7 @@ L1:
 L0: 
 		strErrorMsg = strErrorMsg & ErrorToString()
 		If Not objRs Is Nothing AndAlso objRs.State = ADODB.ObjectStateEnum.adStateOpen Then objRs.Close()
+		LoadDataFromDB = False
 	End Function
 	
 	Private Function GetUpdateSQL() As String
