@@ -531,6 +531,7 @@ L1:
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         If Not objRec Is Nothing AndAlso objRec.State <> ObjectStateEnum.adStateClosed Then objRec.Close()
+        LoadDataFromDB = False
     End Function
 
     ''' <summary>
