@@ -670,6 +670,7 @@ L1:
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         If Not rsTemp Is Nothing AndAlso rsTemp.State <> ObjectStateEnum.adStateClosed Then rsTemp.Close()
+        LoadDataFromDB = False
         Exit Function
     End Function
 
