@@ -320,15 +320,16 @@ L1:
         If lKey < 0 Then Return False
 
         ' If this record is already loaded and unedited, it is reused without another read.
-        ' Setting NEW makes the next SaveToDB insert a second row with the same values. A CHANGED
-        ' object falls through to LoadFromDB, which replaces its edits with the stored row.
+        ' ClearData(True) sets NEW and ID -1, so the next SaveToDB inserts a second row with the
+        ' same values. A CHANGED object falls through to LoadFromDB, which replaces its edits with
+        ' the stored row.
         If lKey = lOrderVslvoyageID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.CONST_READY Then
-            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.CONST_NEW
+            ClearData(True)
             Return True
         End If
 
         If LoadFromDB(lKey) Then
-            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.CONST_NEW
+            ClearData(True)
             Return True
         Else
             Return False
