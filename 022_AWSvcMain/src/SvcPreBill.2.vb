@@ -1952,8 +1952,8 @@ LErrorProc:
       ' Container lines are copied only after the bill is saved, because they need the bill's
       ' OrderBillID and HBillID. Status 10 and both ids are then set through the properties, which
       ' moves a LOADED booking to CHANGED, so the SaveToDB call below writes all three in one
-      ' update. The method returns True only when that update also succeeds.
-      SavePreBillCon(bllMake.Obj_HBill.OrderBillID, bllMake.Obj_HBill.HBillID)
+      ' update. The method returns True only when that update and every container line succeed.
+      Dim bConSaved As Boolean = SavePreBillCon(bllMake.Obj_HBill.OrderBillID, bllMake.Obj_HBill.HBillID)
       ' 10 is the 已生成分单 value in the list above PreBillStatus.
       PreBillStatus = 10
       ' This stores the house bill's OrderBillID, which comes from lOBLID. A positive value here
@@ -1961,7 +1961,7 @@ LErrorProc:
       Me.OrderBillID = bllMake.Obj_HBill.OrderBillID
       Me.HBillID = bllMake.Obj_HBill.HBillID
       If Me.SaveToDB() Then
-        bResultValue = True
+        bResultValue = bConSaved
       End If
     End If
 
@@ -2085,7 +2085,7 @@ LEndCopy:
     ' The two codes are stored only after that update. They live only in memory and are read
     ' through MHBLCode.
     If bllMake.SaveToDB Then
-      SavePreBillCon(bllMake.Obj_OrderBill.OrderBillID, bllMake.Obj_OrderBill.HBillID)
+      Dim bConSaved As Boolean = SavePreBillCon(bllMake.Obj_OrderBill.OrderBillID, bllMake.Obj_OrderBill.HBillID)
       PreBillStatus = 10
       Me.OrderBillID = bllMake.Obj_OrderBill.OrderBillID
       Me.HBillID = bllMake.Obj_OrderBill.HBillID
@@ -2093,7 +2093,7 @@ LEndCopy:
         Me.strOrderBillCode = bllMake.Obj_OrderBill.OrderBillCode
         Me.strMasterCode = bllMake.Obj_HBill.MasterCode
 
-        bResultValue = True
+        bResultValue = bConSaved
       End If
     End If
 
@@ -2104,16 +2104,17 @@ LEndCopy:
   ''' <summary>
   ''' Copies each SvcPreBillCon row of this booking as an order container under the given bill ids.
   ''' Only ContainerTypeNo and ContainerCount are carried over. A non-positive lPreBillID or an
-  ''' empty result writes nothing. Each row's SaveToDB result is ignored.
+  ''' empty result writes nothing. A failed row does not stop the rest, but makes the result False.
   ''' </summary>
-  Private Sub SavePreBillCon(ByVal lOBLID As Integer, ByVal lHBLID As Integer)
+  Private Function SavePreBillCon(ByVal lOBLID As Integer, ByVal lHBLID As Integer) As Boolean
     Dim WkSvcOrderContainer As New SvcOrderContainer
     Dim objRs As Recordset
 
+    SavePreBillCon = True
     WkSvcOrderContainer.SetService(Me.G_objService)
 
     If lPreBillID <= 0 Then
-      Exit Sub
+      Exit Function
     End If
 
     objRs = Me.G_objService.DB_ExecSelectSQL("Select * from SvcPreBillCon Where PreBillID=" & lPreBillID, False)
@@ -2128,7 +2129,7 @@ LEndCopy:
       WkSvcOrderContainer.ContainerCount = Me.G_objService.SB_MyVal(objRs.Fields("ContainerCount").Value)
       WkSvcOrderContainer.OrderBillID = lOBLID  '提单号码ID
       WkSvcOrderContainer.HBillID = lHBLID  '分单号码ID
-      WkSvcOrderContainer.SaveToDB()
+      If Not WkSvcOrderContainer.SaveToDB() Then SavePreBillCon = False
 
       ' MoveNext must stay at the end of the loop, or the loop never reaches EOF. Example: three
       ' SvcPreBillCon rows produce three SaveToDB calls on the container object.
@@ -2136,7 +2137,7 @@ LEndCopy:
     End While
     objRs.Close()
 
-  End Sub
+  End Function
 
   ''' <summary>
   ''' A booking code is generated only when none is set. A code already present, including one kept
