@@ -2468,9 +2468,7 @@ LABEL_LOADDATAERROR:
                         " Where StatusHBillType<" & lValue & " And (HBillID=" & lHBLID & ")" & vbCrLf
                     End If
                     strLogString = "HBLStatus:" & G_objService.DB_ConstConvert(False, 94, lValue) & vbCrLf
-                    ' Me.StatusHBillType is the held bill's status, read before the batch changes
-                    ' anything.
-                    strAccLogSQL = strAccLogSQL & modSysLog.GetAccLogSQL(G_objService, lHBLID, 403, strLogString, strBLCode, strMBLCode, strMasterCode, strReferenceCode, Me.StatusHBillType, 0, "", "") & vbCrLf
+                    strAccLogSQL = strAccLogSQL & modSysLog.GetAccLogSQL(G_objService, lHBLID, 403, strLogString, strBLCode, strMBLCode, strMasterCode, strReferenceCode, lValue, 0, "", "") & vbCrLf
                     G_objService.LG_WriteToLog(strLogString & " HBLID=" & lHBLID.ToString, lOrderBillID)
                 Next
 
