@@ -24,6 +24,7 @@ Module modScript
             ' If several buttons share this InnerIdx, only the first row returned is used.
             intFLBtnID = G_objService.SB_MyVal(objRs.Fields("FormListBtnID").Value)
         End If
+        objRs.Close()
 
         ' Both outcomes end here with False: no matching row, which leaves intFLBtnID at -1, and a
         ' stored ID of 0 or less.
