@@ -566,6 +566,7 @@ L1:
         rec = G_objService.DB_ExecSelectSQL("Select * From B2CExprItem Where B2CItemID = " & lKey, False)
         If rec.EOF Then
             LoadDataFromDB = False
+            rec.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -599,6 +600,7 @@ L1:
             lShopItemType = G_objService.SB_MyVal(rec.Fields("ShopItemType").Value)
 
         End If
+        rec.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
