@@ -2383,6 +2383,7 @@ L1:
         rsMy = Me.G_objService.DB_ExecSelectSQL("Select * From B2CExpress Where ExpressID = " & CStr(lKey), False)
 
         If rsMy.EOF Then
+            rsMy.Close()
             Return False
         Else
             ' Set before the columns are read; the L0 handler sets it back to False.
@@ -2571,6 +2572,7 @@ L1:
             strWarehouseNo = G_objService.SB_MyTrim(rsMy.Fields.Item("WareHouseNo").Value)
         End If
 
+        rsMy.Close()
         Exit Function
 
 L0:
