@@ -555,6 +555,7 @@ L1:
         ' No match is reported as False with no error text. LoadFromDB then clears the object.
         If rcdData.EOF Then
             LoadDataFromDB = False
+            rcdData.Close()
             Exit Function
         End If
 
@@ -623,6 +624,7 @@ L1:
         '   每票的基本费用：例如分拣费
         cPerBillFee = G_objService.SB_MyVal(rcdData.Fields("PerBillFee").Value)
 
+        rcdData.Close()
         Return LoadDataFromDB
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
