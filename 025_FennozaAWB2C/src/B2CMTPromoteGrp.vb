@@ -464,6 +464,7 @@ L1:
         ' object.
         If mrsTemp.EOF Then
             LoadDataFromDB = False
+            mrsTemp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -489,6 +490,7 @@ L1:
         lPromoteByType = G_objService.SB_MyVal(mrsTemp.Fields("PromoteByType").Value)
         cFeeAmount = G_objService.SB_MyVal(mrsTemp.Fields("FeeAmount").Value)
         lQtyAmount = G_objService.SB_MyVal(mrsTemp.Fields("QtyAmount").Value)
+        mrsTemp.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
