@@ -717,6 +717,7 @@ DeleteErr:
         ' the object.
         If rsTemp.EOF Then
             LoadDataFromDB = False
+            rsTemp.Close()
             Exit Function
         End If
 
@@ -747,6 +748,7 @@ DeleteErr:
         dtPreSaleDate = G_objService.DB_MyDate(rsTemp.Fields("PreSaleDate").Value)
         lCheckFlag = G_objService.SB_MyVal(rsTemp.Fields("CheckFlag").Value)
 
+        rsTemp.Close()
         Exit Function
 LoadDataErr:
         strErrorMsg = strErrorMsg & ErrorToString
