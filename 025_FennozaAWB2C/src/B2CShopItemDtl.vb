@@ -479,6 +479,7 @@ ErrorHandler:   '错误处理
         ADOR = G_objService.DB_ExecSelectSQL("Select * From B2CShopItemDtl Where ShopItemDtlID = " & CStr(lKey), False)
         If ADOR.EOF Then          '根据关键字没有对象存在, 属于逻辑错误
             LoadDataFromDB = False
+            ADOR.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -495,6 +496,7 @@ ErrorHandler:   '错误处理
         cWeight = G_objService.SB_MyVal(ADOR.Fields("Weight").Value)
         cQuantity = G_objService.SB_MyVal(ADOR.Fields("Quantity").Value)
         strSubBizCode = G_objService.SB_MyTrim(ADOR.Fields("SubBizCode").Value)
+        ADOR.Close()
         Exit Function
 
 ErrorHandler:   '错误处理
