@@ -531,6 +531,7 @@ L1:
 
         If rs.EOF Then
             lngRtnVal = False
+            rs.Close()
             Exit Function
         Else
             lngRtnVal = True
@@ -556,6 +557,7 @@ L1:
         strnick = G_objService.SB_MyTrim(rs("nick").Value)
 
         LoadDataFromDB = lngRtnVal
+        rs.Close()
         Exit Function
 L0:
         strErrorMsg += ErrorToString()
