@@ -355,6 +355,7 @@ ErrorHandle:
         ' No matching row gives False without a message; LoadFromDB then clears the object.
         If rstTmp.EOF Then
             LoadDataFromDB = False
+            rstTmp.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -369,6 +370,7 @@ ErrorHandle:
         cAddFee = G_objService.SB_MyVal(rstTmp.Fields("AddFee").Value)
         strFeeNote = G_objService.SB_MyTrim(rstTmp.Fields("FeeNote").Value)
 
+        rstTmp.Close()
         Exit Function
 
 ErrorHandle:
