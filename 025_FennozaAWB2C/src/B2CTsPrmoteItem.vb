@@ -360,6 +360,7 @@ L1:
         ' data.
         If rs.EOF = True Then
             bResult = False
+            rs.Close()
             Exit Function
         End If
         bResult = True
@@ -378,6 +379,7 @@ L1:
         cToQty = CDec(G_objService.SB_MyVal(rs("ToQty").Value))
 
         LoadDataFromDB = bResult
+        rs.Close()
         Exit Function
 
 L0:
