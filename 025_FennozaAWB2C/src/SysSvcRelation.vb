@@ -454,6 +454,7 @@ L1:
         ' failure.
         If objRst.EOF Then
             LoadDataFromDB = False
+            objRst.Close()
             Exit Function
         End If
 
@@ -481,6 +482,7 @@ L1:
         strToNote = G_objService.SB_MyTrim(objRst.Fields("ToNote").Value)
 
 
+        objRst.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
