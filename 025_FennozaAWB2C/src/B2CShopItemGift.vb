@@ -360,6 +360,7 @@ ErrorHandler:   '错误处理
         Exit Function
 
 ErrorHandler:   '错误处理
+        LoadDataFromDB = False
         strErrorMsg = strErrorMsg & ErrorToString()
     End Function
 
