@@ -485,6 +485,7 @@ L1:
         objRst.Close()
         Exit Function
 L0:
+        LoadDataFromDB = False
         strErrorMsg = strErrorMsg & ErrorToString()
     End Function
 
