@@ -842,9 +842,11 @@ L0:
         ' Returns True when any row already carries this number.
         rcdData = G_objService.DB_ExecSelectSQL("Select PrcFeeGrpNo From B2CMTPrcFeeGrp Where PrcFeeGrpNo='" & G_objService.SB_FormatSQLString(strNo) & "'", False)
         If rcdData.EOF Then
+            rcdData.Close()
             Return False
         End If
 
+        rcdData.Close()
         Return True
     End Function
 
