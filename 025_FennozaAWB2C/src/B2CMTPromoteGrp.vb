@@ -628,6 +628,7 @@ L0:
         Else
             CheckKeyExist = True
         End If
+        mrsTemp.Close()
     End Function
 
 End Class
