@@ -953,6 +953,7 @@ Err_Rtn:
 
         Exit Function
 Err_Rtn:
+        LoadDataFromDB = False
         strErrorMsg = strErrorMsg & ErrorToString()
         If Not rs Is Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
         Exit Function
