@@ -758,4 +758,24 @@ Public Class AWSvcMainTests
         Assert.Equal(0D, CDec(o.SB_MyVal(o.DB_ExecSelectSQLTable("Select VBankFeeAmount From FinVoucher Where VoucherID=" & lVouA, False).Rows(0)(0))))
     End Sub
 
+
+    ' Issue 53 (Ts*): an attachment copied from a stored one and saved carries the file contents too.
+    <Fact>
+    Public Sub FileAttachmentCopyKeepsItsContents()
+        Dim o = TestDB.Service()
+        Dim oAtt As New AWSvcMain.TsObjFileAtt
+        Assert.True(oAtt.SetService(o))
+        oAtt.ObjectNo = "OBJ-COPY"
+        oAtt.FileName = "a.bin"
+        oAtt.FileData = New Byte() {1, 2, 3, 4}
+        Assert.True(oAtt.SaveToDB(), oAtt.ErrorMessage)
+        Dim oCopy As New AWSvcMain.TsObjFileAtt
+        oCopy.SetService(o)
+        Assert.True(oCopy.CopyFromDB(oAtt.ObjFileAttID))
+        Assert.True(oCopy.SaveToDB(), oCopy.ErrorMessage)
+        Dim oLoad As New AWSvcMain.TsObjFileAtt
+        oLoad.SetService(o)
+        Assert.True(oLoad.LoadFromDB(oCopy.ObjFileAttID), oLoad.ErrorMessage)
+        Assert.Equal(New Byte() {1, 2, 3, 4}, TryCast(oLoad.FileData, Byte()))
+    End Sub
 End Class

@@ -33,9 +33,9 @@ Public Class TsObjFileAtt
 
 
     ''' <summary>
-    ''' Only the FileData setter sets this flag and only ClearData resets it. It decides whether
-    ''' SavePicData touches the binary column. It stays True after a successful save, so every later
-    ''' save writes the content again.
+    ''' Only the FileData setter and CopyFromDB set this flag and only ClearData resets it. It
+    ''' decides whether SavePicData touches the binary column. It stays True after a successful save,
+    ''' so every later save writes the content again.
     ''' </summary>
     Private bAttachChange As Boolean = False        '附件数据是否改变
 
@@ -373,11 +373,13 @@ ErrorHandle:
         If lKey = lObjFileAttID And lObjStatus = SysObjStatusConstants.SOSC_Normal Then  '如果是同一个Key则可以不用刷新数据
             lObjFileAttID = -1
             lObjStatus = SysObjStatusConstants.SOSC_Create
+            bAttachChange = True
             Return True
         End If
 
         If Me.LoadFromDB(lKey) Then
             lObjFileAttID = -1
+            bAttachChange = True
 
             lObjStatus = SysObjStatusConstants.SOSC_Create
             Return True
@@ -670,13 +672,19 @@ ErrorHandle:
             ' An optimistic lock is needed for the recordset to accept Update.
             G_objService.DB_GetRecordSet(rsRecordset, strSQL, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockOptimistic, -1)
 
-            If Not rsRecordset.EOF Then
-                ' The first AppendChunk on the fetched field replaces the stored data rather than
-                ' adding to it.
-                rsRecordset.Fields("FileData").AppendChunk(oFileData)
-                rsRecordset.Update()
-                rsRecordset.Close()
-            End If
+            Try
+                If Not rsRecordset.EOF Then
+                    ' The first AppendChunk on the fetched field replaces the stored data rather than
+                    ' adding to it.
+                    rsRecordset.Fields("FileData").AppendChunk(oFileData)
+                    rsRecordset.Update()
+                End If
+            Finally
+                If rsRecordset.State = ObjectStateEnum.adStateOpen Then
+                    If rsRecordset.EditMode <> EditModeEnum.adEditNone Then rsRecordset.CancelUpdate()
+                    rsRecordset.Close()
+                End If
+            End Try
         End If
 
     End Sub
