@@ -32,8 +32,8 @@ Public Class TsObjFileAtt
     Private lFileLevel As Integer '文件等级
 
     ''' <summary>
-    ''' True once FileData has been assigned since the last ClearData. SavePicData writes the stored
-    ''' contents only when it is set, and loading a row leaves it as it was.
+    ''' True once FileData has been assigned or copied since the last ClearData. SavePicData writes
+    ''' the stored contents only when it is set, and loading a row leaves it as it was.
     ''' </summary>
     Private bAttachChange As Boolean
 
@@ -310,11 +310,13 @@ End Function
             '如果以前已装入且状态正常
             lObjFileAttID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatus_Add
+            bAttachChange = True
             CopyFromDB = True
             Exit Function
         ElseIf LoadFromDB(lKey) Then
             lObjFileAttID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatus_Add
+            bAttachChange = True
             CopyFromDB = True
         Else
             CopyFromDB = False
