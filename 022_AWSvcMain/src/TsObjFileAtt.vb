@@ -585,7 +585,7 @@ L0:
             ' The extra parentheses pass oFileData by value.
             rsTmp.Fields("FileData").AppendChunk((oFileData))
             rsTmp.Update()
-            rsTmp.Close()
         End If
+        rsTmp.Close()
     End Sub
 End Class
