@@ -618,8 +618,8 @@ LoadDataFromDB_Err:
             strTmpWareHouseNo = strWareHouseNo
 
             ' If the count is zero or negative the loop does not run, and AddCode returns False.
-            ' Only the last SaveToDB result is returned. strErrorMsg keeps growing across failed
-            ' saves. After the loop the object holds the last generated code.
+            ' AddCode returns True only if every SaveToDB succeeds. strErrorMsg keeps growing across
+            ' failed saves. After the loop the object holds the last generated code.
             For i = 0 To lCodeCnt - 1
                 Me.ClearData()
                 lCodeType = lTmpCodeType
@@ -633,7 +633,7 @@ LoadDataFromDB_Err:
                 strMstCode = strInitCode & G_objService.SB_AddStringCount(strFromCode, i)
                 dtMakingDate = Now()
                 strMakingPersonNo = G_objService.LG_GetParaStr(CalvoBex.SysConst.enumETypeParaStrID.G_IDCurrentUserNo)
-                bResult = SaveToDB()
+                bResult = SaveToDB() And (i = 0 Or bResult)
             Next
             AddCode = bResult
         End If
@@ -660,13 +660,13 @@ LoadDataFromDB_Err:
                 strSQL = "Select CodeID from TsMBLCode Where UseFlag=0 and (CodeID=" & lCodeValue & ")"
                 ' UseDate comes from the database server clock through GetDate(), not from Now()
                 ' on this machine.
-                strSQLUpdate = "Update TsMBLCode Set UseFlag=1,UseDate=GetDate(),UsePersonNo='" & G_objService.SB_FormatSQLString(G_objService.LG_GetParaStr(CalvoBex.SysConst.enumETypeParaStrID.G_IDCurrentUserNo)) & "' Where (CodeID=" & lCodeValue & ")"
+                strSQLUpdate = "Update TsMBLCode Set UseFlag=1,UseDate=GetDate(),UsePersonNo='" & G_objService.SB_FormatSQLString(G_objService.LG_GetParaStr(CalvoBex.SysConst.enumETypeParaStrID.G_IDCurrentUserNo)) & "' Where UseFlag=0 and (CodeID=" & lCodeValue & ")"
             Case 1
                 strSQL = "Select CodeID from TsMBLCode Where UseFlag=0 and (MstCode='" & G_objService.SB_FormatSQLString(strValue) & "')"
-                strSQLUpdate = "Update TsMBLCode Set UseFlag=1,UseDate=GetDate(),UsePersonNo='" & G_objService.SB_FormatSQLString(G_objService.LG_GetParaStr(CalvoBex.SysConst.enumETypeParaStrID.G_IDCurrentUserNo)) & "' Where (MstCode='" & G_objService.SB_FormatSQLString(strValue) & "')"
+                strSQLUpdate = "Update TsMBLCode Set UseFlag=1,UseDate=GetDate(),UsePersonNo='" & G_objService.SB_FormatSQLString(G_objService.LG_GetParaStr(CalvoBex.SysConst.enumETypeParaStrID.G_IDCurrentUserNo)) & "' Where UseFlag=0 and (MstCode='" & G_objService.SB_FormatSQLString(strValue) & "')"
             Case 2
                 strSQL = "Select CodeID from TsMBLCode Where UseFlag=0 and (SubCode='" & G_objService.SB_FormatSQLString(strValue) & "')"
-                strSQLUpdate = "Update TsMBLCode Set UseFlag=1,UseDate=GetDate(),UsePersonNo='" & G_objService.SB_FormatSQLString(G_objService.LG_GetParaStr(CalvoBex.SysConst.enumETypeParaStrID.G_IDCurrentUserNo)) & "' Where (SubCode='" & G_objService.SB_FormatSQLString(strValue) & "')"
+                strSQLUpdate = "Update TsMBLCode Set UseFlag=1,UseDate=GetDate(),UsePersonNo='" & G_objService.SB_FormatSQLString(G_objService.LG_GetParaStr(CalvoBex.SysConst.enumETypeParaStrID.G_IDCurrentUserNo)) & "' Where UseFlag=0 and (SubCode='" & G_objService.SB_FormatSQLString(strValue) & "')"
             Case Else
                 UseIt = False
                 Exit Function
@@ -677,6 +677,7 @@ LoadDataFromDB_Err:
             rcd.Close()
             UseIt = G_objService.DB_ExecUpdateSQL(strSQLUpdate, False)
         Else
+            rcd.Close()
             UseIt = False
         End If
 
