@@ -541,7 +541,7 @@ L0:
             strMstCode = strMstCodePrev & G_objService.SB_AddStringCount(strFromCode, i)
             dtMakingDate = Now()
             strMakingPersonNo = G_objService.LG_GetParaStr(101)
-            bRes = SaveToDB()
+            bRes = SaveToDB() And (i = 0 OrElse bRes)
         Next
 
         Return bRes
@@ -560,14 +560,14 @@ L0:
                 ' Val turns non-numeric text into 0, so such input looks for CodeID=0.
                 strSQL1 = "Select CodeID from TsMBLCode Where UseFlag=0 and (CodeID=" & Val(strValue) & ")"
                 ' UseDate comes from the database server's GetDate(), not from the local clock.
-                strSQL2 = "Update TsMBLCode Set UseFlag=1,UseDate=GetDate(),UsePersonNo='" & G_objService.LG_GetParaStr(101) & "' Where (CodeID=" & Val(strValue) & ")"
+                strSQL2 = "Update TsMBLCode Set UseFlag=1,UseDate=GetDate(),UsePersonNo='" & G_objService.LG_GetParaStr(101) & "' Where UseFlag=0 and (CodeID=" & Val(strValue) & ")"
             Case 1
                 ' Single quotes are doubled so the value stays inside the SQL string literal.
                 strSQL1 = "Select CodeID from TsMBLCode Where UseFlag=0 and (MstCode='" & Replace(strValue, "'", "''") & "')"
-                strSQL2 = "Update TsMBLCode Set UseFlag=1,UseDate=GetDate(),UsePersonNo='" & G_objService.LG_GetParaStr(101) & "' Where (MstCode='" & Replace(strValue, "'", "''") & "')"
+                strSQL2 = "Update TsMBLCode Set UseFlag=1,UseDate=GetDate(),UsePersonNo='" & G_objService.LG_GetParaStr(101) & "' Where UseFlag=0 and (MstCode='" & Replace(strValue, "'", "''") & "')"
             Case 2
                 strSQL1 = "Select CodeID from TsMBLCode Where UseFlag=0 and (SubCode='" & Replace(strValue, "'", "''") & "')"
-                strSQL2 = "Update TsMBLCode Set UseFlag=1,UseDate=GetDate(),UsePersonNo='" & G_objService.LG_GetParaStr(101) & "' Where (SubCode='" & Replace(strValue, "'", "''") & "')"
+                strSQL2 = "Update TsMBLCode Set UseFlag=1,UseDate=GetDate(),UsePersonNo='" & G_objService.LG_GetParaStr(101) & "' Where UseFlag=0 and (SubCode='" & Replace(strValue, "'", "''") & "')"
             Case Else
                 Return False
         End Select
@@ -579,6 +579,7 @@ L0:
             ds.Close()
             Return G_objService.DB_ExecUpdateSQL(strSQL2, False)
         End If
+        ds.Close()
         Return False
     End Function
 
