@@ -224,6 +224,7 @@ L1:
         If lKey < 0 Then
             Exit Function
         ElseIf lKey = lTsTranshpID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.TS_OJB_NORMAL Then
+            lTsTranshpID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.TS_OJB_NEW
             Return True
         ElseIf LoadFromDB(lKey) Then
