@@ -338,10 +338,11 @@ L1:
         If (lKey < 0) Then
             CopyFromDB = False
         Else
-            ' If this object already holds that saved row, only the status changes and nothing is
-            ' reread. The ID is left as is until the insert in SaveToDB overwrites it.
+            ' If this object already holds that saved row, nothing is reread. The ID is dropped
+            ' and the status becomes New, as on the reload path.
             If lKey = lAutoFeeID And _
                lObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_Saved Then
+                lAutoFeeID = -1
                 lObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_New
                 Return True
             End If
