@@ -778,4 +778,21 @@ Public Class AWSvcMainTests
         Assert.True(oLoad.LoadFromDB(oCopy.ObjFileAttID), oLoad.ErrorMessage)
         Assert.Equal(New Byte() {1, 2, 3, 4}, TryCast(oLoad.FileData, Byte()))
     End Sub
+
+    ' Issue 53 (Ts*): deleting a copy of an automatic fee rule keeps the charges its source still uses.
+    <Fact>
+    Public Sub AutoFeeCopyDeletedKeepsTheSourceCharges()
+        Dim o = TestDB.Service()
+        Dim oRule As New AWSvcMain.TsAutoFee
+        Assert.True(oRule.SetService(o))
+        oRule.LoadingPortNo = "CNSHA"
+        Assert.True(oRule.SaveToDB(), oRule.ErrorMessage)
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into TsInputFee (FeeTypeNo,FeeGroupNo) Values ('OF','" & oRule.FeeGroupNo & "')"))
+        Dim oCopy As New AWSvcMain.TsAutoFee
+        oCopy.SetService(o)
+        Assert.True(oCopy.CopyFromDB(oRule.AutoFeeID))
+        Assert.True(oCopy.SaveToDB(), oCopy.ErrorMessage)
+        Assert.True(oCopy.Delete(), oCopy.ErrorMessage)
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select InputFeeID From TsInputFee Where FeeGroupNo='" & oRule.FeeGroupNo & "'", False).Rows.Count)
+    End Sub
 End Class

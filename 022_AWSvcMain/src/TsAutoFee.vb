@@ -435,10 +435,22 @@ L1:
         If G_objService.DB_IsConnect() Then
             ' Both statements go in one batch, joined by CR LF. The TsInputFee rows come first
             ' because they are found through a join on this rule's FeeGroupNo, which needs the
-            ' TsAutoFee row that the second statement removes.
-            strSQL = "Delete TsInputFee From TsInputFee,TsAutoFee Where " & _
-                     "TsInputFee.FeeGroupNo=TsAutoFee.FeeGroupNo and " & _
-                     "TsAutoFee.AutoFeeID= " & lKey & Chr(13) & Chr(10)
+            ' TsAutoFee row that the second statement removes. They are kept while another rule
+            ' still uses the same FeeGroupNo, as a copy made by CopyFromDB does.
+            Dim cmdGrp As New ADODB.Command
+            Dim rsGrp As ADODB.Recordset
+            cmdGrp.ActiveConnection = G_objService.DBConnection
+            cmdGrp.CommandText = "Select 1 From TsAutoFee A,TsAutoFee B Where B.FeeGroupNo=A.FeeGroupNo And A.AutoFeeID=? And B.AutoFeeID<>?"
+            cmdGrp.Parameters.Append(cmdGrp.CreateParameter("@AutoFeeID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lKey))
+            cmdGrp.Parameters.Append(cmdGrp.CreateParameter("@OtherID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 0, lKey))
+            rsGrp = cmdGrp.Execute()
+            strSQL = ""
+            If rsGrp.EOF Then
+                strSQL = "Delete TsInputFee From TsInputFee,TsAutoFee Where " & _
+                         "TsInputFee.FeeGroupNo=TsAutoFee.FeeGroupNo and " & _
+                         "TsAutoFee.AutoFeeID= " & lKey & Chr(13) & Chr(10)
+            End If
+            rsGrp.Close()
 
             strSQL = strSQL & "Delete From TsAutoFee Where AutoFeeID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
