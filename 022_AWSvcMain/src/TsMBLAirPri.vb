@@ -363,6 +363,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lMBLAirPriIndex And lObjStatus = SysObjStatusConstants.OBJ_LOADED Then
+            lMBLAirPriIndex = -1
             lObjStatus = SysObjStatusConstants.OBJ_NEW
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
