@@ -391,10 +391,11 @@ ErrorHandler:
 			CopyFromDB = False
 			Exit Function
 		End If
-		' If row 57 is already loaded and unchanged, CopyFromDB(57) skips the read and only flips
-		' to Temp. The index 57 stays, but SaveToDB replaces it before inserting.
+		' If row 57 is already loaded and unchanged, CopyFromDB(57) skips the read, drops the
+		' index 57 and flips to Temp.
 		If lKey = lMBLAirPriIndex And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNormal Then
 			'' Copy Self.
+			lMBLAirPriIndex = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusTemp
 			CopyFromDB = True
 			Exit Function
