@@ -713,10 +713,9 @@ L1:
         Else
             ' When this object already holds the saved row for the key, no reload is needed:
             ' switching to SO_NEW makes the next SaveToDB insert the current values as a new row.
-            ' In this branch lObjAddressID still holds the source key until SaveToDB replaces it
-            ' with the new ID, so a Delete or LoadFromDB without a key before saving still acts on
-            ' the source row.
+            ' The source key is dropped, as on the reload path.
             If lKey = lObjAddressID And lObjStatus = SysConst.SysObjStatusConstants.SO_SAVED Then
+                lObjAddressID = -1
                 lObjStatus = SysConst.SysObjStatusConstants.SO_NEW
                 Return True
             ElseIf LoadFromDB(lKey) Then
