@@ -162,4 +162,12 @@ Public Class PrtTempletTests
         oList.LoadXml(Run(New SysPrtTemplet.TempletList, "TempletList.ashx", "TempletIdx=3&PrvOhterDep=0&CurrUserNo=U1&CurrPwd=&CurrDepNo=" & strDep, ""))
         Assert.Equal("Print Room", CType(oList.SelectSingleNode("SysPrtFile/*[@SysPrtFileID='" & strID & "']"), Xml.XmlElement).GetAttribute("DEP"))
     End Sub
+
+    <Fact>
+    Public Sub SysMyRecordAnswersTheRowsOnly()
+        Dim strRet As String = New SiteSession().Send("SysMyRecord.ashx?URLEnCode=100&SQLString=" & Uri.EscapeDataString("Select SysPrtFileID,InnerName From SysPrtFile Where SysPrtFileID=0"))
+        Assert.DoesNotContain("Error:", strRet)
+        Dim oRet As New Xml.XmlDocument
+        oRet.LoadXml(strRet)
+    End Sub
 End Class

@@ -34,6 +34,7 @@ Public Class SysMyRecord
                 response.Write(HttpUtility.UrlEncode(adoStream.ReadText(-1)))
             End If
             adoRst.Close()
+            On Error GoTo 0     'the abort of response.End no longer runs ErrorHandle
             response.End()
         End If
         response.End()
