@@ -163,6 +163,14 @@ Public Class PrtTempletTests
         Assert.Equal("Print Room", CType(oList.SelectSingleNode("SysPrtFile/*[@SysPrtFileID='" & strID & "']"), Xml.XmlElement).GetAttribute("DEP"))
     End Sub
 
+    ' Through the running site (WEB_URL), where Response.End aborts the request.
+    <Fact>
+    Public Sub PrtMsgSaveAnswersOnce()
+        Dim oRet As New Xml.XmlDocument     ' a second answer would be a second root element
+        oRet.LoadXml(New SiteSession().Send("PrtMsgSave.ashx?JIDFrom=U1&JIDTo=U2&CurrUserNo=U1&CurrPwd=&CurrDepNo=D1", "<Msg>T-024</Msg>"))
+        Assert.Equal("1", oRet.DocumentElement.GetAttribute("SysRet"))
+    End Sub
+
     <Fact>
     Public Sub SysMyRecordAnswersTheRowsOnly()
         Dim strRet As String = New SiteSession().Send("SysMyRecord.ashx?URLEnCode=100&SQLString=" & Uri.EscapeDataString("Select SysPrtFileID,InnerName From SysPrtFile Where SysPrtFileID=0"))

@@ -65,6 +65,7 @@ Public Class PrtMsgSave
             End If
         End If
 
+        On Error GoTo 0     'Response.End 的中止不再转入 ErrH
         XMLSendResult(oResp, bRet, lRecvID, strErrorMSG)
         Exit Sub
 
