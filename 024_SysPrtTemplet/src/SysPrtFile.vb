@@ -291,6 +291,7 @@ ErrorHandle:
                 strSQL = GetInsertSQL()
                 lSysPrtFileID = G_objService.DB_GetInsertID(strSQL, False)
                 If lSysPrtFileID > 0 Then
+                    lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusToBeUpdate
                     Call SaveAttachData(lSysPrtFileID)
                     lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusAfterLoad
                     bFlag = True
