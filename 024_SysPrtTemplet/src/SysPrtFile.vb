@@ -283,6 +283,7 @@ ErrorHandle:
         Dim bFlag As Boolean
 
         On Error GoTo ErrorHandle
+        strErrorMsg = ""
 
         If G_objService.DB_IsConnect Then
             Select Case lObjStatus
@@ -332,6 +333,7 @@ ErrorHandle:
         Dim bFlag As Boolean
 
         On Error GoTo ErrorHandle
+        strErrorMsg = ""
 
         If lKey < 0 Then lKey = lSysPrtFileID
         If lKey < 0 Then
