@@ -239,6 +239,7 @@ Public Class SysPrtPic
     ''' </summary>
     Public Function LoadFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         On Error GoTo L1
+        strErrorMsg = ""
         If lKey < 0 Then lKey = lSysPrtPicID
         If lKey < 0 Then
             LoadFromDB = False
@@ -296,6 +297,7 @@ L1:
     End Function
     Public Function SaveToDB() As Boolean
         On Error GoTo L1
+        strErrorMsg = ""
         Dim strSQL As String
 
         If G_objService.DB_IsConnect Then
@@ -346,6 +348,7 @@ L1:
     Public Function Delete(Optional ByVal lKey As Integer = -1) As Boolean
 
         On Error GoTo L1
+        strErrorMsg = ""
         Dim strSQL As String
 
         If lKey < 0 Then
