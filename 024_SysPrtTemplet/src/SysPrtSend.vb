@@ -57,7 +57,7 @@ Public Class SysPrtSend
         End Set
     End Property
     ''' <summary>
-    ''' Read-only here, so callers cannot reset the text. Every failure adds to it.
+    ''' Read-only here, so callers cannot reset the text. Each load, save or delete starts it empty.
     ''' </summary>
     Public ReadOnly Property ErrorMessage() As String
         Get
@@ -145,6 +145,7 @@ Public Class SysPrtSend
     ''' </summary>
     Public Function LoadFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         On Error GoTo L1
+        strErrorMsg = ""
         If lKey < 0 Then lKey = lSysPrtSendID
         If lKey < 0 Then
             LoadFromDB = False
@@ -200,6 +201,7 @@ L1:
     End Function
     Public Function SaveToDB() As Boolean
         On Error GoTo L1
+        strErrorMsg = ""
         Dim strSQL As String
 
         If G_objService.DB_IsConnect Then
@@ -250,6 +252,7 @@ L1:
     Public Function Delete(Optional ByVal lKey As Integer = -1) As Boolean
 
         On Error GoTo L1
+        strErrorMsg = ""
         Dim strSQL As String
 
         If lKey < 0 Then
