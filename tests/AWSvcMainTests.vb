@@ -795,4 +795,20 @@ Public Class AWSvcMainTests
         Assert.True(oCopy.Delete(), oCopy.ErrorMessage)
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select InputFeeID From TsInputFee Where FeeGroupNo='" & oRule.FeeGroupNo & "'", False).Rows.Count)
     End Sub
+
+    ' Issue 53 (Vsl*, mod*): a schedule whose port list was set to Nothing still saves, taking the delivery port as its list.
+    <Fact>
+    Public Sub ScheduleWithPortListSetToNothingSaves()
+        Dim o = TestDB.Service()
+        Dim oVsl As New AWSvcMain.VslSchedule
+        Assert.True(oVsl.SetService(o))
+        oVsl.DeliveryPortNo = "CNSHA"
+        oVsl.AllDelPortNos = "USLAX"
+        oVsl.AllDelPortNos = Nothing
+        Assert.True(oVsl.SaveToDB(), oVsl.ErrorMessage)
+        Dim oLoad As New AWSvcMain.VslSchedule
+        oLoad.SetService(o)
+        Assert.True(oLoad.LoadFromDB(oVsl.ScheduleIndex), oLoad.ErrorMessage)
+        Assert.Equal("CNSHA", oLoad.AllDelPortNos)
+    End Sub
 End Class

@@ -1080,14 +1080,14 @@ L0:
     ''' alone.
     ''' </summary>
     Private Sub CheckDate()
-        If strAllDelPortNos.Length = 0 Then
+        If Len(strAllDelPortNos) = 0 Then
             strAllDelPortNos = strDeliveryPortNo
         End If
 
         ' The vessel name is looked up only when a vessel number is set and the name is empty, so
         ' a filled name is never overwritten. The values are written straight to the fields, so
         ' the status does not change here.
-        If strVessleNo.Length > 0 And strVessleName.Length = 0 Then
+        If Len(strVessleNo) > 0 And Len(strVessleName) = 0 Then
             Dim objMaint As MTMaintain
             objMaint = New MTMaintain
             objMaint.SetService(G_objService)
