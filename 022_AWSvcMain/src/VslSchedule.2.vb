@@ -1022,14 +1022,14 @@ L0:
 
         ' When no list of delivery ports is given, it falls back to the single delivery port. For
         ' example, DeliveryPortNo "A1" with an empty list saves AllDelPortNos as "A1".
-        If strAllDelPortNos.Length = 0 Then
+        If Len(strAllDelPortNos) = 0 Then
             strAllDelPortNos = strDeliveryPortNo
         End If
 
         ' The master data is only looked up when a vessel number is set and the name is blank, so
         ' a typed name is never overwritten. When the lookup finds nothing, both names stay as
         ' they are and the save continues.
-        If strVessleNo.Length > 0 And strVessleName.Length = 0 Then
+        If Len(strVessleNo) > 0 And Len(strVessleName) = 0 Then
             objTemp = New MTMaintain
             Call objTemp.SetService(G_objService)
             objTemp.MaintainType = SysConst.MaintainTypeConstants.MAINTAIN_VESSLE
