@@ -637,6 +637,7 @@ Public Class AWSvcMainTests
         Assert.True(oCB.ReMakeAccFee(), oCB.ErrorMessage)
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select AccountID From SvcInvoAcc Where InvoiceID=" & lInvo, False).Rows.Count)
     End Sub
+
     ' Issue 53: a quantity whose package name was cleared to Nothing still saves.
     <Fact>
     Public Sub OrderQuantityWithClearedPackageSaves()
@@ -735,6 +736,7 @@ Public Class AWSvcMainTests
         Assert.Equal(1, oFees.Count)
         Assert.Equal(30D, oFees(0).FeeAmount)
     End Sub
+
     ' Issue 53: a write-off line moved to another voucher leaves the first voucher's bank fee total without it.
     <Fact>
     Public Sub AccOverLogMovedToAnotherVoucherUpdatesBothTotals()
@@ -757,7 +759,6 @@ Public Class AWSvcMainTests
         Assert.Equal(80D, CDec(o.DB_ExecSelectSQLTable("Select VBankFeeAmount From FinVoucher Where VoucherID=" & lVouB, False).Rows(0)(0)))
         Assert.Equal(0D, CDec(o.SB_MyVal(o.DB_ExecSelectSQLTable("Select VBankFeeAmount From FinVoucher Where VoucherID=" & lVouA, False).Rows(0)(0))))
     End Sub
-
 
     ' Issue 53 (Ts*): an attachment copied from a stored one and saved carries the file contents too.
     <Fact>
@@ -810,5 +811,21 @@ Public Class AWSvcMainTests
         oLoad.SetService(o)
         Assert.True(oLoad.LoadFromDB(oVsl.ScheduleIndex), oLoad.ErrorMessage)
         Assert.Equal("CNSHA", oLoad.AllDelPortNos)
+    End Sub
+
+    ' Issue 53: a comma in a fee note stays in its column of the U8 export.
+    <Fact>
+    Public Sub U8ExportKeepsACommaInAFeeNoteInItsColumn()
+        Dim o = TestDB.Service()
+        ' MakeEDIU8 exports no voucher of ID 1, so that one is taken first.
+        o.DB_GetInsertID("Insert Into FinVoucher (VoucherDate) Values ('2024-03-05')", False)
+        Dim lVou As Integer = o.DB_GetInsertID("Insert Into FinVoucher (VoucherDate,DepartmentNo) Values ('2024-03-05','SHA')", False)
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into FinVoucherFee (VoucherID,FeeNote,CurrencyType) Values (" & lVou & ",'OF',0)"))
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into FinVoucherFee (VoucherID,FeeNote,CurrencyType) Values (" & lVou & ",'OF,THC',0)"))
+        Dim oVou As New AWSvcMain.FinVoucher
+        oVou.SetService(o)
+        Dim aRows() As String = oVou.MakeEDIU8(CStr(lVou)).Split(New String() {vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Equal(3, aRows.Length)
+        Assert.Equal(aRows(1).Split(","c).Length, aRows(2).Split(","c).Length)
     End Sub
 End Class

@@ -195,13 +195,15 @@ Module modExToU8
     End Function
     ''' <summary>
     ''' SB_MyTrim is applied first, then line breaks are removed so that a multi-line note cannot
-    ''' split an export row. CRLF is replaced before the lone CR and LF characters.
+    ''' split an export row. CRLF is replaced before the lone CR and LF characters. A comma becomes
+    ''' a full-width comma so that the value stays in one column.
     ''' </summary>
     Private Function U8_Trim(ByVal G_objservice As CalvoBex.SysServer, ByVal oStr As Object) As String
         Dim oStr1 As String = G_objservice.SB_MyTrim(oStr)
         oStr1 = oStr1.Replace(vbCrLf, "")
         oStr1 = oStr1.Replace(vbCr, "")
         oStr1 = oStr1.Replace(vbLf, "")
+        oStr1 = oStr1.Replace(",", "，")
         Return oStr1
     End Function
 
