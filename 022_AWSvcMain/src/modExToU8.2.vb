@@ -127,6 +127,7 @@ Module modExToU8
                 strVS = strVS & vbCrLf
                 rs.MoveNext()
             Loop
+            rs.Close()
         End If
         ExU8_Voucher = strVS
     End Function
