@@ -156,6 +156,8 @@ Module modObjectShare
                 strSQLExt = strSQLExt & "Delete SvcOrderContainer Where " & strPK & "=" & lBillKey & vbCrLf
             Case SvcTabShareTypeConstants.OrderAndHBLShare '为了方便，将共享定义至分单,但在分单做任务时搜索订单的所有的分单的任务
                 strPK = "HBillID"
+            Case Else
+                Return ""
         End Select
         ' For order 57 this yields "Delete SvcOrderCustomDoc Where OrderBillID=57". A similar line
         ' for SvcOrderProcess follows.
