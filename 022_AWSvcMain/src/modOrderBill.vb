@@ -191,6 +191,7 @@ Module modOrderBill
                     lRet = G_objService.SB_MyVal(rs.Fields("HBillID").Value)
                 End If
             End If
+            rs.Close()
         End If
         GetMBLToHBLID = lRet
     End Function
