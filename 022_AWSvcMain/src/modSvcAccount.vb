@@ -30,21 +30,21 @@ Module modSvcAccount
                 If G_objService.SB_MyVal(rsTemp.Fields("AccPayMonType").Value) = 0 Then
                     dtPayTemp = dtOpDate
                     dtCutTemp = CDate(Year(dtPayTemp) & "-" & Month(dtPayTemp) & "-" & GetDay(Year(dtPayTemp), Month(dtPayTemp), G_objService.SB_MyVal(rsTemp.Fields("AccCutDay").Value)))
-                    dtReturn = CDate(Year(dtPayTemp) & "-" & Month(dtPayTemp) & "-" & GetDay(Year(dtPayTemp), Month(dtPayTemp), G_objService.SB_MyVal(rsTemp.Fields("AccPayDay").Value)))
                     ' A date after this month's cut day moves the pay day one month on. Example:
                     ' cut day 20, pay day 25, op date 22 March gives 25 April; op date 20 March
                     ' gives 25 March.
                     If DateDiff("d", dtOpDate, dtCutTemp) < 0 Then
-                        dtReturn = DateAdd("m", 1, dtReturn)
+                        dtPayTemp = DateAdd("m", 1, dtPayTemp)
                     End If
-                Else
-                    dtPayTemp = DateAdd("m", G_objService.SB_MyVal(rsTemp.Fields("AccPayMonType").Value), dtOpDate)
                     dtReturn = CDate(Year(dtPayTemp) & "-" & Month(dtPayTemp) & "-" & GetDay(Year(dtPayTemp), Month(dtPayTemp), G_objService.SB_MyVal(rsTemp.Fields("AccPayDay").Value)))
+                Else
+                    dtReturn = DateAdd("m", G_objService.SB_MyVal(rsTemp.Fields("AccPayMonType").Value), dtOpDate)
                     dtPayTemp = dtOpDate
                     dtCutTemp = CDate(Year(dtPayTemp) & "-" & Month(dtPayTemp) & "-" & GetDay(Year(dtPayTemp), Month(dtPayTemp), G_objService.SB_MyVal(rsTemp.Fields("AccCutDay").Value)))
                     If DateDiff("d", dtOpDate, dtCutTemp) < 0 Then
                         dtReturn = DateAdd("m", 1, dtReturn)
                     End If
+                    dtReturn = CDate(Year(dtReturn) & "-" & Month(dtReturn) & "-" & GetDay(Year(dtReturn), Month(dtReturn), G_objService.SB_MyVal(rsTemp.Fields("AccPayDay").Value)))
                 End If
             End If
         End If
