@@ -1118,7 +1118,7 @@ L2:
     ''' <summary>
     ''' Deletes by lKey, or by the current ID when lKey is omitted. The steps run in this order:
     ''' free the claimed container line, delete the row, recount the order summary, clear the
-    ''' fields.
+    ''' fields when lKey is this object's own row.
     ''' </summary>
     Public Function Delete(Optional ByVal lKey As Integer = -1) As Boolean
         Dim lOldOBLID As Integer
@@ -1144,13 +1144,12 @@ L2:
             lOldOutOBLID = objOld.OutOrderBillID
             strSQL = "Delete From ConYInOut Where ConYInOutID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.stNew
-                lOutOrderBillID = lOldOutOBLID
+                If lKey = lConYInOutID Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.stNew
                 If lOldOBLID > 0 Then
-                    Call MakeFactConTainerCount(lOldOBLID)
+                    Call objOld.MakeFactConTainerCount(lOldOBLID)
                 End If
                 If lOldOutOBLID > 0 Then
-                    Call MakeFactConTainerCount(lOldOutOBLID)
+                    Call objOld.MakeFactConTainerCount(lOldOutOBLID)
                 End If
                 Delete = True
             Else
@@ -1162,9 +1161,8 @@ L2:
             strErrorMsg = "没有数据库联结!"
             GoTo L1
         End If
-        ' ClearData has to come last because MakeFactConTainerCount above reads lOutOrderBillID to
-        ' pick its grouping column.
-        Call ClearData()
+        ' Only this object's own row being deleted clears it.
+        If lKey = lConYInOutID Then Call ClearData()
         Exit Function
 L1:
         strErrorMsg = strErrorMsg + ErrorToString()
