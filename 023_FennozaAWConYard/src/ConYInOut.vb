@@ -1180,6 +1180,7 @@ L1:
         recData = G_objService.DB_ExecSelectSQL("Select * From ConYInOut Where ConYInOutID = " & lKey, False)
         If recData.EOF Then '如果找不到记录，则返回假
             LoadDataFromDB = False
+            recData.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -1275,10 +1276,12 @@ L1:
         lConYCol = G_objService.SB_MyVal(recData.Fields("ConYCol").Value)
         lConYRow = G_objService.SB_MyVal(recData.Fields("ConYRow").Value)
         strConYRegion = G_objService.SB_MyTrim(recData.Fields("ConYRegion").Value)
+        recData.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
         LoadDataFromDB = False
+        If Not recData Is Nothing AndAlso recData.State = ADODB.ObjectStateEnum.adStateOpen Then recData.Close()
     End Function
 
     ''' <summary>
