@@ -667,6 +667,7 @@ L1:
 
         If rsTmp.EOF = True Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -699,11 +700,13 @@ L1:
         strCustomCode = G_objService.SB_MyTrim(rsTmp.Fields("CustomCode").Value)
         strConCarrAgentNo = G_objService.SB_MyTrim(rsTmp.Fields("ConCarrAgentNo").Value)
         strConCustomerNo = G_objService.SB_MyTrim(rsTmp.Fields("ConCustomerNo").Value)
+        rsTmp.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rsTmp Is Nothing AndAlso rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTmp.Close()
     End Function
 
     '功能：获取修改SQL
