@@ -288,6 +288,7 @@ L1:
         ' No row gives False without a message. LoadFromDB then clears the object.
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -318,12 +319,14 @@ L1:
         strLatestPersonNo = G_objService.SB_MyTrim(rsData.Fields("LatestPersonNo").Value)
         strDepartmentNo = G_objService.SB_MyTrim(rsData.Fields("DepartmentNo").Value)
         lSelfFlag = G_objService.SB_MyVal(rsData.Fields("SelfFlag").Value)
+        rsData.Close()
 
         Exit Function
 
 L0:
 
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
         Return False
 
 
