@@ -491,6 +491,7 @@ L1:
 		' A missing row returns False without setting an error message of its own.
 		If objRs.EOF = True Then
 			LoadDataFromDB = False
+			objRs.Close()
 			Exit Function
 		Else
 			LoadDataFromDB = True
@@ -517,10 +518,12 @@ L1:
 		strConYContainerCode = G_objService.SB_MyTrim(objRs.Fields("ConYContainerCode").value)
 		strConYCustomerNo = G_objService.SB_MyTrim(objRs.Fields("ConYCustomerNo").value)
 		strConYBarCode = G_objService.SB_MyTrim(objRs.Fields("ConYBarCode").value)
+		objRs.Close()
 		Exit Function
 L0: 
 		strErrorMsg = strErrorMsg & ErrorToString()
 		LoadDataFromDB = False
+		If Not objRs Is Nothing AndAlso objRs.State = ADODB.ObjectStateEnum.adStateOpen Then objRs.Close()
 		
 	End Function
 	
