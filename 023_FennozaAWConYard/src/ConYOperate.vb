@@ -460,7 +460,7 @@ L2:
 		If G_objService.DB_IsConnect = True Then
 			strSQL = "Delete From ConYOperate Where ConYOperateID= " & lKey
 			If G_objService.DB_ExecUpdateSQL(strSQL, False) = True Then
-				lObjStatus = SysObjStatusConstants.STATUS_NEW
+				If lKey = lConYOperateID Then lObjStatus = SysObjStatusConstants.STATUS_NEW
 				Delete = True
 			Else
 				strErrorMsg = "删除数据错误!"
@@ -472,9 +472,8 @@ L2:
 			strErrorMsg = "没有数据库联结!"
 			GoTo L1
 		End If
-		' This runs after every successful delete, even when lKey named another row, so this
-		' object is emptied and left as new either way.
-		Call ClearData()
+		' Only a delete of this object's own row empties it and leaves it as new.
+		If lKey = lConYOperateID Then Call ClearData()
 		Exit Function
 L1: 
 		strErrorMsg = strErrorMsg & ErrorToString()
