@@ -469,8 +469,8 @@ L2:
             strSQL = strSQL & "Delete from ConYMTRepairType Where RepairTypeNo= '" & G_objService.SB_FormatSQLString(strKey) & "'"
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                 ' The status is NoInit only until ClearData below, which sets it to New. After a
-                ' successful delete the object is an empty new record.
-                lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNoInit
+                ' successful delete of its own record the object is an empty new record.
+                If strKey = strRepairTypeNo Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNoInit
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -481,9 +481,8 @@ L2:
             strErrorMsg = "没有数据库联结!"
             GoTo L1
         End If
-        ' The buffer is cleared even when strKey named a different record from the one this object
-        ' holds.
-        Call ClearData()
+        ' The buffer is cleared only when strKey named the record this object holds.
+        If strKey = strRepairTypeNo Then Call ClearData()
         Exit Function
 L1:
         strErrorMsg = strErrorMsg & ErrorToString()
