@@ -423,7 +423,7 @@ ErrorHandler:
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                 ' After a delete the object counts as unsaved, so saving it again inserts a new
                 ' row.
-                lObjStatus = SysObjStatusConstants.Status_New
+                If lKey = lMoveLocationID Then lObjStatus = SysObjStatusConstants.Status_New
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -434,9 +434,8 @@ ErrorHandler:
             strErrorMsg = "没有数据库联结!"
             GoTo ErrorHandler
         End If
-        ' This runs even when lKey named another row, so this object is emptied after any
-        ' successful delete.
-        Call ClearData(False)
+        ' This object is emptied only when lKey named its own row.
+        If lKey = lMoveLocationID Then Call ClearData(False)
         Exit Function
 ErrorHandler:
         strErrorMsg &= ErrorToString()
