@@ -472,7 +472,7 @@ SaveDB_Error:
             strSQL = "Delete From ConYRepair Where ConYRepairID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                 ' ClearData below sets the status to OB_UNLOAD again and also resets every field.
-                lObjStatus = SysConst.SysObjStatusConstants.OB_UNLOAD
+                If lKey = lConYRepairID Then lObjStatus = SysConst.SysObjStatusConstants.OB_UNLOAD
                 bRet = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -487,7 +487,7 @@ SaveDB_Error:
         End If
 
         '没有从数据库删除数据中的什么情况下，退出时初始数据：
-        ClearData()
+        If lKey = lConYRepairID Then ClearData()
 
         Return bRet
 
