@@ -188,7 +188,7 @@ L1:
     If G_objService.DB_IsConnect Then
       sSQL = "Delete From ConMOperate Where ConMOperateID= " & lKey
       If G_objService.DB_ExecUpdateSQL(sSQL, False) Then
-        lObjStatus = SysObjStatusConstants.SysObj_New
+        If lKey = lConMOperateID Then lObjStatus = SysObjStatusConstants.SysObj_New
         Delete = True
       Else
         strErrorMsg = "删除数据错误!"
@@ -199,8 +199,9 @@ L1:
       strErrorMsg = "没有数据库联结!"
       GoTo L1
     End If
-    ' Resets the object to New with ID -1, so a later save inserts again.
-    Call ClearData(False)
+    ' Resets the object to New with ID -1, so a later save inserts again, when its own row was
+    ' deleted.
+    If lKey = lConMOperateID Then Call ClearData(False)
     Exit Function
 L1:
     strErrorMsg = strErrorMsg & ErrorToString()
