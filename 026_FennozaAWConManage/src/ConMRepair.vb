@@ -462,7 +462,7 @@ L1:
         ' The key is an Integer, so CStr puts only digits into the SQL.
         strSQL = "Delete ConMRepair Where ConMRepairID= " & CStr(lKey)
         If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-          lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Copy
+          If lKey = lConMRepairID Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Copy
           bRet = True
         Else
           strErrorMsg = "删除数据错误!"
@@ -478,9 +478,9 @@ L1:
 
       End If
       Dim bCopy As Boolean = False
-      ' The object is cleared even when lKey named a record other than the loaded one. The ID ends
-      ' as -1 and the status as 0.
-      ClearData(bCopy)
+      ' The object is cleared only when lKey named the loaded record. The ID ends as -1 and the
+      ' status as 0.
+      If lKey = lConMRepairID Then ClearData(bCopy)
       Return bRet
 
 
