@@ -608,7 +608,7 @@ ErrorHandler:
             ' ID are left as they are.
             strSQL = "Delete From ConMStatus Where ConMStatusID= " & lKey
             If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
-                lObjStatus = SysObjStatusConstants.SysObjNew
+                If lKey = lConMStatusID Then lObjStatus = SysObjStatusConstants.SysObjNew
                 Delete = True
             Else
                 strErrorMsg = "删除数据错误!"
@@ -620,9 +620,9 @@ ErrorHandler:
             GoTo ErrorHandler
         End If
 
-        ' After a successful delete the object is blank and New, so a later SaveToDB would insert,
-        ' not update.
-        Call ClearData()
+        ' After a successful delete of its own row the object is blank and New, so a later SaveToDB
+        ' would insert, not update.
+        If lKey = lConMStatusID Then Call ClearData()
         Exit Function
 
 ErrorHandler:
