@@ -334,9 +334,9 @@ SaveToDB_Err:
 		If G_objService.DB_IsConnect Then
 			strSql = "Delete From ConMTConUse Where ConMTConUseID= " & CStr(lKey)
 			If G_objService.DB_ExecUpdateSQL(strSql, False) Then
-				' After a delete the status is New and ClearData resets the fields, so a later
-				' SaveToDB inserts a new row.
-				lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjNewStatus
+				' After a delete of its own row the status is New and ClearData resets the fields, so
+				' a later SaveToDB inserts a new row.
+				If lKey = lConMTConUseID Then lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjNewStatus
 			Else
 				strErrorMsg = "删除数据错误!"
 				GoTo Delete_Err
@@ -350,7 +350,7 @@ SaveToDB_Err:
 			GoTo Delete_Err
 			
 		End If
-		ClearData(False)
+		If lKey = lConMTConUseID Then ClearData(False)
 		
 		Exit Function
 Delete_Err: 
