@@ -178,9 +178,9 @@ Module modOrderBill
         Dim rs As ADODB.Recordset
         Dim lRet As Integer
         lRet = -1
-        ' IDs of 1 or less return -1 without a query. A house bill ID is returned only when
+        ' IDs of 0 or less return -1 without a query. A house bill ID is returned only when
         ' exactly one house bill is linked and the order's WholePartType is not 1101 or 1103.
-        If lOrderBillID > 1 Then
+        If lOrderBillID > 0 Then
             rs = New ADODB.Recordset
             G_objService.DB_GetRecordSet(rs, "Select WholePartType,SvcHBill.HBillID" _
                                  & " From SvcHBill,SvcOrderBill" _
