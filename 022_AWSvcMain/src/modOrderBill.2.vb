@@ -182,13 +182,13 @@ Module modOrderBill
 
     ''' <summary>
     ''' Returns the house bill ID only when the order has exactly one house bill and its type is
-    ''' neither 1101 nor 1103. Otherwise it returns -1. IDs of 1 or less are not looked up.
+    ''' neither 1101 nor 1103. Otherwise it returns -1. IDs of 0 or less are not looked up.
     ''' </summary>
     Public Function GetMBLToHBLID(ByVal G_objService As CalvoBex.SysServer, ByVal lOrderBillID As Integer) As Integer
         Dim rsTemp As ADODB.Recordset
         Dim lHBLID As Integer = -1
 
-        If lOrderBillID > 1 Then
+        If lOrderBillID > 0 Then
             rsTemp = New ADODB.Recordset
             ' A static cursor is needed so RecordCount holds the real row count.
             G_objService.DB_GetRecordSet(rsTemp, "Select WholePartType,SvcHBill.HBillID" & " From SvcHBill,SvcOrderBill Where SvcHBill.OrderBillID=SvcOrderBill.OrderBillID And SvcHBill.OrderBillID=" & lOrderBillID.ToString, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly, -1)
