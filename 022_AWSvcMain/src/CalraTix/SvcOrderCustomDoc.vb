@@ -921,10 +921,9 @@ ErrorHandle:
 
     Private Sub CheckHBillID()
 
-        ' The limits differ from the lookup in SaveToDB: an OrderBillID of exactly 1 is skipped
-        ' here, and an HBillID of 0 counts as missing. This is only called on insert, so updates
+        ' An HBillID of 0 counts as missing. This is only called on insert, so updates
         ' keep whatever HBillID the record has.
-        If lOrderBillID > 1 And lHBillID < 1 Then
+        If lOrderBillID > 0 And lHBillID < 1 Then
             lHBillID = GetMBLToHBLID(G_objService, lOrderBillID)
         End If
 
