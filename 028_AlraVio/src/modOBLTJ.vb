@@ -280,8 +280,7 @@ Module modOBLTJ
         Dim str As String
         Dim rs1 As New ADODB.Recordset
         rs1 = G_objService.DBConnection.Execute("Select SvcOrderQuantity.* From SvcHBill,SvcOrderQuantity Where SvcHBill.OrderQuantityID=SvcOrderQuantity.OrderQuantityID and SvcHBill.HBillID = " & lHBillID)
-        ' With no quantity row for the house bill, only a line break is returned, which gives an
-        ' empty line.
+        ' With no quantity row for the house bill, nothing is returned, so no line is written.
         If Not rs1.EOF Then
             str = "41   1                 N"
             str = str & FormatField1(FormatNum(G_objService.SB_MyTrim(rs1.Fields("QuantityCount").Value), 0), 6)
@@ -289,10 +288,10 @@ Module modOBLTJ
             str = str & FormatField1(FormatNum(G_objService.SB_MyTrim(rs1.Fields("WeightCount").Value), 2), 12)
             str = str & FormatField1(FormatNum(G_objService.SB_MyTrim(rs1.Fields("VolumnCount").Value), 3), 9)  '立方
             str = Replace(str, ".", "")
-            str = str & FormatField2(G_objService.SB_MyTrim(rs1.Fields("PackageNo").Value), 8)
+            str = str & FormatField2(G_objService.SB_MyTrim(rs1.Fields("PackageNo").Value), 8) & vbCrLf
         End If
         rs1.Close()
-        Get41TJ1 = str & vbCrLf
+        Get41TJ1 = str
     End Function
     Private Function Get43TJ(ByRef rs As ADODB.Recordset) As String
         Dim str As String
@@ -326,12 +325,12 @@ Module modOBLTJ
 
         rs1 = G_objService.DBConnection.Execute("Select SvcOrderCargoName.* From SvcHBill,SvcOrderCargoName Where SvcHBill.OrderCargoNameID=SvcOrderCargoName.OrderCargoNameID and SvcHBill.HBillID = " & lHBillID)
 
-        ' With no cargo name row for the house bill, only a line break is returned.
+        ' With no cargo name row for the house bill, nothing is returned, so no line is written.
         If Not rs1.EOF Then
-            str = FormatShipper6("47   1", G_objService.SB_MyTrim(rs1.Fields("CargoName").Value), 200)
+            str = FormatShipper6("47   1", G_objService.SB_MyTrim(rs1.Fields("CargoName").Value), 200) & vbCrLf
         End If
         rs1.Close()
-        Get47TJ1 = str & vbCrLf
+        Get47TJ1 = str
     End Function
 
     ''' <summary>
