@@ -378,8 +378,8 @@ Module ModHBLSvcNBNEW
         rsTemp.Close()
         ' The loop writes a group only when the code changes, so the last group is always written
         ' here. For example, the codes 20GP, 20GP, 40HQ give a 20GP line with count 2 and then a
-        ' 40HQ line with count 1. With no rows, this line still goes out with "google" as the code
-        ' and 0 as the count.
+        ' 40HQ line with count 1. With no rows, no 40 line is written.
+        If iCount > 0 Then
         sTemp = sTemp & "40:a:"
 
         sTemp = sTemp & FormatField$(sContainer, 35)
@@ -392,6 +392,7 @@ Module ModHBLSvcNBNEW
             sTemp = sTemp & "F'"
         End If
         sTemp = sTemp & vbCrLf
+        End If
         Get40NEW = sTemp
     End Function
 
