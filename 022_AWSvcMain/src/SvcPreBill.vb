@@ -91,7 +91,6 @@ Partial Public Class SvcPreBill
     Private strHMstPayModeName As String
     Private lHBLOriCount As Integer
     Private strIssuePlaceNo As String
-    Private blnPreBillConFailed As Boolean
 
     Public Sub New()
         SetDefaultNew()
@@ -1940,7 +1939,7 @@ L0:
         ' text stays on svcHBill, not in this object's ErrorMessage.
         If svcHBill.SaveToDB() Then
             '处理对应的关联
-            SavePreBillCon(svcHBill.Obj_HBill.OrderBillID, _
+            Dim bConSaved As Boolean = SavePreBillCon(svcHBill.Obj_HBill.OrderBillID, _
                         svcHBill.Obj_HBill.HBillID)
             ' PreBillStatus, OrderBillID and HBillID are set through their properties, not their
             ' fields. That is what moves a Saved object to Modified. If the fields were written
@@ -1951,7 +1950,7 @@ L0:
             HBillID = svcHBill.Obj_HBill.HBillID
             ' MakeToHBL reports what this SaveToDB returns, so a booking left without the new
             ' bill's IDs, or a bill missing a container line, is not reported as done.
-            MakeToHBL = SaveToDB() And Not blnPreBillConFailed
+            MakeToHBL = SaveToDB() And bConSaved
         End If
 
     End Function
@@ -2071,7 +2070,7 @@ L0:
 
         If svcOBL.SaveToDB() Then
             '处理对应的关联
-            SavePreBillCon(svcOBL.Obj_OrderBill.OrderBillID, _
+            Dim bConSaved As Boolean = SavePreBillCon(svcOBL.Obj_OrderBill.OrderBillID, _
                         svcOBL.Obj_OrderBill.HBillID)
             PreBillStatus = 10
 
@@ -2080,7 +2079,7 @@ L0:
             ' saved master bill reports.
             HBillID = svcOBL.Obj_OrderBill.HBillID
             ' As in MakeToHBL, the result of this update and of the container lines is the return value.
-            MakeToMBL = SaveToDB() And Not blnPreBillConFailed
+            MakeToMBL = SaveToDB() And bConSaved
 
             ' Both codes are captured only after a successful save. They stay available through
             ' the default MHBLCode property until the next MakeToMBL.
@@ -2092,20 +2091,20 @@ L0:
 
     ''' <summary>
     ''' Copies the container type and count of each of this booking's container lines onto the given
-    ''' master and house bill.
+    ''' master and house bill. A failed line does not stop the rest, but makes the result False.
     ''' </summary>
-    Private Sub SavePreBillCon(ByVal lOBLID As Integer, _
-                               ByVal lHBLID As Integer)
+    Private Function SavePreBillCon(ByVal lOBLID As Integer, _
+                                    ByVal lHBLID As Integer) As Boolean
         Dim svcBuffer As SvcOrderContainer
         Dim rdData As Recordset
 
-        blnPreBillConFailed = False
+        SavePreBillCon = True
         svcBuffer = New SvcOrderContainer
         svcBuffer.SetService(G_objService)
 
         ' With no saved booking there is no key to read lines by, so nothing is copied.
         If lPreBillID <= 0 Then
-            Exit Sub
+            Exit Function
         End If
 
         ' Every SvcPreBillCon row of this booking becomes one container line on the new bill. Rows
@@ -2121,12 +2120,12 @@ L0:
             svcBuffer.OrderBillID = lOBLID
             svcBuffer.HBillID = lHBLID
             ' A failed line is noted, but does not stop the copy of the rest.
-            If svcBuffer.SaveToDB() = False Then blnPreBillConFailed = True
+            If svcBuffer.SaveToDB() = False Then SavePreBillCon = False
             rdData.MoveNext()
         Loop
         rdData.Close()
 
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Fills PreBillCode with a new flow number for a pre-booking when it is empty.
