@@ -400,7 +400,7 @@ ErrorHandle:
         rstTmp = G_objService.DB_ExecSelectSQL("Select * From B2CTsExprFeeItem Where ExprFeeItemID = " & CStr(lKey), False)
         If rstTmp.EOF Then
             LoadDataFromDB = False
-            Call CloseRecordset(rstTmp)
+            rstTmp.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -418,21 +418,14 @@ ErrorHandle:
         cSecondFee = G_objService.SB_MyVal(rstTmp.Fields("SecondFee").Value)
         strFeeNote = G_objService.SB_MyTrim(rstTmp.Fields("FeeNote").Value)
 
-        Call CloseRecordset(rstTmp)
+        rstTmp.Close()
         Exit Function
 
 ErrorHandle:
         Me.strErrorMsg = Me.strErrorMsg & ErrorToString()
         LoadDataFromDB = False
-        Call CloseRecordset(rstTmp)
+        If Not rstTmp Is Nothing AndAlso rstTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rstTmp.Close()
     End Function
-
-    Private Sub CloseRecordset(ByVal rst As ADODB.Recordset)
-        On Error Resume Next
-        If Not rst Is Nothing Then
-            If rst.State <> ADODB.ObjectStateEnum.adStateClosed Then rst.Close()
-        End If
-    End Sub
 
     Private Function GetUpdateSQL() As String
         Dim strSQL As String
