@@ -120,7 +120,7 @@ Module modXiaMen
         SysAddItem(oXML, rootNode, "vesselEnglishName", oMT.MainName)
         SysAddItem(oXML, rootNode, "vesselChineseName", oMT.SubName)
         strT = oOBL.Obj_OrderBill.Voyage
-        If Len(strT) = 0 Then
+        If Len(strT) < 2 Then
             SysAddItem(oXML, rootNode, "vesselVoyage", oOBL.Obj_OrderBill.Voyage)
         Else
             ' Drops the first two characters of the voyage, for example "V.0123" gives "0123".
@@ -340,6 +340,7 @@ Module modXiaMen
             SysAddAttri(oXML, subNode, "equipmentQuty", G_objService.SB_MyTrim(rsTemp.Fields("ContainerCount").Value))
             rsTemp.MoveNext()
         Loop
+        rsTemp.Close()
 
     End Sub
     '*********************************************************************************************************
@@ -378,6 +379,7 @@ Module modXiaMen
                 SysAddAttri(oXML, subNode, "equipmentEFLStatus", "F")
                 rsTemp.MoveNext()
             Loop
+            rsTemp.Close()
         End If
 
 
