@@ -555,6 +555,7 @@ L1:
         ' No message is set for a missing row. LoadFromDB appends only the runtime error text,
         ' which may be empty.
         If rs.EOF Then
+            rs.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -581,10 +582,12 @@ L1:
         strMakingPersonNo = G_objService.SB_MyTrim(rs.Fields("MakingPersonNo").Value)
         strCertText = G_objService.SB_MyTrim(rs.Fields("CertText").Value)
         strDepWareHouseNo = G_objService.SB_MyTrim(rs.Fields("DepWareHouseNo").Value)
+        rs.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
         LoadDataFromDB = False
     End Function
 
@@ -755,6 +758,7 @@ L0:
         Else
             CheckKeyExist = True
         End If
+        rs.Close()
     End Function
 
 #End Region
