@@ -23,4 +23,23 @@ Public Class SysPrevligeTests
         Assert.True(o.LG_Login(strUser, "pw", 0, Nothing, ""))
         Assert.Equal(3, CInt(o.PV_GetFormOPPrv(lFormIdx)))
     End Sub
+
+    ' 029: an employee saved, then edited and saved again keeps the password it was given.
+    <Fact>
+    Public Sub EmployeeSavedTwiceKeepsItsPassword()
+        Dim o = TestDB.Service()
+        Dim strNo As String = "PWK" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim oEmp As New Fennoza.AWSysPrevlige.MTEmployee
+        oEmp.SetService(o)
+        oEmp.EmployeeNo = strNo
+        oEmp.Password = "pw1"
+        Assert.True(oEmp.SaveToDB(), oEmp.ErrorMessage)
+        oEmp.EmployeeNameC = "Second"
+        Assert.True(oEmp.SaveToDB(), oEmp.ErrorMessage)
+        Dim oLoad As New Fennoza.AWSysPrevlige.MTEmployee
+        oLoad.SetService(o)
+        Assert.True(oLoad.LoadFromDB(strNo), oLoad.ErrorMessage)
+        Assert.Equal("pw1", oLoad.Password)
+    End Sub
+
 End Class

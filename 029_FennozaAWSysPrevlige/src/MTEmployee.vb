@@ -791,8 +791,10 @@ L1:
                     End If
 
                     Dim strCryPass As String = SubMakeCryPwd(strPassword)
+                    Dim strPlainPass As String = strPassword
                     strPassword = ""
                     strSQL = GetInsertSQL(strCryPass)
+                    strPassword = strPlainPass
 
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                         lObjStatus = SysObjStatusConstants.ObjNoInit
@@ -804,8 +806,10 @@ L1:
                     End If
                 Case SysObjStatusConstants.ObjEdit
                     Dim strCryPass As String = SubMakeCryPwd(strPassword)
+                    Dim strPlainPass As String = strPassword
                     strPassword = ""
                     strSQL = GetUpdateSQL(strCryPass)
+                    strPassword = strPlainPass
                     If G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                         lObjStatus = SysObjStatusConstants.ObjNoInit
                         SaveToDB = True
