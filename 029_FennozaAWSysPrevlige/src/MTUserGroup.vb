@@ -687,6 +687,8 @@ Load_DB_Err:
         If objPrevilige.SaveToDB() Then
             '有权限更新的过程
             lPreviligeID = objPrevilige.PreviligeID
+        Else
+            Throw New Exception("建立权限记录错误!")
         End If
     End Sub
 
@@ -747,7 +749,10 @@ Load_DB_Err:
                 If objPre1.LoadFromDB(objUser.PreviligeID) Then
                     '权限设定为默认值
                     objPre1.MakeDefPrv()
-                    objPre1.SaveToDB()
+                    If Not objPre1.SaveToDB() Then
+                        strErrorMsg = "更新数据错误!"
+                        Return False
+                    End If
                 End If
             End If
             Return objSetUserGroup.Delete(lSetUserGroupID)
@@ -772,14 +777,32 @@ Load_DB_Err:
         Dim strSQL As String
         Dim strPrvSQL As String
         Dim objPrev As SysPrevilige
+        Dim lPrvID As Int32
+
+        If strGroupNo = "" Then
+            strGroupNo = strUserGroupNo
+        End If
+        lPrvID = lPreviligeID
+        If strGroupNo <> strUserGroupNo Then
+            lPrvID = -1
+            Dim cmdGrp As New ADODB.Command
+            cmdGrp.ActiveConnection = G_objService.DBConnection
+            cmdGrp.CommandText = "Select PreviligeID From MTUserGroup Where UserGroupNo=?"
+            cmdGrp.Parameters.Append(cmdGrp.CreateParameter("@UserGroupNo", ADODB.DataTypeEnum.adVarWChar, ADODB.ParameterDirectionEnum.adParamInput, 200, strGroupNo))
+            rsTemp = cmdGrp.Execute()
+            If Not rsTemp.EOF Then
+                lPrvID = G_objService.SB_MyVal(rsTemp.Fields("PreviligeID").Value)
+            End If
+            rsTemp.Close()
+        End If
 
         ' Values of 1 or less, including the -1 set by ClearData, skip the whole update.
-        If lPreviligeID > 1 Then
+        If lPrvID > 1 Then
             objPrev = New SysPrevilige
             objPrev.SetService(G_objService)
-            strPrvSQL = objPrev.PrvGetAllPrvSQL(lPreviligeID, True)
+            strPrvSQL = objPrev.PrvGetAllPrvSQL(lPrvID, True)
             '取人员列表
-            rsTemp = G_objService.DB_ExecSelectSQL("Select MTEmployee.EmployeeNo,MTEmployee.PreviligeID from SysSetUserGroup,MTEmployee Where SysSetUserGroup.EmployeeNo=MTEmployee.EmployeeNo And SysSetUserGroup.UserGroupNo='" & G_objService.SB_FormatSQLString(strUserGroupNo) & "'", False)
+            rsTemp = G_objService.DB_ExecSelectSQL("Select MTEmployee.EmployeeNo,MTEmployee.PreviligeID from SysSetUserGroup,MTEmployee Where SysSetUserGroup.EmployeeNo=MTEmployee.EmployeeNo And SysSetUserGroup.UserGroupNo='" & G_objService.SB_FormatSQLString(strGroupNo) & "'", False)
             Do While (Not rsTemp.EOF)
                 ' The template carries the literal -88888888 where each member's own PreviligeID
                 ' is put, so one statement is run per member.
