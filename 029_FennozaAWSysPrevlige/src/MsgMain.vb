@@ -1063,6 +1063,7 @@ ErrorHandle:
     Public Function Sys_MSGSendInner(ByVal lMsgSendType As MyConst.MsgSendType, ByVal strToPersons As String) As Boolean
         Dim strSendPersonNo As String
         Dim objMsgTo As MsgTo
+        Dim bAllSaved As Boolean = True
 
 
         ' Only a new, unsaved message can be sent. A loaded or changed object is refused, so an
@@ -1108,13 +1109,16 @@ ErrorHandle:
                     ' Every recipient gets the same send type.
                     objMsgTo.MSGSendType = lMsgSendType
                     objMsgTo.ToPerson = strSendPersonNo
-                    ' The result of each recipient save is ignored, and the message row is already
-                    ' committed. The method therefore returns True even when some or all recipient
-                    ' rows fail to save, and nothing undoes the message row.
-                    objMsgTo.SaveToDB()
+                    ' The message row is already committed. A failed recipient save makes the
+                    ' method return False after the remaining recipients are tried, and nothing
+                    ' undoes the message row.
+                    If objMsgTo.SaveToDB() = False Then
+                        strErrorMsg = "新增数据错误!"
+                        bAllSaved = False
+                    End If
                 End If
             Next
-            Return True
+            Return bAllSaved
         Else
             Return False
         End If
