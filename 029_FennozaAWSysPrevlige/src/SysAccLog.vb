@@ -825,6 +825,7 @@ Quit:
         ' and GetInsertSQL.
         Rst = G_objService.DB_ExecSelectSQL("Select * From SysAccLog Where AccLogID = " & CStr(lKey), False)
         If Rst.EOF Then
+            Rst.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -877,9 +878,11 @@ Quit:
         lOut5ID = G_objService.SB_MyVal(Rst.Fields("Out5ID").Value)
         lMstType = G_objService.SB_MyVal(Rst.Fields("MstType").Value)
         lOrderBillID = G_objService.SB_MyVal(Rst.Fields("OrderBillID").Value)
+        Rst.Close()
         Exit Function
 
 Quit:
+        If Not Rst Is Nothing AndAlso Rst.State <> ObjectStateEnum.adStateClosed Then Rst.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
