@@ -304,6 +304,7 @@ errHandle:
 							lListIdx = G_objService.SB_MyVal(rsTmp.Fields("ListIdx").Value)
 							lConvertIdx = G_objService.SB_MyVal(rsTmp.Fields("ConvertIdx").Value)
 						End If
+						rsTmp.Close()
 					End If
 					strSQL = GetInsertSQL()
 
@@ -413,6 +414,7 @@ errHandle:
 		' error text.
 		If rsTmp.Eof Then
 			LoadDataFromDB = False
+			rsTmp.Close()
 			Exit Function
 		End If
 
@@ -429,11 +431,13 @@ errHandle:
 		strLanguage2 = G_objService.SB_MyTrim(rsTmp.Fields("Language2").Value)
 		strNote = G_objService.SB_MyTrim(rsTmp.Fields("Note").Value)
 		lConstTypeID = G_objService.SB_MyVal(rsTmp.Fields("ConstTypeID").Value)
+		rsTmp.Close()
 
 		Exit Function
 
 errHandle:
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not rsTmp Is Nothing AndAlso rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTmp.Close()
 		Return False
 	End Function
 
