@@ -42,4 +42,18 @@ Public Class SysPrevligeTests
         Assert.Equal("pw1", oLoad.Password)
     End Sub
 
+    ' 029: a saved constant type copied in place (CopyFromDB without a key) and then deleted
+    ' without a key leaves the row it was copied from.
+    <Fact>
+    Public Sub ConstTypeCopiedInPlaceNoLongerDeletesItsSource()
+        Dim o = TestDB.Service()
+        Dim oType As New Fennoza.AWSysPrevlige.SysConstType
+        oType.SetService(o)
+        oType.ConstTypeName = "CT-COPY"
+        Assert.True(oType.SaveToDB(), oType.ErrorMessage)
+        Dim lSource As Integer = oType.ConstTypeID
+        Assert.True(oType.CopyFromDB())
+        oType.Delete()
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select ConstTypeID From SysConstType Where ConstTypeID=" & lSource).Rows.Count)
+    End Sub
 End Class

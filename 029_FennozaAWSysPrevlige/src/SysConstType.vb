@@ -213,8 +213,9 @@ errHandle:
 		If lKey < 0 Then
 			Return False
 		ElseIf lKey = lConstTypeID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ocsCurrent Then
-			' Data already loaded for this key is reused. lConstTypeID keeps the source key until
-			' SaveToDB replaces it.
+			' Data already loaded for this key is reused. -1 makes it a copy that SaveToDB inserts
+			' as a new row.
+			lConstTypeID = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ocsNew
 			Return True
 		Else
@@ -350,6 +351,7 @@ errHandle:
 		' A missing row fails without a message of its own.
 		If rsTmp.Eof Then
 			LoadDataFromDB = False
+			rsTmp.Close()
 			Exit Function
 		End If
 
@@ -363,10 +365,12 @@ errHandle:
 		strTableName = G_objService.SB_MyTrim(rsTmp.Fields("TableName").Value)
 		strFieldName = G_objService.SB_MyTrim(rsTmp.Fields("FieldName").Value)
 		strConstNote = G_objService.SB_MyTrim(rsTmp.Fields("ConstNote").Value)
+		rsTmp.Close()
 
 		Exit Function
 
 errHandle:
+		If Not rsTmp Is Nothing AndAlso rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTmp.Close()
 		strErrorMsg = strErrorMsg & ErrorToString()
 		Return False
 	End Function
