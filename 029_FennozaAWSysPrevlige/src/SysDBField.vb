@@ -498,6 +498,7 @@ L1:
         ' No matching row is a plain False with no message. LoadFromDB then clears the fields.
         If rcsP.EOF = True Then
             LoadDataFromDB = False
+            rcsP.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -521,10 +522,12 @@ L1:
         lFieldSize = G_objService.SB_MyVal(rcsP.Fields("FieldSize").Value)
         strFormatText = G_objService.SB_MyTrim(rcsP.Fields("FormatText").Value)
         strAttSQL = G_objService.SB_MyTrim(rcsP.Fields("AttSQL").Value)
+        rcsP.Close()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rcsP Is Nothing AndAlso rcsP.State = ObjectStateEnum.adStateOpen Then rcsP.Close()
         Exit Function
     End Function
 
