@@ -56,4 +56,28 @@ Public Class SysPrevligeTests
         oType.Delete()
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select ConstTypeID From SysConstType Where ConstTypeID=" & lSource).Rows.Count)
     End Sub
+
+    ' 029: where the decimal separator is a comma, a desktop item with a fractional size is
+    ' inserted and updated with that size.
+    <Fact>
+    Public Sub DeskTopItemFractionalSizeSavesUnderCommaCulture()
+        Dim o = TestDB.Service()
+        Dim oItem As New Fennoza.AWSysPrevlige.SysDeskTopItem
+        oItem.SetService(o)
+        oItem.ItemName = "DTI-COMMA"
+        oItem.DefWidth = 1.5D
+        oItem.DefHeight = 2.25D
+        Dim oCulture = System.Threading.Thread.CurrentThread.CurrentCulture
+        System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("de-DE")
+        Try
+            Assert.True(oItem.SaveToDB(), oItem.ErrorMessage)
+            oItem.DefWidth = 3.75D
+            Assert.True(oItem.SaveToDB(), oItem.ErrorMessage)
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = oCulture
+        End Try
+        Dim dt = o.DB_ExecSelectSQLTable("Select DefWidth,DefHeight From SysDeskTopItem Where DeskTopItemID=" & oItem.DeskTopItemID)
+        Assert.Equal(3.75D, CDec(dt.Rows(0)("DefWidth")))
+        Assert.Equal(2.25D, CDec(dt.Rows(0)("DefHeight")))
+    End Sub
 End Class

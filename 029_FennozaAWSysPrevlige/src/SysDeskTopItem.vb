@@ -381,6 +381,7 @@ L1:
         ' When no row matches, the call returns False without adding an error message.
         If rs.EOF Then
             bFound = False
+            rs.Close()
             Return bFound
         End If
 
@@ -397,11 +398,13 @@ L1:
         cDefWidth = G_objService.SB_MyVal(rs.Fields("DefWidth").Value)
         cDefHeight = G_objService.SB_MyVal(rs.Fields("DefHeight").Value)
         strDefPrvSQL = G_objService.SB_MyTrim(rs.Fields("DefPrvSQL").Value)
+        rs.Close()
 
         Return bFound
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString
+        If Not rs Is Nothing AndAlso rs.State = ObjectStateEnum.adStateOpen Then rs.Close()
         Return False
 
     End Function
@@ -422,10 +425,10 @@ L0:
         strSQL = strSQL & "ItemCapIndex=" & lItemCapIndex & ","
         strSQL = strSQL & "OrderIndex=" & lOrderIndex & ","
         strSQL = strSQL & "PreLevel=" & lPreLevel & ","
-        ' Decimal width and height are turned into text by VB string conversion, which follows the
-        ' decimal separator of the current culture.
-        strSQL = strSQL & "DefWidth=" & cDefWidth & ","
-        strSQL = strSQL & "DefHeight=" & cDefHeight & ","
+        ' Decimal width and height are turned into text with the invariant culture, so the
+        ' decimal separator is always a point.
+        strSQL = strSQL & "DefWidth=" & cDefWidth.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        strSQL = strSQL & "DefHeight=" & cDefHeight.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         strSQL = strSQL & "DefPrvSQL='" & G_objService.SB_FormatSQLString(strDefPrvSQL) & "'"
 
         strSQL = strSQL & " Where DeskTopItemID=" & lDeskTopItemID
@@ -458,8 +461,8 @@ L0:
         strSQL = strSQL & lItemCapIndex & ","
         strSQL = strSQL & lOrderIndex & ","
         strSQL = strSQL & lPreLevel & ","
-        strSQL = strSQL & cDefWidth & ","
-        strSQL = strSQL & cDefHeight & ","
+        strSQL = strSQL & cDefWidth.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        strSQL = strSQL & cDefHeight.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strDefPrvSQL) & "'"
         strSQL = strSQL & ")"
 
@@ -523,9 +526,7 @@ L0:
             objDskUse.ItemPrvSQL = objDskIt.DefPrvSQL
             objDskUse.RowIndex = lRowIdx
             objDskUse.OrderIndex = lColIdx
-            objDskUse.SaveToDB()
-
-            Return True
+            Return objDskUse.SaveToDB()
         Else
             Return False
         End If
