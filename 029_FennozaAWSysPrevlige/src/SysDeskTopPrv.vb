@@ -265,6 +265,7 @@ L1:
 
 		rs = G_objService.DB_ExecSelectSQL("Select * From SysDeskTopPrv Where DeskTopPrvID = " & lKey, False)
 		If rs.EOF Then
+			rs.Close()
 			bFound = False
 			Return bFound
 		End If
@@ -273,10 +274,12 @@ L1:
 
 		lDeskTopItemID = G_objService.SB_MyVal(rs.Fields("DeskTopItemID").Value)
 		lPreviligeID = G_objService.SB_MyVal(rs.Fields("PreviligeID").Value)
+		rs.Close()
 
 		Return bFound
 
 L0:
+		If Not rs Is Nothing AndAlso rs.State = ObjectStateEnum.adStateOpen Then rs.Close()
 		strErrorMsg = strErrorMsg & ErrorToString
 		Return False
 
