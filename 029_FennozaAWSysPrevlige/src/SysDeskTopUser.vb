@@ -275,6 +275,7 @@ L1:
         ' EOF right after the query means no row has this key; the fields keep their old values.
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -288,8 +289,10 @@ L1:
         cItemWidth = G_objService.SB_MyVal(rsData.Fields("ItemWidth").Value)
         cItemHeight = G_objService.SB_MyVal(rsData.Fields("ItemHeight").Value)
         strItemPrvSQL = G_objService.SB_MyTrim(rsData.Fields("ItemPrvSQL").Value)
+        rsData.Close()
         Exit Function
 L0:
+        If Not rsData Is Nothing AndAlso rsData.State = ObjectStateEnum.adStateOpen Then rsData.Close()
         strErrorMsg &= ErrorToString()
         LoadDataFromDB = False
     End Function
