@@ -238,6 +238,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lEDIImportID And lObjStatus = SysObjStatusConstants.OBJ_READ Then
+            lEDIImportID = -1
             lObjStatus = SysObjStatusConstants.OBJ_NEW
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
@@ -340,6 +341,7 @@ L1:
         ' EOF right after the query means no row has this key; the fields keep their old values.
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -360,9 +362,11 @@ L1:
         strImportNote = G_objService.SB_MyTrim(rsData.Fields("ImportNote").Value)
         strErrorDesc = G_objService.SB_MyTrim(rsData.Fields("ErrorDesc").Value)
         lImpDataID = G_objService.SB_MyVal(rsData.Fields("ImpDataID").Value)
+        rsData.Close()
         Exit Function
 L0:
         strErrorMsg &= ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State = ObjectStateEnum.adStateOpen Then rsData.Close()
         LoadDataFromDB = False
     End Function
     ''' <summary>
