@@ -416,7 +416,7 @@ L1:
   End Function
   Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
     On Error GoTo L0
-    Dim rs As ADODB.Recordset
+    Dim rs As ADODB.Recordset = Nothing
     Dim strSQL As String
 
     strSQL = "Select * From SysEDIObjField Where EDIObjFieldID = " & CStr(lKey)
@@ -425,6 +425,7 @@ L1:
     ' No row with this key returns False without adding a message.
     If (rs.EOF) Then
       LoadDataFromDB = False
+      rs.Close()
       Exit Function
     End If
 
@@ -448,10 +449,12 @@ L1:
     Me.strDuplicateChkSQL = G_objService.SB_MyTrim(rs.Fields("DuplicateChkSQL").Value)
     Me.lOverWriteFlag = G_objService.SB_MyVal(rs.Fields("OverWriteFlag").Value)
     Me.lValidFlag = G_objService.SB_MyVal(rs.Fields("ValidFlag").Value)
+    rs.Close()
     Exit Function
 
 L0:
     Me.strErrorMsg = Me.strErrorMsg + ErrorToString()
+    If Not rs Is Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
     Return False
   End Function
   Friend Function GetUpdateSQL() As String
