@@ -640,7 +640,7 @@ L0:
             pEDIObjectField.ObjPropertyName = pDBField.FieldName
             pEDIObjectField.ValidFlag = 1
             pEDIObjectField.FieldName = pDBField.FieldName
-            pEDIObjectField.SaveToDB()
+            MakeAddField = pEDIObjectField.SaveToDB()
         End If
     End Function
 
