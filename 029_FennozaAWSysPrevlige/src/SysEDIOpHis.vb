@@ -366,6 +366,7 @@ hError:
         ' A missing row returns False without setting an error message.
         If Record.EOF Then
             LoadDataFromDB = False
+            Record.Close()
             Exit Function
         End If
 
@@ -384,10 +385,12 @@ hError:
         Me.strHisData = G_objService.SB_MyTrim(Record.Fields("HisData").Value)
         Me.lEditFlag = G_objService.SB_MyVal(Record.Fields("EditFlag").Value)
         Me.lInitFlag = G_objService.SB_MyVal(Record.Fields("InitFlag").Value)
+        Record.Close()
 
         Exit Function
 hError:
         strErrorMsg = strErrorMsg + ErrorToString()
+        If Record IsNot Nothing AndAlso Record.State <> ADODB.ObjectStateEnum.adStateClosed Then Record.Close()
         LoadDataFromDB = False
         Exit Function
     End Function
