@@ -419,6 +419,7 @@ ErrHandle:
         ' LoadFromDB then clears them.
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         End If
 
@@ -438,11 +439,13 @@ ErrHandle:
         strMTEDIUid = G_objService.SB_MyTrim(rsTmp.Fields("MTEDIUid").Value)
         strMTEDIPwd = G_objService.SB_MyTrim(rsTmp.Fields("MTEDIPwd").Value)
         strMTEDINote = G_objService.SB_MyTrim(rsTmp.Fields("MTEDINote").Value)
+        rsTmp.Close()
 
         Exit Function
 
 LoadDataFromDBErr:
         strErrorMsg &= ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsTmp.Close()
         Return False
     End Function
 
