@@ -395,6 +395,7 @@ L1:
         ' A missing row returns False with no message added.
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -413,9 +414,11 @@ L1:
         strEDIErrMsg = G_objService.SB_MyTrim(rsData.Fields("EDIErrMsg").Value)
         strEDIOpNote = G_objService.SB_MyTrim(rsData.Fields("EDIOpNote").Value)
         lExecCount = G_objService.SB_MyVal(rsData.Fields("ExecCount").Value)
+        rsData.Close()
         Exit Function
 
 L0:
+        If Not rsData Is Nothing AndAlso rsData.State <> ObjectStateEnum.adStateClosed Then rsData.Close()
         strErrorMsg &= ErrorToString()
         Return False
     End Function
@@ -567,7 +570,9 @@ L0:
             rsData = G_objService.DB_ExecSelectSQL(strSQL, False)
             If Not rsData.EOF Then
                 lEDIOpMainResult = G_objService.SB_MyVal(rsData.Fields("EDIResult").Value)
-                If Not objEDIOpMain.LoadFromDB(G_objService.SB_MyVal(rsData.Fields("EDIOpMainID").Value)) Then
+                Dim lFoundKey As Integer = G_objService.SB_MyVal(rsData.Fields("EDIOpMainID").Value)
+                rsData.Close()
+                If Not objEDIOpMain.LoadFromDB(lFoundKey) Then
                     strErrorMsg = "装载数据错误!"
                     Return False
                 End If
@@ -617,6 +622,7 @@ L0:
                 End If
                 Return True
             End If
+            rsData.Close()
         End If
 
         ' Reached only when no row matched. The fresh object is in ObjStatus_ClearData, so
