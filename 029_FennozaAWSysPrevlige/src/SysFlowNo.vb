@@ -530,7 +530,7 @@ Delete_Err:
         ' the statement. Only the first returned row is read.
         rsData = G_objService.DB_ExecSelectSQL("Select * From SysFlowNo Where FlowNoIndex = " & lKey, False)
         ' 判断是否有此数据
-        If rsData.EOF Then LoadDataFromDB = False : Exit Function
+        If rsData.EOF Then rsData.Close() : LoadDataFromDB = False : Exit Function
 
         LoadDataFromDB = True
 
@@ -559,9 +559,11 @@ Delete_Err:
         lFlowIndex10 = CInt(G_objService.SB_MyVal(rsData.Fields("FlowIndex10").Value))
         lStepCount = CInt(G_objService.SB_MyVal(rsData.Fields("StepCount").Value))
         lBackFlag = CInt(G_objService.SB_MyVal(rsData.Fields("BackFlag").Value))
+        rsData.Close()
 
         Exit Function
 LoadDataFromDB_Err:
+        If Not rsData Is Nothing AndAlso rsData.State = ObjectStateEnum.adStateOpen Then rsData.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
