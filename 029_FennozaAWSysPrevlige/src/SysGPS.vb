@@ -380,10 +380,12 @@ errHand:
       lGPSType = G_objService.SB_MyVal(rdsTemp.Fields("GPSType").Value)        '定位类型
     End If
 
+    rdsTemp.Close()
     Exit Function
 errHand:
     strErrorMsg = strErrorMsg & ErrorToString()
     LoadDataFromDB = False
+    If rdsTemp IsNot Nothing AndAlso rdsTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rdsTemp.Close()
   End Function
 
   Private Function GetUpdateSQL() As String
