@@ -429,6 +429,7 @@ Public Class SysMenuFolder
 		' No matching row returns False with no message of its own.
 		If rsInfo.EOF Then
 			LoadDataFromDB = False
+			rsInfo.Close()
 			Exit Function
 		End If
 		LoadDataFromDB = True
@@ -445,9 +446,11 @@ Public Class SysMenuFolder
 		strTypeDesc = g_objService.SB_MyTrim(rsInfo.Fields("TypeDesc").Value)
 		strExtFolderIMG = g_objService.SB_MyTrim(rsInfo.Fields("ExtFolderIMG").Value)
 		lPrvShowFlag = g_objService.SB_MyVal(rsInfo.Fields("PrvShowFlag").Value)
+		rsInfo.Close()
 		Exit Function
 		LoadDataFromDB_Error: 
 		strErrorMsg = strErrorMsg & ErrorToString()
+		If Not rsInfo Is Nothing AndAlso rsInfo.State = ADODB.ObjectStateEnum.adStateOpen Then rsInfo.Close()
 		Return False
 	End Function
 	
