@@ -483,6 +483,7 @@ ErrorHandler:
         ' No matching row returns False with no message of its own.
         If RecTmp.EOF = True Then
             LoadDataFromDB = False
+            RecTmp.Close()
             Exit Function
         End If
 
@@ -506,11 +507,13 @@ ErrorHandler:
         Me.strExtItemIMG = G_objService.SB_MyTrim(RecTmp.Fields("ExtItemIMG").Value)
         Me.lPrvShowFlag = CInt(G_objService.SB_MyVal(RecTmp.Fields("PrvShowFlag").Value))
         Me.lMenuTreeExpand = CInt(G_objService.SB_MyVal(RecTmp.Fields("MenuTreeExpand").Value))
+        RecTmp.Close()
         Exit Function
 
 ErrorHandler:
         Me.strErrorMsg = Me.strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not RecTmp Is Nothing AndAlso RecTmp.State = ObjectStateEnum.adStateOpen Then RecTmp.Close()
     End Function
 
 #End Region
