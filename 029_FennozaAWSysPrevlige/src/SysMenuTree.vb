@@ -447,6 +447,7 @@ L1:
         ' No matching row returns False without adding a message. LoadFromDB then clears the
         ' object and only appends the current error text.
         If rst.EOF Then
+            rst.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -472,10 +473,12 @@ L1:
         lPvBitIndex = G_objService.SB_MyVal(rst.Fields("PvBitIndex").Value)
         lExpandType = G_objService.SB_MyVal(rst.Fields("ExpandType").Value)
         lPrvShowFlag = G_objService.SB_MyVal(rst.Fields("PrvShowFlag").Value)
+        rst.Close()
         Exit Function
 
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rst Is Nothing AndAlso rst.State = ADODB.ObjectStateEnum.adStateOpen Then rst.Close()
         Return False
     End Function
 
