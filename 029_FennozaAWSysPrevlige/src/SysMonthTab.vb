@@ -280,6 +280,7 @@ L1:
         ' EOF means no row for this key; False is returned without an error text of its own.
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -290,10 +291,12 @@ L1:
         lTabCaptionIdx = CInt(G_objService.SB_MyVal((rsData.Fields("TabCaptionIdx").Value)))
         lValidFlag = CInt(G_objService.SB_MyVal((rsData.Fields("ValidFlag").Value)))
         lOrderIndex = CInt(G_objService.SB_MyVal((rsData.Fields("OrderIndex").Value)))
+        rsData.Close()
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If rsData IsNot Nothing AndAlso rsData.State <> ADODB.ObjectStateEnum.adStateClosed Then rsData.Close()
         LoadDataFromDB = False
     End Function
     Private Function GetUpdateSQL() As String
