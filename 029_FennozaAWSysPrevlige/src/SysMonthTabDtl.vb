@@ -234,6 +234,7 @@ L1:
         ' No matching row returns False without a message of its own.
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -241,9 +242,11 @@ L1:
         lMonthTabDtlType = CInt(G_objService.SB_MyVal((rsData.Fields("MonthTabDtlType").Value)))
         lMonthTabID = CInt(G_objService.SB_MyVal((rsData.Fields("MonthTabID").Value)))
         lMonthGrpIdx = CInt(G_objService.SB_MyVal((rsData.Fields("MonthGrpIdx").Value)))
+        rsData.Close()
 
         Exit Function
 L0:
+        If Not rsData Is Nothing AndAlso rsData.State <> ADODB.ObjectStateEnum.adStateClosed Then rsData.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
