@@ -80,4 +80,32 @@ Public Class SysPrevligeTests
         Assert.Equal(3.75D, CDec(dt.Rows(0)("DefWidth")))
         Assert.Equal(2.25D, CDec(dt.Rows(0)("DefHeight")))
     End Sub
+
+    <Fact>
+    Public Sub CopyWithNegativeSourceCopiesTheHeldProfile()
+        Dim o = TestDB.Service()
+        Dim oSrc As New Fennoza.AWSysPrevlige.SysPrevilige
+        oSrc.SetService(o)
+        Assert.True(oSrc.SaveToDB(), oSrc.ErrorMessage)
+        Dim oDest As New Fennoza.AWSysPrevlige.SysPrevilige
+        oDest.SetService(o)
+        Assert.True(oDest.SaveToDB(), oDest.ErrorMessage)
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into SysPreviligeQrySQL (FormListIndex,PreviligeID,SQLString,SQLDesc) Values (7," & oSrc.PreviligeID & ",'1=1','all')"))
+        ' A negative source means the profile the object holds.
+        Assert.True(oSrc.CopyPrevilige(-1, oDest.PreviligeID))
+        Assert.Equal(1, CInt(o.DB_ExecSelectSQL("Select Count(*) As N From SysPreviligeQrySQL Where PreviligeID=" & oDest.PreviligeID)("N").Value))
+    End Sub
+
+    <Fact>
+    Public Sub GetAllPrvSQLWritesNothing()
+        Dim o = TestDB.Service()
+        Dim oPrv As New Fennoza.AWSysPrevlige.SysPrevilige
+        oPrv.SetService(o)
+        Assert.True(oPrv.SaveToDB(), oPrv.ErrorMessage)
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into SysPreviligeQrySQL (FormListIndex,PreviligeID,SQLString,SQLDesc) Values (7," & oPrv.PreviligeID & ",'1=1','all')"))
+        Dim strCount As String = "Select Count(*) As N From SysPreviligeQrySQL Where PreviligeID=-88888888"
+        Dim lBefore As Integer = CInt(o.DB_ExecSelectSQL(strCount)("N").Value)
+        Assert.Contains("-88888888", oPrv.PrvGetAllPrvSQL(oPrv.PreviligeID))
+        Assert.Equal(lBefore, CInt(o.DB_ExecSelectSQL(strCount)("N").Value))
+    End Sub
 End Class

@@ -235,9 +235,8 @@ L1:
                     ' pass.
                     ProcessSavePrvChar()
                     Dim strSQL As String = GetInsertSQL()
-                    G_objService.DB_ExecUpdateSQL(strSQL, False)
-                    ' Success here depends only on the allocated ID being positive.
-                    If lPreviligeID > 0 Then
+                    ' Success here depends on the insert succeeding and the allocated ID being positive.
+                    If G_objService.DB_ExecUpdateSQL(strSQL, False) AndAlso lPreviligeID > 0 Then
                         lObjStatus = SysObjStatusConstants.OKStatus
                         SaveToDB = True
                     Else
@@ -429,7 +428,7 @@ L0:
     '----------------------------------------------------------
     Public Function BitGetPrevilige(ByVal lValIndex As Integer, ByVal lBitIndex As Integer) As Integer
         Dim lValue As Integer
-        If lValIndex >= 0 And lValIndex < conPrvCount - 1 Then
+        If lValIndex >= 0 And lValIndex < conPrvCount Then
             lValue = PrvValue(lValIndex)
         Else
             BitGetPrevilige = 0
@@ -511,12 +510,12 @@ L0:
             Dim strSQLRun As String = GetUpdateSQL(lDestPrvID) + VBCrLf
             ' Each child table is emptied for the destination and then refilled from the
             ' source, so the destination's rows are replaced, not merged.
-            strSQLRun = strSQLRun + CopyPrvAttachSQL(lSourcePrvID, lDestPrvID)
-            strSQLRun = strSQLRun & CopyPrvStatusSQL(lSourcePrvID, lDestPrvID)
-            strSQLRun = strSQLRun & CopyPrvControlSQL(lSourcePrvID, lDestPrvID)
+            strSQLRun = strSQLRun + CopyPrvAttachSQL(lSource, lDestPrvID)
+            strSQLRun = strSQLRun & CopyPrvStatusSQL(lSource, lDestPrvID)
+            strSQLRun = strSQLRun & CopyPrvControlSQL(lSource, lDestPrvID)
             If bUser = False Then
-                strSQLRun = strSQLRun & CopyPrvAttachDetail(lSourcePrvID, lDestPrvID)
-                strSQLRun = strSQLRun & CopyPrvStatusDetail(lSourcePrvID, lDestPrvID)
+                strSQLRun = strSQLRun & CopyPrvAttachDetail(lSource, lDestPrvID)
+                strSQLRun = strSQLRun & CopyPrvStatusDetail(lSource, lDestPrvID)
             End If
             ' All statements are joined by line breaks and sent in a single call.
             G_objService.DB_ExecSelectSQL(strSQLRun, False)
@@ -526,7 +525,7 @@ L0:
             If bUser = False Then
                 Dim objPrvDetail As SysPrvAllDetail = New SysPrvAllDetail
                 objPrvDetail.SetService(G_objService)
-                Dim rsPrvDetail As Recordset = G_objService.DB_ExecSelectSQL("Select * from SysPrvAllDetail Where PreviligeID=" & lSourcePrvID, False)
+                Dim rsPrvDetail As Recordset = G_objService.DB_ExecSelectSQL("Select * from SysPrvAllDetail Where PreviligeID=" & lSource, False)
                 While rsPrvDetail.EOF = False
                     objPrvDetail.AddToPrvAllDetail(G_objService.SB_MyVal(rsPrvDetail("PrvAllItemID").Value), lDestPrvID)
                     rsPrvDetail.MoveNext()
@@ -677,7 +676,7 @@ L0:
         Dim lSource As Integer = lSourcePrvID
         If lSource < 0 Then lSource = lPreviligeID
         If lSource < 0 Then
-            Return False
+            Return strResultSQL
         End If
         ' *** 加载源
         Dim bOKFlag As Boolean = False
@@ -701,19 +700,8 @@ L0:
                 strResultSQL = strResultSQL & CopyPrvStatusDetail(lSourcePrvID, lDestPrvID)
             End If
 
-            ' The script is run here as well as returned, so its statements take effect for
-            ' PreviligeID -88888888.
-            G_objService.DB_ExecSelectSQL(strResultSQL, False)
-
-            If bUser = False Then
-                Dim objPrvDetail As SysPrvAllDetail = New SysPrvAllDetail
-                objPrvDetail.SetService(G_objService)
-                Dim rsPrvDetail As Recordset = G_objService.DB_ExecSelectSQL("Select * from SysPrvAllDetail Where PreviligeID=" & lSourcePrvID, False)
-                While rsPrvDetail.EOF = False
-                    objPrvDetail.AddToPrvAllDetail(G_objService.SB_MyVal(rsPrvDetail("PrvAllItemID").Value), lDestPrvID)
-                    rsPrvDetail.MoveNext()
-                End While
-            End If
+            ' The script is only returned, not run here; its statements use PreviligeID
+            ' -88888888 as the destination.
 
 
             bResult = True
