@@ -251,6 +251,7 @@ on_err:
         strSQL = "Select * From SysPreviligeQrySQL Where PrvPrvQrySQLID = " & lKey
         objRec = G_objService.DB_ExecSelectSQL(strSQL)
         If objRec.EOF Then
+           objRec.Close()
            LoadDataFromDB = False
            Exit Function
         End If
@@ -261,10 +262,12 @@ on_err:
         lPreviligeID = G_objService.SB_MyVal(objRec.Fields("PreviligeID").Value)
         strSQLString = G_objService.SB_MyTrim(objRec.Fields("SQLString").Value)
         strSQLDesc = G_objService.SB_MyTrim(objRec.Fields("SQLDesc").Value)
+        objRec.Close()
         Exit Function
 
 on_err:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRec Is Nothing AndAlso objRec.State = ADODB.ObjectStateEnum.adStateOpen Then objRec.Close()
         LoadDataFromDB = False
     End Function
 
@@ -347,10 +350,12 @@ on_err:
         ' Any existing row for the pair stops the call, so this path never adds a second row for
         ' the same pair.
         If objRec.EOF = False Then
+            objRec.Close()
             strErrorMsg = "已经有数据，不可操作!"
             MakePrvQrySQL = False
             Exit Function
         End If
+        objRec.Close()
 
         ' A fresh object starts in Default, and setting its fields keeps it there, so SaveToDB
         ' inserts.
