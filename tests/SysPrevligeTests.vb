@@ -108,4 +108,22 @@ Public Class SysPrevligeTests
         Assert.Contains("-88888888", oPrv.PrvGetAllPrvSQL(oPrv.PreviligeID))
         Assert.Equal(lBefore, CInt(o.DB_ExecSelectSQL(strCount)("N").Value))
     End Sub
+
+    <Fact>
+    Public Sub CopyOfASavedPrtFileIsSavedWithItsTemplet()
+        Dim oFile As New Fennoza.AWSysPrevlige.SysPrtFile
+        Assert.True(oFile.SetService(TestDB.Service()))
+        oFile.TempletIdx = 3
+        oFile.InnerName = "C-029"
+        oFile.TempletData = "<Templet>029</Templet>"
+        Assert.True(oFile.SaveToDB(), oFile.ErrorMessage)
+        Dim lID As Integer = oFile.SysPrtFileID
+        Assert.True(oFile.CopyFromDB())
+        Assert.True(oFile.SaveToDB(), oFile.ErrorMessage)
+        Assert.NotEqual(lID, oFile.SysPrtFileID)
+        Dim oCopy As New Fennoza.AWSysPrevlige.SysPrtFile
+        Assert.True(oCopy.SetService(TestDB.Service()))
+        Assert.True(oCopy.LoadFromDB(oFile.SysPrtFileID))
+        Assert.Equal("<Templet>029</Templet>", oCopy.TempletData)
+    End Sub
 End Class

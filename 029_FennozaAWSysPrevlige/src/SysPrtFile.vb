@@ -214,6 +214,7 @@ Public Class SysPrtFile
         End If
 
         lObjStatus = SysObjStatusConstants.SysObjStatusLoad 
+        bDataChange = False
         Exit Function
 on_err:
         ClearData()
@@ -229,10 +230,13 @@ on_err:
        If lKey < 0 Then
           CopyFromDB = False
        ElseIf lKey = lSysPrtFileID And lObjStatus = SysObjStatusConstants.SysObjStatusLoad Then
+          lSysPrtFileID = -1
+          bDataChange = True
           lObjStatus = SysObjStatusConstants.SysObjStatusDefault
           CopyFromDB = True
        ElseIf LoadFromDB(lKey) Then
           lSysPrtFileID = -1
+          bDataChange = True
           lObjStatus = SysObjStatusConstants.SysObjStatusDefault
           CopyFromDB = True
        Else
@@ -338,6 +342,7 @@ on_err:
         objRec = G_objService.DB_ExecSelectSQL(strSQL)
         If objRec.EOF Then
            LoadDataFromDB = False
+           objRec.Close()
            Exit Function
         End If
         LoadDataFromDB = True
@@ -355,6 +360,7 @@ on_err:
         dtLatestDate = G_objService.DB_MyDate(objRec.Fields("LatestDate").Value)
         strLatestPersonNo = G_objService.SB_MyTrim(objRec.Fields("LatestPersonNo").Value)
         strDepartmentNo = G_objService.SB_MyTrim(objRec.Fields("DepartmentNo").Value)
+        objRec.Close()
         Exit Function
 
 on_err:
@@ -464,11 +470,17 @@ on_err:
       If lKey>0 And bDataChange Then
         strSQL = "Select TempletData From SysPrtFile Where SysPrtFileID=" & lKey
         G_objService.DB_GetRecordSet(objRec, strSQL, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockOptimistic)
-        if objRec.eof=false Then
-          objRec.Fields("TempletData").AppendChunk(strTempletData)
-          objRec.update()
-          objRec.close()
-        end if
+        Try
+          if objRec.eof=false Then
+            objRec.Fields("TempletData").AppendChunk(strTempletData)
+            objRec.update()
+          end if
+        Finally
+          If objRec.State <> ADODB.ObjectStateEnum.adStateClosed Then
+            If objRec.EditMode <> ADODB.EditModeEnum.adEditNone Then objRec.CancelUpdate()
+            objRec.close()
+          End If
+        End Try
 
         ' The flag is cleared even when no row was found, so the template is not retried on the
         ' next save.
