@@ -223,6 +223,7 @@ ErrorHandler:
                     strSQL = GetInsertSQL()
                     lSysPrtSendID = G_objService.DB_GetInsertID(strSQL, False)
                     If lSysPrtSendID > 0 Then
+                        lObjStatus = 2
                         Call SaveAttachData(lSysPrtSendID)                          'SQL Server Text 存储需要另外处理
                         lObjStatus = 1
                         SaveToDB = True
@@ -309,6 +310,7 @@ ErrorHandler:
 
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -322,10 +324,12 @@ ErrorHandler:
         dtReadDate = G_objService.DB_MyDate(rsData.Fields("ReadDate").Value)
         ' GetChunk reads at most 1000000 characters of SendData, so longer content is cut on load.
         strSendData = G_objService.SB_MyTrim(rsData.Fields("SendData").GetChunk(1000000))
+        rsData.Close()
         Exit Function
 
 ErrorHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State <> ObjectStateEnum.adStateClosed Then rsData.Close()
         LoadDataFromDB = False
         Exit Function
     End Function
@@ -410,13 +414,19 @@ ErrorHandler:
             Dim strSQL As String
             strSQL = "Select SendData From SysPrtSend Where SysPrtSendID=" & lKey
             G_objService.DB_GetRecordSet(rsData, strSQL, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockOptimistic, -1)
-            If Not rsData.EOF Then
-                ' On a freshly opened field, the first AppendChunk replaces the stored text
-                ' instead of adding to it.
-                rsData.Fields("SendData").AppendChunk(strSendData)
-                rsData.Update()
-                rsData.Close()
-            End If
+            Try
+                If Not rsData.EOF Then
+                    ' On a freshly opened field, the first AppendChunk replaces the stored text
+                    ' instead of adding to it.
+                    rsData.Fields("SendData").AppendChunk(strSendData)
+                    rsData.Update()
+                End If
+            Finally
+                If rsData.State <> ObjectStateEnum.adStateClosed Then
+                    If rsData.EditMode <> EditModeEnum.adEditNone Then rsData.CancelUpdate()
+                    rsData.Close()
+                End If
+            End Try
             bDataChange = False
         End If
     End Sub
