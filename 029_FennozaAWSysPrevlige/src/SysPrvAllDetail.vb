@@ -212,6 +212,7 @@ ErrorHandler:
 
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -220,6 +221,7 @@ ErrorHandler:
         lPrvAllItemID = G_objService.SB_MyVal(rsData.Fields("PrvAllItemID").Value)
         lPrvOutID = G_objService.SB_MyVal(rsData.Fields("PrvOutID").Value)
         lPreviligeID = G_objService.SB_MyVal(rsData.Fields("PreviligeID").Value)
+        rsData.Close()
         Exit Function
 
 ErrorHandler:
@@ -333,10 +335,12 @@ ErrorHandler:
         If bMultiFlag = False Then
             rsData = G_objService.DBConnection.Execute("Select * From SysPrvAllDetail Where PrvAllItemID=" & lAllItemID & " And PreviligeID=" & lPreviligeID)
             If rsData.EOF = False Then
+                rsData.Close()
                 strErrorMsg = "此权限条件已经存在！" & vbCrLf & "本条件只能添加一次！"
                 CanAddPrvAllItem = False
                 Exit Function
             End If
+            rsData.Close()
         End If
 
         CanAddPrvAllItem = True
@@ -353,8 +357,11 @@ ErrorHandler:
 
         If rsData.EOF = False Then
             lBit = G_objService.SB_MyVal(rsData.Fields("PrvOpItemBitIdx").Value)
-            Return G_objService.SB_MyVal(rsData.Fields("PrvOpItemValIdx").Value)
+            GetValBitOpItem = G_objService.SB_MyVal(rsData.Fields("PrvOpItemValIdx").Value)
+            rsData.Close()
+            Exit Function
         End If
+        rsData.Close()
 
         Return -1
     End Function
@@ -370,8 +377,11 @@ ErrorHandler:
 
         If rsData.EOF = False Then
             lBit = G_objService.SB_MyVal(rsData.Fields("PvBitIndex").Value)
-            Return G_objService.SB_MyVal(rsData.Fields("PvValIndex").Value)
+            GetValBitForm = G_objService.SB_MyVal(rsData.Fields("PvValIndex").Value)
+            rsData.Close()
+            Exit Function
         End If
+        rsData.Close()
 
         Return -1
     End Function
@@ -397,6 +407,7 @@ ErrorHandler:
             Call MakeAllFormPrv(G_objService.SB_MyVal(rsData.Fields("ItemType").Value), G_objService.SB_MyVal(rsData.Fields("FormListIndex").Value), lPrvID)
             rsData.MoveNext()
         End While
+        rsData.Close()
     End Function
 
     ''' <summary>
