@@ -269,6 +269,7 @@ ErrorHandler:
         rstTmp = G_objService.DB_ExecSelectSQL("Select * From SysPrvAllDetailSub Where PrvAllDetailSubID = " & lKey)
         If rstTmp.EOF Then
             LoadDataFromDB = False
+            rstTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -280,10 +281,12 @@ ErrorHandler:
 
         End If
 
+        rstTmp.Close()
         Exit Function
 NoData:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rstTmp Is Nothing AndAlso rstTmp.State = ObjectStateEnum.adStateOpen Then rstTmp.Close()
     End Function
 
     Private Function GetUpdateSQL() As String
