@@ -296,6 +296,7 @@ ErrorHandler:
         rstTmp = G_objService.DB_ExecSelectSQL("Select * From SysPrvAllItem Where PrvAllItemID = " & lKey)
         If rstTmp.EOF Then
             LoadDataFromDB = False
+            rstTmp.Close()
             Exit Function
         Else
             LoadDataFromDB = True
@@ -308,10 +309,12 @@ ErrorHandler:
             lOrderIdx = CInt(G_objService.SB_MyVal(rstTmp.Fields("OrderIdx").Value))
 
         End If
+        rstTmp.Close()
 
         Exit Function
 NoData:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rstTmp Is Nothing AndAlso rstTmp.State = ObjectStateEnum.adStateOpen Then rstTmp.Close()
         LoadDataFromDB = False
     End Function
 
