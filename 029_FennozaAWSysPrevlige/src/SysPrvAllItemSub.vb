@@ -405,6 +405,7 @@ LabErr:
             ' With no matching row this returns False without setting strErrorMsg.
             If .EOF Then
                 LoadDataFromDB = False
+                rsTMP.Close()
                 Exit Function
             Else
                 ' PrvAllItemSubID is not read from the row; the caller supplies and keeps the key.
@@ -445,12 +446,14 @@ LabErr:
             End If
 	End With
 	
+	rsTMP.Close()
 	' Without this exit a successful load would fall into LabErr.
 	Exit Function
 	
 ' An error here returns False, which LoadFromDB treats as a failed load.
 LabErr: 
 	strErrorMsg = strErrorMsg & ErrorToString()
+	If Not rsTMP Is Nothing AndAlso rsTMP.State <> ObjectStateEnum.adStateClosed Then rsTMP.Close()
 End Function
 
 '-----------------------------------------------------------------------------------------
