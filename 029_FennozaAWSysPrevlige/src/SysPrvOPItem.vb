@@ -360,6 +360,7 @@ Delete_Err:
         adoRS = G_objService.DB_ExecSelectSQL(strSQL, False)
         If adoRS.EOF Then
             LoadDataFromDB = False
+            adoRS.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -375,11 +376,13 @@ Delete_Err:
         lOrderIndex = G_objService.SB_MyVal(adoRS.Fields("OrderIndex").Value)
         lFrameIndex = G_objService.SB_MyVal(adoRS.Fields("FrameIndex").Value)
         lPrvShowFlag = G_objService.SB_MyVal(adoRS.Fields("PrvShowFlag").Value)
+        adoRS.Close()
 
         Exit Function
 
 LoadDataFromDB_Error:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not adoRS Is Nothing AndAlso adoRS.State <> ObjectStateEnum.adStateClosed Then adoRS.Close()
         LoadDataFromDB = False
         Exit Function
     End Function
