@@ -259,6 +259,7 @@ Delete_Err:
         adoRS = G_objService.DB_ExecSelectSQL(strSQL, False)
         If adoRS.EOF Then
             LoadDataFromDB = False
+            adoRS.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -267,11 +268,13 @@ Delete_Err:
         ' LoadFromDB turns that into a cleared object.
         strUserGroupNo = G_objService.SB_MyTrim(adoRS.Fields("UserGroupNo").Value)
         strEmployeeNo = G_objService.SB_MyTrim(adoRS.Fields("EmployeeNo").Value)
+        adoRS.Close()
 
         Exit Function
 
 LoadDataFromDB_Error:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not adoRS Is Nothing AndAlso adoRS.State <> ObjectStateEnum.adStateClosed Then adoRS.Close()
         LoadDataFromDB = False
         Exit Function
     End Function
