@@ -363,6 +363,7 @@ L1:
         ' An empty result means no row exists for this key. The caller then clears the object.
         If rsData.EOF Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -380,10 +381,12 @@ L1:
         strResultType = G_objService.SB_MyTrim(rsData.Fields("ResultType").Value)
         dtLastRunDate = G_objService.DB_MyDate(rsData.Fields("LastRunDate").Value)
         strPlugInName = G_objService.SB_MyTrim(rsData.Fields("PlugInName").Value)
+        rsData.Close()
         Exit Function
 
 L0:
         strErrorMsg &= ErrorToString()
+        If Not rsData Is Nothing AndAlso rsData.State <> ObjectStateEnum.adStateClosed Then rsData.Close()
         Return False
     End Function
 
