@@ -337,10 +337,13 @@ L1:
   End Function
   Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
     On Error GoTo L0
-    Dim rsTmp As Recordset
+    Dim rsTmp As Recordset = Nothing
     rsTmp = G_objService.DB_ExecSelectSQL("Select * From SysTaskDetail Where TaskDetailID = " & lKey, False)
     ' No row gives False with no message of its own; LoadFromDB then clears the object.
-    If rsTmp.EOF Then Return (False)
+    If rsTmp.EOF Then
+      rsTmp.Close()
+      Return (False)
+    End If
     LoadDataFromDB = True
     ' The fields are assigned directly so that loading never goes through ChangeObjStatus.
     lTaskID = G_objService.SB_MyVal(rsTmp.Fields("TaskID").Value)
@@ -355,8 +358,10 @@ L1:
     lValidFlag = G_objService.SB_MyVal(rsTmp.Fields("ValidFlag").Value)
     strPlugInName = G_objService.SB_MyTrim(rsTmp.Fields("PlugInName").Value)
     strErrorNote = G_objService.SB_MyTrim(rsTmp.Fields("ErrorNote").Value)
+    rsTmp.Close()
     Exit Function
 L0:
+    If Not rsTmp Is Nothing AndAlso rsTmp.State = ObjectStateEnum.adStateOpen Then rsTmp.Close()
     strErrorMsg = (strErrorMsg & ErrorToString)
     Return (False)
   End Function
