@@ -203,6 +203,7 @@ Err:
       ' No matching row returns False without adding a message of its own.
       If .EOF Then
         LoadDataFromDB = False
+        .Close()
         Exit Function
       End If
       LoadDataFromDB = True
@@ -213,9 +214,11 @@ Err:
       strSetNote = G_objService.SB_MyTrim(.Fields("SetNote").Value)
 
     End With
+    objRcd.Close()
     Exit Function
 Err:
     strErrorMsg += ErrorToString()
+    If Not objRcd Is Nothing AndAlso (objRcd.State And ObjectStateEnum.adStateOpen) <> 0 Then objRcd.Close()
     LoadDataFromDB = False
   End Function
   Private Function GetUpdateSQL() As String
