@@ -526,9 +526,11 @@ errExit:
         strEmailPWD = G_objService.SB_MyTrim(objRs.Fields("EmailPWD").Value)
 
 successExit:
+        If Not objRs Is Nothing AndAlso objRs.State = ObjectStateEnum.adStateOpen Then objRs.Close()
         Exit Function
 errExit:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRs Is Nothing AndAlso objRs.State = ObjectStateEnum.adStateOpen Then objRs.Close()
         Return False
 
     End Function
