@@ -548,6 +548,7 @@ ErrorHandler:
       ' EOF right after the select means no row has this key.
       If rsTemp.EOF Then
          LoadDataFromDB = False
+         rsTemp.Close()
          Exit Function
       End If
 
@@ -600,8 +601,10 @@ ErrorHandler:
       'Mobile
       strMobile = G_objService.SB_MyTrim(rsTemp.Fields("Mobile").Value)
 
+      rsTemp.Close()
       Exit Function
 ErrorHandler:
+      If Not rsTemp Is Nothing AndAlso (rsTemp.State And ObjectStateEnum.adStateOpen) <> 0 Then rsTemp.Close()
       strErrorMsg = strErrorMsg & ErrorToString()
       Return False
    End Function
