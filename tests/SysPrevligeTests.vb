@@ -126,4 +126,18 @@ Public Class SysPrevligeTests
         Assert.True(oCopy.LoadFromDB(oFile.SysPrtFileID))
         Assert.Equal("<Templet>029</Templet>", oCopy.TempletData)
     End Sub
+
+    ' A role's text filter on a surname with an apostrophe is stored as a Where clause with the quote doubled.
+    <Fact>
+    Public Sub QueryFilterValueWithApostropheIsQuotedInStoredSQL()
+        Dim o = TestDB.Service()
+        Dim lFormIdx As Integer = o.DB_GetInsertID("Insert Into SysFormList (PvValIndex,PvBitIndex) Values (3,2)")
+        Dim lFieldIdx As Integer = o.DB_GetInsertID("Insert Into SysDBField (TableName,FieldName,DataType) Values ('MTEmployee','EmployeeNameE',2)")
+        Assert.True(o.DB_ExecUpdateSQL("Insert Into SysPreviligeDetail (PreviligeID,RelationType,OperatorType,MyValue,DBFieldIndex,FormListIndex) Values (1,0,0,'O''Brien'," & lFieldIdx & "," & lFormIdx & ")"))
+        Dim oDetail As New Fennoza.AWSysPrevlige.SysPrvAllDetail
+        oDetail.SetService(o)
+        oDetail.MakeAllPrvstrFormIdxs(lFormIdx & ",0", 1)
+        Dim dt As DataTable = o.DB_ExecSelectSQLTable("Select SQLString From SysPreviligeQrySQL Where PreviligeID=1 And FormListIndex=" & lFormIdx)
+        Assert.Contains("'O''Brien'", CStr(dt.Rows(0)("SQLString")))
+    End Sub
 End Class

@@ -96,6 +96,7 @@ Module modMakeSQL
             MakeToPrvStatusSet = MakeToPrvStatusSet & G_objService.SB_MyTrim(rds.Fields("MyValue").Value) & ","
             rds.MoveNext()
         Loop
+        rds.Close()
 
         ' Drops the trailing comma. With no rows the result stays empty.
         If Len(MakeToPrvStatusSet) > 0 Then
@@ -143,14 +144,14 @@ Module modMakeSQL
                 Case CDbl(0) '只有=或<>2种
                     strFieldDesc = strFieldDesc & " " & G_objService.SB_MyTrim(rds.Fields("MyValue").Value)
                 Case CDbl(1) 'Like
-                    strFieldDesc = strFieldDesc & " '" & G_objService.SB_MyTrim(rds.Fields("MyValue").Value) & strOperator & "'"
+                    strFieldDesc = strFieldDesc & " '" & G_objService.SB_FormatSQLString(G_objService.SB_MyTrim(rds.Fields("MyValue").Value)) & strOperator & "'"
                 Case 2 '文本和数值只有=或<>2种
-                    strFieldDesc = strFieldDesc & " '" & G_objService.SB_MyTrim(rds.Fields("MyValue").Value) & strOperator & "'"
+                    strFieldDesc = strFieldDesc & " '" & G_objService.SB_FormatSQLString(G_objService.SB_MyTrim(rds.Fields("MyValue").Value)) & strOperator & "'"
                 Case 3 'between
                     strFieldDesc = strFieldDesc & " " & G_objService.SB_MyTrim(rds.Fields("MyValue").Value)
                 Case 4 'in
 
-                    strFieldDesc = strFieldDesc & " '" & G_objService.SB_MyTrim(rds.Fields("MyValue").Value) & "'"
+                    strFieldDesc = strFieldDesc & " '" & G_objService.SB_FormatSQLString(G_objService.SB_MyTrim(rds.Fields("MyValue").Value)) & "'"
                 Case 5 'int
                     strFieldDesc = strFieldDesc & " " & G_objService.SB_MyTrim(rds.Fields("MyValue").Value)
             End Select
@@ -160,6 +161,7 @@ Module modMakeSQL
             rds.MoveNext()
             iLastIndex = iLastIndex + 1
         Loop
+        rds.Close()
         If iLastIndex > 0 Then
             ' The first rule gets no connector. Its cleared relation also counts as AND when
             ' brackets are placed.
