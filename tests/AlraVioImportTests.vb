@@ -38,7 +38,8 @@ Public Class AlraVioImportTests
         Assert.True(oImp.SaveToDB(lRule, oImp.m_oDataEnd.Copy()), oImp.ErrorMessage)
         Dim dt = o.DB_ExecSelectSQLTable("Select DepartmentNameC From MTDepartment Where DepartmentNo In ('D" & strKey & "','E" & strKey & "') Order By DepartmentNo")
         Assert.Equal(2, dt.Rows.Count)
-        Assert.Equal("Sales " & strKey, dt.Rows(0)("DepartmentNameC"))
-        Assert.Equal("Store " & strKey, dt.Rows(1)("DepartmentNameC"))
+        ' Both fields are of data type 2, the upper-case string.
+        Assert.Equal(("Sales " & strKey).ToUpper, dt.Rows(0)("DepartmentNameC"))
+        Assert.Equal(("Store " & strKey).ToUpper, dt.Rows(1)("DepartmentNameC"))
     End Sub
 End Class

@@ -144,7 +144,7 @@ Partial Public Class EDIImport
             LoadEDIFile = True
         Catch objError As Exception
             strErrorMsg = "导入Excel错误!" & objError.Message
-            LoadEDIFile = True
+            LoadEDIFile = False
         End Try
     End Function
 
@@ -261,6 +261,7 @@ Partial Public Class EDIImport
         Catch objError As Exception
             strErrorMsg = "检查数据有效性：" & CStr(lRowIdx + lRowStart) & " 列：" & CStr(lIdx) & "的时候发生错误!" & objError.Message
             G_objService.Sys_WriteDebug("EDIImport-CheckDataValid", strErrorMsg & objError.Message)
+            CheckDataValid = False
             Exit Function
         End Try
     End Function
@@ -274,7 +275,7 @@ Partial Public Class EDIImport
         Dim lEDIObjectID As Integer
         Dim i As Integer, lRecCnt As Integer
         Dim bOK As Boolean, strTmp As String
-        Dim bFlg As Boolean
+        Dim bFlg As Boolean, strPrevErr As String
 
         lEDIObjectID = SubCvtRuleIdxToID(lEDIRuleIdx)
         If lEDIObjectID < 1 Then
@@ -323,8 +324,13 @@ Partial Public Class EDIImport
                     bFlg = SubExecScriptCreateObj(i, oBizTemp, oEDIObject.CreateObjScript, oData, strTmp)
                 End If
 
-                SubSaveRowToObject(oBizTemp, oData, i)
-                If oEDIObject.SaveBefScript.Length > 0 Then
+                strPrevErr = strErrorMsg
+                If SubSaveRowToObject(oBizTemp, oData, i) = False And bFlg Then
+                    bFlg = False
+                    strTmp = strErrorMsg
+                End If
+                strErrorMsg = strPrevErr
+                If bFlg AndAlso oEDIObject.SaveBefScript.Length > 0 Then
                     ' SaveBef runs after the mapped properties are set and sees their values;
                     ' a not-OK result skips the save and its message becomes the reason.
                     bFlg = SubExecScriptSaveBef(i, oBizTemp, oEDIObject.SaveBefScript, oData, strTmp)
@@ -629,7 +635,7 @@ Partial Public Class EDIImport
                     ' Only string fields of type 1 go through the lookup SQL.
                     SubCvtFieldValue = SubCvtMT(strMTSQL, G_objService.SB_MyTrim(m_oDataInit.Rows(lRow)(lMatchColIdx)))
                 Case 2      '字符串 UpperCase
-                    SubCvtFieldValue = G_objService.SB_MyTrim(m_oDataInit.Rows(lRow)(lMatchColIdx))
+                    SubCvtFieldValue = G_objService.SB_MyTrim(m_oDataInit.Rows(lRow)(lMatchColIdx)).ToUpper
                 Case 3      '数值型
                     SubCvtFieldValue = G_objService.SB_MyVal(m_oDataInit.Rows(lRow)(lMatchColIdx))
                 Case 4      'DateTime
