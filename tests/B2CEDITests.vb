@@ -32,4 +32,18 @@ Public Class B2CEDITests
         Assert.Contains("method=create", strPosted)
         Assert.Equal("CN" & strTrace, o.DB_ExecSelectSQLTable("Select B2CBarCode From B2CExpress Where ExpressID=" & lID).Rows(0)("B2CBarCode"))
     End Sub
+
+    ' A valid order message is stored and answered as a success, its order number escaped in the reply.
+    <Fact>
+    Public Sub ImportsB2COrderMessage()
+        Dim o = TestDB.Service()
+        Dim strTrace As String = "I" & Guid.NewGuid.ToString("N").Substring(0, 10) & "&1"
+        Dim oEDI As New Fennoza.SysB2CEDI.B2CEDI
+        Assert.True(oEDI.SetService(o))
+        Assert.True(oEDI.EDIImportData("B2C.OrderNew", "<message><head><msgType>NEW</msgType></head><body><ordeInforList><orderInfo><orderHead><orderID>" & System.Security.SecurityElement.Escape(strTrace) & "</orderID><consigneeName>Li Si</consigneeName></orderHead><orderDetailList/></orderInfo></ordeInforList></body></message>"), oEDI.ErrorMessage)
+        Dim x = XElement.Parse(oEDI.EDIResult).Descendants("result").Single()
+        Assert.Equal("True", x.Element("success").Value)
+        Assert.Equal(strTrace, x.Element("poNo").Value)
+        Assert.Equal(1, o.DB_ExecSelectSQLTable("Select ExpressID From B2CExpress Where B2CTraceCode='" & strTrace & "'").Rows.Count)
+    End Sub
 End Class

@@ -161,6 +161,7 @@ Partial Public Class B2CEDI
                     Call objExpress.SetService(G_objService)
                     ' Runs once per message, after all orders and items have been written.
                     Call objExpress.MakeCacuCargoCount()
+                    Return True
 
                 Else
                     strErrorMsg = "EDI格式错误！在orderInfoList位置"
@@ -174,9 +175,12 @@ Partial Public Class B2CEDI
             End If
 
         Catch ex As Exception
-            ' Errors are only logged together with the whole incoming message. strEDIResult keeps
-            ' whatever was built before the failure.
+            ' Errors are logged together with the whole incoming message, and an error result
+            ' replaces whatever was built before the failure.
             Call G_objService.Sys_WriteDebug("B2CImpExpress", ex.Message & "  " & strEDI)
+            strErrorMsg = "EDI操作导入数据错误！" & ex.Message
+            Call SubMakeResult(False, strErrorMsg, 0, Nothing)
+            Return False
         End Try
 
     End Function
@@ -470,6 +474,8 @@ Partial Public Class B2CEDI
             End If
         Else
             G_objService.Sys_WriteDebug("Express保存错误", objExpress.ErrorMessage)
+            strRet = SubMakeResultBody(False, objExpress.ErrorMessage, 1, myPara)
+            Return False
         End If
 
         myPara(1, 0) = "orderNo"
@@ -693,9 +699,9 @@ Partial Public Class B2CEDI
             strEDIResult = strEDIResult & "<noteCode>-1</noteCode>"
         End If
         For i = 0 To lParaCount - 1
-            strEDIResult = strEDIResult & "<" & ArrPara(i, 0) & ">" & ArrPara(i, 1) & "</" & ArrPara(i, 0) & ">"
+            strEDIResult = strEDIResult & "<" & ArrPara(i, 0) & ">" & System.Security.SecurityElement.Escape(ArrPara(i, 1)) & "</" & ArrPara(i, 0) & ">"
         Next
-        strEDIResult = strEDIResult & "<note>" & strRetNote & "</note>"
+        strEDIResult = strEDIResult & "<note>" & System.Security.SecurityElement.Escape(strRetNote) & "</note>"
         strEDIResult = strEDIResult & "</result>"
 
         Return strEDIResult
@@ -757,18 +763,18 @@ Partial Public Class B2CEDI
             req.ContentType = "application/x-www-form-urlencoded"
             ' ContentLength is set from the UTF-8 byte count, not the character count. It must be
             ' set before GetRequestStream is called.
-            Dim buff As Byte() = System.Text.Encoding.UTF8.GetBytes("data=" & strEDI & "&sign=" & strSign & "&api_id=YOUR_API_ID&method=create")
+            Dim buff As Byte() = System.Text.Encoding.UTF8.GetBytes("data=" & WebUtility.UrlEncode(strEDI) & "&sign=" & strSign & "&api_id=YOUR_API_ID&method=create")
             req.ContentLength = buff.Length
-            Dim str As IO.Stream = req.GetRequestStream()
-            str.Write(buff, 0, buff.Length)
-            str.Close()
+            Using str As IO.Stream = req.GetRequestStream()
+                str.Write(buff, 0, buff.Length)
+            End Using
 
-            Dim res As HttpWebResponse = req.GetResponse()
-            Dim ioData As IO.StreamReader = New IO.StreamReader(res.GetResponseStream(), System.Text.Encoding.GetEncoding("UTF-8"))
-            Dim strResult As String = ioData.ReadToEnd()
-
-            ioData.Close()
-            res.Close()
+            Dim strResult As String = ""
+            Using res As HttpWebResponse = req.GetResponse()
+                Using ioData As IO.StreamReader = New IO.StreamReader(res.GetResponseStream(), System.Text.Encoding.GetEncoding("UTF-8"))
+                    strResult = ioData.ReadToEnd()
+                End Using
+            End Using
 
             Dim bRet As Boolean = False
             ' A reply that is not JSON throws here and is handled by the Catch.
@@ -1008,6 +1014,7 @@ Partial Public Class B2CEDI
                     For i = 0 To nodItemRoot.Count - 1
                         Call SubImpOBLIn(nodItemRoot(i))
                     Next
+                    Return True
 
                 Else
                     strErrorMsg = "EDI格式错误！在orderInfoList位置"
