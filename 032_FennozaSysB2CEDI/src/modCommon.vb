@@ -32,7 +32,7 @@ Module modCommon
     Public Function CvtNoToStdCode(ByVal G_objService As CalvoBex.SysServer, ByVal lMTType As CalvoBex.SysConst.MaintainTypeConstants, ByVal strNo As String) As String
         Dim rs As ADODB.Recordset
 
-        rs = G_objService.DB_ExecSelectSQL("Select StandarCode From " & G_objService.MT_GetMaintainFieldName(lMTType, 0) & " Where " & G_objService.MT_GetMaintainFieldName(lMTType, 0) & "='" & Replace(strNo, "'", "''") & "'", False)
+        rs = G_objService.DB_ExecSelectSQL("Select StandarCode From " & G_objService.MT_GetMaintainFieldName(lMTType, 0) & " Where " & G_objService.MT_GetMaintainFieldName(lMTType, 1) & "='" & Replace(strNo, "'", "''") & "'", False)
         If Not rs.EOF Then
             CvtNoToStdCode = G_objService.SB_MyTrim(rs.Fields("StandarCode").Value)
         Else
