@@ -24,19 +24,18 @@ Module modHTTP
             req.Timeout = 60000
             req.Method = "POST"
             req.ContentType = "application/x-www-form-urlencoded"
-            Dim data As Byte() = Encoding.UTF8.GetBytes("data_content=" & strEDI)
+            Dim data As Byte() = Encoding.UTF8.GetBytes("data_content=" & WebUtility.UrlEncode(strEDI))
             ' ContentLength must be the UTF-8 byte count, not the character count. A Chinese
             ' character takes three bytes.
             req.ContentLength = data.Length
-            Dim outstream As Stream = req.GetRequestStream()
-            outstream.Write(data, 0, data.Length)
-            outstream.Close()
-            Dim reponse = DirectCast(req.GetResponse(), HttpWebResponse)
-            Dim instream As New StreamReader(reponse.GetResponseStream(), Encoding.GetEncoding("UTF-8"))
-            Dim resultvalue As String = instream.ReadToEnd()
-            instream.Close()
-            reponse.Close()
-            strRet = resultvalue
+            Using outstream As Stream = req.GetRequestStream()
+                outstream.Write(data, 0, data.Length)
+            End Using
+            Using reponse As HttpWebResponse = DirectCast(req.GetResponse(), HttpWebResponse)
+                Using instream As New StreamReader(reponse.GetResponseStream(), Encoding.GetEncoding("UTF-8"))
+                    strRet = instream.ReadToEnd()
+                End Using
+            End Using
             SubHTTPPostData = True
         Catch e As Exception
             G_objService.Sys_WriteDebug("SubHTTPPostData错误", "URL=" & strURL & "---" & e.Message & "  " & strEDI)
