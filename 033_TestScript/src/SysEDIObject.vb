@@ -463,6 +463,7 @@ ErrorHandler:
         ' the object.
         If rsData.EOF() Then
             LoadDataFromDB = False
+            rsData.Close()
             Exit Function
         End If
 
@@ -481,11 +482,15 @@ ErrorHandler:
         dtMakingDate = G_objService.DB_MyDate(rsData.Fields("MakingDate").Value)
         lExcelType = G_objService.SB_MyVal(rsData.Fields("ExcelType").Value)
         lValidFlag = G_objService.SB_MyVal(rsData.Fields("ValidFlag").Value)
+        rsData.Close()
         Exit Function
 
 ErrorHandler:
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
+        If Not rsData Is Nothing AndAlso rsData.State = ObjectStateEnum.adStateOpen Then
+            rsData.Close()
+        End If
     End Function
 
     ' ***********************************************************************************************
