@@ -48,6 +48,7 @@ Public Class frmCompareFormList
                 "/" & Trim(g_objservice.SB_MyTrim(oRec.Fields("FormName").Value)))
             oRec.MoveNext()
         Loop
+        oRec.Close()
 
         '显示两边行数
         lblRows.Text = "左：" & cboForm.Items.Count & " 右：" & cboFormCompare.Items.Count
@@ -91,6 +92,9 @@ Public Class frmCompareFormList
 
             Me.InitFormList(g_objservice, Me.cboForm, " And FrameIndex>0")
             Me.InitFormList(g_objservice_Compare, Me.cboFormCompare, " And FrameIndex>0")
+        Else
+            Me.InitFormList(g_objservice, Me.cboForm, "")
+            Me.InitFormList(g_objservice_Compare, Me.cboFormCompare, "")
         End If
     End Sub
 
