@@ -76,7 +76,11 @@ Public Class frmEDIAddDBField
 
         ' Apostrophes are doubled so the table name stays one SQL string literal; a'b becomes
         ' 'a''b'.
-        oRec = g_objservice.DBConnection.Execute("Select * from SysDBField Where TableName='" & Replace(CStr(Me.cboForm.Items(cboForm.SelectedIndex)), "'", "''") & "' Order By DBFieldIndex ")
+        If cboForm.SelectedIndex = 0 AndAlso CStr(Me.cboForm.Items(0)) = "all" Then
+            oRec = g_objservice.DBConnection.Execute("Select * from SysDBField Order By DBFieldIndex ")
+        Else
+            oRec = g_objservice.DBConnection.Execute("Select * from SysDBField Where TableName='" & Replace(CStr(Me.cboForm.Items(cboForm.SelectedIndex)), "'", "''") & "' Order By DBFieldIndex ")
+        End If
 
         lvListview.Items.Clear()
 
@@ -93,6 +97,7 @@ Public Class frmEDIAddDBField
             lvItem.SubItems.Add(g_objservice.SB_MyTrim(oRec.Fields("MstTypeIndex").Value))
             lvItem.SubItems.Add(g_objservice.SB_MyTrim(oRec.Fields("SubTypeIndex").Value))
             lvItem.SubItems.Add(g_objservice.SB_MyTrim(oRec.Fields("TableName").Value))
+            lvItem.SubItems.Add("")
 
             lvItem.SubItems.Add(g_objservice.SB_MyTrim(oRec.Fields("FieldSize").Value))
 
@@ -103,6 +108,7 @@ Public Class frmEDIAddDBField
             oRec.MoveNext()
             i = i + 1
         Loop
+        oRec.Close()
     End Sub
 
     Private Sub cboForm_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboForm.SelectedIndexChanged
