@@ -51,4 +51,34 @@ Public Class TestScriptTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub EDIImportSaveKeepsTheGridRowsUnderTheTemplateOpenedInTheGrid()
+        Dim o = TestDB.Service()
+        Dim lA = o.DB_GetInsertID("Insert Into SysEDIObject (EDIRuleIdx,EDIDesc,RowStart,ValidFlag) Values (9701,'A',1,1)")
+        Dim lB = o.DB_GetInsertID("Insert Into SysEDIObject (EDIRuleIdx,EDIDesc,RowStart,ValidFlag) Values (9702,'B',1,1)")
+        Dim lF = o.DB_GetInsertID("Insert Into SysEDIObjField (ValidFlag,EDIObjectID,MatchColIdx,FieldName) Values (1," & lA & ",1,'FA')")
+        Using frmMain As New TestScript.frmMainForm
+            frmMain.Show()
+            Using frm As New TestScript.frmEDIImportMain
+                frm.Show()
+                Dim lv = Find(Of ListView)(frm, "lvListview")
+                Dim Pick = Sub(lID As Integer)
+                               lv.SelectedItems.Clear()
+                               lv.Items.Cast(Of ListViewItem).First(Function(i) i.SubItems(1).Text = CStr(lID)).Selected = True
+                           End Sub
+                ' Template A is opened in the grid, then B is selected and its script editor opened and closed unsaved.
+                Pick(lA)
+                GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lv, {EventArgs.Empty})
+                Pick(lB)
+                Using oTimer As New Timer With {.Interval = 100}
+                    AddHandler oTimer.Tick, Sub() Application.OpenForms.OfType(Of TestScript.frmEDICode).ToList().ForEach(Sub(f) f.Close())
+                    oTimer.Start()
+                    Click(frm, "BtnScripOver")
+                End Using
+                Assert.Contains("保存成功!", Click(frm, "BtnSave"))
+            End Using
+        End Using
+        Assert.Equal(lA, CInt(o.DB_ExecSelectSQLTable("Select EDIObjectID From SysEDIObjField Where EDIObjFieldID=" & lF).Rows(0)(0)))
+    End Sub
 End Class

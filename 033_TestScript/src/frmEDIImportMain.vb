@@ -36,6 +36,7 @@ Public Class frmEDIImportMain
             rs.MoveNext()
             li += 1
         Loop
+        rs.Close()
         ' Selecting the first item does not load its fields, because the SelectedIndexChanged
         ' handler is empty. Fields load only on a double-click.
         If lvListview.Items.Count() > 0 Then
@@ -121,9 +122,8 @@ Public Class frmEDIImportMain
     End Sub
 
     Private Sub BtnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.Click
-        ' lEDIObjectID is the last template ID read from the list, by a double-click or by the
-        ' add-field, script or SQL buttons. Save writes every grid row under that ID, and -1 means
-        ' none has been read yet.
+        ' lEDIObjectID is the last template ID read from the list by a double-click. Save writes
+        ' every grid row under that ID, and -1 means none has been read yet.
         If lEDIObjectID < 0 Then Return
 
         If MsgBox("保存当前设置?", MsgBoxStyle.YesNo) = MsgBoxResult.No Then Return
@@ -198,25 +198,27 @@ Public Class frmEDIImportMain
 
     Private Sub BtnAddField_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnAddField.Click
         Dim objdlg As New frmEDIAddDBField
+        Dim lSelID As Integer
 
         If lvListview.SelectedItems.Count <= 0 Then Return
-        lEDIObjectID = Val(lvListview.SelectedItems(0).SubItems(1).Text)
-        If lEDIObjectID < 1 Then Return
-        objdlg.lEDIObjectID = lEDIObjectID
+        lSelID = Val(lvListview.SelectedItems(0).SubItems(1).Text)
+        If lSelID < 1 Then Return
+        objdlg.lEDIObjectID = lSelID
         objdlg.ShowDialog()
     End Sub
 
     Private Sub BtnScripOver_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnScripOver.Click
         Dim objCode As New frmEDICode
         Dim objObject As SysEDIObject
+        Dim lSelID As Integer
 
         If lvListview.SelectedItems.Count <= 0 Then Return
-        lEDIObjectID = Val(lvListview.SelectedItems(0).SubItems(1).Text)
-        If lEDIObjectID < 1 Then Return
+        lSelID = Val(lvListview.SelectedItems(0).SubItems(1).Text)
+        If lSelID < 1 Then Return
         objObject = New SysEDIObject
         objObject.SetService(g_objservice)
         ' If the template record cannot be loaded, the editor is not opened.
-        If objObject.LoadFromDB(lEDIObjectID) = False Then Return
+        If objObject.LoadFromDB(lSelID) = False Then Return
         objCode.m_strScript = objObject.AllOverScript
         objCode.ShowDialog()
         If objCode.m_bOK = False Then Return
@@ -226,17 +228,18 @@ Public Class frmEDIImportMain
     End Sub
 
     Private Sub BtnMakeSQL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnMakeSQL.Click
+        Dim lSelID As Integer
         If lvListview.SelectedItems.Count <= 0 Then Return
-        lEDIObjectID = Val(lvListview.SelectedItems(0).SubItems(1).Text)
-        If lEDIObjectID < 1 Then Return
+        lSelID = Val(lvListview.SelectedItems(0).SubItems(1).Text)
+        If lSelID < 1 Then Return
         Dim objObject As New SysEDIObject
         objObject.SetService(g_objservice)
-        objObject.LoadFromDB(lEDIObjectID)
+        objObject.LoadFromDB(lSelID)
         ' The exported script deletes by EDIRuleIdx rather than by ID. Running it on another
         ' database replaces the template that has the same rule index.
         Dim strsql1 As String = "Delete From SysEDIObject Where EDIRuleIdx=" & objObject.EDIRuleIdx & vbNewLine
-        Dim strsql2 As String = GetOneTable(False, False, "SysEDIObject", " And EDIObjectID=" & lEDIObjectID, False, Nothing, "")
-        strsql2 += GetOneTable(False, False, "SysEDIObjField", " And EDIObjectID=" & lEDIObjectID, False, Nothing, "")
+        Dim strsql2 As String = GetOneTable(False, False, "SysEDIObject", " And EDIObjectID=" & lSelID, False, Nothing, "")
+        strsql2 += GetOneTable(False, False, "SysEDIObjField", " And EDIObjectID=" & lSelID, False, Nothing, "")
         Dim frmOne As New frmSysShow
         frmOne.strText = strsql1 + strsql2
 
