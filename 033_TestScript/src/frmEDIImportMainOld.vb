@@ -12,9 +12,9 @@ Imports Fennoza.SysDataImport
 Public Class frmEDIImportMainOld
     ''' <summary>
     ''' -1 means no template has been opened in the grid yet, and BtnSave does nothing while it
-    ''' stays below 0. The script, add-field and Make SQL buttons overwrite it from the current list
-    ''' selection, so Save then writes the grid rows under whichever template was last selected
-    ''' there.
+    ''' stays below 0. Only opening a template in the grid sets it; the script, add-field and
+    ''' Make SQL buttons use their own copy from the current list selection, so Save writes the
+    ''' grid rows under the template shown in the grid.
     ''' </summary>
     Dim lEDIObjectID As Int32 = -1
 
@@ -48,6 +48,7 @@ Public Class frmEDIImportMainOld
             rs.MoveNext()
             iIdx = iIdx + 1
         End While
+        rs.Close()
         If (lvListview.Items.Count > 0) Then
             ' Preselecting the first row gives the buttons that read SelectedItems(0) an item. The
             ' grid still loads only on double-click.
@@ -87,6 +88,9 @@ Public Class frmEDIImportMainOld
         If DataGridView1.SelectedCells.Count <= 0 Then
             Exit Sub
         End If
+        If DataGridView1.Rows(DataGridView1.SelectedCells(0).RowIndex).IsNewRow Then
+            Exit Sub
+        End If
         If MsgBox("确实要删除此行?", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
             Exit Sub
         End If
@@ -122,7 +126,7 @@ Public Class frmEDIImportMainOld
                 ' One object is reused for all rows. Loading or clearing it each time stops values
                 ' carrying over from the previous row. Loading an existing record keeps properties
                 ' the grid does not write back, such as FieldCvtScript.
-                If lFieldID > 1 Then
+                If lFieldID >= 1 Then
                     Onefield.LoadFromDB(lFieldID)
                 Else
                     Onefield.ClearData(False)
@@ -158,6 +162,9 @@ Public Class frmEDIImportMainOld
         objfrm = New frmEDICode()
         ' The ID is read from column 0 of the current row. A row with no stored ID is skipped,
         ' because the script is loaded from and saved to its database record.
+        If DataGridView1.CurrentRow Is Nothing Then
+            Exit Sub
+        End If
         lFieldID = g_objService.SB_MyVal(DataGridView1.CurrentRow.Cells(0).Value)
         If lFieldID < 1 Then
             Exit Sub
@@ -179,6 +186,10 @@ Public Class frmEDIImportMainOld
 
     Private Sub BtnAddField_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnAddField.Click
         Dim objfrmAdd As frmEDIAddDBField
+        Dim lEDIObjectID As Int32
+        If lvListview.SelectedItems.Count <= 0 Then
+            Exit Sub
+        End If
         objfrmAdd = New frmEDIAddDBField()
         ' A selected list item is required here. The new field is attached to the selected
         ' template, which can differ from the one shown in the grid.
@@ -204,6 +215,7 @@ Public Class frmEDIImportMainOld
     ''' </summary>
     Private Sub BtnScriptBef_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnScriptBef.Click
         Dim objfrm As frmEDICode
+        Dim lEDIObjectID As Int32
         Dim OneEDIObj As Fennoza.AWSysPrevlige.SysEDIObject
 
         objfrm = New frmEDICode()
@@ -229,6 +241,7 @@ Public Class frmEDIImportMainOld
     ''' </summary>
     Private Sub BtnScriptAft_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnScriptAft.Click
         Dim objfrm As frmEDICode
+        Dim lEDIObjectID As Int32
         Dim OneEDIObj As Fennoza.AWSysPrevlige.SysEDIObject
 
         objfrm = New frmEDICode()
@@ -254,6 +267,7 @@ Public Class frmEDIImportMainOld
     ''' </summary>
     Private Sub BtnScripOver_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnScripOver.Click
         Dim objfrm As frmEDICode
+        Dim lEDIObjectID As Int32
         Dim OneEDIObj As Fennoza.AWSysPrevlige.SysEDIObject
 
         objfrm = New frmEDICode()
@@ -276,6 +290,7 @@ Public Class frmEDIImportMainOld
 
     Private Sub BtnMakeSQL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnMakeSQL.Click
         Dim OneEDIObj As Fennoza.AWSysPrevlige.SysEDIObject
+        Dim lEDIObjectID As Int32
         Dim frmShow As frmSysShow
         Dim strText As String
         Dim strSQL As String
@@ -306,6 +321,7 @@ Public Class frmEDIImportMainOld
     ''' </summary>
     Private Sub BtnScriptPreview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnScriptPreview.Click
         Dim objfrm As frmEDICode
+        Dim lEDIObjectID As Int32
         Dim OneEDIObj As Fennoza.AWSysPrevlige.SysEDIObject
 
         objfrm = New frmEDICode()
@@ -331,6 +347,7 @@ Public Class frmEDIImportMainOld
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim objfrm As frmEDICode
+        Dim lEDIObjectID As Int32
         Dim OneEDIObj As Fennoza.AWSysPrevlige.SysEDIObject
 
         objfrm = New frmEDICode()
