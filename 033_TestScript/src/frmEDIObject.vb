@@ -55,8 +55,10 @@ Public Class frmEDIObject
 
         rsTmp = g_objService.DB_ExecSelectSQL(strSQL, False)
         If rsTmp.EOF = False Then
+            rsTmp.Close()
             Return True
         End If
+        rsTmp.Close()
         Return False
     End Function
 
