@@ -18,8 +18,9 @@ Public Class frmEDITest
         bReturn = oExcelImp.MakeLoadFile(0, RuleIdx, txtFile.Text)
         If (bReturn = False) Then
             MsgBox(oExcelImp.ErrorMessage)
+            Exit Sub
         End If
-        ' Validation runs whatever the load returned, so a failed load can be followed by a second
+        ' Validation runs only after a successful load, so a failed load shows a single
         ' message box.
         bReturn = oExcelImp.MakeCheckValid
         If bReturn = False Then
