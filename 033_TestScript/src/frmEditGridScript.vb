@@ -32,10 +32,12 @@ Public Class frmEditGridScript
         oScript.SourceCode = strServerBody
         Try
             bRet = oScript.Compile()
-            ' Only a True result writes the timestamp, so a False return without an exception
-            ' leaves the earlier text in txtError.
+            ' A True result writes the success timestamp; a False return without an exception
+            ' writes a failure timestamp.
             If bRet = True Then
                 txtError.Text = "[" & Now.ToString & "] 编译成功通过!"
+            Else
+                txtError.Text = "[" & Now.ToString & "] 编译失败!"
             End If
         Catch ex As Exception
             txtError.Text = ex.Message
