@@ -561,7 +561,7 @@ Public Class frmExecCode
       strCode += "var strPara='?FatherKey='+lKey;" & vbCrLf
       strCode += "strcWinStyle = ""dialogWidth:600pt;dialogHeight:300pt;center:yes;resizable:on;status:no;toolbar:no;menubar:no;scrollbars:no;location:no"";" & vbCrLf
       strCode += "if (window.showModalDialog(""../WMS/WMSInPreItemRec.aspx""+strPara,"""",strcWinStyle)==""1"")" & vbCrLf
-      strCode += "//RefreshData();" & vbCrLf
+      strCode += ";//RefreshData();" & vbCrLf
       strCode += "}" & vbCrLf
       Return strCode
    End Function
@@ -575,7 +575,7 @@ Public Class frmExecCode
 
       strCode = "function DoOpEdit(oGrid,lFormIdx,lEditType,lRowIdx){" & vbCrLf
       strCode += vbTab & "var strKey=new String(GetCellValue(GetRowCurr(),0));" & vbCrLf
-      strCode += vbTab & "if(strKey.length==0)Return;" & vbCrLf
+      strCode += vbTab & "if(strKey.length==0)return;" & vbCrLf
       strCode += vbTab & "var strPara='?MainKey=' + strKey;" & vbCrLf
       strCode += vbTab & "window.open('XXXX.aspx'+strPara,'','left=0,top=0,width='+(screen.availWidth+8)+',height='+(screen.availHeight+8)+',toolbar=2,location=2,directories=2,status=2,menubar=2,scrollbars=2,resizable=2,copyhistory=2');" & vbCrLf
       strCode += "}" & vbCrLf
@@ -584,7 +584,7 @@ Public Class frmExecCode
       strCode += "function DoOpEdit(oGrid,lFormIdx,lEditType,lRowIdx)" & vbCrLf
       strCode += "{" & vbCrLf
       strCode += "var strKey=new String(GetCellValue(GetRowCurr(),0));" & vbCrLf
-      strCode += "if(strKey.length==0) Return;" & vbCrLf
+      strCode += "if(strKey.length==0) return;" & vbCrLf
       strCode += "var strURL=""../TMS/TMSOrderItemRec.aspx?MainKey=""+strKey;" & vbCrLf
       strCode += "parent.G_Dialog("""",strURL,900,540,2);" & vbCrLf
 
@@ -666,10 +666,11 @@ Public Class frmExecCode
       ors = G_objService.DB_ExecSelectSQL(osql, False)
       ' Any row at all counts as a clash. The ID it holds is not used.
       If ors.EOF = False Then
-
+         ors.Close()
          Return True
 
       End If
+      ors.Close()
       Return False
    End Function
 
@@ -723,7 +724,7 @@ Public Class frmExecCode
       strCode += "function " & txtFunctionName.Text & "(){" & vbCrLf
       ' The dialog calls back AjaxDoXXXXXX by name, so renaming one means renaming the other to
       ' match.
-      strCode += "var strPara=""?FrameIdx=1000'&FunExec=AjaxDoXXXXXX"";" & vbCrLf
+      strCode += "var strPara=""?FrameIdx=1000&FunExec=AjaxDoXXXXXX"";" & vbCrLf
       strCode += "$.showDialog({title:'选择目标库位',url:'../SysForm/SysAllAjaxForm.aspx'+strPara,width:520, height:300});" & vbCrLf
       strCode += "}" & vbCrLf
       strCode += vbCrLf
