@@ -18,8 +18,14 @@ Public Class frmMainForm
         ' Empty text leaves any connection that is already open untouched.
         If strConn.Length = 0 Then Exit Sub
         ' An ADODB connection cannot be opened while it is open, so reconnecting closes it first.
-        If oConn.State = ADODB.ObjectStateEnum.adStateOpen Then oConn.Close()
-        oConn.Open(strConn, "", "", -1)
+        Dim blnWasOpen As Boolean = (oConn.State = ADODB.ObjectStateEnum.adStateOpen)
+        If blnWasOpen Then oConn.Close()
+        Try
+            oConn.Open(strConn, "", "", -1)
+        Catch
+            If blnWasOpen Then oConn.Open(G_ConnStr, "", "", -1)
+            Throw
+        End Try
         ' If Open throws, none of the steps below run, so G_ConnStr keeps the earlier string.
         oArray.InitArrayFrmDB(True, 0)
         g_objservice.DBConnection = oConn
@@ -35,36 +41,47 @@ Public Class frmMainForm
             Case "ajaxbtn"
                 Dim _frmFormListBtn As New frmFormListBtn
                 _frmFormListBtn.ShowDialog()
+                _frmFormListBtn.Dispose()
             Case "ajaxindex"
                 Dim _frmIndex As New frmAjaxBtnList
                 _frmIndex.ShowDialog()
+                _frmIndex.Dispose()
             Case "ajaxbtncompare"
                 Dim _frm As New frmCompareFormList
                 _frm.ShowDialog()
+                _frm.Dispose()
             Case "ediimport"
                 Dim _frm As New frmEDIImportMain
                 _frm.ShowDialog()
+                _frm.Dispose()
             Case "ediimportold"
                 Dim _frm As New frmEDIImportMainOld
                 _frm.ShowDialog()
+                _frm.Dispose()
             Case "formtab"
                 Dim _frm As New frmTabMain
                 _frm.ShowDialog()
+                _frm.Dispose()
             Case "monthgrp"
                 Dim _frm As New frmMonthGrp
                 _frm.ShowDialog()
+                _frm.Dispose()
             Case "prvbtn"
                 Dim _frm As New frmMonthGrp
                 _frm.ShowDialog()
+                _frm.Dispose()
             Case "prvtree"
                 Dim _frm As New frmPrvUsed
                 _frm.ShowDialog()
+                _frm.Dispose()
             Case "prvmenu"
                 Dim _frm As New frmPrvMenu
                 _frm.ShowDialog()
+                _frm.Dispose()
             Case "tools"
                 Dim _frm As New frmSysTools
                 _frm.ShowDialog()
+                _frm.Dispose()
         End Select
     End Sub
 
