@@ -22,6 +22,7 @@ Public Class frmMonthGrp
             objRecordset.MoveNext()
             i = i + 1
         End While
+        objRecordset.Close()
         ' Preselect the first row so the script button works without a click.
         If lvListview.Items.Count > 0 Then
             lvListview.Items(0).Selected = True
@@ -52,5 +53,6 @@ Public Class frmMonthGrp
                 MsgBox("保存成功!")
             End If
         End If
+        p.Dispose()
     End Sub
 End Class
