@@ -90,6 +90,7 @@ Public Class frmPrvMenu
             lrc.MoveNext()
 
         End While
+        lrc.Close()
     End Sub
 
     ''' <summary>
@@ -142,6 +143,7 @@ Public Class frmPrvMenu
             lrc.MoveNext()
 
         End While
+        lrc.Close()
     End Sub
 
     Private Sub InitPrvMenuTree(ByVal strTreeNo As String)
@@ -238,6 +240,7 @@ Public Class frmPrvMenu
             End If
             lrc.MoveNext()
         End While
+        lrc.Close()
     End Sub
 
     ''' <summary>
