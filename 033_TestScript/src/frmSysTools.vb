@@ -44,6 +44,7 @@ Public Class frmSysTools
 
             oRsSysDBField.MoveNext()
         End While
+        oRsSysDBField.Close()
         ' No later row flushes the last group, so it is written here. -1 means no rows were read.
         If intIndexno <> -1 Then
             strUpdateSQL = strUpdateSQL & "Update SysConstType Set SubCount=" & CStr(intCount) & ",SubAllField='" & g_objService.SB_FormatSQLString(strFields) & "' Where ListIdx=" & CStr(intIndexno) & ";"
@@ -80,6 +81,7 @@ Public Class frmSysTools
             Application.DoEvents()
             oRs.MoveNext()
         End While
+        oRs.Close()
 
         MsgBox("OK!")
     End Sub
