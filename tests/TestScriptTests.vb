@@ -81,4 +81,15 @@ Public Class TestScriptTests
         End Using
         Assert.Equal(lA, CInt(o.DB_ExecSelectSQLTable("Select EDIObjectID From SysEDIObjField Where EDIObjFieldID=" & lF).Rows(0)(0)))
     End Sub
+
+    <Fact>
+    Public Sub FrameListFormListsTheFrames()
+        Using frmMain As New TestScript.frmMainForm
+            frmMain.Show()
+            Using frm As New TestScript.frmTabMain
+                frm.Show()
+                Assert.Equal(TestDB.Service().DB_ExecSelectSQLTable("Select FrameIndex From SysFrame").Rows.Count, Find(Of ListView)(frm, "lvListview").Items.Count)
+            End Using
+        End Using
+    End Sub
 End Class

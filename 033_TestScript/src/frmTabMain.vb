@@ -90,6 +90,8 @@ Partial Public Class frmTabMain
             lp = lp + 1
         Loop
 
+        adcmd.Close()
+
     End Sub
 
     Private Sub lvListview_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvListview.DoubleClick
