@@ -102,6 +102,9 @@ Module modDataTable
             rs.MoveNext()
         Loop
 
+        rsA.Close()
+        rs.Close()
+
         PrvGetUsedValBit = strID
 
     End Function
