@@ -18,4 +18,13 @@ Public Class ScriptTests
         Assert.Equal("1", x.Element("Count").Value)
         Assert.Equal("ADMIN ok", x.Element("Name").Value)
     End Sub
+
+    <Fact>
+    Public Sub ReturnsElevenParameters()
+        Dim oRet As New Fennoza.SysScript.SysBaseAjax
+        For i = 1 To 11
+            oRet.AddRetPara("P" & i, CStr(i))
+        Next
+        Assert.Equal("11", XElement.Parse(oRet.MakeRetXML()).Element("P11").Value)
+    End Sub
 End Class

@@ -35,6 +35,9 @@ namespace Fennoza.SysScript {
 			}
 		}
 		public void AddRetPara(string strParaName,string strParaValue) {
+			if (lParaCount*2+1 >= ArrPara.Length) {
+				Array.Resize(ref ArrPara, ArrPara.Length*2);
+			}
 			ArrPara[lParaCount*2]   = strParaName;
 			ArrPara[lParaCount*2+1] = strParaValue;
 			lParaCount ++;
@@ -133,7 +136,8 @@ namespace Fennoza.SysScript {
 		public bool Running(object oSvc,object[] oArrAppPara,object[] oArrRetPara) {
 			object[] oArgs = new object[] {oSvc,oArrAppPara,oArrRetPara};
 			try {
-				Compile();
+				if (!oScript.IsCompiled || oScript.SourceText != this.PrcSourceCode(strSourceCode))
+					Compile();
 				oScript.Invoke("FennozaServerScript","ExecScript",oArgs);
 				return true;
 			} catch(Exception oEx) {
