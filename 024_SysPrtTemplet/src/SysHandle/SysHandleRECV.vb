@@ -395,7 +395,7 @@ Namespace SysHandle
     End Class
 
     ''' <summary>
-    ''' Builds one XMLMethodRet reply from the result fields and up to 10 extra named values.
+    ''' Builds one XMLMethodRet reply from the result fields and the extra named values.
     ''' </summary>
     Public Class SysHandleSend
         ''' <summary>
@@ -470,8 +470,7 @@ Namespace SysHandle
 
         Public Sub AddRetPara(ByVal strParaName As String,
                               ByVal strParaValue As String)
-            ' ArrPara has 20 slots, which hold 10 name/value pairs. An eleventh call indexes past
-            ' the end and throws.
+            If lParaCount * 2 + 1 >= ArrPara.Length Then ReDim Preserve ArrPara(ArrPara.Length * 2 - 1)
             ArrPara(lParaCount * 2) = strParaName
             ArrPara(lParaCount * 2 + 1) = strParaValue
             lParaCount += 1
