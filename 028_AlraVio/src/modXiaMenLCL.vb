@@ -140,9 +140,9 @@ Module modXiaMenLCL
         Dim strVoyage As String
 
         strVoyage = oOBL.Obj_OrderBill.Voyage
-        ' An empty voyage is written unchanged, because Len - 2 would be negative. Otherwise the
-        ' first two characters are dropped, for example "XX012E" becomes "012E".
-        If Len(strVoyage) = 0 Then
+        ' A voyage shorter than two characters is written unchanged, because Len - 2 would be
+        ' negative. Otherwise the first two characters are dropped, for example "XX012E" becomes "012E".
+        If Len(strVoyage) < 2 Then
             SysAddItem(oXML, oElement, "vesselVoyage", oOBL.Obj_OrderBill.Voyage)
         Else
             SysAddItem(oXML, oElement, "vesselVoyage", Right(strVoyage, Len(strVoyage) - 2))
@@ -396,6 +396,7 @@ Module modXiaMenLCL
             SysAddAttri(oXML, oElement, "equipmentQuty", G_objService.SB_MyTrim(oRst.Fields("ContainerCount").Value))
             oRst.MoveNext()
         Loop
+        oRst.Close()
 
     End Sub
 
@@ -434,6 +435,7 @@ Module modXiaMenLCL
                 SysAddAttri(oXML, oElement, "equipmentEFLStatus", "F")
                 oRst.MoveNext()
             Loop
+            oRst.Close()
         End If
     End Sub
 
