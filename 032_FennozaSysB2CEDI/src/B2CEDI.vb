@@ -840,16 +840,16 @@ Partial Public Class B2CEDI
 
             Dim buff As Byte() = System.Text.Encoding.UTF8.GetBytes("data_content=" & strEDI)
             req.ContentLength = buff.Length
-            Dim str As IO.Stream = req.GetRequestStream()
-            str.Write(buff, 0, buff.Length)
-            str.Close()
+            Using str As IO.Stream = req.GetRequestStream()
+                str.Write(buff, 0, buff.Length)
+            End Using
 
-            Dim res As HttpWebResponse = req.GetResponse()
-            Dim ioData As IO.StreamReader = New IO.StreamReader(res.GetResponseStream(), System.Text.Encoding.GetEncoding("UTF-8"))
-            Dim strResult As String = ioData.ReadToEnd()
-
-            ioData.Close()
-            res.Close()
+            Dim strResult As String = ""
+            Using res As HttpWebResponse = req.GetResponse()
+                Using ioData As IO.StreamReader = New IO.StreamReader(res.GetResponseStream(), System.Text.Encoding.GetEncoding("UTF-8"))
+                    strResult = ioData.ReadToEnd()
+                End Using
+            End Using
 
             Dim bRet As Boolean = False
             Dim nodRoot, nodFrist As XmlNode
