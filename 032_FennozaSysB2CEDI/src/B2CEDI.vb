@@ -838,7 +838,7 @@ Partial Public Class B2CEDI
             req.Method = "POST"
             req.ContentType = "application/x-www-form-urlencoded"
 
-            Dim buff As Byte() = System.Text.Encoding.UTF8.GetBytes("data_content=" & strEDI)
+            Dim buff As Byte() = System.Text.Encoding.UTF8.GetBytes("data_content=" & WebUtility.UrlEncode(strEDI))
             req.ContentLength = buff.Length
             Using str As IO.Stream = req.GetRequestStream()
                 str.Write(buff, 0, buff.Length)
