@@ -647,8 +647,8 @@ Partial Public Class B2CEDI
         End If
     End Function
     ''' <summary>
-    ''' The full single-result message used for errors. Keys and values are written verbatim, so
-    ''' each ArrPara(i, 0) must be a valid element name and no value may hold markup characters.
+    ''' The full single-result message used for errors. Keys are written verbatim, so each
+    ''' ArrPara(i, 0) must be a valid element name; values are escaped.
     ''' lParaCount must not exceed the first dimension of ArrPara. With Nothing it must be 0.
     ''' </summary>
     Private Sub SubMakeResult(ByVal bRet As Boolean, ByVal strRetNote As String, ByVal lParaCount As Integer, ByVal ArrPara(,) As String)
@@ -671,9 +671,9 @@ Partial Public Class B2CEDI
             strEDIResult = strEDIResult & "<noteCode>-1</noteCode>"
         End If
         For i = 0 To lParaCount - 1
-            strEDIResult = strEDIResult & "<" & ArrPara(i, 0) & ">" & ArrPara(i, 1) & "</" & ArrPara(i, 0) & ">"
+            strEDIResult = strEDIResult & "<" & ArrPara(i, 0) & ">" & System.Security.SecurityElement.Escape(ArrPara(i, 1)) & "</" & ArrPara(i, 0) & ">"
         Next
-        strEDIResult = strEDIResult & "<note>" & strRetNote & "</note>"
+        strEDIResult = strEDIResult & "<note>" & System.Security.SecurityElement.Escape(strRetNote) & "</note>"
         strEDIResult = strEDIResult & "</result>"
         strEDIResult = strEDIResult & "</resultList>"
         strEDIResult = strEDIResult & "</body>"
