@@ -1073,6 +1073,7 @@ Partial Public Class B2CEDI
                     For i = 0 To nodItemRoot.Count - 1
                         Call SubImpOBLOut(nodItemRoot(i))
                     Next
+                    Return True
 
                 Else
                     strErrorMsg = "EDI格式错误！在orderInfoList位置"
