@@ -1029,6 +1029,8 @@ Partial Public Class B2CEDI
 
         Catch ex As Exception
             Call G_objService.Sys_WriteDebug("SubEDI_WMSOBLIn", ex.Message & "  " & strEDI)
+            strErrorMsg = "EDI操作导入数据错误！" & ex.Message
+            Call SubMakeResult(False, strErrorMsg, 0, Nothing)
         End Try
 
     End Function
@@ -1088,6 +1090,8 @@ Partial Public Class B2CEDI
 
         Catch ex As Exception
             Call G_objService.Sys_WriteDebug("SubEDI_WMSOBLOut", ex.Message & "  " & strEDI)
+            strErrorMsg = "EDI操作导入数据错误！" & ex.Message
+            Call SubMakeResult(False, strErrorMsg, 0, Nothing)
         End Try
 
     End Function
