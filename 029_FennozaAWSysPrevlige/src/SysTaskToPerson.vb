@@ -236,18 +236,23 @@ L1:
   '自定义方法
   Private Function LoadDataFromDB(ByVal lKey As Integer) As Boolean
     On Error GoTo L0
-    Dim rsTmp As Recordset
+    Dim rsTmp As Recordset = Nothing
     rsTmp = G_objService.DB_ExecSelectSQL("Select * From SysTaskToPerson Where TaskToPersonID = " & lKey, False)
     ' No row gives False; LoadFromDB then clears the object.
-    If rsTmp.EOF Then Return (False)
+    If rsTmp.EOF Then
+      rsTmp.Close()
+      Return (False)
+    End If
     LoadDataFromDB = True
     lTaskID = G_objService.SB_MyVal(rsTmp.Fields("TaskID").Value)
     strToPersonNo = G_objService.SB_MyTrim(rsTmp.Fields("ToPersonNo").Value)
     lToPersonType = G_objService.SB_MyVal(rsTmp.Fields("ToPersonType").Value)
     strSendToName = G_objService.SB_MyTrim(rsTmp.Fields("SendToName").Value)
     lOverFlag = G_objService.SB_MyVal(rsTmp.Fields("OverFlag").Value)
+    rsTmp.Close()
     Exit Function
 L0:
+    If Not rsTmp Is Nothing AndAlso rsTmp.State = ObjectStateEnum.adStateOpen Then rsTmp.Close()
     strErrorMsg = (strErrorMsg & ErrorToString)
     Return (False)
   End Function
