@@ -362,6 +362,7 @@ LabErr:
             ' With no matching row this returns False without setting strErrorMsg.
             If .EOF Then
                 LoadDataFromDB = False
+                .Close()
                 Exit Function
             Else
                 ' HardWareID is not read from the row. Fix truncates integer fields toward zero,
@@ -395,12 +396,14 @@ LabErr:
                 strHardWareNote = g_objService.SB_MyTrim(.Fields("HardWareNote").Value)
             End If
 	End With
+	rsTMP.Close()
 	
 	' Without this exit a successful load would fall into LabErr.
 	Exit Function
 	
 LabErr: 
 	strErrorMsg = strErrorMsg & ErrorToString()
+	If Not rsTMP Is Nothing AndAlso rsTMP.State <> ObjectStateEnum.adStateClosed Then rsTMP.Close()
 End Function
 
 '-----------------------------------------------------------------------------------------
