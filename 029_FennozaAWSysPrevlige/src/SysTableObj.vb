@@ -88,9 +88,11 @@ Public MustInherit Class SysTableObj
             strErrorMsg = "请输入编号!"
             Return False
         End If
+        Dim rs As ADODB.Recordset = Nothing
         Try
-            Dim rs As ADODB.Recordset = SubExec("Select * From " & strTable & " Where " & strKeyCol & "=?", New List(Of Object) From {oKey})
+            rs = SubExec("Select * From " & strTable & " Where " & strKeyCol & "=?", New List(Of Object) From {oKey})
             If rs.EOF Then
+                rs.Close()
                 strErrorMsg = "未找到数据!"
                 Return False
             End If
@@ -104,10 +106,12 @@ Public MustInherit Class SysTableObj
                     p.SetValue(Me, Convert.ChangeType(G_objService.SB_MyVal(v), p.PropertyType))
                 End If
             Next
+            rs.Close()
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusFromLoad
             Return True
         Catch ex As Exception
             strErrorMsg = ex.Message
+            If Not rs Is Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
             Return False
         End Try
     End Function
