@@ -263,8 +263,9 @@ on_err:
                  lSysPrtFileID = G_objService.DB_GetInsertID(strSQL)
                  If lSysPrtFileID > 0 Then
                     ' The template is written only after the row exists, because the insert leaves
-                    ' TempletData out and SaveAttachData needs the new ID. The status becomes Load
-                    ' only after this step.
+                    ' TempletData out and SaveAttachData needs the new ID. The status is Updated
+                    ' during this step, so a retry after a failed write updates the stored row.
+                    lObjStatus = SysObjStatusConstants.SysObjStatusUpdated
                     Call SaveAttachData(lSysPrtFileID)
                     lObjStatus = SysObjStatusConstants.SysObjStatusLoad
                     SaveToDB = True
