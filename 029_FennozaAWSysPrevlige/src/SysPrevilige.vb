@@ -692,12 +692,12 @@ L0:
         ' *** CopyPrevilige
         If bOKFlag = True Then
             strResultSQL = GetUpdateSQL(lDestPrvID) & VbCrLf
-            strResultSQL = strResultSQL + CopyPrvAttachSQL(lSourcePrvID, lDestPrvID)
-            strResultSQL = strResultSQL & CopyPrvStatusSQL(lSourcePrvID, lDestPrvID)
-            strResultSQL = strResultSQL & CopyPrvControlSQL(lSourcePrvID, lDestPrvID)
+            strResultSQL = strResultSQL + CopyPrvAttachSQL(lSource, lDestPrvID)
+            strResultSQL = strResultSQL & CopyPrvStatusSQL(lSource, lDestPrvID)
+            strResultSQL = strResultSQL & CopyPrvControlSQL(lSource, lDestPrvID)
             If bUser = False Then
-                strResultSQL = strResultSQL & CopyPrvAttachDetail(lSourcePrvID, lDestPrvID)
-                strResultSQL = strResultSQL & CopyPrvStatusDetail(lSourcePrvID, lDestPrvID)
+                strResultSQL = strResultSQL & CopyPrvAttachDetail(lSource, lDestPrvID)
+                strResultSQL = strResultSQL & CopyPrvStatusDetail(lSource, lDestPrvID)
             End If
 
             ' The script is only returned, not run here; its statements use PreviligeID
