@@ -319,6 +319,7 @@ L1:
         ' clears the object.
         If rsTmp.EOF Then
             LoadDataFromDB = False
+            rsTmp.Close()
             Exit Function
         End If
         LoadDataFromDB = True
@@ -327,10 +328,12 @@ L1:
         lObjTypePrv = G_objService.SB_MyVal(rsTmp("ObjTypePrv").Value)
         lOBLStatusLevel = G_objService.SB_MyVal(rsTmp("OBLStatusLevel").Value)
         strPrvChar = G_objService.SB_MyTrim(rsTmp("PrvChar").Value)
+        rsTmp.Close()
         ProcessLoadPrvChar()
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsTmp Is Nothing AndAlso rsTmp.State <> ObjectStateEnum.adStateClosed Then rsTmp.Close()
         LoadDataFromDB = False
     End Function
 
