@@ -643,6 +643,7 @@ L1:
             ' An empty result returns False with no message; LoadFromDB then clears the object.
             If .EOF Then
                 LoadDataFromDB = False
+                .Close()
                 Exit Function
             Else
                 LoadDataFromDB = True
@@ -676,12 +677,13 @@ L1:
             lNewShowFlag = G_objService.SB_MyVal(.Fields("NewShowFlag").Value)
             strBtnImg = G_objService.SB_MyTrim(.Fields("BtnImg").Value)
             strBtnMenuType = G_objService.SB_MyTrim(.Fields("BtnMenuType").Value)
-
+            .Close()
         End With
 
         Exit Function
 L0:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not rsInfo Is Nothing AndAlso rsInfo.State <> ADODB.ObjectStateEnum.adStateClosed Then rsInfo.Close()
         LoadDataFromDB = False
     End Function
 
