@@ -463,6 +463,7 @@ DeleteDataErr:
             ' An empty recordset means no row has that id.
             If .EOF Then
                 LoadDataFromDB = False
+                .Close()
                 Return LoadDataFromDB
             End If
 
@@ -486,12 +487,14 @@ DeleteDataErr:
             lPvBitIndex = G_objService.SB_MyVal(.Fields("PvBitIndex").Value)
             lPrvShowFlag = G_objService.SB_MyVal(.Fields("PrvShowFlag").Value)
             lPrvLockType = G_objService.SB_MyVal(.Fields("PrvLockType").Value)
+            .Close()
         End With
 
         Return LoadDataFromDB
 
 LoadDataRecErr:
         strErrorMsg = strErrorMsg & ErrorToString()
+        If Not objRec Is Nothing AndAlso objRec.State <> ObjectStateEnum.adStateClosed Then objRec.Close()
         Return False
     End Function
 
