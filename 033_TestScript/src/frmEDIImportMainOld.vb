@@ -218,6 +218,9 @@ Public Class frmEDIImportMainOld
         Dim lEDIObjectID As Int32
         Dim OneEDIObj As Fennoza.AWSysPrevlige.SysEDIObject
 
+        If lvListview.SelectedItems.Count <= 0 Then
+            Exit Sub
+        End If
         objfrm = New frmEDICode()
         lEDIObjectID = Val(lvListview.SelectedItems(0).SubItems(1).Text)
         If lEDIObjectID < 1 Then
@@ -244,6 +247,9 @@ Public Class frmEDIImportMainOld
         Dim lEDIObjectID As Int32
         Dim OneEDIObj As Fennoza.AWSysPrevlige.SysEDIObject
 
+        If lvListview.SelectedItems.Count <= 0 Then
+            Exit Sub
+        End If
         objfrm = New frmEDICode()
         lEDIObjectID = Val(lvListview.SelectedItems(0).SubItems(1).Text)
         If lEDIObjectID < 1 Then
@@ -270,6 +276,9 @@ Public Class frmEDIImportMainOld
         Dim lEDIObjectID As Int32
         Dim OneEDIObj As Fennoza.AWSysPrevlige.SysEDIObject
 
+        If lvListview.SelectedItems.Count <= 0 Then
+            Exit Sub
+        End If
         objfrm = New frmEDICode()
         lEDIObjectID = Val(lvListview.SelectedItems(0).SubItems(1).Text)
         If lEDIObjectID < 1 Then
@@ -295,6 +304,9 @@ Public Class frmEDIImportMainOld
         Dim strText As String
         Dim strSQL As String
 
+        If lvListview.SelectedItems.Count <= 0 Then
+            Exit Sub
+        End If
         lEDIObjectID = Val(lvListview.SelectedItems(0).SubItems(1).Text)
         If lEDIObjectID < 1 Then
             Exit Sub
@@ -324,6 +336,9 @@ Public Class frmEDIImportMainOld
         Dim lEDIObjectID As Int32
         Dim OneEDIObj As Fennoza.AWSysPrevlige.SysEDIObject
 
+        If lvListview.SelectedItems.Count <= 0 Then
+            Exit Sub
+        End If
         objfrm = New frmEDICode()
         lEDIObjectID = Val(lvListview.SelectedItems(0).SubItems(1).Text)
         If lEDIObjectID < 1 Then
@@ -350,6 +365,9 @@ Public Class frmEDIImportMainOld
         Dim lEDIObjectID As Int32
         Dim OneEDIObj As Fennoza.AWSysPrevlige.SysEDIObject
 
+        If lvListview.SelectedItems.Count <= 0 Then
+            Exit Sub
+        End If
         objfrm = New frmEDICode()
         lEDIObjectID = Val(lvListview.SelectedItems(0).SubItems(1).Text)
         If lEDIObjectID < 1 Then
