@@ -62,10 +62,11 @@ Public Class frmCompareFormList
             Exit Sub
         End If
 
-        ' State 1 is open, and an open ADO connection must be closed before it is opened again.
+        ' The new connection is opened first, so a failed open leaves the earlier one open and in use.
+        Dim oNewConn As New ADODB.Connection
+        oNewConn.Open(strConn, "", "", -1)
         If oConn_Compare.State = 1 Then oConn_Compare.Close()
-
-        oConn_Compare.Open(strConn, "", "", -1)
+        oConn_Compare = oNewConn
 
         '初始化数组
         oArray.InitArrayFrmDB(True, 0)
