@@ -35,6 +35,7 @@ Public Class frmPrvMenu
             cboPruduct.Items.Add(g_objservice.SB_MyTrim(lrc.Fields("TypeDesc").Value))
             lrc.MoveNext()
         End While
+        lrc.Close()
 
     End Sub
 
