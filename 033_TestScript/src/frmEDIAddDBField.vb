@@ -58,6 +58,7 @@ Public Class frmEDIAddDBField
 
             oRec.MoveNext()
         Loop
+        oRec.Close()
     End Sub
 
     Private Sub cboForm_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboForm.DoubleClick
