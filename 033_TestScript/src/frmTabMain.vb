@@ -135,6 +135,7 @@ Partial Public Class frmTabMain
             adcmd.MoveNext()
             lp = lp + 1
         Loop
+        adcmd.Close()
 
     End Sub
 
