@@ -17,6 +17,7 @@ Public Class frmEditGridScript
             If oRs.EOF = False Then
                 txtServerBody.Text = FennozaServerScript.g_objservice.SB_MyTrim(oRs.Fields("FormScript").Value)
             End If
+            oRs.Close()
 
         End If
 
