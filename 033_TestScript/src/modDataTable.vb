@@ -243,9 +243,12 @@ Module modDataTable
 
         If Not rsS.EOF Then
 
-            Return g_objservice.SB_MyTrim(rsS.Fields("SetValue").Value)
+            SubGetScriptAddRef = g_objservice.SB_MyTrim(rsS.Fields("SetValue").Value)
+            rsS.Close()
+            Return SubGetScriptAddRef
 
         End If
+        rsS.Close()
 
         Return ""
 
