@@ -309,8 +309,8 @@ L0:
         strSQL &= "PreviligeID=" & lPreviligeID & ","
         strSQL &= "RowIndex=" & lRowIndex & ","
         strSQL &= "OrderIndex=" & lOrderIndex & ","
-        strSQL &= "ItemWidth=" & cItemWidth & ","
-        strSQL &= "ItemHeight=" & cItemHeight & ","
+        strSQL &= "ItemWidth=" & cItemWidth.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        strSQL &= "ItemHeight=" & cItemHeight.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         strSQL &= "ItemPrvSQL='" & G_objService.SB_FormatSQLString(strItemPrvSQL) & "'"
         strSQL &= " Where DeskTopUserID=" & lDeskTopUserID
         GetUpdateSQL = strSQL
@@ -335,8 +335,8 @@ L0:
         strSQL &= lPreviligeID & ","
         strSQL &= lRowIndex & ","
         strSQL &= lOrderIndex & ","
-        strSQL &= cItemWidth & ","
-        strSQL &= cItemHeight & ","
+        strSQL &= cItemWidth.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        strSQL &= cItemHeight.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         strSQL &= "'" & G_objService.SB_FormatSQLString(strItemPrvSQL) & "'"
         strSQL &= ")"
         GetInsertSQL = strSQL
