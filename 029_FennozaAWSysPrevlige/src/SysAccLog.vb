@@ -905,10 +905,9 @@ Quit:
         strSQL = strSQL & "CallCode='" & G_objService.SB_FormatSQLString(strCallCode) & "',"
         strSQL = strSQL & "CheckCode='" & G_objService.SB_FormatSQLString(strCheckCode) & "',"
         strSQL = strSQL & "SubAccountCode='" & G_objService.SB_FormatSQLString(strSubAccountCode) & "',"
-        ' Numbers are joined through CStr, which follows the current culture. For example, 12.5
-        ' gives "12.5" where the separator is a period and "12,5" where it is a comma, so the
-        ' statement relies on a period-separator culture.
-        strSQL = strSQL & "OverFeeAmount=" & CStr(cOverFeeAmount) & ","
+        ' The amount is written with the invariant culture, so 12.5 gives "12.5" whatever the
+        ' current culture's decimal separator.
+        strSQL = strSQL & "OverFeeAmount=" & cOverFeeAmount.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         strSQL = strSQL & "OperateNote='" & G_objService.SB_FormatSQLString(strOperateNote) & "',"
         strSQL = strSQL & "TransFlag=" & CStr(lTransFlag) & ","
         strSQL = strSQL & "TransDate='" & Format(dtTransDate, "yyyy-MM-dd HH:mm:ss") & "',"
@@ -1021,8 +1020,8 @@ Quit:
         strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strCallCode) & "',"
         strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strCheckCode) & "',"
         strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strSubAccountCode) & "',"
-        ' The same CStr culture rule applies here as in GetUpdateSQL.
-        strSQL = strSQL & CStr(cOverFeeAmount) & ","
+        ' The amount is written with the invariant culture, as in GetUpdateSQL.
+        strSQL = strSQL & cOverFeeAmount.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         strSQL = strSQL & "'" & G_objService.SB_FormatSQLString(strOperateNote) & "',"
         strSQL = strSQL & CStr(lTransFlag) & ","
         strSQL = strSQL & "'" & Format(dtTransDate, "yyyy-MM-dd HH:mm:ss") & "',"
