@@ -625,11 +625,10 @@ ErrorHandle:
         End If
 
         ' When the same key is already loaded, the values in memory are reused without reading the
-        ' row again, and MessageID is left unchanged. That does not affect the copy: the insert
-        ' has no MessageID column, and SaveToDB overwrites MessageID with the key the insert
-        ' returns. An object in CHANGED status is reloaded instead, which discards its unsaved
-        ' edits.
+        ' row again, and MessageID is dropped as on the reload path. An object in CHANGED status
+        ' is reloaded instead, which discards its unsaved edits.
         If lKey = lMessageID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_LOADED Then
+            lMessageID = -1
 
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_NEW
             CopyFromDB = True
