@@ -417,10 +417,10 @@ errHandle:
             End If
         End If
 
-        ' When the same key is already loaded with no edits, the query is skipped and the status
-        ' only flips to New. MessageID keeps the old key here, and SaveToDB overwrites it with the
-        ' inserted ID.
+        ' When the same key is already loaded with no edits, the query is skipped. MessageID is
+        ' dropped and the status flips to New, as on the reload path.
         If lKey = lMessageID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Sys_ObjStatusUnchanged Then
+            lMessageID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Sys_ObjStatusNew
             CopyFromDB = True
         Else
