@@ -273,6 +273,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lToPersonID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysBrowse Then
+            lToPersonID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysNew
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
