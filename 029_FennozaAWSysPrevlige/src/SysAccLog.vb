@@ -721,10 +721,10 @@ Quit:
             Return False
         End If
         ' This is a shortcut for when the key is already loaded and unchanged: nothing is
-        ' reloaded, and the status just turns to New_Record. Unlike the reload path below,
-        ' AccLogID keeps the source key until SaveToDB replaces it with the new ID. A Delete with
-        ' no key in between therefore targets the source row.
+        ' reloaded. As on the reload path below, the key is dropped and the status turns to
+        ' New_Record.
         If lKey = lAccLogID And lObjStatus = SysObjStatusConstants.No_Change Then
+            lAccLogID = -1
             lObjStatus = SysObjStatusConstants.New_Record
             Return True
         End If
