@@ -262,9 +262,9 @@ errHandle:
 		If lKey < 0 Then
 			Return False
 		ElseIf lKey = lConstIdx And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ocsCurrent Then
-			' Data already loaded for this key is reused without rereading. Status flips to
-			' ocsNew, but lConstIdx keeps the source key until SaveToDB replaces it with the
-			' inserted ID.
+			' Data already loaded for this key is reused without rereading. As on the reload
+			' path, the key is dropped and the status flips to ocsNew.
+			lConstIdx = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ocsNew
 			Return True
 		Else
