@@ -371,6 +371,7 @@ L1:
             CopyFromDB = False
         ElseIf lKey = lDBFieldIndex And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SBOSC_Retrieved Then
             '已讀取該數據
+            lDBFieldIndex = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SBOSC_New
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) = True Then
