@@ -255,6 +255,7 @@ L1:
         ' If this object already holds that row unchanged, it is reused without reading the
         ' database again.
         If lKey = lDeskTopItemID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Normal Then
+            lDeskTopItemID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Copy
 
             Return True
