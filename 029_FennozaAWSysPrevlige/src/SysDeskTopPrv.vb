@@ -143,6 +143,7 @@ L1:
         ' If this object already holds that row unchanged, it is reused without reading the
         ' database again.
         If lKey = lDeskTopPrvID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Normal Then
+            lDeskTopPrvID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Copy
 
 			Return True
