@@ -172,6 +172,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lDeskTopUserID And lObjStatus = SysObjStatusConstants.OBJ_READ Then
+            lDeskTopUserID = -1
             lObjStatus = SysObjStatusConstants.OBJ_NEW
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
