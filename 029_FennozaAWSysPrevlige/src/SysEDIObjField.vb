@@ -310,10 +310,10 @@ L1:
     If lKey < 0 Then lKey = Me.lEDIObjFieldID
     If lKey < 0 Then CopyFromDB = False : Exit Function
 
-    ' If this object already holds the saved row for lKey, it becomes a copy by status alone,
-    ' without a reload. Here the ID stays as it is, while the reload path below sets it to -1.
-    ' SaveToDB inserts either way and replaces the ID with the new one.
+    ' If this object already holds the saved row for lKey, it becomes a copy without a reload.
+    ' The ID is set to -1 here as on the reload path below, and SaveToDB inserts either way.
     If lKey = Me.lEDIObjFieldID And Me.lObjStatus = SysObjStatusConstants.OBJ_SAVED Then
+      Me.lEDIObjFieldID = -1
       Me.lObjStatus = SysObjStatusConstants.OBJ_NEW
       CopyFromDB = True
       Exit Function
