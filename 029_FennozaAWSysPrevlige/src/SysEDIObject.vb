@@ -329,14 +329,13 @@ L1:
         If lKey < 0 Then
             lKey = lEDIObjectID
         End If
-        ' With the same key already loaded, only the status flips to New and the old ID stays in
-        ' lEDIObjectID. That does no harm, since the insert leaves the ID out and SaveToDB
-        ' replaces it with the new one. A different key is loaded first, and its ID is then
-        ' cleared to -1.
+        ' With the same key already loaded, the ID is cleared to -1 and the status flips to New.
+        ' A different key is loaded first, and its ID is then cleared to -1 too.
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lEDIObjectID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.enuObjStatusLoaded Then
             '原对象已装入数据库，不用再重装，只需要修改编号
+            lEDIObjectID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.enuObjStatusNew
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
