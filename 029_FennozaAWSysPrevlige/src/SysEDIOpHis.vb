@@ -245,6 +245,7 @@ hError:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lEDIOpHisID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_OLD_VALUE Then
+            lEDIOpHisID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJ_NEW_VALUE
             CopyFromDB = True
         Else
