@@ -298,6 +298,7 @@ ErrHandle:
         ' Reusing the record already loaded unchanged from this key skips a second read. Marking
         ' it Created makes the next SaveToDB insert a new row from the current values.
         If lKey = lEDIOpMTTypeID And lObjStatus = SysObjStatusConstants.Original Then
+            lEDIOpMTTypeID = -1
             lObjStatus = SysObjStatusConstants.Created
             Return True
         End If
