@@ -283,6 +283,7 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lEDIOpMainID And lObjStatus = SysObjStatusConstants.ObjStatus_DataOpen Then
+            lEDIOpMainID = -1
             lObjStatus = SysObjStatusConstants.ObjStatus_ClearData
             Return True
         Else
