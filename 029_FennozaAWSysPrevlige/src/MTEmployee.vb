@@ -885,6 +885,7 @@ L2:
         On Error GoTo L0
         Dim rsTemp As ADODB.Recordset = G_objService.DB_ExecSelectSQL("Select * From MTEmployee Where EmployeeNo = '" & G_objService.SB_FormatSQLString(strKey) & "'", False)
         If rsTemp.EOF Then
+            rsTemp.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -944,10 +945,11 @@ L2:
         lPwdChangeType = G_objService.SB_MyVal(rsTemp.Fields("PwdChangeType").Value)
         dtUserLockDate = G_objService.DB_MyDate(rsTemp.Fields("UserLockDate").Value)
         lUserLockType = G_objService.SB_MyVal(rsTemp.Fields("UserLockType").Value)
-
+        rsTemp.Close()
 
         Exit Function
 L0:
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTemp.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
