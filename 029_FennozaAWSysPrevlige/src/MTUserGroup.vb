@@ -512,6 +512,7 @@ Delete_Err:
         ' A missing row returns False without an error message; the caller supplies the failure
         ' handling.
         If rsTemp.EOF Then
+            rsTemp.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -533,10 +534,12 @@ Delete_Err:
         dtMakingDate = G_objService.DB_MyDate(rsTemp.Fields("MakingDate").Value)
         strMakingPersonNo = G_objService.SB_MyTrim(rsTemp.Fields("MakingPersonNo").Value)
         strClassNo = G_objService.SB_MyTrim(rsTemp.Fields("ClassNo").Value)
+        rsTemp.Close()
         Exit Function
 
 Load_DB_Err:
         strErrorMsg = strErrorMsg & Err.Description
+        If Not rsTemp Is Nothing AndAlso rsTemp.State <> ObjectStateEnum.adStateClosed Then rsTemp.Close()
         LoadDataFromDB = False
 
     End Function
