@@ -759,6 +759,7 @@ ErrorHandle:
         ' No matching row returns False without setting ErrorMessage. LoadFromDB then clears the
         ' object.
         If rsData.EOF = True Then
+            rsData.Close()
             LoadDataFromDB = False
             Exit Function
         Else
@@ -810,9 +811,11 @@ ErrorHandle:
         lB2CExpressID = G_objService.SB_MyVal(rsData.Fields("B2CExpressID").Value)
         lPriPriceID = G_objService.SB_MyVal(rsData.Fields("PriPriceID").Value)
         lWMSMortReleaseID = G_objService.SB_MyVal(rsData.Fields("WMSMortReleaseID").Value)
+        rsData.Close()
         Exit Function
 
 ErrorHandle:
+        If Not rsData Is Nothing AndAlso rsData.State <> ADODB.ObjectStateEnum.adStateClosed Then rsData.Close()
         strErrorMsg &= ErrorToString()
         LoadDataFromDB = False
 
