@@ -533,6 +533,7 @@ errHandle:
         ' When no row matches, this returns False without setting error text, and LoadFromDB then
         ' clears the object.
         If rsMsgMess.EOF Then
+            rsMsgMess.Close()
             LoadDataFromDB = False
             Exit Function
         Else
@@ -566,9 +567,11 @@ errHandle:
         lOut4ID = G_objService.SB_MyVal(rsMsgMess.Fields("Out4ID").Value)
         lOut5ID = G_objService.SB_MyVal(rsMsgMess.Fields("Out5ID").Value)
         lValidFlag = G_objService.SB_MyVal(rsMsgMess.Fields("ValidFlag").Value)
+        rsMsgMess.Close()
         Exit Function
 
 errHandle:
+        If Not rsMsgMess Is Nothing AndAlso rsMsgMess.State <> ADODB.ObjectStateEnum.adStateClosed Then rsMsgMess.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         Return False
     End Function
