@@ -408,7 +408,7 @@ L1:
         objTmp = G_objService.DB_ExecSelectSQL("Select * From MsgTo Where ToPersonID = " & lKey, False)
         ' A missing row returns False without adding error text. LoadFromDB then clears the
         ' object.
-        If objTmp.EOF Then LoadDataFromDB = False : Exit Function
+        If objTmp.EOF Then objTmp.Close() : LoadDataFromDB = False : Exit Function
 
         LoadDataFromDB = True
 
@@ -422,8 +422,10 @@ L1:
         dtReadDate = G_objService.DB_MyDate(objTmp.Fields("ReadDate").Value)
         lSendCount = G_objService.SB_MyVal(objTmp.Fields("SendCount").Value)
         strSendError = G_objService.SB_MyTrim(objTmp.Fields("SendError").Value)
+        objTmp.Close()
         Exit Function
 L0:
+        If Not objTmp Is Nothing AndAlso objTmp.State <> ObjectStateEnum.adStateClosed Then objTmp.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
