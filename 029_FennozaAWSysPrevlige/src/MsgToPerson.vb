@@ -404,7 +404,7 @@ L1:
         objTmp = G_objService.DB_ExecSelectSQL("Select * From MsgToPerson Where ToPersonID = " & lKey, False)
         ' No matching row returns False with no error text of its own. The caller then clears the
         ' object.
-        If objTmp.EOF Then LoadDataFromDB = False : Exit Function
+        If objTmp.EOF Then objTmp.Close() : LoadDataFromDB = False : Exit Function
 
         LoadDataFromDB = True
 
@@ -417,8 +417,10 @@ L1:
         strSendAddr = G_objService.SB_MyTrim(objTmp.Fields("SendAddr").Value)
         strSendError = G_objService.SB_MyTrim(objTmp.Fields("SendError").Value)
         lSendCount = G_objService.SB_MyVal(objTmp.Fields("SendCount").Value)
+        objTmp.Close()
         Exit Function
 L0:
+        If Not objTmp Is Nothing AndAlso objTmp.State <> ObjectStateEnum.adStateClosed Then objTmp.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
