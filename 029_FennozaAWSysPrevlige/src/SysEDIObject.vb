@@ -452,6 +452,7 @@ L1:
 
         objRec = G_objService.DB_ExecSelectSQL(strSQL, False)
         If objRec.EOF Then
+            objRec.Close()
             LoadDataFromDB = False
             Exit Function
         End If
@@ -477,8 +478,10 @@ L1:
         strAllOverScript = G_objService.SB_MyTrim(objRec.Fields("AllOverScript").Value)
         strPreviewScript = G_objService.SB_MyTrim(objRec.Fields("PreviewScript").Value)
         strCreateObjScript = G_objService.SB_MyTrim(objRec.Fields("CreateObjScript").Value)
+        objRec.Close()
         Exit Function
 L0:
+        If Not objRec Is Nothing AndAlso objRec.State <> ObjectStateEnum.adStateClosed Then objRec.Close()
         strErrorMsg = strErrorMsg & ErrorToString()
         LoadDataFromDB = False
     End Function
