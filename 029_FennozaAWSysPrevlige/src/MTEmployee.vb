@@ -1217,6 +1217,7 @@ L0:
     Private Function CheckKeyExist(ByVal strNo As String) As Boolean
         Dim rsTemp As ADODB.Recordset = G_objService.DB_ExecSelectSQL("Select EmployeeNo From MTEmployee Where EmployeeNo='" & G_objService.SB_FormatSQLString(strNo) & "'", False)
         If rsTemp.EOF Then CheckKeyExist = False Else CheckKeyExist = True
+        rsTemp.Close()
     End Function
 
     Private Function GetLogString() As String
