@@ -680,6 +680,7 @@ Load_DB_Err:
         Else
             CheckKeyExist = True
         End If
+        rsTemp.Close()
     End Function
 
     Private Sub PreInsertAttach()
