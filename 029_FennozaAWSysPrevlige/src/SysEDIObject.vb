@@ -654,6 +654,7 @@ L0:
         If objRst.EOF = False Then
             SubGetNextDefMatchColIdx = G_objService.SB_MyVal(objRst.Fields(0).Value)
         End If
+        objRst.Close()
     End Function
 
 
