@@ -8,8 +8,9 @@ Partial Public Class SysEDIOpMain
                                   ByVal strMyOutKey2 As String, ByVal strMyNote As String, ByVal lMyOPType As Integer) As Boolean
         If Not MakeEDIResult(lMyEDIType, bUpdateMain, lEDIResult, strMyEDIErrMsg, lMyMainID, lMySubID, strMyOutKey1, strMyEDI, strMyNote) Then Return False
         Dim rs As ADODB.Recordset = G_objService.DB_ExecSelectSQL("Select Max(EDIOpHisID) As HisID From SysEDIOpHis Where EDIOpMainID In (Select EDIOpMainID From SysEDIOpMain Where EDIType=" & lMyEDIType & ")", False)
-        If rs.EOF Then Return True
+        If rs.EOF Then rs.Close() : Return True
         Dim lHisID As Integer = G_objService.SB_MyVal(rs.Fields("HisID").Value)
+        rs.Close()
         G_objService.DB_ExecUpdateSQL("Update SysEDIOpHis Set HisKey2='" & G_objService.SB_FormatSQLString(strMyOutKey2) & "' Where EDIOpHisID=" & lHisID, False)
         G_objService.DB_ExecUpdateSQL("Update SysEDIOpMain Set OPType=" & lMyOPType & ",OutKey2='" & G_objService.SB_FormatSQLString(strMyOutKey2) & "' Where EDIOpMainID=(Select EDIOpMainID From SysEDIOpHis Where EDIOpHisID=" & lHisID & ")", False)
         Return True
