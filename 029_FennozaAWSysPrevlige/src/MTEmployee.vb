@@ -1211,7 +1211,7 @@ L0:
     Private Sub PreInsertAttach()
         Dim objAttach As New SysPrevilige
         objAttach.SetService(G_objService)
-        If objAttach.SaveToDB Then lPreviligeID = objAttach.PreviligeID
+        If objAttach.SaveToDB Then lPreviligeID = objAttach.PreviligeID Else Throw New Exception("建立权限记录错误!")
     End Sub
 
     Private Function CheckKeyExist(ByVal strNo As String) As Boolean
