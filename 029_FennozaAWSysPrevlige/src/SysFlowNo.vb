@@ -379,8 +379,8 @@ Public Class SysFlowNo
     Public Function LoadFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         On Error GoTo LoadFromDB_Err
 
-        ' A negative key means "use the held key". If that is negative too, as after CopyFromDB
-        ' reloads, nothing is loaded.
+        ' A negative key means "use the held key". If that is negative too, as after CopyFromDB,
+        ' nothing is loaded.
         If lKey < 0 Then lKey = lFlowNoIndex
         If lKey < 0 Then LoadFromDB = False : Exit Function
 
@@ -419,6 +419,7 @@ LoadFromDB_Err:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lFlowNoIndex And (lObjStatus = SysObjStatusConstants.CONST_OBJSTATUS_NOCHOG) Then
+            lFlowNoIndex = -1
             lObjStatus = SysObjStatusConstants.CONST_OBJSTATUS_NEEDINSERT
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
@@ -616,8 +617,7 @@ LoadDataFromDB_Err:
         Dim strSQL As String
         strSQL = "Insert Into SysFlowNo ("
         ' FlowNoIndex is part of the column list, so the value lFlowNoIndex holds at save time
-        ' goes into the statement. That is -1 after CopyFromDB reloads, the loaded key after its
-        ' short path, and 0 after ClearData.
+        ' goes into the statement. That is -1 after CopyFromDB and 0 after ClearData.
         strSQL = strSQL & "FlowNoIndex,"
         strSQL = strSQL & "ConstHead1,"
         strSQL = strSQL & "ConstHead2,"
