@@ -380,11 +380,11 @@ L1:
         If (lKey < 0) Then lKey = lFormListIndex
         If (lKey < 0) Then Return False
 
-        ' When this same record is already shown, it just becomes OBJ_NEW without a reload. The
-        ' fields and the old key stay, and the next SaveToDB inserts a new row and overwrites the
-        ' key with the new id.
+        ' When this same record is already shown, it becomes OBJ_NEW without a reload. The
+        ' fields stay and, as on the reload path, the key is dropped.
         If (lKey = lFormListIndex) _
             And (lObjStatus = SysObjStatusConstants.OBJ_SHOW) Then
+            lFormListIndex = -1
             lObjStatus = SysObjStatusConstants.OBJ_NEW
             Return True
         End If
