@@ -483,11 +483,11 @@ L1:
             Exit Function
         End If
 
-        ' When this object already holds the same row unedited, nothing is reread. The status
-        ' flips to New, and the ID keeps the source key until SaveToDB overwrites it with the
-        ' inserted ID. A record in Changed state with the same key is reread instead, which drops
-        ' its unsaved edits.
+        ' When this object already holds the same row unedited, nothing is reread. As on the
+        ' reload path, the ID is dropped and the status flips to New. A record in Changed state
+        ' with the same key is reread instead, which drops its unsaved edits.
         If lKey = lFormListBtnID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Status_Load Then
+            lFormListBtnID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Status_New
             CopyFromDB = True
             Exit Function
