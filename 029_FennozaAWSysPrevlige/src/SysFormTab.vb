@@ -340,6 +340,7 @@ LoadFromDBErr:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lFormTabID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_LOAD Then
+            lFormTabID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysOBJ_NOTLOAD
             Return True
         ElseIf LoadFromDB(lKey) Then
