@@ -481,6 +481,7 @@ ExitLine:   Return False
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lFrameIndex And lObjStatus = StatusBrowse Then
+            lFrameIndex = -1
             lObjStatus = StatusNew
             CopyFromDB = True
         Else
