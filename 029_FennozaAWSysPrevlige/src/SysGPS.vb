@@ -246,8 +246,8 @@ errHand:
 
   ''' <summary>
   ''' Makes this object a copy that will be saved as a new row. If the key is the row already loaded
-  ''' and unchanged, nothing is re-read: only the status flips to New, and GPSID keeps the old value
-  ''' until SaveToDB replaces it with the inserted key.
+  ''' and unchanged, nothing is re-read: as on the reload path, GPSID is dropped and the status flips
+  ''' to New.
   ''' </summary>
   Public Function CopyFromDB(Optional ByVal lKey As Int32 = -1) As Boolean
     If lKey < 0 Then lKey = lGPSID
@@ -256,6 +256,7 @@ errHand:
     If lKey < 0 Then
       CopyFromDB = False
     ElseIf lKey = lGPSID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.objStatusUpdate Then
+      lGPSID = -1
       lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.objStatusNew
       CopyFromDB = True
     ElseIf LoadFromDB(lKey) Then
