@@ -300,10 +300,10 @@ SysError:
         If lKey < 0 Then lKey = lListDetailID
         If lKey < 0 Then CopyFromDB = False : Exit Function
 
-        ' The fields already match that row, so they are reused without a reload. The ID is kept
-        ' on this path; SaveToDB on a new object inserts without it and then replaces it with the
-        ' returned key.
+        ' The fields already match that row, so they are reused without a reload. As on the
+        ' reload path, the ID is dropped and the status flips to new.
         If lKey = lListDetailID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.fe_obj_saved Then
+            lListDetailID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.fe_obj_new
             CopyFromDB = True
             Exit Function
