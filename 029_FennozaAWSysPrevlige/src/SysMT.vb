@@ -398,6 +398,7 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lMTIndex And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADDATA Then
+            lMTIndex = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_INIT
             Return True
         ElseIf Me.LoadFromDB(lKey) = True Then
