@@ -313,6 +313,7 @@ Public Class SysMenuFolder
 		If lKey < 0 Then
 			CopyFromDB = False
 		ElseIf lKey = lFolderIndex And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJSTATUS_EDITING Then 
+			lFolderIndex = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_OBJSTATUS_NEW_COPY
 			CopyFromDB = True
 		ElseIf LoadFromDB(lKey) Then 
