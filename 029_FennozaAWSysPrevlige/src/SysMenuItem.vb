@@ -352,12 +352,12 @@ ErrorHandler:
             Exit Function
         End If
 
-        ' Same key while ReadOnly skips the reload and only flips the status to New, keeping
-        ' the current MenuItemIdx. The next SaveToDB still inserts a new row, because the
-        ' insert never sends MenuItemIdx and replaces it with the returned ID.
+        ' Same key while ReadOnly skips the reload. As on the reload path, MenuItemIdx is
+        ' dropped and the status flips to New, so the next SaveToDB inserts a new row.
         If lKey = Me.lMenuItemIdx And Me.lObjStatus = SysObjStatusConstants.SysObjStatusReadOnly Then
             '允许空循环，在某些应用中可以简化程序，如采用了CopyTo属性方式等。
             '比如一个CopyFrom连到点A，另一个CopyFrom指向点A，则第2个CopyTo的连接不需要测试Key是否相等。
+            Me.lMenuItemIdx = -1
             Me.lObjStatus = SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
             Exit Function
