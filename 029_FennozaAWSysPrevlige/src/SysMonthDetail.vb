@@ -272,6 +272,7 @@ ERR_Handle:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lMonthDetailID And lObjStatus = sysStatusLoad Then
+            lMonthDetailID = -1
             lObjStatus = sysStatusNew
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) = True Then
