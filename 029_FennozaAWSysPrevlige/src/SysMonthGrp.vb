@@ -372,9 +372,10 @@ L1:
         End If
         If lKey < 0 Then Return False
 
-        ' The fields already match row lKey, so only the status is flipped and the database is not
-        ' read. MonthGrpIdx keeps its old value, but SaveToDB replaces it with the new insert ID.
+        ' The fields already match row lKey, so the database is not read. As on the reload path,
+        ' MonthGrpIdx is dropped and the status flips to Added_not_Save.
         If lKey = lMonthGrpIdx And lObjStatus = SysObjStatusConstants.Saved Then
+            lMonthGrpIdx = -1
             lObjStatus = SysObjStatusConstants.Added_not_Save
             Return True
         End If
