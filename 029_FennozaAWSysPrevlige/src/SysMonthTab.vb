@@ -184,6 +184,7 @@ L1:
             CopyFromDB = False
         ElseIf lKey = lMonthTabID _
                 And lObjStatus = SysObjStatusConstants.SysObjStatus_Load Then
+            lMonthTabID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatus_New
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
