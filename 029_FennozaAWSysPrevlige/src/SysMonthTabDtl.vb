@@ -139,6 +139,7 @@ L1:
             CopyFromDB = False
         ElseIf lKey = lMonthTabDtlID _
                 And lObjStatus = SysObjStatusConstants.SysObjStatus_Load Then
+            lMonthTabDtlID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatus_New
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
