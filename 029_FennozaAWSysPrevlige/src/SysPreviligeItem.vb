@@ -140,6 +140,7 @@ ErrorHandler:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lPrvItemIndex And lObjStatus = SysObjStatusConstants.Status_Loaded Then  '属于当前记录
+            lPrvItemIndex = -1
             lObjStatus = SysObjStatusConstants.Status_New
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
