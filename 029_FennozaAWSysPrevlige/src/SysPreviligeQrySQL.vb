@@ -152,6 +152,7 @@ on_err:
        If lKey < 0 Then
           CopyFromDB = False
        ElseIf lKey = lPrvPrvQrySQLID And lObjStatus = SysObjStatusConstants.SysObjStatusLoad Then
+          lPrvPrvQrySQLID = -1
           lObjStatus = SysObjStatusConstants.SysObjStatusDefault
           CopyFromDB = True
        ElseIf LoadFromDB(lKey) Then
