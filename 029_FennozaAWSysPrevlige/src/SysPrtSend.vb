@@ -195,6 +195,7 @@ ErrorHandler:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lSysPrtSendID And lObjStatus = 1 Then
+            lSysPrtSendID = -1
             lObjStatus = 0
             CopyFromDB = True
         Else
