@@ -139,6 +139,7 @@ ErrorHandler:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lPrvAllDetailID And lObjStatus = 1 Then
+            lPrvAllDetailID = -1
             lObjStatus = 0
             CopyFromDB = True
         Else
