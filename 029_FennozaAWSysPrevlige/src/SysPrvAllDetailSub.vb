@@ -161,6 +161,7 @@ ErrorHandler:
             CopyFromDB = False
         Else
             If (lKey = lPrvAllDetailSubID) And (lObjStatus = SysObjStatusConstants.SysLoadObjStatus) Then
+                lPrvAllDetailSubID = -1
                 lObjStatus = SysObjStatusConstants.SysNewObjStatus
                 CopyFromDB = True
 
