@@ -187,6 +187,7 @@ ErrorHandler:
             CopyFromDB = False
         Else
             If (lKey = lPrvAllItemID) And (lObjStatus = SysObjStatusConstants.SysLoadObjStatus) Then
+                lPrvAllItemID = -1
                 lObjStatus = SysObjStatusConstants.SysNewObjStatus
                 CopyFromDB = True
 
