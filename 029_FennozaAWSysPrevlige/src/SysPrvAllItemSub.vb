@@ -269,11 +269,12 @@ LabErr:
 		If lKey < 0 Then
 			CopyFromDB = False
 		Else
-			' Only an unmodified loaded object takes this shortcut. The ID stays set here, and
-			' SaveToDB on a New object replaces it with the inserted row's ID. An ObjectModified
-			' object falls through to a reload, so its unsaved edits are lost.
+			' Only an unmodified loaded object takes this shortcut. As on the reload path, the ID
+			' is dropped and the status flips to New. An ObjectModified object falls through to
+			' a reload, so its unsaved edits are lost.
 			If lKey = lPrvAllItemSubID And lObjStatus = g_stt_Object Then
 				'已载入
+				lPrvAllItemSubID = -1
 				lObjStatus = g_stt_New
 				CopyFromDB = True
 			Else
