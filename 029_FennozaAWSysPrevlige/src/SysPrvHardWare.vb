@@ -231,11 +231,11 @@ LabErr:
 		If lKey < 0 Then
 			CopyFromDB = False
 		Else
-			' Only an unmodified loaded object takes this shortcut, and it keeps its ID until
-			' SaveToDB replaces it. An ObjectModified object is reloaded instead, losing its
-			' edits.
+			' Only an unmodified loaded object takes this shortcut, and as on the reload path its
+			' ID is dropped. An ObjectModified object is reloaded instead, losing its edits.
 			If lKey = lHardWareID And lObjStatus = g_stt_Object Then
 				'已载入
+				lHardWareID = -1
 				lObjStatus = g_stt_New
 				CopyFromDB = True
 			Else
