@@ -236,6 +236,7 @@ LoadFromDB_Err:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lPrvOpItemIdx And lObjStatus = SysObjStatusConstants.SysObjStatus_Nothing Then
+            lPrvOpItemIdx = -1
             lObjStatus = SysObjStatusConstants.SysObjStatus_New
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
