@@ -143,6 +143,7 @@ LoadFromDB_Err:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lSetUserGroupID And lObjStatus = SysObjStatusConstants.SysObjStatus_Nothing Then
+            lSetUserGroupID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatus_New
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
