@@ -251,6 +251,7 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lTaskID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_showOnly Then
+            lTaskID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.GC_IDS_newLoad
             Return True
         Else
