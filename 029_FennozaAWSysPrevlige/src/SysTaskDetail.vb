@@ -248,8 +248,9 @@ L1:
     If lKey < 0 Then
       Return (False)
     ElseIf lKey = lTaskDetailID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJSTATUS_INIT Then
-      ' The object already holds this row unedited, so no reload is needed. The old id stays until
-      ' the insert replaces it.
+      ' The object already holds this row unedited, so no reload is needed. As on the reload path,
+      ' the id is dropped.
+      lTaskDetailID = -1
       lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJSTATUS_NEW
       Return (True)
     ElseIf Not LoadFromDB(lKey) Then
