@@ -150,8 +150,9 @@ L1:
     If lKey < 0 Then
       Return (False)
     ElseIf lKey = lTaskToPersonID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJSTATUS_INIT Then
-      ' The object already holds this row unedited, so no reload is needed. The insert later
-      ' replaces the old id.
+      ' The object already holds this row unedited, so no reload is needed. As on the reload
+      ' path, the id is dropped.
+      lTaskToPersonID = -1
       lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJSTATUS_NEW
       Return (True)
     ElseIf Not LoadFromDB(lKey) Then
