@@ -364,12 +364,12 @@ errExit:
             Return False
         End If
 
-        ' When this object already holds that record, nothing is read. The status flips to New,
-        ' but WXCustomerID keeps the source key until SaveToDB inserts and replaces it with the
-        ' new row's key. A Changed record with the same key takes the Else branch and is reloaded,
-        ' so unsaved edits are lost.
+        ' When this object already holds that record, nothing is read. As on the reload path,
+        ' WXCustomerID is dropped and the status flips to New. A Changed record with the same key
+        ' takes the Else branch and is reloaded, so unsaved edits are lost.
         If lKey = lWXCustomerID And _
             lObjStatus = SysObjStatusConstants.enmSysObjLoaded Then
+            lWXCustomerID = -1
             lObjStatus = SysObjStatusConstants.enmSysObjNew
             CopyFromDB = True
         Else
