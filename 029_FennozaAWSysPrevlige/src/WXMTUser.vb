@@ -421,8 +421,8 @@ ErrorHandler:
       ' key is loaded but STATUS_CHANGED, it falls through to a reload, and pending edits are
       ' replaced by the stored values.
       If lKey = lWXUserID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_NORMAL Then
-         ' The id is kept in this branch, but SaveToDB overwrites it with the new row's id on
-         ' insert.
+         ' As on the reload path, the id is dropped so the copy cannot reach the source row.
+         lWXUserID = -1
          lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_DELETED
          Return True
       ElseIf LoadFromDB(lKey) Then
