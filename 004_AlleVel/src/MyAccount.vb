@@ -724,9 +724,10 @@ ErrorHandler:
             Exit Function
         End If
         ' Same key and a saved state means the fields already hold that row. Status is switched to
-        ' new without a database read, so the next SaveToDB inserts a copy. On this path lMyAccID
-        ' keeps its value until SaveToDB replaces it with the new ID.
+        ' new without a database read, so the next SaveToDB inserts a copy. As on the reload path,
+        ' lMyAccID is dropped to -1.
         If lKey = lMyAccID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjIsSaved Then
+            lMyAccID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjNew
             CopyFromDB = True
             Exit Function
