@@ -281,10 +281,10 @@ ErrorHandler:
       Exit Function
     End If
   
-    ' If this key is already loaded and unedited, the reload is skipped. Setting the status to
-    ' Null is enough to make the next SaveToDB insert a new row, which then takes the ID returned
-    ' by the insert.
+    ' If this key is already loaded and unedited, the reload is skipped. As on the reload path,
+    ' the ID is reset to -1 and the status to Null, so the next SaveToDB inserts a new row.
     If lKey = lJobDtlID And lObjStatus = SysConst.SysObjStatusConstants.sysObjNew Then
+      lJobDtlID = -1
       lObjStatus = SysConst.SysObjStatusConstants.sysObjNull
       CopyFromDB = True
     Else
