@@ -499,9 +499,10 @@ L1:
         If lKey < 0 Then
             Return False
         End If
-        ' The same row is already loaded, so only the status is switched and the database is not
-        ' read again.
+        ' The same row is already loaded, so the database is not read again. As on the reload path,
+        ' the key is cleared and the status switched.
         If (lKey = lFileAttachID And lObjStatus = SysConst.SysObjStatusConstants.SysStatusLoad) Then
+            lFileAttachID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SysStatusNew
             bAttachChange = True
             Return True
