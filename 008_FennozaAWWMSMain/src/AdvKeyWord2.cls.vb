@@ -174,6 +174,7 @@ L1:
 		If lKey < 0 Then
 			CopyFromDB = False
 		ElseIf lKey = lKeyWord2ID And lObjStatus = SysObjStatusConstants.SysObjClean Then 
+			lKeyWord2ID = -1
 			lObjStatus = SysObjStatusConstants.SysObjNew
 			CopyFromDB = True
 		ElseIf LoadFromDB(lKey) = True Then 
