@@ -147,6 +147,7 @@ L1:
 		If lKey < 0 Then
 			CopyFromDB = False
 		ElseIf lKey = lKeyWord3ID And lObjStatus = SysObjStatusConstants.SysObjClean Then 
+			lKeyWord3ID = -1
 			lObjStatus = SysObjStatusConstants.SysObjNew
 			CopyFromDB = True
 		ElseIf LoadFromDB(lKey) = True Then 
