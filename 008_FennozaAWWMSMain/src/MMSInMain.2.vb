@@ -930,10 +930,10 @@ GetData_Err:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lInMainID And lObjStatus = SysConst.SysObjStatusConstants.OBJ_LOAD Then
-            ' The object already holds this record, so it is not read again. The old key stays in
-            ' lInMainID, but the insert does not write InMainID, and SaveToDB replaces the key
-            ' with the new one.
+            ' The object already holds this record, so it is not read again. As on the reload
+            ' path, the key is dropped to -1.
             ClearCopyFields()
+            lInMainID = -1
             lObjStatus = SysConst.SysObjStatusConstants.OBJ_NEW
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
