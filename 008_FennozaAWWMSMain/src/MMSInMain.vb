@@ -487,6 +487,7 @@ L1:
         End If
         If lKey = lInMainID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_SAVED Then
             ClearCopyFields()
+            lInMainID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.STATUS_NEW
             Return True
         End If
