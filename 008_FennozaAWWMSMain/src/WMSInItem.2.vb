@@ -1155,6 +1155,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lInItemID And lObjStatus = SysObjStatusConstants.Sys_Loaded Then
+            lInItemID = -1
             lObjStatus = SysObjStatusConstants.Sys_Init
             CopyFromDB = True
         Else
