@@ -484,10 +484,10 @@ L1:
             Return False
         End If
 
-        ' The same key is already loaded and unchanged, so the row is not read again. Only the
-        ' status changes. ItemDtlID keeps its value, but the insert ignores it and SaveToDB
-        ' overwrites it with the new key.
+        ' The same key is already loaded and unchanged, so the row is not read again. As on the
+        ' reload path, the key is cleared and the status changes.
         If lKey = Me.lItemDtlID And Me.lObjStatus = SysObjStatusConstants.Obj_Normal Then
+            Me.lItemDtlID = -1
             Me.lObjStatus = SysObjStatusConstants.Obj_Append
             CopyFromDB = True
             Exit Function
