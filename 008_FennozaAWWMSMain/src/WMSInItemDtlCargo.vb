@@ -253,6 +253,7 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lInItemDtlCargoID And lObjStatus = SysObjStatusConstants.SysObjStatusNew Then
+            lInItemDtlCargoID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNull
             Return True
         ElseIf LoadFromDB(lKey) Then
