@@ -954,6 +954,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False ' 没有输入编号 -- No Input Code !
         ElseIf lKey = lInPreItemID And lObjStatus = SysObjStatusConstants.sysObjOriginalStatus Then
+            lInPreItemID = -1
             lObjStatus = SysObjStatusConstants.sysObjNewStatus
             CopyFromDB = True
         Else
