@@ -1194,8 +1194,8 @@ L1:
             Return False
         ElseIf lKey = lInPreItemID And lObjStatus = SysConst.SysObjStatusConstants.Sys_Obj_Status_Load Then
             ' When the requested row is already loaded, nothing is reread: in-memory edits are
-            ' kept and only the status drops to NULL. The ID keeps its old value here, but the
-            ' insert in SaveToDB replaces it with the new row's ID.
+            ' kept. As on the reload path, the ID is dropped and the status drops to NULL.
+            lInPreItemID = -1
             lObjStatus = SysConst.SysObjStatusConstants.Sys_Obj_Status_NULL
             Return True
         Else
