@@ -447,8 +447,7 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lMortgageID And lObjStatus = sysConst.SysObjStatusConstants.sysObjStatusUnchanged Then
-            ' In this branch the ID keeps the old key until SaveToDB replaces it with the ID of
-            ' the inserted row.
+            lMortgageID = -1
             lObjStatus = sysConst.SysObjStatusConstants.sysObjStatusNew
             Return True
         ElseIf Me.LoadFromDB(lKey) Then
