@@ -486,10 +486,11 @@ L1:
 
 
         ' When this object already holds the unchanged row, it becomes a new record in place
-        ' without reloading. MortgageID keeps the old key until SaveToDB replaces it with the
-        ' inserted ID. In MODE_CHANGE the row is reloaded, which drops the edits.
+        ' without reloading; as on the reload path, MortgageID is dropped to -1. In MODE_CHANGE
+        ' the row is reloaded, which drops the edits.
         If lKey = lMortgageID Then
             If lObjStatus = SysConst.SysObjStatusConstants.MODE_EDIT Then
+                lMortgageID = -1
                 lObjStatus = SysConst.SysObjStatusConstants.MODE_NEW '改状态为新增
                 Return True
             End If
