@@ -656,6 +656,7 @@ L1:
 			Return False
 		ElseIf (lKey = lOutSaleID And lObjStatus = SysObjStatusConstants.ObjIsGet) Then
 			'对象与数据库完全一致
+			lOutSaleID = -1
 			lObjStatus = SysObjStatusConstants.ObjIsEmpty
 			lInPreMainID = -1
 			lInMainID = -1
