@@ -336,6 +336,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lStkFeeMakeID And lObjStatus = SysObjStatusConstants.Obj_Loaded Then
+            lStkFeeMakeID = -1
             lObjStatus = SysObjStatusConstants.Obj_Valid
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
