@@ -456,9 +456,11 @@ L1:
             Exit Function
         End If
 
-        ' Data already loaded and unchanged is reused without a read; only the status turns new.
+        ' Data already loaded and unchanged is reused without a read; the ID is dropped and the
+        ' status turns new, as on the reload path.
         bResult = (lKey = lStkFeeMakeID) And (lObjStatus = SOS_SAVED)
         If bResult Then
+            lStkFeeMakeID = -1
             lObjStatus = SOS_NEW
             CopyFromDB = True
         Else
