@@ -550,8 +550,9 @@ ErrorHandler:
         ElseIf lKey = lStkFeeMakeItemID _
               And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SSTATUS_DIRTY Then
 
-            ' This object already holds that row unchanged, so no reread is needed. Only the
-            ' status flips to NEW.
+            ' This object already holds that row unchanged, so no reread is needed. As on the
+            ' reload path, the key is dropped and the status flips to NEW.
+            lStkFeeMakeItemID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SSTATUS_NEW
             CopyFromDB = True
 
