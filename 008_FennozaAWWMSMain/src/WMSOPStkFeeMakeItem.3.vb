@@ -403,9 +403,10 @@ ErrorHandler:
         If lKey < 0 Then
             Return (False)
         End If
-        ' If the same row is already loaded and unchanged, no database read happens and only the
-        ' status becomes OBJ_NEW.
+        ' If the same row is already loaded and unchanged, no database read happens. As on the
+        ' reload path, the ID is cleared and the status becomes OBJ_NEW.
         If ((lKey = lStkFeeMakeItemID) And (lObjStatus = SysConst.SysObjStatusConstants.OBJ_READY)) Then
+            lStkFeeMakeItemID = -1
             lObjStatus = SysConst.SysObjStatusConstants.OBJ_NEW
             Return (True)
         End If
