@@ -264,6 +264,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lMortReleaseID And lObjStatus = SysObjStatusConstants.LoadOK Then
+            lMortReleaseID = -1
             lObjStatus = SysObjStatusConstants.NoSet
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
