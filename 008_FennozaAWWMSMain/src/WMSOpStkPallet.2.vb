@@ -320,6 +320,7 @@ L1:
 		If lKey < 0 Then
 			CopyFromDB = False
 		ElseIf (lKey = lStkPalletID) And (lObjStatus = SysObjStatusConstants.Sys_ObjStatusNormal) Then 
+			lStkPalletID = -1
 			lObjStatus = SysObjStatusConstants.Sys_ObjStatusNew
 			CopyFromDB = True
 		ElseIf LoadFromDB((lKey)) Then 
