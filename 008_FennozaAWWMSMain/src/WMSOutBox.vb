@@ -321,13 +321,13 @@ l_Err:
             Exit Function
         End If
 
-        ' If that row is already loaded and unchanged, it only switches to NEW without re-reading.
-        ' lOutBoxID keeps the source ID here, but GetInsertSQL omits OutBoxID and SaveToDB
-        ' replaces it with the new ID.
+        ' If that row is already loaded and unchanged, it switches to NEW without re-reading, and
+        ' as on the reload path lOutBoxID is dropped to -1.
         bolSuccess = (lKey = lOutBoxID) And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SS_STATUS_READ)
 
         If bolSuccess Then
             '已经就绪,无需下载.
+            lOutBoxID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SS_STATUS_NEW
             CopyFromDB = True
             Exit Function
