@@ -258,6 +258,7 @@ UnableToLoad:
             CopyFromDB = False
             Exit Function
         ElseIf lKey = lOutBoxDtlID And lObjStatus = SysObjStatusConstants.SysObjFromDB_e Then
+            lOutBoxDtlID = -1
             lObjStatus = SysObjStatusConstants.SysObjNew_e
             CopyFromDB = True
             Exit Function
