@@ -313,10 +313,10 @@ L1:
         '读取资料,自身不变
         If lKey < 0 Then lKey = Me.lOutBoxDtlID
         If lKey < 0 Then Return False
-        ' The same row is already loaded and unchanged, so it is not read again and only the
-        ' status becomes NoExist. The key is kept, but SaveToDB will insert a new row and
-        ' overwrite the key with the new insert ID.
+        ' The same row is already loaded and unchanged, so it is not read again. As on the
+        ' reload path, the key is dropped and the status becomes NoExist.
         If lKey = Me.lOutBoxDtlID And Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjStatus_Saved Then
+            Me.lOutBoxDtlID = -1
             Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sysObjStatus_NoExist
             Return True
         End If
