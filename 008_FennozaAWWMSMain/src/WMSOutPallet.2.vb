@@ -430,9 +430,10 @@ L1:
             CopyFromDB = False
             Exit Function '装载键无效
         End If
-        ' When this key is already loaded, the fields are kept and only the status drops to
-        ' unknown, so the next SaveToDB inserts a new row rather than updating this one.
+        ' When this key is already loaded, the fields are kept; as on the reload path, the ID is
+        ' set to -1 and the status drops to unknown, so the next SaveToDB inserts a new row.
         If (lKey = lOutPalletID) And (lObjStatus = SysObjStatusConstants.SysObjStatusExist) Then
+            lOutPalletID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusUnknow
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
