@@ -880,8 +880,7 @@ L1:
     ''' <summary>
     ''' Turns a stored row into an unsaved copy: status 0 makes the next SaveToDB insert a new row,
     ''' and the generated ID then replaces the old one. When the object already holds that row
-    ''' unchanged at status 1, only the status is dropped; otherwise the row is reloaded and the ID
-    ''' set to -1.
+    ''' unchanged at status 1, it is not reloaded; on both paths the ID is set to -1.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then
@@ -891,6 +890,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lOutPreItemID And lObjStatus = 1 Then
+            lOutPreItemID = -1
             lObjStatus = 0
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) = True Then
