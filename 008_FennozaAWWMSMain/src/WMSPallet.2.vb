@@ -542,13 +542,14 @@ L1:
     End Function
     ''' <summary>
     ''' Turns this object into an unsaved copy, so the next SaveToDB inserts a new row. If this key
-    ''' is already loaded, no read is made; otherwise PalletID becomes -1 after loading.
+    ''' is already loaded, no read is made; either way PalletID becomes -1.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lPalletID
         If lKey < 0 Then
             Return False
         ElseIf (lKey = lPalletID And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.objLoaded)) Then
+            lPalletID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.objNew
             Return True
         ElseIf LoadFromDB(lKey) Then
