@@ -580,14 +580,15 @@ L1:
 
     ''' <summary>
     ''' The result is a NEW object holding the record's data, so that the next SaveToDB inserts a
-    ''' copy. When the record is already loaded only the status flips; PalletID is left as is, and
-    ''' SaveToDB replaces it with the inserted ID.
+    ''' copy. When the record is already loaded it is not read again; on both paths PalletID
+    ''' becomes -1.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lPalletID
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf (lKey = lPalletID And lObjStatus = SysConst.SysObjStatusConstants.OBJ_EXIST) Then
+            lPalletID = -1
             lObjStatus = SysConst.SysObjStatusConstants.OBJ_NEW
             CopyFromDB = True
         Else
