@@ -364,6 +364,7 @@ ErrProc:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lPalletDtlID And lObjStatus = SysObjStatusConstants.objStatusNormal Then
+            lPalletDtlID = -1
             lObjStatus = SysObjStatusConstants.objStatusNew
             CopyFromDB = True
         Else
