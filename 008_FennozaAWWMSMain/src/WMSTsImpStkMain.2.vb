@@ -374,6 +374,7 @@ L1:
         ElseIf (lKey = lImpStkMainID) And _
                 (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_dsGetData) Then
             strImpStkMainFlowNo = ""
+            lImpStkMainID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_dsInit
 
             CopyFromDB = True
