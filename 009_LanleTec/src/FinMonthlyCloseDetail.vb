@@ -586,10 +586,11 @@ ErrHandle:
         End If
 
         ' When the same key is already loaded and unchanged, the in-memory values are reused
-        ' without a second query. Switching to New makes the next SaveToDB insert them as a new
-        ' row and take the new ID from the insert.
+        ' without a second query. As on the reload path, the ID is reset to -1 and the status to
+        ' New, so the next SaveToDB inserts them as a new row and takes the new ID from the insert.
         If lKey = lMonthlyCloseDetailID And lObjStatus = SysObjStatusConstants.ObjStatusRead Then
             ' Object is already load it
+            lMonthlyCloseDetailID = -1
             lObjStatus = SysObjStatusConstants.ObjStatusNew    'Change objStatus to "New Status"
             CopyFromDB = True
             Exit Function
