@@ -634,10 +634,12 @@ L1:
         If lKey < 0 Then Return False
 
         ' A matching key on an unchanged object is copied without a read. The in-memory fields are
-        ' taken as equal to the stored row, and only the state flips to NEW. A MODIFIED object
-        ' with the same key falls through to the reload below, so its unsaved edits are discarded.
+        ' taken as equal to the stored row; as on the reload path, the ID drops to -1 and the state
+        ' flips to NEW. A MODIFIED object with the same key falls through to the reload below, so
+        ' its unsaved edits are discarded.
         If lKey = lVoucherItemID And _
             lObjStatus = SysConst.SysObjStatusConstants.STAT_OLD Then
+            lVoucherItemID = -1
             lObjStatus = SysConst.SysObjStatusConstants.STAT_NEW
             Return True
         End If
