@@ -226,8 +226,9 @@ Public Class FinTsVoucherMain
 
 
         ' The object already holds this saved row unchanged, so the values in memory are reused
-        ' without a database read. The ID is kept here, but the insert replaces it.
+        ' without a database read. As on the reload path, the ID is dropped to -1.
         If lKey = lVoucherMainID And lObjStatus = SysObjStatusConstants.SYS_OBJ_Current Then
+            lVoucherMainID = -1
             lObjStatus = SysObjStatusConstants.SYS_OBJ_New
             CopyFromDB = True : Exit Function
         End If
