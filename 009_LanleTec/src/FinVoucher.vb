@@ -792,11 +792,11 @@ LProc_Exit:
         If lKey < 0 Then Exit Function
 
         ' This is a shortcut for when the requested record is already loaded and unchanged. The
-        ' fields are reused without a new read, and only the status turns to NEWDATA, so the next
-        ' SaveToDB inserts a copy. Here lVoucherID keeps the source key until that insert replaces
-        ' it. An EDITDATA object does not take this path: it is read again and its unsaved edits
-        ' are lost.
+        ' fields are reused without a new read; as on the reload path, lVoucherID drops to -1 and
+        ' the status turns to NEWDATA, so the next SaveToDB inserts a copy. An EDITDATA object does
+        ' not take this path: it is read again and its unsaved edits are lost.
         If lKey = lVoucherID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.EXISTINGDATA Then
+            lVoucherID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.NEWDATA
             CopyFromDB = True
             Exit Function
