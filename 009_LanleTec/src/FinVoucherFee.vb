@@ -711,12 +711,12 @@ ExitHandle:
         If lKey < 0 Then lKey = Me.lVoucherFeeID
         If lKey < 0 Then Return False
 
-        ' A record already loaded under the same key is not read again; only its status flips to
-        ' New. lVoucherFeeID keeps the old key here, but GetInsertSQL never writes VoucherFeeID
-        ' and SaveToDB replaces it with the returned ID. A record in Modi status with the same key
+        ' A record already loaded under the same key is not read again; as on the reload path, its
+        ' key drops to -1 and its status flips to New. A record in Modi status with the same key
         ' is reloaded instead, so its unsaved edits are lost.
         If (lKey = Me.lVoucherFeeID) And _
                 (lObjStatus = SysConst.SysObjStatusConstants.objsLoad) Then
+            lVoucherFeeID = -1
             lObjStatus = SysConst.SysObjStatusConstants.objsNew
             Return True
         End If
