@@ -240,6 +240,7 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lBRIVEVIOEmployeeID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJSTATUS_DBLOAD Then
+            lBRIVEVIOEmployeeID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJSTATUS_NEW
             Return True
         Else
@@ -662,6 +663,7 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lGroupID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJSTATUS_DBLOAD Then
+            lGroupID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJSTATUS_NEW
             Return True
         Else
