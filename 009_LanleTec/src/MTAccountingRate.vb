@@ -230,10 +230,11 @@ L1:     '表示出现错误或没有找到
 
         If lKey < 0 Then lKey = lAccountingRateID
         If lKey < 0 Then Return False
-        ' If the object already holds this record unchanged, only the status flips to New, so the
-        ' next SaveToDB inserts a second row with the same values. The ID stays until that insert
-        ' replaces it.
+        ' If the object already holds this record unchanged, it is not read again. As on the reload
+        ' path, the ID drops to -1 and the status flips to New, so the next SaveToDB inserts a
+        ' second row with the same values.
         If lKey = lAccountingRateID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cObjStatus_Saved Then
+            lAccountingRateID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cObjStatus_New
             Return True
         Else
