@@ -222,9 +222,11 @@ L1:     '表示出现错误或没有找到
 
         If lKey < 0 Then lKey = lAssociateUserID
         If lKey < 0 Then Return False
-        ' If this record is already loaded and unchanged, only the status becomes New, so the next
-        ' save adds a duplicate row. The old ID is replaced by the one from the insert.
+        ' If this record is already loaded and unchanged, it is not read again. As on the reload
+        ' path, the ID drops to -1 and the status becomes New, so the next save adds a duplicate
+        ' row.
         If lKey = lAssociateUserID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cObjStatus_Saved Then
+            lAssociateUserID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cObjStatus_New
             Return True
         Else
