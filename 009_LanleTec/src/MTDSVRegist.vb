@@ -359,6 +359,7 @@ ErrorHandler:
         If bFlag Then Return False
         bFlag = (lKey = lMTDSVRegistID) And (lObjStatus = SysObjStatusConstants.ObjectStatusOK)
         If bFlag Then
+            lMTDSVRegistID = -1
             lObjStatus = SysObjStatusConstants.ObjectStatusNew
             Return True
         End If
