@@ -223,9 +223,11 @@ L1:
         If lKey < 0 Then
             Return False
         Else
-            ' Fast path when this key is already loaded: only the status flips to NEW, so the next
-            ' SaveToDB inserts a new row from the current fields instead of updating.
+            ' Fast path when this key is already loaded: as on the reload path, the ID drops to
+            ' -1 and the status flips to NEW, so the next SaveToDB inserts a new row from the
+            ' current fields.
             If lKey = lInvoNoterulID And lObjStatus = SysObjStatusConstants.c_DATA_STATUS_LOADED Then
+                lInvoNoterulID = -1
                 lObjStatus = SysObjStatusConstants.c_DATA_STATUS_NEW
                 Return True
             Else
