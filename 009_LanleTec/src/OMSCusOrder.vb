@@ -700,10 +700,10 @@ Public Class OMSCusOrder
         If lKey < 0 Then Return False
 
         ' Shortcut for copying the row this object has just saved. Its fields already match that
-        ' row, so only the status flips to osEmpty and the next SaveToDB inserts a duplicate. The
-        ' old ID is left in place, but GetInsertSQL does not write OMSOrderID and SaveToDB
-        ' overwrites it with the new key.
+        ' row, so nothing is read; as on the full copy path, the key drops to -1 and the status
+        ' flips to osEmpty, and the next SaveToDB inserts a duplicate.
         If lKey = lOMSOrderID And lObjStatus = SysConst.SysObjStatusConstants.osSaved Then
+            lOMSOrderID = -1
             lObjStatus = SysConst.SysObjStatusConstants.osEmpty
             Return True
         End If
