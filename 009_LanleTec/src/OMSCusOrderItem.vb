@@ -574,9 +574,9 @@ Public Class OMSCusOrderItem
         If lKey < 0 Then lKey = lOMSOrderItemID
         If lKey < 0 Then Return False
         ' If the item is already the saved form of that row, the fields match it and no reload is
-        ' needed. Only the status changes. The old ID stays until SaveToDB replaces it with the
-        ' new insert ID.
+        ' needed. As on the reload path, the ID is cleared and the status changes.
         If lKey = lOMSOrderItemID And lObjStatus = SysObjStatusConstants.C_OS_Saved Then
+            lOMSOrderItemID = -1
             lObjStatus = SysObjStatusConstants.C_OS_New
             Return True
         End If
