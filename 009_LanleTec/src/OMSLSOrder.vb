@@ -1847,6 +1847,7 @@ ErrLine:
         If lKey < 0 Then
             Exit Function
         ElseIf lKey = lOMSLSOrderID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusLoad_c Then
+            lOMSLSOrderID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNewItem_c
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
