@@ -782,12 +782,12 @@ L1:
         End If
 
         ' When the key is this object's own and it is unchanged since loading or saving, nothing
-        ' is reread. Only the status becomes New, so the next SaveToDB inserts a second row with
-        ' the same values. The ID is left as is here, but SaveToDB replaces it with the key the
-        ' insert returns. For the own key in any other status, the row is reloaded, which throws
-        ' away unsaved edits.
+        ' is reread. As on the reload path, the ID drops to -1 and the status becomes New, so the
+        ' next SaveToDB inserts a second row with the same values. For the own key in any other
+        ' status, the row is reloaded, which throws away unsaved edits.
         If lKey = lOMSLSOrderItemID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.enuNormal Then
             '自已,并且初始状态,不处理
+            lOMSLSOrderItemID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.enuNew
             CopyFromDB = True
 
