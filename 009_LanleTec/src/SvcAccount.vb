@@ -1960,12 +1960,12 @@ L1:
             Exit Function
         End If
 
-        ' When the object already holds this row unchanged, no reload is needed. Flipping to New
-        ' makes the next SaveToDB insert the same field values as a new row. AccountID keeps the
-        ' source key until that insert replaces it, so a Delete with no argument before saving
-        ' targets the source row.
+        ' When the object already holds this row unchanged, no reload is needed. As on the reload
+        ' path, AccountID drops to -1 and the status flips to New, so the next SaveToDB inserts the
+        ' same field values as a new row.
         If lKey = lAccountID _
           And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.eObjStatus_Ready Then
+            lAccountID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.eObjStatus_New
             CopyFromDB = True
             Exit Function
