@@ -705,12 +705,12 @@ L1:
         End If
 
         ' The key may be this object's own row with nothing edited since loading. Then the fields
-        ' already hold that row, so only the state turns to Created, without a second read. The ID
-        ' stays as it was, but SaveToDB in the Created state inserts and replaces it with the new
-        ' key. In the Changed state this test fails, and the reload below discards the in-memory
-        ' edits.
+        ' already hold that row, so there is no second read; as on the reload path, the ID drops to
+        ' -1 and the state turns to Created. In the Changed state this test fails, and the reload
+        ' below discards the in-memory edits.
         bResult = ((lKey = lCheckNoteID) And (lObjStatus = SysObjStatusConstants.SysObjStatus_Loaded))
         If bResult Then
+            lCheckNoteID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatus_Created
             CopyFromDB = True
             Exit Function
