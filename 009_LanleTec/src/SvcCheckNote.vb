@@ -932,10 +932,10 @@ Public Class SvcCheckNote
         End If
 
         ' If the object already holds this row as last saved, the in-memory values are reused with
-        ' no database read. Only the status flips to New; the ID is kept until SaveToDB replaces
-        ' it with the new insert ID. After a plain LoadFromDB the status is DBValid, so that
-        ' case takes this path too.
+        ' no database read. As on the reload path, the ID is cleared and the status flips to New.
+        ' After a plain LoadFromDB the status is DBValid, so that case takes this path too.
         If lKey = lCheckNoteID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cdoDBValid Then
+            lCheckNoteID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.cdoNew
             CopyFromDB = True
             Exit Function
