@@ -177,9 +177,10 @@ L1:
         'copy object from database use lKey
         If lKey < 0 Then lKey = Me.lCheckNoteDetailID
         If lKey < 0 Then Return False
-        ' The same row is already loaded, so the fields are reused. Only the status becomes NEW.
-        ' The ID is kept, but the INSERT does not use it, so SaveToDB still adds a new row.
+        ' The same row is already loaded, so the fields are reused. As on the reload path, the ID
+        ' is set to -1 and the status becomes NEW.
         If lKey = Me.lCheckNoteDetailID And Me.lObjStatus = SysConst.SysObjStatusConstants.OBJ_READED Then
+            Me.lCheckNoteDetailID = -1
             Me.lObjStatus = SysConst.SysObjStatusConstants.OBJ_NEW
             Return True
         End If
