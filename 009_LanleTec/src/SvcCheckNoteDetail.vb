@@ -194,8 +194,10 @@ Public Class SvcCheckNoteDetail
         If lKey < 0 Then lKey = lCheckNoteDetailID
         If lKey < 0 Then Return False
         ' When this same stored row is already held, no read is made. The current field values are
-        ' kept and only the status changes, so the next SaveToDB inserts them as a new row.
+        ' kept; as on the reload path, the id is reset and the status changes, so the next SaveToDB
+        ' inserts them as a new row.
         If lKey = lCheckNoteDetailID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ESTORED Then
+            lCheckNoteDetailID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.EDISCRETE
             Return True
         End If
