@@ -1005,9 +1005,10 @@ Public Class SvcCusBill
         If lKey < 0 Then
             Return False
         End If
-        ' When the object already holds row lKey and is saved, nothing is reread. Only the status
-        ' becomes New, and CusBillID keeps the source ID until the insert replaces it.
+        ' When the object already holds row lKey and is saved, nothing is reread. As on the reload
+        ' path, CusBillID is set to -1 and the status becomes New.
         If lKey = lCusBillID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.enuSavedStatus Then
+            lCusBillID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.enuNewStatus
             Return True
         End If
