@@ -842,11 +842,12 @@ Public Class SvcCusDetail
 			Return False
 		End If
 
-		' This path is for an object that was just saved, whose fields already match the row. Only
-		' the status flips to OBJNEW, so the next SaveToDB inserts a copy. The ID is kept here,
-		' unlike the reload path below, but GetInsertSQL does not use it. LoadFromDB leaves the
-		' status at OBJMODI, so a freshly loaded object takes the reload path instead.
+		' This path is for an object that was just saved, whose fields already match the row. As
+		' on the reload path below, the ID is dropped and the status flips to OBJNEW, so the next
+		' SaveToDB inserts a copy. LoadFromDB leaves the status at OBJMODI, so a freshly loaded
+		' object takes the reload path instead.
 		If lKey = lCusDetailID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJSYNC Then
+			lCusDetailID = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJNEW
 			Return True
 		Else
