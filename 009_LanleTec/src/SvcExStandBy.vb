@@ -471,10 +471,10 @@ L1:
         Dim bResult As Boolean
         If lKey < 0 Then lKey = lExStandByID
         If lKey < 0 Then Return False
-        ' Shortcut for a loaded, unchanged record: there is no reload, and the key keeps the
-        ' source value until SaveToDB inserts and replaces it. The reload path below sets the key
-        ' to -1 at once.
+        ' Shortcut for a loaded, unchanged record: there is no reload. As on the reload path below,
+        ' the key is set to -1 at once.
         If lKey = lExStandByID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusFree Then
+            lExStandByID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjStatusBorn
             Return True
         End If
