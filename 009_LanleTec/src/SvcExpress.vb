@@ -350,9 +350,10 @@ Public Class SvcExpress
         If lKey < 0 Then Return False
 
         ' This is the shortcut for an object just saved with no edits since. Its fields already
-        ' match the row, so it only drops back to New and the next save inserts a second row with
-        ' the same values.
+        ' match the row, so as on the reload path it only loses the key and drops back to New, and
+        ' the next save inserts a second row with the same values.
         If lKey = lExpressID And lObjStatus = SysObjStatusAdded Then
+            lExpressID = -1
             lObjStatus = SysObjStatusNew
             Return True
         End If
