@@ -264,10 +264,10 @@ Public Class SvcHBLFee
             Return False
         End If
         
-        ' The record is already loaded from this key, so no read is needed. Switching to SysNull
-        ' is enough to make the save insert, and the old HBLFeeID stays until the insert replaces
-        ' it.
+        ' The record is already loaded from this key, so no read is needed. As on the reload path,
+        ' the key is dropped and the status set to SysNull, so the save inserts.
         If lKey = lHBLFeeID And lObjStatus = SysObjStatusConstants.SysLoad Then
+            lHBLFeeID = -1
             lObjStatus = SysObjStatusConstants.SysNull
             Return True
         End If
