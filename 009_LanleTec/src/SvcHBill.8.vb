@@ -1472,10 +1472,11 @@ LoadFromDB_Error:
         If lKey < 0 Then Return False
 
         ' This shortcut copies the record already in memory without reading the database, and the
-        ' current values become the copy. lHBillID keeps the source row's ID until SaveToDB
-        ' replaces it with the inserted row's ID. Only an unedited loaded object takes this path.
-        ' In nObjIsAlter the row is reread below and unsaved edits are lost.
+        ' current values become the copy. As on the reload path, lHBillID drops to -1. Only an
+        ' unedited loaded object takes this path. In nObjIsAlter the row is reread below and unsaved
+        ' edits are lost.
         If (lKey = lHBillID) And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.nObjIsLoad) Then
+            lHBillID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.nObjIsNew
             Return True
         End If
