@@ -84,9 +84,11 @@ Public Class SvcInvoAcc
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lInvoAccID
         If lKey < 0 Then Return False
-        ' A repeat copy right after a save only resets the status to Init without reloading, so
-        ' the next save inserts another row with the same AccountID and InvoiceID.
+        ' A repeat copy right after a save does not reload: as on the reload path, it drops the ID
+        ' and resets the status to Init, so the next save inserts another row with the same
+        ' AccountID and InvoiceID.
         If lKey = lInvoAccID And lObjStatus = CType(CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusCopy, CalvoBex.SysConst.SysObjStatusConstants) Then
+            lInvoAccID = -1
             lObjStatus = CType(CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusInit, CalvoBex.SysConst.SysObjStatusConstants)
             Return True
         End If
