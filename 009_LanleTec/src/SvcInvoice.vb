@@ -1927,11 +1927,11 @@ L1:
         If lKey < 0 Then lKey = lInvoiceID
         If lKey < 0 Then Return False
 
-        ' Shortcut: the object already holds this unchanged row, so no read is needed. InvoiceID
-        ' keeps the source key until SaveToDB replaces it with the inserted ID. A DirtyState
-        ' object with the same key does not take this path. It is reloaded, so its unsaved edits
-        ' are not carried into the copy.
+        ' Shortcut: the object already holds this unchanged row, so no read is needed. As on the
+        ' reload path, InvoiceID drops to -1. A DirtyState object with the same key does not take
+        ' this path. It is reloaded, so its unsaved edits are not carried into the copy.
         If lKey = lInvoiceID And lObjStatus = SysObjStatusConstants.GhostState Then
+            lInvoiceID = -1
             lObjStatus = SysObjStatusConstants.NewState
             Return True
         End If
