@@ -337,10 +337,11 @@ L1:
         End If
 
         ' Fast path with no database read: only when this exact row is loaded and unchanged. An
-        ' edited object (status Update) is reloaded, so its edits are lost. On this path
-        ' InvoiceDtlID keeps the source ID until SaveToDB replaces it with the inserted ID.
+        ' edited object (status Update) is reloaded, so its edits are lost. As on the reload path,
+        ' InvoiceDtlID drops to -1.
         bIsData = ((lKey = lInvoiceDtlID) And (lObjStatus = SysObjStatusConstants.SysObjStatusLoadFromDB))
         If bIsData = True Then
+            lInvoiceDtlID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNew
             Return True
         Else
