@@ -518,9 +518,10 @@ Public Class SvcOrderAccident
         If lKey < 0 Then CopyFromDB = False : Exit Function
 
         ' omsLoad is reached through a successful SaveToDB or the ObjStatus setter, so the values
-        ' in memory already match this key's row and no reread is done; only the status flips to
-        ' omsNew. AccidentID keeps the old key here until the insert in SaveToDB replaces it.
+        ' in memory already match this key's row and no reread is done. As on the reload path,
+        ' AccidentID drops to -1 and the status flips to omsNew.
         If lKey = lAccidentID And lObjStatus = SysObjStatusConstants.omsLoad Then
+            lAccidentID = -1
             lObjStatus = SysObjStatusConstants.omsNew
             CopyFromDB = True : Exit Function
         End If
