@@ -565,9 +565,9 @@ ErrHandler:
         If lKey < 0 Then Return False
 
         ' The object already holds that row unchanged, so the in-memory fields are reused without
-        ' a second read. OrderAirID keeps its value in this branch, but in NEW state SaveToDB
-        ' replaces it with the inserted ID.
+        ' a second read. As on the reload path, OrderAirID is detached from the source row.
         If lKey = lOrderAirID And lObjStatus = SysObjStatusConstants.OBJ_STATUS_INIT Then
+            lOrderAirID = (-1)
             lObjStatus = SysObjStatusConstants.OBJ_STATUS_NEW
             Return True
         End If
