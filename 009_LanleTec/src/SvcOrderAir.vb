@@ -483,8 +483,9 @@ Public Class SvcOrderAir
         If lKey < 0 Then Return False
 
         ' The in-memory values already match this row unchanged, so the database read is skipped.
-        ' The ID stays as it is until SaveToDB overwrites it with the inserted ID.
+        ' As on the reload path, the ID is detached from the source row.
         If lKey = lOrderAirID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjUnmodify Then
+            Me.lOrderAirID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjNew
             Return True
         End If
