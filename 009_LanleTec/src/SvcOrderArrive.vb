@@ -227,8 +227,10 @@ Public Class SvcOrderArrive
         If lKey < 0 Then Return False
         '查询拷贝状态
         If lKey = lOrderArriveID And lObjStatus = SysObjStatusConstants.enuDataReady Then
-            ' Same key and already saved: the fields are kept and only the status drops to
-            ' no-data, so the next SaveToDB inserts them as a new row and takes the new ID.
+            ' Same key and already saved: the fields are kept; as on the reload path, the key is
+            ' dropped and the status drops to no-data, so the next SaveToDB inserts them as a new
+            ' row.
+            lOrderArriveID = -1
             lObjStatus = SysObjStatusConstants.enuNoData
             Return True
         Else
