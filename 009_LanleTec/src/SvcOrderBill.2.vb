@@ -1418,11 +1418,11 @@ L1: ClearData(False)
         If bOK Then Return False
         ' The first = assigns and the rest compares. And binds looser than =, so bOK is true only
         ' when lKey equals the current id and the object is Loaded. In that case the fields in
-        ' memory already match the stored row, so the copy is made by switching the status to
-        ' Empty without a database read. lOrderBillID keeps the source key until SaveToDB replaces
-        ' it with the id the insert returns.
+        ' memory already match the stored row, so the copy is made without a database read: as on
+        ' the reload path, lOrderBillID drops to -1 and the status switches to Empty.
         bOK = lKey = lOrderBillID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusLoaded
         If bOK Then
+            lOrderBillID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusEmpty
             Return True
         End If
