@@ -126,10 +126,10 @@ Public Class SvcOrderCargoName
     Public function CopyFromDB(Optional ByVal lKey as integer=-1) as boolean
         if lKey<0 then lKey= lOrderCargoNameID
         if lKey<0 then CopyFromDB = False : exit function 
-        ' Right after a save the fields already match the row, so only the status changes. The
-        ' next SaveToDB inserts a copy and overwrites the key.
+        ' Right after a save the fields already match the row, so it is not read again. As on the
+        ' reload path, the key is dropped and the next SaveToDB inserts a copy.
         if lKey = lOrderCargoNameID and lObjStatus = SysConst.SysObjStatusConstants.OBJ_EXIST then
-            ' 保留原来的主键信息
+            lOrderCargoNameID= -1
             lObjStatus = SysConst.SysObjStatusConstants.OBJ_NEW
             CopyFromDB = True
         Else
