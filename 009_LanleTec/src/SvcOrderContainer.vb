@@ -299,10 +299,10 @@ Public Class SvcOrderContainer
     Public function CopyFromDB(Optional ByVal lKey as integer=-1) as boolean
         if lKey<0 then lKey= lOrderContainerID
         if lKey<0 then CopyFromDB = False : exit function 
-        ' Right after a save the fields already match the row, so only the status flips to
-        ' OBJ_NEW. The old key stays until SaveToDB replaces it with the new row's ID.
+        ' Right after a save the fields already match the row, so it is not read again. As on the
+        ' reload path, the key is dropped and the status flips to OBJ_NEW.
         if lKey = lOrderContainerID and lObjStatus = SysConst.SysObjStatusConstants.OBJ_EXIST then
-            ' 保留原来的主键信息
+            lOrderContainerID= -1
             lObjStatus = SysConst.SysObjStatusConstants.OBJ_NEW
             CopyFromDB = True
         Else
