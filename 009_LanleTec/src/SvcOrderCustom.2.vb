@@ -792,11 +792,11 @@ SvcOrderCustom_LoadFrom_Err:
             Return False
         End If
 
-        ' When this key is already loaded and unedited, the fields already match the row, so only
-        ' the status flips to New. The ID is kept here, but SaveToDB overwrites it with the
-        ' inserted ID. A Changed record does not take this shortcut: it is reloaded, and unsaved
-        ' edits are lost.
+        ' When this key is already loaded and unedited, the fields already match the row, so it is
+        ' not read again; as on the reload path, the ID drops to -1 and the status flips to New. A
+        ' Changed record does not take this shortcut: it is reloaded, and unsaved edits are lost.
         If lKey = lOrderCustomID And lObjStatus = SysObjStatusConstants.cstObjLoaded Then
+            lOrderCustomID = -1
             lObjStatus = SysObjStatusConstants.cstObjNew
 
             Return True
