@@ -1361,10 +1361,11 @@ Public Class SvcOrderCustom
         If lKey < 0 Then Return False
 
         ' This path runs when the same record was just saved and not edited since. It turns
-        ' the record into a new copy in place. No query runs and the fields stay as they are,
-        ' so the next SaveToDB inserts them as another row. The old ID stays in lOrderCustomID
-        ' until that insert replaces it, and GetInsertSQL never reads it.
+        ' the record into a new copy in place. No query runs and the fields stay as they are;
+        ' as on the load path, the ID drops to -1 and the status to Status_New, so the next
+        ' SaveToDB inserts them as another row.
         If (lKey = lOrderCustomID) And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Status_Add) Then
+            lOrderCustomID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Status_New
             Return True
         End If
