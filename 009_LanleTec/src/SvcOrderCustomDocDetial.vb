@@ -480,9 +480,10 @@ Public Class SvcOrderCustomDocDetial : Inherits CalvoBex.SysBaseCargo
         If lKey < 0 Then lKey = lCustomDocDetialID
         If lKey < 0 Then Return False
         ' When the current key is already saved and unchanged, no reload happens: the field values
-        ' stay, only the status flips to New, and the next SaveToDB inserts them as a second row.
-        ' The id is not reset here, but SaveToDB overwrites it on insert.
+        ' stay; as on the reload path, the id drops to -1 and the status flips to New, and the next
+        ' SaveToDB inserts them as a second row.
         If lKey = lCustomDocDetialID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusActive Then
+            lCustomDocDetialID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
             Return True
         End If
