@@ -554,8 +554,9 @@ ErrProc:
         ' 判断是否对象重读
         If (lKey = lOrderCustomerID) And (lObjStatus = SysObjStatusConstants.SYS_OBJ_STATUS_LOADED) Then
             ' If this object already holds row lKey unchanged from the database, no reread is
-            ' needed; switching to NEW makes the next SaveToDB insert a copy. The ID is kept here,
-            ' but the insert does not use it and SaveToDB replaces it with the new row's identity.
+            ' needed. As on the reload path, the ID is cleared to -1 and the status switched to NEW,
+            ' so the next SaveToDB inserts a copy.
+            lOrderCustomerID = -1
             lObjStatus = SysObjStatusConstants.SYS_OBJ_STATUS_NEW
 
             Return True
