@@ -379,9 +379,10 @@ LoadERR:
         If lKey < 0 Then lKey = lOrderPortID
         If lKey < 0 Then Return False
         ' Shortcut: when the key is the record already loaded and nothing is pending, the fields
-        ' in memory are reused without another read. Only the status flips to New, so the next
-        ' SaveToDB inserts a copy. Note that lOrderPortID keeps its old value on this path.
+        ' in memory are reused without another read. As on the reload path, the ID is dropped and
+        ' the status flips to New, so the next SaveToDB inserts a copy.
         If lKey = lOrderPortID And lObjStatus = SysObjStatusConstants.SysObjStatusNormal Then
+            lOrderPortID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNew
             Return True
         End If
