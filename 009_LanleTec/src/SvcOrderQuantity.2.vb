@@ -336,8 +336,9 @@ L1:
         If lKey < 0 Then
             Return False
         End If
-        '相同数据,只修改状态,返回成功
+        '相同数据,主键置-1并修改状态,返回成功
         If lKey = lOrderQuantityID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_IS_SAVE Then
+            lOrderQuantityID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYS_NEW_UNSAVE
             Return True
         End If
