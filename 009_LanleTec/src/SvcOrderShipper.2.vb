@@ -276,10 +276,11 @@ labErrH:
         If lKey < 0 Then lKey = lOrderShipperID
         If lKey < 0 Then Return False
 
-        ' The same row is already loaded, so it is not read again. Marking it New makes the next
-        ' SaveToDB insert a copy and replace the kept ID with the new key.
+        ' The same row is already loaded, so it is not read again. As on the reload path, the ID
+        ' drops to -1 and the status to New, so the next SaveToDB inserts a copy.
         If lKey = lOrderShipperID And lObjStatus = SysObjStatusConstants.enuSysObjUpdate Then
 
+            lOrderShipperID = -1
             lObjStatus = SysObjStatusConstants.enuSysObjNew
             Return True
 
