@@ -361,6 +361,7 @@ LErrorHandle:
         If bRet Then
             Return False
         ElseIf lKey = lOrderStockID And lObjStatus = 1 Then
+            lOrderStockID = -1
             lObjStatus = 0
             Return True
         End If
