@@ -481,9 +481,10 @@ Public Class SvcOrderStock
         If lKey < 0 Then Return False
 
         ' When the copy source is already the saved current record, its fields are still in
-        ' memory, so it only flips to OB_EMPTY and skips the reload. OrderStockID keeps the old
-        ' value here until SaveToDB overwrites it with the new insert ID.
+        ' memory, so it skips the reload; as on the reload path, OrderStockID drops to -1 and the
+        ' status flips to OB_EMPTY.
         If lKey = lOrderStockID And lObjStatus = SysConst.SysObjStatusConstants.OB_NORMAL Then
+            lOrderStockID = -1
             lObjStatus = SysConst.SysObjStatusConstants.OB_EMPTY
             Return True
         End If
