@@ -283,10 +283,10 @@ Public Class SvcOrderVslvoyage
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lOrderVslvoyageID
         If lKey < 0 Then Return False
-        ' A record this object has just saved is not read again. Switching to New makes the next
-        ' SaveToDB insert a new row, and that save replaces the ID with the one the insert
-        ' returns.
+        ' A record this object has just saved is not read again. As on the reload path, the ID is
+        ' dropped and the status switched to New, so the next SaveToDB inserts a new row.
         If lKey = lOrderVslvoyageID And lObjStatus = SysObjStatusConstants.ObjStatus_Saved Then
+            lOrderVslvoyageID = -1
             lObjStatus = SysObjStatusConstants.ObjStatus_New
             Return True
         End If
