@@ -1294,6 +1294,7 @@ L1:
 
         ' 已装载过的数据据直接拷贝
         If lKey = lPreBillID And lObjStatus = SysObjStatusConstants.S_OJ_EDIT Then
+            lPreBillID = -1
             lObjStatus = SysObjStatusConstants.S_OJ_NEW
             Return True
         End If
