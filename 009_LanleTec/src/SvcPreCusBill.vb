@@ -313,10 +313,11 @@ Public Class SvcPreCusBill
             CopyFromDB = False
             Exit Function
         End If
-        ' Same key and just saved: the fields in memory already match the row, so only the status
-        ' flips to New and nothing is reloaded. The next SaveToDB then inserts these values as a
-        ' further row.
+        ' Same key and just saved: the fields in memory already match the row, so nothing is
+        ' reloaded. As on the reload path, the key drops to -1 and the status flips to New, and the
+        ' next SaveToDB then inserts these values as a further row.
         If lKey = lPreCusBillID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysOS_NewSaved Then
+            lPreCusBillID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysOS_New
             CopyFromDB = True
             Exit Function
