@@ -509,9 +509,10 @@ Public Class SvcPreCusDetail
         If lKey < 0 Then Return False '没有键值，退出
 
         ' Shortcut for copying the record that was just saved: the fields already match the
-        ' row, so only the status flips to New_Data and nothing is read again. PreCusDetailID
-        ' keeps the saved key until SaveToDB inserts and replaces it with the new one.
+        ' row, so nothing is read again. As on the reload path, PreCusDetailID is dropped and the
+        ' status flips to New_Data.
         If lKey = lPreCusDetailID And lObjStatus = SysObjStatusConstants.Saved Then
+            lPreCusDetailID = -1
             lObjStatus = SysObjStatusConstants.New_Data
             CopyFromDB = True
         Else
