@@ -262,9 +262,10 @@ L1:
             Return False
         End If
 
-        ' If this row is already loaded and unedited, no reload is needed. Marking it new is
-        ' enough to make the next SaveToDB insert a copy.
+        ' If this row is already loaded and unedited, no reload is needed. As on the reload path,
+        ' the ID is reset and the row marked new, so the next SaveToDB inserts a copy.
         If lKey = lSalesPlanID And lObjStatus = SysObjStatusConstants.stUnchanged Then
+            lSalesPlanID = -1
             lObjStatus = SysObjStatusConstants.stBrandNew
             Return True
         End If
