@@ -1847,6 +1847,7 @@ Public Class SvcTruckBill
         If lKey < 0 Then
             Return False
         ElseIf lKey = lTruckBillID And lObjStatus = SysObjStatusConstants.sys_ObjStatusUnchanged Then
+            lTruckBillID = -1
             lObjStatus = SysObjStatusConstants.sys_ObjStatusNew
             Return True
         Else
