@@ -802,10 +802,10 @@ Public Class SysAccLog
         If lKey < 0 Then Return False
 
         ' This shortcut runs only when the status is Orginal, and only a successful SaveToDB sets
-        ' that. The fields then already match the stored row, so no read is needed. lAccLogID
-        ' keeps the old key here, and the next SaveToDB inserts a row and replaces it with the new
-        ' key.
+        ' that. The fields then already match the stored row, so no read is needed. As on the
+        ' reload path, lAccLogID drops to -1 and the status to None, so the next SaveToDB inserts.
         If lKey = lAccLogID And lObjStatus = SysObjStatusConstants.Orginal Then
+            lAccLogID = -1
             lObjStatus = SysObjStatusConstants.None
             Return True
         End If
