@@ -480,6 +480,7 @@ Public Class SysAccOverLog
 
         ' --- 若是同类主键，就直接更新状态并返回
         If lKey = lAccOverLogID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjNormal Then
+            lAccOverLogID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjInitNew ' - 改变对象状态
             Return True
         End If
