@@ -196,10 +196,11 @@ Public Class TsExchRate
             Return (False)
         End If
 
-        ' The object was just saved under this same id, so its fields already match the row. It
-        ' only flips back to New, and the next SaveToDB inserts a copy and replaces the id with
-        ' the new one.
+        ' The object was just saved under this same id, so its fields already match the row. As
+        ' on the reload path, the id goes to -1 and the status back to New, and the next SaveToDB
+        ' inserts a copy.
         If lKey = lExchRateID And lObjStatus = SysObjStatusConstants.sysObjStatusSaved Then
+            lExchRateID = -1
             lObjStatus = SysObjStatusConstants.sysObjStatusNew
             Return (True)
         Else
