@@ -701,9 +701,10 @@ L1:
         End If
 
         ' This is a shortcut for a record that was loaded and not edited since. There is no
-        ' database read; the current values become the copy. lInputFeeID keeps the old key until
-        ' SaveToDB replaces it with the new insert ID.
+        ' database read; the current values become the copy. As on the reload path, lInputFeeID
+        ' drops to -1.
         If lKey = Me.lInputFeeID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_READONLY Then
+            lInputFeeID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_NEW
             CopyFromDB = True
             Exit Function
