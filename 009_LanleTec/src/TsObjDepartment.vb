@@ -223,6 +223,7 @@ Public Class TsObjDepartment
         ' SaveToDB and LoadFromDB are the only places shown that set Persistent. An edited object
         ' is Modified and is read again from the database.
         If (lKey = lObjDepartmentID) And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusPersistent) Then
+            lObjDepartmentID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
             Return True
         End If
