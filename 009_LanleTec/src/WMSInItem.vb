@@ -1279,9 +1279,10 @@ Public Class WMSInItem
         If lKey < 0 Then lKey = lInItemID
         If lKey < 0 Then Return False
         ' The object already holds the saved row for this key, so the database is not read again.
-        ' The in-memory values are kept and only the status turns to Empty, so the next SaveToDB
-        ' inserts them as a new row. InItemID keeps the old key until that insert replaces it.
+        ' The in-memory values are kept; as on the reload path, InItemID drops to -1 and the status
+        ' turns to Empty, so the next SaveToDB inserts them as a new row.
         If lKey = lInItemID And lObjStatus = SysObjStatusConstants.Initialized Then
+            lInItemID = -1
             lObjStatus = SysObjStatusConstants.Empty
             Return True
         End If
