@@ -1171,10 +1171,10 @@ Public Class WMSInMain
         If lKey < 0 Then Return False
 
         ' This is the shortcut for copying the record already held when it has no pending
-        ' edits. The fields already match the row, so only the status is flipped to force an
-        ' insert. Unlike the reload path below, lInMainID keeps the source ID until SaveToDB
-        ' replaces it with the new row's key.
+        ' edits. The fields already match the row, so it is not read again; as on the reload path
+        ' below, lInMainID drops to -1 and the status is flipped to force an insert.
         If (lKey = lInMainID And lObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_New) Then
+            lInMainID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SysObjStatus_UnSync
             Return True
         End If
