@@ -1240,11 +1240,10 @@ ErrorHandler:
             Exit Function
         End If
         ' When the key is this object's own ID and nothing is unsaved, the in-memory values
-        ' already match the row. No reload happens and the status just flips to NEW. The ID is
-        ' left as it is, because SaveToDB's insert never writes InPreItemID and overwrites the
-        ' field with the new identity. For example, after LoadFromDB(42), CopyFromDB(42) keeps ID
-        ' 42 until SaveToDB inserts and replaces it with the identity the database returns.
+        ' already match the row. No reload happens; as on the reload path, the ID drops to -1 and
+        ' the status flips to NEW.
         If lKey = lInPreItemID And lObjStatus = SysObjStatusConstants.STATUS_SAVED Then
+            lInPreItemID = -1
             lObjStatus = SysObjStatusConstants.STATUS_NEW
             Return True
         End If
