@@ -652,10 +652,10 @@ L1:
             Return False
         End If
 
-        ' When this key is already loaded and unchanged, nothing is reloaded. The status just
-        ' flips to SYSOBJ_INSERT. RailwayID keeps its value here, but SaveToDB overwrites it with
-        ' the new key once the insert runs.
+        ' When this key is already loaded and unchanged, nothing is reloaded. As on the reload
+        ' path, RailwayID drops to -1 and the status flips to SYSOBJ_INSERT.
         If lKey = lRailwayID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYSOBJ_LOW Then
+            lRailwayID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SYSOBJ_INSERT
             Return True
         End If
