@@ -230,9 +230,10 @@ L1:
         If lKey < 0 Then lKey = lConsultID
         blnResult = lKey < 0
         If blnResult Then CopyFromDB = False : Exit Function
-        ' An entry already loaded and unchanged is not read again. It only becomes NEW, so the
-        ' next SaveToDB inserts a new row, and that insert overwrites lConsultID.
+        ' An entry already loaded and unchanged is not read again. As on the reload path, lConsultID
+        ' drops to -1 and the entry becomes NEW, so the next SaveToDB inserts a new row.
         If lKey = lConsultID And lObjStatus = SysObjStatusConstants.OBJSTATUS_OK Then
+            lConsultID = -1
             lObjStatus = SysObjStatusConstants.OBJSTATUS_NEW
             CopyFromDB = True : Exit Function
         End If
