@@ -282,9 +282,10 @@ Public Class svcApplication
             Return False
         End If
         ' When the key is this object's own row and its data is saved and unchanged, memory
-        ' already matches the database, so only the status changes. The ID is kept here, and
-        ' SaveToDB replaces it with the new insert ID.
+        ' already matches the database, so it is not read again. As on the reload path, the ID is
+        ' cleared and the status changes.
         If lKey = lApplicationID And lObjStatus = SysObjStatusConstants.SYS_OBJ_STATUS_INITIAL Then
+            lApplicationID = -1
             lObjStatus = SysObjStatusConstants.SYS_OBJ_STATUS_NEW
             CopyFromDB = True
         Else
