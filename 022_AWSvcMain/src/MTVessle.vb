@@ -388,8 +388,8 @@ L1:
     '备忘：主要用于复本的创建
     Public Function CopyFromDB(Optional lKey As Integer = -1) As Boolean
         ' Makes this object a copy of record lKey, which SaveToDB then inserts as a new row. When
-        ' that key is already loaded, the fields in memory are reused and only the status flips to
-        ' New, with no database read.
+        ' that key is already loaded, the fields in memory are reused with no database read; the
+        ' key is set to -1 and the status flips to New on both paths.
         If (lKey < 0) Then
             lKey = lVessleNo
         End If
@@ -403,6 +403,7 @@ L1:
         ' 检查当前对象是否已经处于载入的状态
         If ((lKey = lVessleNo) And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusDBLoaded)) Then
             ' 移型对象的状态
+            lVessleNo = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjStatusNew
             CopyFromDB = True
         Else
