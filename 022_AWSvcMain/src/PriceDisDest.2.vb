@@ -150,13 +150,15 @@ ErrorHandle:
         '读入数据
         If lKey < 0 Then lKey = lPriDisDestID
 
-        ' When the key is the row already loaded, the data is not read again. Only the status
-        ' becomes NEW, so the next SaveToDB inserts these values as a new row.
+        ' When the key is the row already loaded, the data is not read again. As on the reload path,
+        ' the ID drops to -1 and the status becomes NEW, so the next SaveToDB inserts these values
+        ' as a new row.
         If lKey < 0 Then
             Return False
         ElseIf lKey = lPriDisDestID _
             And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_LOADED Then
             '当前数据已装入 不必再装入
+            lPriDisDestID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_NEW
 
             Return True
