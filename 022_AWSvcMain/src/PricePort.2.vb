@@ -190,10 +190,10 @@ L1:
             Exit Function
         End If
 
-        ' The same row is already loaded and unchanged, so there is no reread and only the status
-        ' flips to New. The ID stays set here, but SaveToDB replaces it with the insert ID, so the
-        ' copy is still written as a new row.
+        ' The same row is already loaded and unchanged, so there is no reread. As on the reload
+        ' path, the ID drops to -1 and the status flips to New, so the copy is written as a new row.
         If lKey = lPriPortID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.lObjStatusSaved Then
+            lPriPortID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.lObjStatusNew
             CopyFromDB = True
             Exit Function
