@@ -188,10 +188,9 @@ Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         '不用调入数据库,避免占用太多网络资源
         
         '修改状态
+        lPriPortID = -1
         lObjStatus = SysObjStatusConstants.SysObjStatus_UpdateNew
         
-        ' This branch keeps the old ID in memory. SaveToDB overwrites it with the inserted ID, so
-        ' the old row is never updated.
         CopyFromDB = True
     ElseIf LoadFromDB(lKey) Then
         '修改状态
