@@ -943,9 +943,10 @@ L1:
         If lKey < 0 Then
             Return False
         End If
-        ' Same ID and freshly loaded: the row is not read again, the object is only marked
-        ' unchanged, and it keeps its ID.
+        ' Same ID and freshly loaded: the row is not read again. As on the reload path, the ID
+        ' drops to -1 and the object is marked unchanged.
         If (lKey = lAccountID) And (lObjStatus = SysObjStatusConstants.SYS_LOADED) Then
+            lAccountID = -1
             lObjStatus = SysObjStatusConstants.SYS_UNCHANGED
             Return True
         End If
