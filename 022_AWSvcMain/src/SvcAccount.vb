@@ -1115,8 +1115,9 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lAccountID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_Saved Then
-            ' The row is already loaded, so only the status flips. AccountID keeps its value until
-            ' the insert replaces it.
+            ' The row is already loaded, so it is not read again. As on the reload path, AccountID
+            ' drops to -1 and the status flips.
+            lAccountID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OBJ_New
 
             Return True
