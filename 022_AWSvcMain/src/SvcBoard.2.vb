@@ -354,9 +354,11 @@ L1:
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lBoardID
         If lKey < 0 Then Return False
-        ' Same key already loaded and unchanged: only the status flips, which skips a second read.
-        ' An Editing object with the same key is reloaded, discarding unsaved edits.
+        ' Same key already loaded and unchanged: a second read is skipped, and as on the reload
+        ' path BoardID drops to -1 and the status flips. An Editing object with the same key is
+        ' reloaded, discarding unsaved edits.
         If lKey = lBoardID And lObjStatus = SysConst.SysObjStatusConstants.SysStatusExisting Then
+            lBoardID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SysStatusClear
             Return True
         End If
