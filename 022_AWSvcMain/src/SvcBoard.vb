@@ -373,6 +373,7 @@ ErrorHand:
         If (lKey < 0) Then
             CopyFromDB = False
         ElseIf ((lKey = lBoardID) And (lObjStatus = SysConst.SysObjStatusConstants.SYS_CONST_OBJ_STATUS_LOADED)) Then
+            lBoardID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SYS_CONST_OBJ_STATUS_NEW
             CopyFromDB = True
         Else
