@@ -320,8 +320,9 @@ ErrorHandle:
 
         ElseIf (lKey = lBoardDetailID And lObjStatus = SysConst.SysObjStatusConstants.sysLoad) Then
 
-            ' The same row is already loaded and unchanged, so only the status changes. The key
-            ' keeps its old value until the insert replaces it.
+            ' The same row is already loaded and unchanged, so it is not read again. As on the
+            ' reload path, the key becomes -1 and the status changes.
+            lBoardDetailID = -1
             lObjStatus = SysConst.SysObjStatusConstants.sysNew
 
             CopyFromDB = True
