@@ -206,9 +206,10 @@ errLoadFromDB:
 			Exit Function
 		End If
 		' When the key is the record already loaded, no query runs: the fields in memory become
-		' the copy and only the status flips to New.
+		' the copy, and as on the reload path the key drops to -1 and the status flips to New.
 		If lKey = lExpressDtlID Then
 			If lObjStatus = SysConst.SysObjStatusConstants.objLoaded Then
+				lExpressDtlID = -1
 				lObjStatus = SysConst.SysObjStatusConstants.objNew
 				CopyFromDB = True
 				Exit Function
