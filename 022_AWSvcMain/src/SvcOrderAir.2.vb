@@ -447,11 +447,11 @@ L1:
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lOrderAirID
         If lKey < 0 Then Return False
-        ' When this key is already loaded, the object is only flagged New, with no database round
-        ' trip. The ID is kept here, unlike in the reload path, and the insert in SaveToDB
-        ' replaces it with the new key. When the key differs, the reload discards any unsaved
-        ' edits.
+        ' When this key is already loaded, there is no database round trip; as on the reload
+        ' path, the ID drops to -1 and the object is flagged New. When the key differs, the
+        ' reload discards any unsaved edits.
         If lKey = lOrderAirID And lObjStatus = SysObjStatusConstants.SysObjStatusLoaded Then
+            lOrderAirID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNew
             Return True
         End If
