@@ -460,9 +460,8 @@ L1:
     End Function
     ''' <summary>
     ''' Turns this object into an unsaved copy so the next SaveToDB inserts a new row. When the same
-    ''' key is already loaded and unchanged, nothing is read again and the old ID stays until that
-    ''' save replaces it. A changed object with the same key is reloaded from the database, which
-    ''' drops the edits.
+    ''' key is already loaded and unchanged, nothing is read again; the ID becomes -1 on both paths.
+    ''' A changed object with the same key is reloaded from the database, which drops the edits.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal lKey As Int32 = -1) As Boolean
         If lKey < 0 Then             '采用缺省主关健字查询
@@ -472,6 +471,7 @@ L1:
             CopyFromDB = False
         Else
             If lKey = lOrderAirID And lObjStatus = SysObjStatusConstants.SysStatusLoad Then
+                lOrderAirID = -1
                 lObjStatus = SysObjStatusConstants.SysStatusNew
                 CopyFromDB = True
             ElseIf LoadFromDB(lKey) Then
