@@ -114,8 +114,8 @@ L1:
         LoadFromDB = False
     End Function
     ''' <summary>
-    ''' Turns a stored record into an unsaved copy, so the next SaveToDB inserts a new row. In the
-    ''' shortcut case the old id stays until the insert replaces it.
+    ''' Turns a stored record into an unsaved copy, so the next SaveToDB inserts a new row. The id
+    ''' becomes -1, also in the shortcut case.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = Me.lOrderCargoNameID
@@ -123,6 +123,7 @@ L1:
             Return False
         End If
         If lKey = Me.lOrderCargoNameID And Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OSLoad Then
+            Me.lOrderCargoNameID = -1
             Me.lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.OSNew
             Return True
         End If
