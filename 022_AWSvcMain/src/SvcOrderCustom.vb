@@ -322,6 +322,7 @@ Public Class SvcOrderCustom
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lOrderCustomID And lObjStatus = SysObjStatusConstants.SysObjStatusNormal Then
+            lOrderCustomID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNewNoSave
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
