@@ -786,8 +786,8 @@ L1:
 
     ''' <summary>
     ''' Loads a fee as a template for a new one: status becomes New so the next SaveToDB inserts a
-    ''' copy. If the same fee is already loaded, it is reused without a database read. The id kept
-    ''' in that branch does not matter, because SaveToDB replaces it with the inserted id.
+    ''' copy. If the same fee is already loaded, it is reused without a database read. The id
+    ''' becomes -1 in both branches.
     ''' </summary>
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
 
@@ -795,6 +795,7 @@ L1:
         If lKey < 0 Then
             Return False
         ElseIf lKey = lOrderFeeID And lObjStatus = SysObjStatusConstants.SysObjStatusLoaded Then
+            lOrderFeeID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNew
             Return True
         Else
