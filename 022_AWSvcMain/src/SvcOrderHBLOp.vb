@@ -171,6 +171,7 @@ L1:
 		If lKey < 0 Then
 			CopyFromDB = False
 		ElseIf lKey = lOrderHBLOpID And lObjStatus = 1 Then
+			lOrderHBLOpID = -1
 			lObjStatus = 0
 			CopyFromDB = True
 		ElseIf LoadFromDB(lKey) Then
