@@ -196,10 +196,11 @@ L1:
             Return False
         End If
 
-        ' When this record is already loaded and unchanged, no reload is needed. Switching to New
-        ' is enough to make the next save insert a copy.
+        ' When this record is already loaded and unchanged, no reload is needed. As on the reload
+        ' path, the ID is dropped and the status switched to New, so the next save inserts a copy.
         bRes = (lKey = lOrderOperateID And lObjStatus = SysConst.SysObjStatusConstants.ObjStNormal)
         If bRes Then
+            lOrderOperateID = -1
             lObjStatus = SysConst.SysObjStatusConstants.ObjStNew
             Return True
         End If
