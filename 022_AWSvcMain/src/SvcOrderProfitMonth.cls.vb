@@ -296,6 +296,7 @@ L1:
 		If lKey < 0 Then lKey = lOrderProfitMonthID
 		If lKey < 0 Then Return False
 		If lKey = lOrderProfitMonthID And lObjStatus = SysObjStatusConstants.Original Then
+			lOrderProfitMonthID = -1
 			lObjStatus = SysObjStatusConstants.New_
 			Return True
 		End If
