@@ -364,6 +364,7 @@ LoadLineProp:
 
             '判断键值是否是已经加载的对象
             If (lKey = lOrderProfitMonthID And lObjStatus = ObjStatusLoad) Then
+                lOrderProfitMonthID = -1
                 lObjStatus = ObjStatusNew
                 CopyFromDB = True
             Else
