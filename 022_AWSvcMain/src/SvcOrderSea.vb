@@ -227,9 +227,9 @@ L1:
 	End Function
 	
 	''' <summary>
-	''' Prepares a copy that SaveToDB will insert as a new row. If this key is already loaded, only
-	''' the status changes to ObjOK. Otherwise the row is loaded, and the ID is reset to -1 so no
-	''' update can reach the source row.
+	''' Prepares a copy that SaveToDB will insert as a new row. If this key is already loaded, it
+	''' is not read again; otherwise the row is loaded. Either way the ID is reset to -1 and the
+	''' status changes to ObjOK, so no update can reach the source row.
 	''' </summary>
 	Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
 		
@@ -238,6 +238,7 @@ L1:
 		If lKey < 0 Then
 			CopyFromDB = False
 		ElseIf lKey = lOrderSeaID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjLoaded Then 
+			lOrderSeaID = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.ObjOK
 			CopyFromDB = True
 		ElseIf LoadFromDB(lKey) Then 
