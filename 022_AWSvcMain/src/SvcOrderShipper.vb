@@ -313,6 +313,7 @@ L1:
         ' read again.
         bFlag = (lKey = lOrderShipperID And lObjStatus = SysConst.SysObjStatusConstants.E_RecordLoaded)
         If bFlag Then
+            lOrderShipperID = -1
             lObjStatus = SysConst.SysObjStatusConstants.E_New
             Return True
         End If
