@@ -293,9 +293,11 @@ L1:
         If lKey < 0 Then Return False
 
         ' Same key already loaded and unchanged: the fields in memory already match the row, so
-        ' they are reused without a second read and only marked New.
+        ' they are reused without a second read; as on the reload path, the key drops to -1 and
+        ' the status to New.
         If lKey = lSvcTruckConBillID And _
            lObjStatus = SysObjStatusConstants.SysObjStatusBrowse Then
+            lSvcTruckConBillID = -1
             lObjStatus = SysObjStatusConstants.SysObjStatusNew
             Return True
         ElseIf LoadFromDB(lKey) Then
