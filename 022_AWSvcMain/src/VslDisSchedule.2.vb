@@ -284,10 +284,10 @@ L1:
             Return False
         End If
         ' When this key is already loaded and unchanged, the object is turned into a new one in
-        ' place without a reload; it keeps its ID until SaveToDB replaces it with the inserted
-        ' row's ID.
+        ' place without a reload; as on the reload path, its ID drops to -1.
         If lKey = lDisScheduleID And _
            lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SNormalStatus Then
+            lDisScheduleID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SNewStatus
             Return True
         Else
