@@ -175,9 +175,10 @@ L1:
         If lKey < 0 Then lKey = lScheduleCFSID
         If lKey < 0 Then Return False
 
-        ' The row is already loaded and unchanged, so it is not read again. The ID keeps the
-        ' source key until SaveToDB replaces it with the inserted one.
+        ' The row is already loaded and unchanged, so it is not read again. As on the reload
+        ' path, the ID drops to -1.
         If lKey = lScheduleCFSID And lObjStatus = SysObjStatusConstants.lObjStatusOpen Then
+            lScheduleCFSID = -1
             lObjStatus = SysObjStatusConstants.lObjStatusNew '新的记录状态
             Return True
         End If
