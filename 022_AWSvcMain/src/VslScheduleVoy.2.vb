@@ -345,10 +345,11 @@ L1:
         bResult = (lKey < 0)
         If bResult Then Return False
 
-        ' If that same row is already loaded, no reread is needed. Only the status flips, and the
-        ' old ID stays until SaveToDB replaces it with the inserted row's ID.
+        ' If that same row is already loaded, no reread is needed. As on the reload path, the ID
+        ' drops to -1 and the status flips.
         bResult = (lKey = lScheduleVoyID And lObjStatus = SysObjStatusConstants.SysObjLoad)
         If bResult Then
+            lScheduleVoyID = -1
             lObjStatus = SysObjStatusConstants.SysObjNew
             Return True
         End If
