@@ -329,10 +329,10 @@ errproc:
             Exit Function
         End If
         ' When this key is already loaded and unmodified, the copy is made in memory without a
-        ' read. The ID keeps its value here, but stsNew makes SaveToDB insert and overwrite it
-        ' with the new key.
+        ' read. As on the reload path, the ID drops to -1 and stsNew makes SaveToDB insert.
         bRet = (lKey = lVslvoyagePortID) And (lObjStatus = SysObjStatusConstants.stsNormal)
         If bRet Then
+            lVslvoyagePortID = -1
             lObjStatus = SysObjStatusConstants.stsNew
             CopyFromDB = True
             Exit Function
