@@ -521,6 +521,7 @@ ErrExit:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lWXUserID And lObjStatus = SysConst.SysObjStatusConstants.Read Then
+            lWXUserID = -1
             lObjStatus = SysConst.SysObjStatusConstants.NewCreate     '设置对象状态
 
             CopyFromDB = True
