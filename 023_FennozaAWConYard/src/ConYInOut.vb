@@ -1037,8 +1037,8 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lConYInOutID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.stObject Then
-            ' The old ID is kept here. GetInsertSQL does not write the ID, and SaveToDB replaces
-            ' it with the one the insert returns.
+            ' As on the reload path, the ID drops to -1; the insert assigns the real ID.
+            lConYInOutID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.stNew
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
