@@ -337,9 +337,10 @@ ErrorHandler: '取数据错误 ,清除所有字段
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lMoveLocationID
         If lKey < 0 Then Return False   '没有关键字
-        ' Reloading the row already held is skipped. The object just becomes New with its old key,
-        ' and SaveToDB's insert then replaces that key with the new ID.
+        ' Reloading the row already held is skipped. As on the reload path, the key drops to -1
+        ' and the object becomes New.
         If (lKey = lMoveLocationID) And (lObjStatus = SysObjStatusConstants.Status_Exist) Then
+            Me.lMoveLocationID = -1
             lObjStatus = SysObjStatusConstants.Status_New
             Return True
         ElseIf LoadFromDB(lKey) Then
