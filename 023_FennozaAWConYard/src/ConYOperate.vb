@@ -373,6 +373,7 @@ L1:
 		If lKey < 0 Then
 			CopyFromDB = False
 		ElseIf lKey = lConYOperateID And lObjStatus = SysObjStatusConstants.STATUS_BROWSE Then
+			lConYOperateID = -1
 			lObjStatus = SysObjStatusConstants.STATUS_NEW
 			CopyFromDB = True
 		Else
