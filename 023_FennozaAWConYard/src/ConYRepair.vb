@@ -368,9 +368,10 @@ LoadDB_Error:
             Return False
         ElseIf lKey = lConYRepairID And lObjStatus = SysConst.SysObjStatusConstants.OB_LOADED Then
             '如果相同, 并状态为已装入的情况下，则可认为成功:
+            lConYRepairID = -1
             lObjStatus = SysConst.SysObjStatusConstants.OB_UNLOAD
             ' Same key and already loaded means the fields already hold the source row, so nothing
-            ' is re-read. Only the status flips to OB_UNLOAD, so the next save inserts a copy.
+            ' is re-read. As on the reload path, the ID is reset and the status flips to OB_UNLOAD.
             Return True
         ElseIf Me.LoadFromDB(lKey) Then
             ' The ID is reset to -1 after the load so the next SaveToDB runs the insert branch and
