@@ -369,6 +369,7 @@ ErrorHandler:
 		If lKey < 0 Then
 			CopyFromDB = False
 		ElseIf lKey = lConYRepairDtlID And lObjStatus = SysConst.SysObjStatusConstants.SS_OBJ_LOADED Then 
+			lConYRepairDtlID = - 1
 			lObjStatus = SysConst.SysObjStatusConstants.SS_OBJ_NEW
 			CopyFromDB = True
 		ElseIf LoadFromDB(lKey) = True Then 
