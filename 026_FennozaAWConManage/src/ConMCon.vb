@@ -106,10 +106,11 @@ L1:
         If lKey < 0 Then lKey = lConMConID
         If lKey < 0 Then Return False
 
-        ' A copy of the record already held in memory only flips the status to New. Field
-        ' values, ConConCode and lConMConID stay as they are, and the next SaveToDB inserts a
-        ' new row, whose ID replaces lConMConID.
+        ' A copy of the record already held in memory is not read again. As on the reload path,
+        ' lConMConID drops to -1 and the status flips to New; field values and ConConCode stay
+        ' as they are.
         If lKey = lConMConID And lObjStatus = SysConst.SysObjStatusConstants.DB_IsSaved Then
+            lConMConID = -1
             lObjStatus = SysConst.SysObjStatusConstants.DB_IsNew
             Return True
         End If
