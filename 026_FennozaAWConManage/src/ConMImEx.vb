@@ -490,6 +490,7 @@ L1:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lConMImExID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.enuObjCurrent Then
+            lConMImExID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.enuObjNew
             CopyFromDB = True
         Else
