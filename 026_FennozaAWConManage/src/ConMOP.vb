@@ -339,9 +339,10 @@ L1:
     Public Function CopyFromDB(Optional ByVal lKey As Integer = -1) As Boolean
         If lKey < 0 Then lKey = lConMOpID
         If lKey < 0 Then CopyFromDB = False : Exit Function
-        ' When this record is already loaded under the same key, no database read is made.
-        ' Only the status changes to new, so the next SaveToDB inserts instead of updating.
+        ' When this record is already loaded under the same key, no database read is made. As on
+        ' the reload path, the key is dropped and the status changes to new.
         If lKey = lConMOpID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SC_OBJ_STATUS_LOADED Then
+            lConMOpID = -1
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SC_OBJ_STATUS_NEW
             CopyFromDB = True
             Exit Function
