@@ -114,6 +114,7 @@ L1:
     If lKey < 0 Then
       CopyFromDB = False
     ElseIf lKey = lConMOperateID And lObjStatus = SysObjStatusConstants.SysObj_WellLoaded Then
+      lConMOperateID = -1
       lObjStatus = SysObjStatusConstants.SysObj_New
       CopyFromDB = True
     ElseIf LoadFromDB(lKey) Then
