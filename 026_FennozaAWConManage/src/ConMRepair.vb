@@ -377,6 +377,7 @@ L1:
       If lKey < 0 Then
          Return False
       ElseIf lKey = lConMRepairID And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Ready Then
+         lConMRepairID = -1
          lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.Copy
          Return True
       Else
