@@ -503,8 +503,9 @@ ErrorHandler:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lConMStatusID And lObjStatus = SysObjStatusConstants.SysObjSaved Then
-            ' The key is already loaded and unchanged, so there is no reload. Only the status
-            ' flips to New. SaveToDB then overwrites lConMStatusID with the new insert ID.
+            ' The key is already loaded and unchanged, so there is no reload. As on the reload path,
+            ' the ID is cleared and the status flips to New.
+            lConMStatusID = -1
             lObjStatus = SysObjStatusConstants.SysObjNew
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
