@@ -238,9 +238,10 @@ LoadDB_Err:
 			CopyFromDB = False
 		ElseIf (lKey = lConMTConUseID) And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjSavedStatus) Then 
 			'如果与原关键值相同，且已经装入数据
+			lConMTConUseID = -1
 			lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.SysObjNewStatus
-			' Same key already loaded: the row is not read again; only the status turns New, so
-			' the next SaveToDB inserts a new row with the current values.
+			' Same key already loaded: the row is not read again; as on the reload path, the ID drops
+			' to -1 and the status turns New, so the next SaveToDB inserts a new row.
 			CopyFromDB = True
 		Else
 			bOK = LoadFromDB(lKey)
