@@ -300,6 +300,7 @@ ErrorHandler:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lEDIObjectID And lObjStatus = SysConst.SysObjStatusConstants.SYSDATA_OK_STATUS Then
+            lEDIObjectID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SYSDATA_NEW_STATUS
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
