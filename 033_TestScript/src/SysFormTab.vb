@@ -362,6 +362,7 @@ ErrorHandler:
         If lKey < 0 Then
             CopyFromDB = False
         ElseIf lKey = lFormTabID And lObjStatus = SysConst.SysObjStatusConstants.SYSDATA_OK_STATUS Then
+            lFormTabID = -1
             lObjStatus = SysConst.SysObjStatusConstants.SYSDATA_NEW_STATUS
             CopyFromDB = True
         ElseIf LoadFromDB(lKey) Then
