@@ -1635,12 +1635,13 @@ L1:     ClearData(False)
         ' untouched.
         If strKey = "" Then strKey = strObjectNo
         If strKey = "" Then Exit Function
-        ' Shortcut for an object that already holds the unedited source row. Nothing is read; the
-        ' status simply becomes STS_NEW. ObjectNo is kept in this branch, so a SaveToDB straight
-        ' after it inserts a row with the source's key. A record in STS_CHANGED does not take this
-        ' branch and is reloaded below, which discards its unsaved edits.
+        ' Shortcut for an object that already holds the unedited source row. Nothing is read; as
+        ' on the reload path, ObjectNo is emptied and the status becomes STS_NEW. A record in
+        ' STS_CHANGED does not take this branch and is reloaded below, which discards its unsaved
+        ' edits.
         If strKey = strObjectNo And lObjStatus = SysConst.SysObjStatusConstants.STS_LOADED Then
             '设置为新增状态
+            strObjectNo = ""
             lObjStatus = SysConst.SysObjStatusConstants.STS_NEW
             CopyFromDB = True
             Exit Function
