@@ -344,11 +344,11 @@ L1:
             Exit Function
         End If
 
-        ' When this key is already loaded and unedited, no reload is done and the item is just
-        ' marked sstNew. This path keeps FinItemNo, while the reload path below blanks it, so the
-        ' caller must set a new number before SaveToDB inserts.
+        ' When this key is already loaded and unedited, no reload is done; as on the reload path
+        ' below, FinItemNo is blanked and the item is marked sstNew.
         bFunc = (strKey = strFinItemNo And lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sstEvent)
         If bFunc = True Then
+            strFinItemNo = ""
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.sstNew
             CopyFromDB = True
             Exit Function
