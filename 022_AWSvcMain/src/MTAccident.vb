@@ -369,9 +369,9 @@ L1:
             Exit Function
         End If
         ' The same key is already loaded and unchanged, so it switches to New without reading
-        ' again. AccidentNo is kept here, so the caller must set another number before SaveToDB or
-        ' the existence check rejects the save.
+        ' again; as on the reload path, AccidentNo is cleared for SaveToDB to number the copy.
         If lKey = strAccidentNo And lObjStatus = SysConst.SysObjStatusConstants.Status_Normal Then
+            strAccidentNo = ""
             lObjStatus = SysConst.SysObjStatusConstants.Status_New
             CopyFromDB = True
             Exit Function
