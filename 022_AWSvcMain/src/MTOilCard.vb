@@ -378,10 +378,10 @@ L1:
     Public Function CopyFromDB(Optional ByVal lKey As String = "") As Boolean
         If lKey.Length = 0 Then lKey = Me.strOilCardNo
         If lKey.Length = 0 Then Return False
-        ' When the key is the card already loaded and unchanged, no reload happens: the status
-        ' just flips to oscNew and OilCardNo keeps the old value, so SaveToDB will be rejected by
-        ' the duplicate check until OilCardNo is given a different value.
+        ' When the key is the card already loaded and unchanged, no reload happens; as on the
+        ' reload path, OilCardNo is blanked and the status flips to oscNew.
         If (lKey = strOilCardNo) And (lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.oscNormal) Then
+            Me.strOilCardNo = ""
             lObjStatus = CalvoBex.SysConst.SysObjStatusConstants.oscNew
             Return True
         End If
