@@ -374,7 +374,7 @@ Delete_Err:
 		' No matching row returns False without setting an error message.
 		If rsTemp.EOF Then
 			LoadDataFromDB = False
-			CloseRecordset(rsTemp)
+			rsTemp.Close()
 			Exit Function
 		Else
 			LoadDataFromDB = True
@@ -389,20 +389,13 @@ Delete_Err:
 		lAlertFlag = CInt(G_objService.SB_MyVal(rsTemp.Fields("AlertFlag").Value))
 		dtAlertDate = G_objService.DB_MyDate(rsTemp.Fields("AlertDate").Value)
 		lConUseType = CInt(G_objService.SB_MyVal(rsTemp.Fields("ConUseType").Value))
-		CloseRecordset(rsTemp)
+		rsTemp.Close()
 		Exit Function
 LoadDataFromDB_Err: 
 		strErrorMsg = strErrorMsg & ErrorToString()
 		LoadDataFromDB = False
-		CloseRecordset(rsTemp)
+		If Not rsTemp Is Nothing AndAlso rsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTemp.Close()
 	End Function
-	
-	Private Sub CloseRecordset(ByVal rs As ADODB.Recordset)
-		'关闭记录集
-		On Error Resume Next
-		If rs Is Nothing Then Exit Sub
-		If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
-	End Sub
 	
 	Private Function GetUpdateSQL() As String
 		'功能描述    :生成UPDATE语句
