@@ -4025,6 +4025,7 @@ L0:
         Dim i As Integer
         Dim strSQL As String
         Dim strSQL2 As String = ""
+        Dim strID As String
 
         strSQL = "Update MTMaterial Set CacuStkQty=(Select SUM(InItemQty-InItemOutQty) From WMSInItem,WMSInMain Where WMSInItem.InMainID=WMSInMain.InMainID And WMSInMain.ConfirmFlag=1 And InItemCargoNo=MTMaterial.MaterialNo)" & vbCrLf
         strSQL = strSQL & "Update MTMaterial Set CacuStkQty=0 Where CacuStkQty Is NULL"
@@ -4041,8 +4042,9 @@ L0:
         Do Until rsMy.EOF
             ' The list is wrapped in commas so that only whole IDs are removed. With "12,34,56"
             ' and 34 short, the list becomes "12,56".
-            Do While strB2CIDs.Contains("," & G_objService.SB_MyTrim(rsMy.Fields("ExpressID").Value) & ",")
-                strB2CIDs = strB2CIDs.Replace("," & G_objService.SB_MyTrim(rsMy.Fields("ExpressID").Value) & ",", ",")
+            strID = "," & G_objService.SB_MyTrim(rsMy.Fields("ExpressID").Value) & ","
+            Do While strB2CIDs.Contains(strID)
+                strB2CIDs = strB2CIDs.Replace(strID, ",")
             Loop
             rsMy.MoveNext()
         Loop
