@@ -1,4 +1,4 @@
--- Items tabs of the notice record pages (CtlTabExt, issue 29): a SysFormTab row for FormPageIndex 10010 (WMSInPreMainRec)
+-- Items tabs of the notice record pages (CtlTabExt): a SysFormTab row for FormPageIndex 10010 (WMSInPreMainRec)
 -- and 10110 (WMSOutPreMainRec), TabType 0: an iframe at TabURL, SysAllSubFormList.aspx, which takes FormIndex and the
 -- Base64 AttSQL that CtlTabExt appends; @Para1@ is TabPara(0), the notice key. Form lists 3501-3502 (SysFormList +
 -- SysDBField + SysListDetail, captions by DBFieldIndex): 3501 WMSInPreItem, 3502 WMSOutPreItem (key, cargo no, quantity)

@@ -94,7 +94,7 @@ Public Class AWSvcMainTests
         Assert.Equal("周末不接电话", oLoad.Note)
     End Sub
 
-    ' Issue 49: an out order with two out items gets the fee group's lines for each item, not only the last one.
+    ' An out order with two out items gets the fee group's lines for each item, not only the last one.
     <Fact>
     Public Sub WMSFeeGroupKeepsFeesOfEveryOutItem()
         Dim o = TestDB.Service()
@@ -109,7 +109,7 @@ Public Class AWSvcMainTests
         Assert.Equal(2, oMake.PriceFeeItems.Count)
     End Sub
 
-    ' Issue 49: a voucher line moved to another voucher leaves the first voucher's totals without it.
+    ' A voucher line moved to another voucher leaves the first voucher's totals without it.
     <Fact>
     Public Sub VoucherFeeMovedToAnotherVoucherUpdatesBothTotals()
         Dim o = TestDB.Service()
@@ -160,7 +160,7 @@ Public Class AWSvcMainTests
         Assert.Equal("二十尺柜", oCopy.ContainerTypeNameC)
     End Sub
 
-    ' Issue 51: a copied attachment is saved with the file content of its source.
+    ' A copied attachment is saved with the file content of its source.
     <Fact>
     Public Sub DocAttachmentCopyKeepsFileContent()
         Dim o = TestDB.Service()
@@ -177,7 +177,7 @@ Public Class AWSvcMainTests
         Assert.Equal(New Byte() {4, 5, 6}, CType(dt.Rows(0)(0), Byte()))
     End Sub
 
-    ' Issue 51: deleting a copied truck price entry, or a key with no row, leaves the fee rule its source still links to.
+    ' Deleting a copied truck price entry, or a key with no row, leaves the fee rule its source still links to.
     <Fact>
     Public Sub TruckPriceMainDeleteKeepsFeeRuleOfOtherEntry()
         Dim o = TestDB.Service()
@@ -200,7 +200,7 @@ Public Class AWSvcMainTests
         Assert.Equal(1.0, o.SB_MyVal(o.DB_ExecSelectSQL("Select Count(*) From PriTrkFeeOP Where PriTrkFeeOPID=" & oSrc.PriTrkFeeOPID).Fields(0).Value))
     End Sub
 
-    ' Issue 51: a recipient copied from the loaded record, then deleted without a key, leaves the source row.
+    ' A recipient copied from the loaded record, then deleted without a key, leaves the source row.
     <Fact>
     Public Sub MessageRecipientCopyDeleteKeepsSource()
         Dim o = TestDB.Service()
@@ -215,7 +215,7 @@ Public Class AWSvcMainTests
         oCopy.Delete()
         Assert.Equal(1.0, o.SB_MyVal(o.DB_ExecSelectSQL("Select Count(*) From MsgToPerson Where ToPersonID=" & oTo.ToPersonID).Fields(0).Value))
     End Sub
-    ' Issue 51: deleting a price condition, discharge container or discharge row whose fee group number is blank leaves other fee lines alone.
+    ' Deleting a price condition, discharge container or discharge row whose fee group number is blank leaves other fee lines alone.
     <Fact>
     Public Sub PriceRowWithBlankFeeGroupDeletesNoOtherFeeLines()
         Dim o = TestDB.Service()
@@ -241,7 +241,7 @@ Public Class AWSvcMainTests
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select InputFeeID From TsInputFee Where InputFeeID=" & lFee, False).Rows.Count)
     End Sub
 
-    ' Issue 51: an air quotation is not imported from a port entry whose price sheet has no air price.
+    ' An air quotation is not imported from a port entry whose price sheet has no air price.
     <Fact>
     Public Sub AirQuotationIsNotImportedFromPriceWithoutAirPrice()
         Dim o = TestDB.Service()
@@ -255,7 +255,7 @@ Public Class AWSvcMainTests
         Assert.Equal(0, o.DB_ExecSelectSQLTable("Select PriCustAirID From PriCustomerAir Where PriceID=" & lPrice, False).Rows.Count)
     End Sub
 
-    ' Issue 51: an order bill copied right after it was saved no longer deletes its source through Delete().
+    ' An order bill copied right after it was saved no longer deletes its source through Delete().
     <Fact>
     Public Sub OrderBillCopiedAfterASaveNoLongerDeletesItsSource()
         Dim o = TestDB.Service()
@@ -270,7 +270,7 @@ Public Class AWSvcMainTests
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select OrderBillID From SvcOrderBill Where OrderBillID=" & lSource).Rows.Count)
     End Sub
 
-    ' Issue 51: cancelling a bill's inbound completion writes its access log row; a bill that does not load is refused.
+    ' Cancelling a bill's inbound completion writes its access log row; a bill that does not load is refused.
     <Fact>
     Public Sub OrderBillCompletionCancelIsLoggedAndUnknownBillRefused()
         Dim o = TestDB.Service()
@@ -289,7 +289,7 @@ Public Class AWSvcMainTests
         Assert.False(oOp.MakeWMSInOverCancel(lOBL + 1000000))
     End Sub
 
-    ' Issue 51: a loaded order bill's DR code and department can be cleared with Nothing.
+    ' A loaded order bill's DR code and department can be cleared with Nothing.
     <Fact>
     Public Sub LoadedOrderBillClearsDRCodeAndDepartmentWithNothing()
         Dim o = TestDB.Service()
@@ -308,7 +308,7 @@ Public Class AWSvcMainTests
         Assert.Equal("", oLoad.DepartmentNo & "")
     End Sub
 
-    ' Issue 51: a fee whose tax rate has a fraction is made into an account (the grouping loop never ended on it).
+    ' A fee whose tax rate has a fraction is made into an account (the grouping loop never ended on it).
     <Fact>
     Public Sub FeeWithFractionalTaxRateIsMadeIntoAnAccount()
         Dim o = TestDB.Service()
@@ -427,7 +427,7 @@ Public Class AWSvcMainTests
         Assert.Equal(lHBill, CInt(o.DB_ExecSelectSQLTable("Select HBillID From SvcOrderPic Where OrderPicID=" & oPic.OrderPicID, False).Rows(0)(0)))
     End Sub
 
-    ' Issue 51: a bill copied through CopyTMSOBLAll returns the new bill's key, not -1.
+    ' A bill copied through CopyTMSOBLAll returns the new bill's key, not -1.
     <Fact>
     Public Sub WholeBillTMSCopyReturnsTheNewKey()
         Dim o = TestDB.Service()
@@ -444,7 +444,7 @@ Public Class AWSvcMainTests
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select OrderBillID From SvcOrderBill Where VessleName='TMS COPY' And OrderBillID=" & lNew, False).Rows.Count)
     End Sub
 
-    ' Issue 51: a loaded row copied onto itself and then deleted without a key leaves its source row in place.
+    ' A loaded row copied onto itself and then deleted without a key leaves its source row in place.
     <Fact>
     Public Sub CopiedLoadedRowsNoLongerDeleteTheirSource()
         Dim o = TestDB.Service()
@@ -534,7 +534,7 @@ Public Class AWSvcMainTests
         Assert.True(oEmpty.CombineFee(2), oEmpty.ErrorMessage)
     End Sub
 
-    ' Issue 51: deleting a price copy before it is saved, or a price whose fee group code is blank or shared, leaves the other prices and their fee rows.
+    ' Deleting a price copy before it is saved, or a price whose fee group code is blank or shared, leaves the other prices and their fee rows.
     <Fact>
     Public Sub PriceDeleteLeavesOtherPricesAndTheirFees()
         Dim o = TestDB.Service()
@@ -564,7 +564,7 @@ Public Class AWSvcMainTests
         Assert.Equal(2, o.DB_ExecSelectSQLTable("Select FeeTypeNo From TsInputFee Where FeeTypeNo='" & strFee & "'", False).Rows.Count)
     End Sub
 
-    ' Issue 51: a delivery port moved to another price drops out of the first price's port list.
+    ' A delivery port moved to another price drops out of the first price's port list.
     <Fact>
     Public Sub PricePortMovedToAnotherPriceLeavesTheFirstPortList()
         Dim o = TestDB.Service()
@@ -592,7 +592,7 @@ Public Class AWSvcMainTests
 
     End Sub
 
-    ' Issue 51: writing off the whole open amount of a negative bill, given as a positive amount, brings the written-off amount to the total.
+    ' Writing off the whole open amount of a negative bill, given as a positive amount, brings the written-off amount to the total.
     <Fact>
     Public Sub AccountWriteOffOfNegativeBillKeepsItsSign()
         Dim o = TestDB.Service()
@@ -606,7 +606,7 @@ Public Class AWSvcMainTests
         Assert.Equal(-500D, CDec(o.DB_ExecSelectSQLTable("Select OverFeeAmount From SvcAccount Where AccountID=" & lAcc, False).Rows(0)(0)))
     End Sub
 
-    ' Issue 51: reversing a bill saves a new bill carrying its fees with the amounts negated.
+    ' Reversing a bill saves a new bill carrying its fees with the amounts negated.
     <Fact>
     Public Sub AccountReversalSavesTheReversingBill()
         Dim o = TestDB.Service()
@@ -622,7 +622,7 @@ Public Class AWSvcMainTests
         Assert.Equal(-100D, CDec(o.DB_ExecSelectSQLTable("Select FeeAmount From SvcOrderFee Where AccountID=" & oAcc.AccountID, False).Rows(0)(0)))
     End Sub
 
-    ' Issue 51: rebuilding an edited invoice's fee lines from its accounts keeps one link row per account.
+    ' Rebuilding an edited invoice's fee lines from its accounts keeps one link row per account.
     <Fact>
     Public Sub InvoiceRebuildFromAccountsKeepsOneLinkPerAccount()
         Dim o = TestDB.Service()
@@ -638,7 +638,7 @@ Public Class AWSvcMainTests
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select AccountID From SvcInvoAcc Where InvoiceID=" & lInvo, False).Rows.Count)
     End Sub
 
-    ' Issue 53: a quantity whose package name was cleared to Nothing still saves.
+    ' A quantity whose package name was cleared to Nothing still saves.
     <Fact>
     Public Sub OrderQuantityWithClearedPackageSaves()
         Dim o = TestDB.Service()
@@ -652,7 +652,7 @@ Public Class AWSvcMainTests
         Assert.True(oQty.OrderQuantityID > 0)
     End Sub
 
-    ' Issue 53: an EDI import object that saved its data and then loads and saves another import leaves that import's data as it was.
+    ' An EDI import object that saved its data and then loads and saves another import leaves that import's data as it was.
     <Fact>
     Public Sub EDIImportDataIsNotWrittenOverAnotherImport()
         Dim o = TestDB.Service()
@@ -673,7 +673,7 @@ Public Class AWSvcMainTests
         Assert.Equal("BBB", CStr(o.DB_ExecSelectSQLTable("Select EDIData From SysEDIImport Where EDIImportID=" & oOther.EDIImportID, False).Rows(0)(0)))
     End Sub
 
-    ' Issue 53 (Ts*): a dangerous-goods entry loaded by its index and deleted without a key is the row removed.
+    ' A dangerous-goods entry loaded by its index and deleted without a key is the row removed.
     <Fact>
     Public Sub ImdgDeleteWithoutKeyRemovesTheLoadedRow()
         Dim o = TestDB.Service()
@@ -686,7 +686,7 @@ Public Class AWSvcMainTests
         Assert.Equal(0, o.DB_ExecSelectSQLTable("Select UNIndex From TsIMDG Where UNIndex='" & strIdx & "'", False).Rows.Count)
     End Sub
 
-    ' Issue 53: a fee added to a truck bill keeps its unit in PerType and its pay type in FeePayType.
+    ' A fee added to a truck bill keeps its unit in PerType and its pay type in FeePayType.
     <Fact>
     Public Sub FeeAddedToTruckBillKeepsUnitAndPayType()
         Dim o = TestDB.Service()
@@ -708,7 +708,7 @@ Public Class AWSvcMainTests
         Assert.Equal(1, CInt(oRow(1)))
     End Sub
 
-    ' Issue 53: the U8 export writes the book column for every department, so a voucher of another department has as many columns as one of SHA.
+    ' The U8 export writes the book column for every department, so a voucher of another department has as many columns as one of SHA.
     <Fact>
     Public Sub U8ExportWritesTheBookColumnForEveryDepartment()
         Dim o = TestDB.Service()
@@ -725,7 +725,7 @@ Public Class AWSvcMainTests
         Assert.Equal(aRows(1).Split(","c).Length, aRows(2).Split(","c).Length)
     End Sub
 
-    ' Issue 53: fees loaded from a fee group for three units carry the amount of three units.
+    ' Fees loaded from a fee group for three units carry the amount of three units.
     <Fact>
     Public Sub FeeGroupLoadedForUnitsCarriesTheirAmount()
         Dim o = TestDB.Service()
@@ -737,7 +737,7 @@ Public Class AWSvcMainTests
         Assert.Equal(30D, oFees(0).FeeAmount)
     End Sub
 
-    ' Issue 53: a write-off line moved to another voucher leaves the first voucher's bank fee total without it.
+    ' A write-off line moved to another voucher leaves the first voucher's bank fee total without it.
     <Fact>
     Public Sub AccOverLogMovedToAnotherVoucherUpdatesBothTotals()
         Dim o = TestDB.Service()
@@ -760,7 +760,7 @@ Public Class AWSvcMainTests
         Assert.Equal(0D, CDec(o.SB_MyVal(o.DB_ExecSelectSQLTable("Select VBankFeeAmount From FinVoucher Where VoucherID=" & lVouA, False).Rows(0)(0))))
     End Sub
 
-    ' Issue 53 (Ts*): an attachment copied from a stored one and saved carries the file contents too.
+    ' An attachment copied from a stored one and saved carries the file contents too.
     <Fact>
     Public Sub FileAttachmentCopyKeepsItsContents()
         Dim o = TestDB.Service()
@@ -780,7 +780,7 @@ Public Class AWSvcMainTests
         Assert.Equal(New Byte() {1, 2, 3, 4}, TryCast(oLoad.FileData, Byte()))
     End Sub
 
-    ' Issue 53 (Ts*): deleting a copy of an automatic fee rule keeps the charges its source still uses.
+    ' Deleting a copy of an automatic fee rule keeps the charges its source still uses.
     <Fact>
     Public Sub AutoFeeCopyDeletedKeepsTheSourceCharges()
         Dim o = TestDB.Service()
@@ -797,7 +797,7 @@ Public Class AWSvcMainTests
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select InputFeeID From TsInputFee Where FeeGroupNo='" & oRule.FeeGroupNo & "'", False).Rows.Count)
     End Sub
 
-    ' Issue 53 (Vsl*, mod*): a schedule whose port list was set to Nothing still saves, taking the delivery port as its list.
+    ' A schedule whose port list was set to Nothing still saves, taking the delivery port as its list.
     <Fact>
     Public Sub ScheduleWithPortListSetToNothingSaves()
         Dim o = TestDB.Service()
@@ -813,7 +813,7 @@ Public Class AWSvcMainTests
         Assert.Equal("CNSHA", oLoad.AllDelPortNos)
     End Sub
 
-    ' Issue 53: a comma in a fee note stays in its column of the U8 export.
+    ' A comma in a fee note stays in its column of the U8 export.
     <Fact>
     Public Sub U8ExportKeepsACommaInAFeeNoteInItsColumn()
         Dim o = TestDB.Service()

@@ -17,7 +17,7 @@ Public Class AlraVioTests
         Assert.Equal("MB" & strKey, oRow.Attributes("TDH").Value)
     End Sub
 
-    ' Issue 53: each house bill of the master becomes its own CNI group with its own code and
+    ' Each house bill of the master becomes its own CNI group with its own code and
     ' parties; the dates carry the century that format 102 names; UNZ counts the one message; a
     ' "?" in party text is doubled.
     <Fact>
@@ -40,7 +40,7 @@ Public Class AlraVioTests
         Assert.EndsWith("UNZ+1+SHA" & lOrder & "'", strMsg)
     End Sub
 
-    ' Issue 53: a master bill without house bills fills its one CNI group from its own parties.
+    ' A master bill without house bills fills its one CNI group from its own parties.
     <Fact>
     Public Sub APCExportWithoutHouseBillsUsesTheMasterParties()
         Dim o = TestDB.Service()
@@ -52,7 +52,7 @@ Public Class AlraVioTests
         Assert.Contains("'NAD+CZ++MASTER SHIPPER'NAD+CN++MASTER CONSIGNEE'", oEDI.GetOBL(0, CStr(lOrder)))
     End Sub
 
-    ' Issue 53: each U8 entry names its partner by the fee object's number, as the header does.
+    ' Each U8 entry names its partner by the fee object's number, as the header does.
     <Fact>
     Public Sub U8ExportNamesTheEntryPartnerByItsNumber()
         Dim o = TestDB.Service()

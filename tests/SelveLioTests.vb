@@ -29,7 +29,7 @@ Public Class SelveLioTests
         Assert.Equal("测试客户", oBaseLoad.CRMBaseNameC)
     End Sub
 
-    ' Issue 43: an agreement deleted without a key removes its own row, and a copy of it saves under a new number.
+    ' An agreement deleted without a key removes its own row, and a copy of it saves under a new number.
     <Fact>
     Public Sub AgreementDeleteWithoutKeyAndCopyOfLoaded()
         Dim o = TestDB.Service()
@@ -49,7 +49,7 @@ Public Class SelveLioTests
         Assert.Equal(1, o.DB_ExecSelectSQLTable("Select CRMAgreementNo From CRMAgreement Where CRMAgreementNo='" & strNo & "'").Rows.Count)
     End Sub
 
-    ' Issue 43: a copy of the customer the object already holds saves under a new number.
+    ' A copy of the customer the object already holds saves under a new number.
     <Fact>
     Public Sub CopyOfLoadedCustomerSavesUnderNewNumber()
         Dim o = TestDB.Service()

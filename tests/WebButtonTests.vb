@@ -1,6 +1,6 @@
 Imports Xunit
 
-' Issue 25's buttons on the running site (WEB_URL): TMSFeeInputGrp's fee group (db/99_fee_rows.sql, its picker MTType 12)
+' The buttons on the running site (WEB_URL): TMSFeeInputGrp's fee group (db/99_fee_rows.sql, its picker MTType 12)
 ' gives the grid whose rows become fees; SysAllOperate answers once; FMSAddBox stores its posted grid rows; a required
 ' column set on SysEDIObjFieldRec is refused by SysAllExcelImp's preview on an empty cell.
 Public Class WebButtonTests

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' Jobs that rest on db/'s rows and the site's files (issue 23), through the running site (WEB_URL).
+' Jobs that rest on db/'s rows and the site's files, through the running site (WEB_URL).
 Public Class WebDataJobsTests
     Private ReadOnly m_oSite As New SiteSession
 

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' The DataLists' item templates (issue 30): a pallet's lines, a cargo's stock per warehouse, through the running site.
+' The DataLists' item templates: a pallet's lines, a cargo's stock per warehouse, through the running site.
 Public Class WebDataListTests
     <Fact>
     Public Sub PalletListsItsLinesAndSearchFindsTheCargo()

@@ -1,7 +1,7 @@
 Imports Xunit
 
 ' WMSInPreMainRecNew's item grid: CtlEditGrid with GridIdx 2401, whose submit script posts its rows in CtlGridEdit1_ctlXml, and the notice
-' record pages' items tabs (issue 29).
+' record pages' items tabs.
 Public Class WebEditGridNoticeTests
     Private ReadOnly m_oSite As New SiteSession
 

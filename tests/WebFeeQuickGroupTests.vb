@@ -1,6 +1,6 @@
 Imports Xunit
 
-' FMSHBLFeeQuickGroup: its Page_Load takes the order and the fee direction from the request (issue 19).
+' FMSHBLFeeQuickGroup: its Page_Load takes the order and the fee direction from the request.
 Public Class WebFeeQuickGroupTests
     Private ReadOnly m_oSite As New SiteSession
 

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' MTMaintain (issue 19): its Page_Load loads the entry from the table of the dictionary type named by MTType (through the running site, WEB_URL).
+' MTMaintain: its Page_Load loads the entry from the table of the dictionary type named by MTType (through the running site, WEB_URL).
 Public Class WebMTMaintainLoadTests
     ' A new entry of a type is saved, reopened by MainKey and MTType with its values, and a change to it saved; a key that does not load shows the load error.
     <Fact>

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' Issue 25's order buttons on the running site (WEB_URL), on an order TMSOrderRec saves (its SvcOrderNode and
+' The order buttons on the running site (WEB_URL), on an order TMSOrderRec saves (its SvcOrderNode and
 ' SvcOrderOperate rows made with it): TMSOrderStatusType2 writes the posted node flags, ScanOrderOperateRec's four
 ' buttons complete steps 11 to 14.
 Public Class WebOrderButtonTests

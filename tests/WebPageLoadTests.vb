@@ -1,6 +1,6 @@
 Imports Xunit
 
-' Record pages whose constructor wires Page_Load: their own Page_Load loads the record by MainKey (issue 19).
+' Record pages whose constructor wires Page_Load: their own Page_Load loads the record by MainKey.
 Public Class WebPageLoadTests
     Private ReadOnly m_oSite As New SiteSession
 

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' Issue 30 on the running site (WEB_URL): two pictures posted to SysAllUploadSvr for an order are stored in the folder of
+' On the running site (WEB_URL): two pictures posted to SysAllUploadSvr for an order are stored in the folder of
 ' db/99_pic_rows.sql and answered IsOK; SvcInMainLstPicView's item template shows them at addresses that answer their
 ' bytes, and another order's view shows none.
 Public Class WebPictureTests

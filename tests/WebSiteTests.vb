@@ -28,7 +28,7 @@ Public Class WebSiteTests
         Assert.Contains("value=""" & strCode & """", m_oSite.Send("BCOrderRec.aspx?MainKey=" & strKey))
     End Sub
 
-    ' A save ends with PageAfterSaveInit's redirect; the requests after it are answered (issue 38: a caught redirect abort made later ones fail with 500).
+    ' A save ends with PageAfterSaveInit's redirect; the requests after it are answered (a caught redirect abort made later ones fail with 500).
     <Fact>
     Public Sub RequestsAfterSavesAnswer()
         m_oSite.Login("admin")

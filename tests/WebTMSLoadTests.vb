@@ -1,6 +1,6 @@
 Imports Xunit
 
-' TMS record pages whose own Page_Load their constructor wires (issue 19), through the running site (WEB_URL).
+' TMS record pages whose own Page_Load their constructor wires, through the running site (WEB_URL).
 Public Class WebTMSLoadTests
     ' TMSOrderRec: a new order is saved (its services bound by Page_Load), reopened by MainKey with its values, and a
     ' change to it saved; a save on a key that does not load stores nothing.

@@ -1,7 +1,7 @@
 Imports Xunit
 
-' Record pages of issue 19 whose Page_Load takes a key unlike MainKey's number (through the running site, WEB_URL).
-Public Class WebIssue19PagesTests
+' Record pages whose Page_Load takes a key unlike MainKey's number (through the running site, WEB_URL).
+Public Class WebRecordPageKeyTests
     ' OMSBokingRec: BtnCopy's page (OldKey) shows the old booking and saves it as a new one, the old one unchanged.
     <Fact>
     Public Sub BookingCopiedByOldKeySavesAsNewBooking()
