@@ -115,6 +115,26 @@ Public Class WebSiteTests
             Assert.Contains("SysLogin.aspx", strLocation)
         Next
     End Sub
+
+    ' The business-department report lists a department's bills with a total row whose bill count is the departments' sum.
+    <Fact>
+    Public Sub BusinessDepartmentReportTotalsTheBillCount()
+        m_oSite.Login("admin")
+        Dim o = TestDB.Service()
+        Dim strTag As String = "D" & (Now.Ticks Mod 100000000).ToString
+        o.DB_ExecUpdateSQL("Insert Into MTSection (SectionNo,SectionNameC) Values ('" & strTag & "','N" & strTag & "')", False)
+        For Each strFee As String In {"100", "50"}
+            Dim lCust As Integer = o.DB_GetInsertID("Insert Into SvcOrderCustomer (CustomerNo) Values ('C" & strTag & "')")
+            Dim lQty As Integer = o.DB_GetInsertID("Insert Into SvcOrderQuantity (QuantityCount,WeightCount,VolumnCount) Values (2,20,1)")
+            Dim lShp As Integer = o.DB_GetInsertID("Insert Into SvcOrderShipper (Shipper) Values ('S" & strTag & "')")
+            Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (OrderCustomerID,OBLInnerType,OrderQuantityID,OrderShipperID,SectionNo,SubPayModeType,StatusOrderBillType,VANType,SingleType) Values (" & lCust & ",182," & lQty & "," & lShp & ",'" & strTag & "',1,200,0,1)")
+            o.DB_ExecUpdateSQL("Insert Into SvcAccount (OrderBillID,FeeTypeNo,CreditDebitType,TotalFeeAmount) Values (" & lBill & ",'386',1," & strFee & ")", False)
+        Next
+        Dim strPage As String = "BusinessDepartment.aspx?AttSQL=" & Uri.EscapeDataString(" and SVCORDERBILL.SECTIONNO='" & strTag & "' ")
+        Dim strHtml As String = m_oSite.PostBack(strPage, m_oSite.Send(strPage), "", "")
+        Assert.Contains("<Row0><C0>N" & strTag & "</C0><C1>2</C1>", strHtml)
+        Assert.Matches("<Row1><C0>[^<]+</C0><C1>2</C1>.*<C20>150</C20>", strHtml)     ' the total row: 2 bills, 150 receivable
+    End Sub
 End Class
 
 ' A browser's session on the running site (WEB_URL, the address run-web.sh prints, without the page): cookies kept,

@@ -113,12 +113,11 @@ Public Class BusinessDepartment
                     SumRow(18) += CDbl(dt.Rows(i)(20))
                     SumRow(19) += CDbl(dt.Rows(i)(21))
                     SumRow(20) += CDbl(dt.Rows(i)(22))
-                    SumRow(21) += CDbl(dt.Rows(i)(23))
+                    SumRow(21) += CDbl(dt.Rows(i)(1))
                 Next
                 Dim tRowNew As DataRow
                 tRowNew = dt.NewRow
-                tRowNew(0) = "合计"
-                tRowNew(1) = "："
+                tRowNew(0) = "合计："
                 tRowNew(2) = SumRow(0)
                 tRowNew(3) = SumRow(1)
                 tRowNew(4) = SumRow(2)
@@ -140,7 +139,7 @@ Public Class BusinessDepartment
                 tRowNew(20) = SumRow(18)
                 tRowNew(21) = SumRow(19)
                 tRowNew(22) = SumRow(20)
-                tRowNew(23) = SumRow(21)
+                tRowNew(1) = SumRow(21)
 
                 dt.Rows.Add(tRowNew)
                 Me.CtlListViewMy1.SetData(dt, False)
