@@ -135,6 +135,23 @@ Public Class WebSiteTests
         Assert.Contains("<Row0><C0>N" & strTag & "</C0><C1>2</C1>", strHtml)
         Assert.Matches("<Row1><C0>[^<]+</C0><C1>2</C1>.*<C20>150</C20>", strHtml)     ' the total row: 2 bills, 150 receivable
     End Sub
+
+    ' The business-department report also lists a department whose bill has no fees booked yet.
+    <Fact>
+    Public Sub BusinessDepartmentReportListsABillWithoutFees()
+        m_oSite.Login("admin")
+        Dim o = TestDB.Service()
+        Dim strTag As String = "F" & (Now.Ticks Mod 100000000).ToString
+        o.DB_ExecUpdateSQL("Insert Into MTSection (SectionNo,SectionNameC) Values ('" & strTag & "','N" & strTag & "')", False)
+        Dim lCust As Integer = o.DB_GetInsertID("Insert Into SvcOrderCustomer (CustomerNo) Values ('C" & strTag & "')")
+        Dim lQty As Integer = o.DB_GetInsertID("Insert Into SvcOrderQuantity (QuantityCount,WeightCount,VolumnCount) Values (3,30,1)")
+        Dim lShp As Integer = o.DB_GetInsertID("Insert Into SvcOrderShipper (Shipper) Values ('S" & strTag & "')")
+        o.DB_GetInsertID("Insert Into SvcOrderBill (OrderCustomerID,OBLInnerType,OrderQuantityID,OrderShipperID,SectionNo,SubPayModeType,StatusOrderBillType,VANType,SingleType) Values (" & lCust & ",182," & lQty & "," & lShp & ",'" & strTag & "',1,0,0,1)")
+        Dim strPage As String = "BusinessDepartment.aspx?AttSQL=" & Uri.EscapeDataString(" and SVCORDERBILL.SECTIONNO='" & strTag & "' ")
+        Dim strHtml As String = m_oSite.PostBack(strPage, m_oSite.Send(strPage), "", "")
+        Assert.Contains("<Row0><C0>N" & strTag & "</C0><C1>1</C1>", strHtml)
+        Assert.Matches("<Row1><C0>[^<]+</C0><C1>1</C1><C2>0</C2><C3>0</C3><C4>3</C4>", strHtml)     ' the total row: 1 bill of 3 pieces
+    End Sub
 End Class
 
 ' A browser's session on the running site (WEB_URL, the address run-web.sh prints, without the page): cookies kept,
