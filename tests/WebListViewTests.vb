@@ -29,4 +29,21 @@ Public Class WebListViewTests
         Dim strHtml As String = oSite.PostBack("FMSBalanceSheetDetail.aspx", oSite.Send("FMSBalanceSheetDetail.aspx"), "", "")
         Assert.Matches("<Row0><C0>[\d.]+</C0><C1>[\d.]+</C1><C2>[\d.]+</C2></Row0>", strHtml)
     End Sub
+
+    ' FMSTicketSelling's unsettled invoiced receivable (column 7) adds every fee of a job, also two fees of one amount.
+    <Fact>
+    Public Sub TicketSellingAddsTwoInvoicedFeesOfOneAmount()
+        Dim o = TestDB.Service()
+        Dim strTag As String = "TS" & (Now.Ticks Mod 100000000).ToString
+        Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,AirSeaType,ImExType,DeleteFlag) Values ('" & strTag & "',0,0,0)")
+        For i As Integer = 1 To 2
+            o.DB_GetInsertID("Insert Into SvcAccount (HBillID,CreditDebitType,ConfirmFlag,InvoID,TotalFeeAmount,ExchangeRate) Values (" & lBill & ",1,1,1,100,1)")
+        Next
+        Dim oSite As New SiteSession
+        oSite.Login("admin")
+        Dim strPage As String = "FMSTicketSelling.aspx?AttSQL=" & Uri.EscapeDataString(" and SvcHBill.MasterCode='" & strTag & "'")
+        Dim strRow As String = Text.RegularExpressions.Regex.Match(oSite.PostBack(strPage, oSite.Send(strPage), "", ""), "<Row0>.*?</Row0>").Value
+        Assert.Contains("<C2>1</C2>", strRow)
+        Assert.Contains("<C7>200.00</C7>", strRow)
+    End Sub
 End Class
