@@ -46,4 +46,21 @@ Public Class WebListViewTests
         Assert.Contains("<C2>1</C2>", strRow)
         Assert.Contains("<C7>200.00</C7>", strRow)
     End Sub
+
+    ' FMSJOBProfitCenter shows a job's pieces (column 16) once, also when the job has a receivable and a payable fee.
+    <Fact>
+    Public Sub JOBProfitCenterShowsPiecesOfAJobWithTwoFees()
+        Dim o = TestDB.Service()
+        Dim strTag As String = "PC" & (Now.Ticks Mod 100000000).ToString
+        Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,AirSeaType,ImExType,DeleteFlag,PreQty) Values ('" & strTag & "',0,0,0,5)")
+        For Each lCD As Integer In {1, 0}
+            o.DB_GetInsertID("Insert Into SvcAccount (HBillID,CreditDebitType,InnerFeeType,AccountType,CurrencyType,TotalFeeAmount,ExchangeRate) Values (" & lBill & "," & lCD & ",0,1,0,100,1)")
+        Next
+        Dim oSite As New SiteSession
+        oSite.Login("admin")
+        Dim strPage As String = "FMSJOBProfitCenter.aspx?AttSQL=" & Uri.EscapeDataString(" and SvcHBill.MasterCode='" & strTag & "'")
+        Dim strRow As String = Text.RegularExpressions.Regex.Match(oSite.PostBack(strPage, oSite.Send(strPage), "", ""), "<Row0>.*?</Row0>").Value
+        Assert.Contains("<C0>" & strTag & "</C0>", strRow)
+        Assert.Contains("<C16>5</C16>", strRow)
+    End Sub
 End Class
