@@ -63,4 +63,25 @@ Public Class WebListViewTests
         Assert.Contains("<C0>" & strTag & "</C0>", strRow)
         Assert.Contains("<C16>5</C16>", strRow)
     End Sub
+
+    ' FMSJOBProfit counts a job's one 20' container once (column 16), also when the job has two fees.
+    <Fact>
+    Public Sub JOBProfitCountsTheContainerOfAJobWithTwoFeesOnce()
+        Dim o = TestDB.Service()
+        Dim strTag As String = "JP" & (Now.Ticks Mod 100000000).ToString
+        o.DB_ExecUpdateSQL("Insert Into MTContainerType (ContainerTypeNo,EqualToCount) Values ('" & strTag & "',1)", False)
+        Dim lCust As Integer = o.DB_GetInsertID("Insert Into SvcOrderCustomer (CustomerNo) Values ('" & strTag & "')")
+        Dim lOrder As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (OrderBillCode) Values ('" & strTag & "')")
+        Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,AirSeaType,ImExType,DeleteFlag,OrderCustomerID,OrderBillID) Values ('" & strTag & "',0,0,0," & lCust & "," & lOrder & ")")
+        o.DB_GetInsertID("Insert Into SvcConBill (HBillID,ContainerTypeNo) Values (" & lBill & ",'" & strTag & "')")
+        For Each lCD As Integer In {1, 0}
+            o.DB_GetInsertID("Insert Into SvcAccount (HBillID,CreditDebitType,InnerFeeType,AccountType,CurrencyType,TotalFeeAmount,ExchangeRate) Values (" & lBill & "," & lCD & ",0,1,0,100,1)")
+        Next
+        Dim oSite As New SiteSession
+        oSite.Login("admin")
+        Dim strPage As String = "FMSJOBProfit.aspx?AttSQL=" & Uri.EscapeDataString(" and SvcHBill.MasterCode='" & strTag & "'")
+        Dim strRow As String = Text.RegularExpressions.Regex.Match(oSite.PostBack(strPage, oSite.Send(strPage), "", ""), "<Row0>.*?</Row0>").Value
+        Assert.Contains("<C0>" & strTag & "</C0>", strRow)
+        Assert.Contains("<C16>1</C16>", strRow)
+    End Sub
 End Class
