@@ -84,4 +84,26 @@ Public Class WebListViewTests
         Assert.Contains("<C0>" & strTag & "</C0>", strRow)
         Assert.Contains("<C16>1</C16>", strRow)
     End Sub
+
+    ' FMSCustomerprofit's row of a customer and a department counts the 20' containers (column 7) of that department's jobs only.
+    <Fact>
+    Public Sub CustomerProfitCountsContainersOfTheRowsDepartment()
+        Dim o = TestDB.Service()
+        Dim strTag As String = "CP" & (Now.Ticks Mod 100000000).ToString
+        o.DB_ExecUpdateSQL("Insert Into MTContainerType (ContainerTypeNo,EqualToCount) Values ('" & strTag & "',1)", False)
+        o.DB_ExecUpdateSQL("Insert Into MTObject (ObjectNo,ObjectNameC,ValidFlag) Values ('" & strTag & "','" & strTag & "',1)", False)
+        Dim lCust As Integer = o.DB_GetInsertID("Insert Into SvcOrderCustomer (CustomerNo) Values ('" & strTag & "')")
+        For Each strDep As String In {"A", "B"}
+            o.DB_ExecUpdateSQL("Insert Into MTDepartment (DepartmentNo,DepartmentNameC) Values ('" & strDep & strTag & "','" & strDep & strTag & "')", False)
+            Dim lOrder As Integer = o.DB_GetInsertID("Insert Into OMSLSOrder (FCLFlag) Values (0)")
+            Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,AirSeaType,ImExType,DeleteFlag,OrderCustomerID,DepartmentNo,OMSLSOrderID) Values ('" & strDep & strTag & "',0,0,0," & lCust & ",'" & strDep & strTag & "'," & lOrder & ")")
+            If strDep = "A" Then o.DB_GetInsertID("Insert Into SvcConBill (HBillID,ContainerTypeNo) Values (" & lBill & ",'" & strTag & "')")
+        Next
+        Dim oSite As New SiteSession
+        oSite.Login("admin")
+        Dim strPage As String = "FMSCustomerprofit.aspx?AttSQL=" & Uri.EscapeDataString(" and SvcOrderCustomer.CustomerNo='" & strTag & "'")
+        Dim strHtml As String = oSite.PostBack(strPage, oSite.Send(strPage), "", "")
+        Assert.Matches("<C1>A" & strTag & "</C1><C2>1</C2><C3>0</C3><C4>[\d.]*</C4><C5>[\d.]*</C5><C6>[\d.]*</C6><C7>1</C7>", strHtml)
+        Assert.Matches("<C1>B" & strTag & "</C1><C2>1</C2><C3>0</C3><C4>[\d.]*</C4><C5>[\d.]*</C5><C6>[\d.]*</C6><C7>0</C7>", strHtml)
+    End Sub
 End Class
