@@ -76,6 +76,15 @@ Public Class WebSiteTests
         Next
     End Sub
 
+    ' The internal-accounts check downloads as the workbook alone: no script or page markup after its bytes.
+    <Fact>
+    Public Sub InternalCheckExportHoldsOnlyTheWorkbook()
+        m_oSite.Login("admin")
+        Dim bFile() As Byte = m_oSite.SendBytes("InternalCheck.aspx")
+        Assert.Equal(&HD0, CInt(bFile(0)))
+        Assert.DoesNotContain("</form>", Text.Encoding.ASCII.GetString(bFile))
+    End Sub
+
     ' The unlocked-jobs export still downloads when two profit centers share a name.
     <Fact>
     Public Sub UnlockedJobExportTakesProfitCentersOfOneName()

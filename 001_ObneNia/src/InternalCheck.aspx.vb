@@ -25,6 +25,8 @@ Public Class InternalCheck
                 Response.ContentEncoding = System.Text.Encoding.GetEncoding("GB2312")
                 Response.AddHeader("Content-Disposition", "attachment;filename=" + HttpUtility.UrlEncode(fileName, System.Text.Encoding.UTF8))
                 oWorkBook.Write(Response.OutputStream)
+                Response.Flush()
+                Response.SuppressContent = True
             Catch ex As Exception
                 G_objService.Sys_WriteDebug("ex", ex.Message)
             End Try
