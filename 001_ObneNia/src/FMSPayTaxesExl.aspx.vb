@@ -52,7 +52,7 @@ Public Class FMSPayTaxesExl
         strsql = strsql & " from svchbill left join svcaccount on svcaccount.HBillID =svchbill.HBillID left join SysAccOverLog on SysAccOverLog.AccountID=SvcAccount.AccountID"
         strsql = strsql & " where   SvcAccount.ConfirmFlag=1 and SvcAccount.AccountType=4  "
         strsql = strsql & "group by  SvcHBill.HBillID ,SvcAccount.CurrencyType, svcaccount.FeeTypeNo,SvcAccount.Costcenter having SUM(case when SvcAccount.CreditDebitType=0 and (SvcAccount.TotalFeeAmount-SysAccOverLog.overFee)>0 then (SvcAccount.TotalFeeAmount-SysAccOverLog.overFee) else 0 end)<=0 and SUM(case when SvcAccount.CreditDebitType=1 and (SvcAccount.TotalFeeAmount-SysAccOverLog.overFee)>0 then (SvcAccount.TotalFeeAmount-SysAccOverLog.overFee) else 0 end)>0)a "
-        strsql = strsql & "on a.HBillID =SvcHBill.HBillID left join MTProfitCenter on a.Costcenter =MTProfitCenter.ProfitCenterNo and a.Costcenter is not null "
+        strsql = strsql & "on a.HBillID =SvcHBill.HBillID left join MTProfitCenter on a.Costcenter =MTProfitCenter.ProfitCenterNo and a.Costcenter is not null where 1=1 "
         strsql = strsql & strAttSQL
 
         Dim ii As Integer
@@ -82,7 +82,7 @@ Public Class FMSPayTaxesExl
                 strsql1 = strsql1 & " from svchbill left join svcaccount on svcaccount.HBillID =svchbill.HBillID left join SysAccOverLog on SysAccOverLog.AccountID=SvcAccount.AccountID"
                 strsql1 = strsql1 & " where   SvcAccount.ConfirmFlag=1 and SvcAccount.AccountType=4   and svcaccount.CurrencyType='" & dtBZ.Rows(ii).Item(0).ToString() & "'"
                 strsql1 = strsql1 & "group by  SvcHBill.HBillID ,SvcAccount.CurrencyType, svcaccount.FeeTypeNo,SvcAccount.Costcenter having SUM(case when SvcAccount.CreditDebitType=0 and (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee)>0 then (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee) else 0 end)<=0 and SUM(case when SvcAccount.CreditDebitType=1 and (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee)>0 then (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee) else 0 end)>0)a "
-                strsql1 = strsql1 & "on a.HBillID =SvcHBill.HBillID left join MTProfitCenter on a.Costcenter =MTProfitCenter.ProfitCenterNo and a.Costcenter is not null "
+                strsql1 = strsql1 & "on a.HBillID =SvcHBill.HBillID left join MTProfitCenter on a.Costcenter =MTProfitCenter.ProfitCenterNo and a.Costcenter is not null where 1=1 "
                 strsql1 = strsql1 & strAttSQL
 
                 Dim dt1 As DataTable = G_objService.DB_ExecSelectSQLTable(strsql1, False)
@@ -152,7 +152,7 @@ Public Class FMSPayTaxesExl
                 strsql6 = strsql6 & " from svchbill left join svcaccount on svcaccount.HBillID =svchbill.HBillID left join SysAccOverLog on SysAccOverLog.AccountID=SvcAccount.AccountID"
                 strsql6 = strsql6 & " where   SvcAccount.ConfirmFlag=1 and SvcAccount.AccountType=4   and svcaccount.CurrencyType='" & dtBZ.Rows(ii).Item(0).ToString() & "'"
                 strsql6 = strsql6 & "group by  SvcHBill.HBillID ,SvcAccount.CurrencyType, svcaccount.FeeTypeNo,SvcAccount.Costcenter having SUM(case when SvcAccount.CreditDebitType=0 and (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee)>0 then (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee) else 0 end)<=0 and SUM(case when SvcAccount.CreditDebitType=1 and (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee)>0 then (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee) else 0 end)>0)a "
-                strsql6 = strsql6 & "on a.HBillID =SvcHBill.HBillID left join MTProfitCenter on a.Costcenter =MTProfitCenter.ProfitCenterNo and a.Costcenter is not null "
+                strsql6 = strsql6 & "on a.HBillID =SvcHBill.HBillID left join MTProfitCenter on a.Costcenter =MTProfitCenter.ProfitCenterNo and a.Costcenter is not null where 1=1 "
                 strsql6 = strsql6 & strAttSQL & "  group by ProfitCenterNameC,a.CurrencyType"
 
                 Dim style4 As ICellStyle = oWork.CreateCellStyle()
@@ -178,7 +178,7 @@ Public Class FMSPayTaxesExl
                     strsql4 = strsql4 & " from svchbill left join svcaccount on svcaccount.HBillID =svchbill.HBillID left join SysAccOverLog on SysAccOverLog.AccountID=SvcAccount.AccountID"
                     strsql4 = strsql4 & " where   SvcAccount.ConfirmFlag=1 and SvcAccount.AccountType=4   and svcaccount.CurrencyType='" & dtBZ.Rows(ii).Item(0).ToString() & "'"
                     strsql4 = strsql4 & "group by  SvcHBill.HBillID ,SvcAccount.CurrencyType, svcaccount.FeeTypeNo,SvcAccount.Costcenter having SUM(case when SvcAccount.CreditDebitType=0 and (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee)>0 then (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee) else 0 end)<=0 and SUM(case when SvcAccount.CreditDebitType=1 and (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee)>0 then (SvcAccount.TotalFeeAmount-SysAccOverLog.OverFee) else 0 end)>0)a "
-                    strsql4 = strsql4 & "on a.HBillID =SvcHBill.HBillID left join MTProfitCenter on a.Costcenter =MTProfitCenter.ProfitCenterNo and a.Costcenter is not null "
+                    strsql4 = strsql4 & "on a.HBillID =SvcHBill.HBillID left join MTProfitCenter on a.Costcenter =MTProfitCenter.ProfitCenterNo and a.Costcenter is not null where 1=1 "
                     strsql4 = strsql4 & strAttSQL & "  group by a.CurrencyType"
                     Dim dt4 As DataTable = G_objService.DB_ExecSelectSQLTable(strsql4, False)
                     Dim josn As Integer = 0
