@@ -103,6 +103,26 @@ Public Class WebSiteTests
         Assert.Equal("70", oSheet.GetRow(3).GetCell(3).ToString())
     End Sub
 
+    ' The locked-jobs uncollected export's fee detail sheet lists the receivables of locked jobs only, as its summary sheet does.
+    <Fact>
+    Public Sub LockedJobUncollectedDetailListsLockedJobsOnly()
+        m_oSite.Login("admin")
+        Dim o = TestDB.Service()
+        Dim strTag As String = "K" & (Now.Ticks Mod 100000000).ToString
+        Dim lCust As Integer = o.DB_GetInsertID("Insert Into SvcOrderCustomer (CustomerNo) Values ('C" & strTag & "')")
+        For Each lLocked As Integer In {1, 0}
+            Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,OrderCustomerID,MBLCloseFlag,DeleteFlag,MakingDate) Values ('" & strTag & "-" & lLocked & "'," & lCust & "," & lLocked & ",0,'2026-03-05')")
+            o.DB_ExecUpdateSQL("Insert Into SvcAccount (HBillID,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,InnerFeeType,AccountType,CurrencyType) Values (" & lBill & ",1,1,100,0,0,1,0)", False)
+        Next
+        Dim oBook As New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(m_oSite.SendBytes("JobUncollectedExl.aspx?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode like '" & strTag & "-%'"))))))
+        Dim oSheet = oBook.GetSheetAt(oBook.NumberOfSheets - 1)     ' the fee detail sheet, made last
+        Dim lstJobs As New List(Of String)
+        For r As Integer = 2 To oSheet.LastRowNum
+            lstJobs.Add(oSheet.GetRow(r).GetCell(0).ToString())
+        Next
+        Assert.Equal({strTag & "-1"}, lstJobs)
+    End Sub
+
     ' The unlocked-jobs export still downloads when two profit centers share a name.
     <Fact>
     Public Sub UnlockedJobExportTakesProfitCentersOfOneName()
