@@ -138,6 +138,29 @@ Public Class WebSiteTests
         Assert.Equal(&HD0, CInt(bFile(0)))
     End Sub
 
+    ' The overseas agents' open receivables/payables export has a month column for each month it sums, also for fees not yet
+    ' invoiced: an agent's row adds up to its total.
+    <Fact>
+    Public Sub AgentOpenItemsExportShowsEveryMonthItSums()
+        m_oSite.Login("admin")
+        Dim o = TestDB.Service()
+        Dim strTag As String = "R" & (Now.Ticks Mod 100000000).ToString
+        o.DB_ExecUpdateSQL("Insert Into MTObject (ObjectNo,ObjectNameC,RemberCode,ObjTypeIdx) Values ('" & strTag & "','Agent " & strTag & "','" & strTag & "',8192)", False)
+        Dim lCust As Integer = o.DB_GetInsertID("Insert Into SvcOrderCustomer (CustomerNo) Values ('" & strTag & "')")
+        For Each strDate As String In {"2026-03-05", "2026-04-06"}
+            Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,OrderCustomerID,DeleteFlag,MakingDate,ImExType,AirSeaType) Values ('" & strTag & "'," & lCust & ",0,'" & strDate & "',0,0)")
+            For Each lDir As Integer In {1, 0}          ' March's fees are invoiced, April's not yet
+                o.DB_ExecUpdateSQL("Insert Into SvcAccount (HBillID,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,InvoID,CurrencyType,AccountType,FeeObjectNo) Values (" & lBill & "," & lDir & ",1," & If(strDate.StartsWith("2026-03"), 100, 9) & ",0," & If(strDate.StartsWith("2026-03"), 1, 0) & ",1,4,'" & strTag & "')", False)
+            Next
+        Next
+        Dim oBook As New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(m_oSite.SendBytes("ReceivablesExl.aspx?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode='" & strTag & "'"))))))
+        For s As Integer = 0 To 1                       ' receivables, payables
+            Dim oSheet = oBook.GetSheetAt(s)
+            Assert.Equal("202603|202604|合计", String.Join("|", Enumerable.Range(2, 3).Select(Function(c) If(oSheet.GetRow(1).GetCell(c), "").ToString())))
+            Assert.Equal({100.0, 9.0, 109.0}, Enumerable.Range(2, 3).Select(Function(c) oSheet.GetRow(2).GetCell(c).NumericCellValue).ToArray())
+        Next
+    End Sub
+
     ' A new house bill gets its job number also when the user's employee row has no department.
     <Fact>
     Public Sub HouseBillSavesForEmployeeWithoutDepartment()

@@ -71,7 +71,7 @@ Public Class ReceivablesExl
                    " left join SvcAccount on  SvcHBill.HBillID =SvcAccount.HBillID" & _
                    " left join SysAccOverLog on SysAccOverLog.AccountID =SvcAccount.AccountID "
 
-        _strSQL += " where SvcAccount.InvoID>0 and SvcAccount.ConfirmFlag=1 and SvcAccount.CreditDebitType=1 and SvcAccount.ConfirmFlag=1 " & _
+        _strSQL += " where SvcAccount.ConfirmFlag=1 and SvcAccount.CreditDebitType=1 and SvcAccount.ConfirmFlag=1 " & _
                     " group by SvcAccount.accountid,SvcAccount.TotalFeeAmount,SvcAccount.ExchangeRate)b" & _
                     " on b.AccountID=SvcAccount.AccountID" & _
                     " left join SvcOrderCustomer on SvcOrderCustomer.OrderCustomerID =SvcHBill.OrderCustomerID left join MTObject on MTObject.ObjectNo =SvcOrderCustomer.CustomerNo" & _
@@ -310,7 +310,7 @@ Public Class ReceivablesExl
                    " left join SvcAccount on  SvcHBill.HBillID =SvcAccount.HBillID" & _
                    " left join SysAccOverLog on SysAccOverLog.AccountID =SvcAccount.AccountID "
 
-        _strSQL += " where SvcAccount.InvoID>0 and SvcAccount.ConfirmFlag=1 and SvcAccount.CreditDebitType=0 and SvcAccount.ConfirmFlag=1 " & _
+        _strSQL += " where SvcAccount.ConfirmFlag=1 and SvcAccount.CreditDebitType=0 and SvcAccount.ConfirmFlag=1 " & _
                     " group by SvcAccount.accountid,SvcAccount.TotalFeeAmount,SvcAccount.ExchangeRate)b" & _
                     " on b.AccountID=SvcAccount.AccountID" & _
                     " left join SvcOrderCustomer on SvcOrderCustomer.OrderCustomerID =SvcHBill.OrderCustomerID left join MTObject on MTObject.ObjectNo =SvcOrderCustomer.CustomerNo" & _
