@@ -85,22 +85,24 @@ Public Class WebSiteTests
         Assert.DoesNotContain("</form>", Text.Encoding.ASCII.GetString(bFile))
     End Sub
 
-    ' The advanced-tax export lists only the bills its filter names.
+    ' The advanced-tax export, and the business analysis made of the same sheets, list only the bills their filter names.
     <Fact>
     Public Sub PayTaxesExportKeepsItsFilter()
         m_oSite.Login("admin")
         Dim o = TestDB.Service()
-        Dim strTag As String = "T" & Now.Ticks.ToString
-        For Each strCode As String In {strTag, strTag & "B"}
-            Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,MBLCloseFlag,DeleteFlag,MakingDate) Values ('" & strCode & "',1,0,'2026-03-05')")
-            Dim lAcc As Integer = o.DB_GetInsertID("Insert Into SvcAccount (HBillID,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,AccountType,CurrencyType) Values (" & lBill & ",1,1,100,0,4,1)")
-            o.DB_ExecUpdateSQL("Insert Into SysAccOverLog (AccountID,OverFee) Values (" & lAcc & ",30)", False)
+        For Each strPage As String In {"FMSPayTaxesExl.aspx", "BusinessAnalysis.aspx"}
+            Dim strTag As String = "T" & Now.Ticks.ToString
+            For Each strCode As String In {strTag, strTag & "B"}
+                Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,MBLCloseFlag,DeleteFlag,MakingDate) Values ('" & strCode & "',1,0,'2026-03-05')")
+                Dim lAcc As Integer = o.DB_GetInsertID("Insert Into SvcAccount (HBillID,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,AccountType,CurrencyType) Values (" & lBill & ",1,1,100,0,4,1)")
+                o.DB_ExecUpdateSQL("Insert Into SysAccOverLog (AccountID,OverFee) Values (" & lAcc & ",30)", False)
+            Next
+            Dim oSheet = New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(m_oSite.SendBytes(strPage & "?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode='" & strTag & "'")))))).GetSheet("USD")
+            ' title, header with the one month, the bill's row, the totals row: 70 still open
+            Assert.Equal(3, oSheet.LastRowNum)
+            Assert.Equal("202603", oSheet.GetRow(1).GetCell(2).ToString())
+            Assert.Equal("70", oSheet.GetRow(3).GetCell(3).ToString())
         Next
-        Dim oSheet = New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(m_oSite.SendBytes("FMSPayTaxesExl.aspx?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode='" & strTag & "'")))))).GetSheet("USD")
-        ' title, header with the one month, the bill's row, the totals row: 70 still open
-        Assert.Equal(3, oSheet.LastRowNum)
-        Assert.Equal("202603", oSheet.GetRow(1).GetCell(2).ToString())
-        Assert.Equal("70", oSheet.GetRow(3).GetCell(3).ToString())
     End Sub
 
     ' The locked-jobs uncollected export's fee detail sheet lists the receivables of locked jobs only, as its summary sheet does.
