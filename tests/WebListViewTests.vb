@@ -30,6 +30,14 @@ Public Class WebListViewTests
         Assert.Matches("<Row0><C0>[\d.]+</C0><C1>[\d.]+</C1><C2>[\d.]+</C2></Row0>", strHtml)
     End Sub
 
+    ' The list a report page posts back, filtered by the condition its AttSQL hands it.
+    Private Function ListOfFilter(ByVal strPage As String, ByVal strAttSQL As String) As String
+        Dim oSite As New SiteSession
+        oSite.Login("admin")
+        strPage &= "?AttSQL=" & Uri.EscapeDataString(strAttSQL)
+        Return oSite.PostBack(strPage, oSite.Send(strPage), "", "")
+    End Function
+
     ' FMSTicketSelling's unsettled invoiced receivable (column 7) adds every fee of a job, also two fees of one amount.
     <Fact>
     Public Sub TicketSellingAddsTwoInvoicedFeesOfOneAmount()
@@ -39,10 +47,7 @@ Public Class WebListViewTests
         For i As Integer = 1 To 2
             o.DB_GetInsertID("Insert Into SvcAccount (HBillID,CreditDebitType,ConfirmFlag,InvoID,TotalFeeAmount,ExchangeRate) Values (" & lBill & ",1,1,1,100,1)")
         Next
-        Dim oSite As New SiteSession
-        oSite.Login("admin")
-        Dim strPage As String = "FMSTicketSelling.aspx?AttSQL=" & Uri.EscapeDataString(" and SvcHBill.MasterCode='" & strTag & "'")
-        Dim strRow As String = Text.RegularExpressions.Regex.Match(oSite.PostBack(strPage, oSite.Send(strPage), "", ""), "<Row0>.*?</Row0>").Value
+        Dim strRow As String = Text.RegularExpressions.Regex.Match(ListOfFilter("FMSTicketSelling.aspx", " and SvcHBill.MasterCode='" & strTag & "'"), "<Row0>.*?</Row0>").Value
         Assert.Contains("<C2>1</C2>", strRow)
         Assert.Contains("<C7>200.00</C7>", strRow)
     End Sub
@@ -56,10 +61,7 @@ Public Class WebListViewTests
         For Each lCD As Integer In {1, 0}
             o.DB_GetInsertID("Insert Into SvcAccount (HBillID,CreditDebitType,InnerFeeType,AccountType,CurrencyType,TotalFeeAmount,ExchangeRate) Values (" & lBill & "," & lCD & ",0,1,0,100,1)")
         Next
-        Dim oSite As New SiteSession
-        oSite.Login("admin")
-        Dim strPage As String = "FMSJOBProfitCenter.aspx?AttSQL=" & Uri.EscapeDataString(" and SvcHBill.MasterCode='" & strTag & "'")
-        Dim strRow As String = Text.RegularExpressions.Regex.Match(oSite.PostBack(strPage, oSite.Send(strPage), "", ""), "<Row0>.*?</Row0>").Value
+        Dim strRow As String = Text.RegularExpressions.Regex.Match(ListOfFilter("FMSJOBProfitCenter.aspx", " and SvcHBill.MasterCode='" & strTag & "'"), "<Row0>.*?</Row0>").Value
         Assert.Contains("<C0>" & strTag & "</C0>", strRow)
         Assert.Contains("<C16>5</C16>", strRow)
     End Sub
@@ -77,10 +79,7 @@ Public Class WebListViewTests
         For Each lCD As Integer In {1, 0}
             o.DB_GetInsertID("Insert Into SvcAccount (HBillID,CreditDebitType,InnerFeeType,AccountType,CurrencyType,TotalFeeAmount,ExchangeRate) Values (" & lBill & "," & lCD & ",0,1,0,100,1)")
         Next
-        Dim oSite As New SiteSession
-        oSite.Login("admin")
-        Dim strPage As String = "FMSJOBProfit.aspx?AttSQL=" & Uri.EscapeDataString(" and SvcHBill.MasterCode='" & strTag & "'")
-        Dim strRow As String = Text.RegularExpressions.Regex.Match(oSite.PostBack(strPage, oSite.Send(strPage), "", ""), "<Row0>.*?</Row0>").Value
+        Dim strRow As String = Text.RegularExpressions.Regex.Match(ListOfFilter("FMSJOBProfit.aspx", " and SvcHBill.MasterCode='" & strTag & "'"), "<Row0>.*?</Row0>").Value
         Assert.Contains("<C0>" & strTag & "</C0>", strRow)
         Assert.Contains("<C16>1</C16>", strRow)
     End Sub
@@ -99,10 +98,7 @@ Public Class WebListViewTests
             Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,AirSeaType,ImExType,DeleteFlag,OrderCustomerID,DepartmentNo,OMSLSOrderID) Values ('" & strDep & strTag & "',0,0,0," & lCust & ",'" & strDep & strTag & "'," & lOrder & ")")
             If strDep = "A" Then o.DB_GetInsertID("Insert Into SvcConBill (HBillID,ContainerTypeNo) Values (" & lBill & ",'" & strTag & "')")
         Next
-        Dim oSite As New SiteSession
-        oSite.Login("admin")
-        Dim strPage As String = "FMSCustomerprofit.aspx?AttSQL=" & Uri.EscapeDataString(" and SvcOrderCustomer.CustomerNo='" & strTag & "'")
-        Dim strHtml As String = oSite.PostBack(strPage, oSite.Send(strPage), "", "")
+        Dim strHtml As String = ListOfFilter("FMSCustomerprofit.aspx", " and SvcOrderCustomer.CustomerNo='" & strTag & "'")
         Assert.Matches("<C1>A" & strTag & "</C1><C2>1</C2><C3>0</C3><C4>[\d.]*</C4><C5>[\d.]*</C5><C6>[\d.]*</C6><C7>1</C7>", strHtml)
         Assert.Matches("<C1>B" & strTag & "</C1><C2>1</C2><C3>0</C3><C4>[\d.]*</C4><C5>[\d.]*</C5><C6>[\d.]*</C6><C7>0</C7>", strHtml)
     End Sub

@@ -188,22 +188,28 @@ Public Class WebSiteTests
         Next
     End Sub
 
+    ' The business-department report of a new department (section) strTag with an order bill of 3 pieces for each fee
+    ' given, "" for a bill with no fee booked.
+    Private Function BusinessDepartmentReport(ByVal strTag As String, ByVal ParamArray strFees() As String) As String
+        m_oSite.Login("admin")
+        Dim o = TestDB.Service()
+        o.DB_ExecUpdateSQL("Insert Into MTSection (SectionNo,SectionNameC) Values ('" & strTag & "','N" & strTag & "')", False)
+        For Each strFee As String In strFees
+            Dim lCust As Integer = o.DB_GetInsertID("Insert Into SvcOrderCustomer (CustomerNo) Values ('C" & strTag & "')")
+            Dim lQty As Integer = o.DB_GetInsertID("Insert Into SvcOrderQuantity (QuantityCount,WeightCount,VolumnCount) Values (3,30,1)")
+            Dim lShp As Integer = o.DB_GetInsertID("Insert Into SvcOrderShipper (Shipper) Values ('S" & strTag & "')")
+            Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (OrderCustomerID,OBLInnerType,OrderQuantityID,OrderShipperID,SectionNo,SubPayModeType,StatusOrderBillType,VANType,SingleType) Values (" & lCust & ",182," & lQty & "," & lShp & ",'" & strTag & "',1,0,0,1)")
+            If strFee <> "" Then o.DB_ExecUpdateSQL("Insert Into SvcAccount (OrderBillID,FeeTypeNo,CreditDebitType,TotalFeeAmount) Values (" & lBill & ",'386',1," & strFee & ")", False)
+        Next
+        Dim strPage As String = "BusinessDepartment.aspx?AttSQL=" & Uri.EscapeDataString(" and SVCORDERBILL.SECTIONNO='" & strTag & "' ")
+        Return m_oSite.PostBack(strPage, m_oSite.Send(strPage), "", "")
+    End Function
+
     ' The business-department report lists a department's bills with a total row whose bill count is the departments' sum.
     <Fact>
     Public Sub BusinessDepartmentReportTotalsTheBillCount()
-        m_oSite.Login("admin")
-        Dim o = TestDB.Service()
         Dim strTag As String = "D" & (Now.Ticks Mod 100000000).ToString
-        o.DB_ExecUpdateSQL("Insert Into MTSection (SectionNo,SectionNameC) Values ('" & strTag & "','N" & strTag & "')", False)
-        For Each strFee As String In {"100", "50"}
-            Dim lCust As Integer = o.DB_GetInsertID("Insert Into SvcOrderCustomer (CustomerNo) Values ('C" & strTag & "')")
-            Dim lQty As Integer = o.DB_GetInsertID("Insert Into SvcOrderQuantity (QuantityCount,WeightCount,VolumnCount) Values (2,20,1)")
-            Dim lShp As Integer = o.DB_GetInsertID("Insert Into SvcOrderShipper (Shipper) Values ('S" & strTag & "')")
-            Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (OrderCustomerID,OBLInnerType,OrderQuantityID,OrderShipperID,SectionNo,SubPayModeType,StatusOrderBillType,VANType,SingleType) Values (" & lCust & ",182," & lQty & "," & lShp & ",'" & strTag & "',1,200,0,1)")
-            o.DB_ExecUpdateSQL("Insert Into SvcAccount (OrderBillID,FeeTypeNo,CreditDebitType,TotalFeeAmount) Values (" & lBill & ",'386',1," & strFee & ")", False)
-        Next
-        Dim strPage As String = "BusinessDepartment.aspx?AttSQL=" & Uri.EscapeDataString(" and SVCORDERBILL.SECTIONNO='" & strTag & "' ")
-        Dim strHtml As String = m_oSite.PostBack(strPage, m_oSite.Send(strPage), "", "")
+        Dim strHtml As String = BusinessDepartmentReport(strTag, "100", "50")
         Assert.Contains("<Row0><C0>N" & strTag & "</C0><C1>2</C1>", strHtml)
         Assert.Matches("<Row1><C0>[^<]+</C0><C1>2</C1>.*<C20>150</C20>", strHtml)     ' the total row: 2 bills, 150 receivable
     End Sub
@@ -211,16 +217,8 @@ Public Class WebSiteTests
     ' The business-department report also lists a department whose bill has no fees booked yet.
     <Fact>
     Public Sub BusinessDepartmentReportListsABillWithoutFees()
-        m_oSite.Login("admin")
-        Dim o = TestDB.Service()
         Dim strTag As String = "F" & (Now.Ticks Mod 100000000).ToString
-        o.DB_ExecUpdateSQL("Insert Into MTSection (SectionNo,SectionNameC) Values ('" & strTag & "','N" & strTag & "')", False)
-        Dim lCust As Integer = o.DB_GetInsertID("Insert Into SvcOrderCustomer (CustomerNo) Values ('C" & strTag & "')")
-        Dim lQty As Integer = o.DB_GetInsertID("Insert Into SvcOrderQuantity (QuantityCount,WeightCount,VolumnCount) Values (3,30,1)")
-        Dim lShp As Integer = o.DB_GetInsertID("Insert Into SvcOrderShipper (Shipper) Values ('S" & strTag & "')")
-        o.DB_GetInsertID("Insert Into SvcOrderBill (OrderCustomerID,OBLInnerType,OrderQuantityID,OrderShipperID,SectionNo,SubPayModeType,StatusOrderBillType,VANType,SingleType) Values (" & lCust & ",182," & lQty & "," & lShp & ",'" & strTag & "',1,0,0,1)")
-        Dim strPage As String = "BusinessDepartment.aspx?AttSQL=" & Uri.EscapeDataString(" and SVCORDERBILL.SECTIONNO='" & strTag & "' ")
-        Dim strHtml As String = m_oSite.PostBack(strPage, m_oSite.Send(strPage), "", "")
+        Dim strHtml As String = BusinessDepartmentReport(strTag, "")
         Assert.Contains("<Row0><C0>N" & strTag & "</C0><C1>1</C1>", strHtml)
         Assert.Matches("<Row1><C0>[^<]+</C0><C1>1</C1><C2>0</C2><C3>0</C3><C4>3</C4>", strHtml)     ' the total row: 1 bill of 3 pieces
     End Sub
