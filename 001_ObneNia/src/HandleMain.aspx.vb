@@ -12,7 +12,8 @@ Public Class HandleMain
         Dim objRs As ADODB.Recordset
 
         Me.strUID = G_objService.SB_MyTrim(Request("UID"))
-        If (Me.strUID.Length > 0) Then
+        'only the session whose password HandleScanLogin checked (Session("AppUID")) is logged in here
+        If (Me.strUID.Length > 0 And Me.strUID = G_objService.SB_MyTrim(Session("AppUID"))) Then
             objRs = G_objService.DB_ExecSelectSQL("Select Password From MTEmployee where EmployeeNo='" & Replace(Me.strUID, "'", "''") & "'", False)
             If (objRs.EOF = False) Then
                 If (G_objService.LG_Login(Me.strUID, G_objService.SB_MyTrim(objRs.Fields("Password").Value), 0, Me, "")) Then
