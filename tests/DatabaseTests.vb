@@ -16,6 +16,13 @@ Public Module TestDB
 End Module
 
 Public Class DatabaseTests
+    ' DorneZo's DBHelper connects with DB.Config's ConnStringNet, as the rest of the program does, and hands back the new row's id.
+    <Fact>
+    Public Sub DorneZoHelperUsesTheConfiguredDatabase()
+        Dim lID = DorneZo.DBHelper.ExecuteGetID("Insert Into TsObjFileAtt (ObjectNo,FileName,FileAttachType) Values ('OBJ-T2','c.txt',1)")
+        Assert.Equal("c.txt", DorneZo.DBHelper.ExecuteGetDataRow("Select FileName From TsObjFileAtt Where ObjFileAttID=" & lID)("FileName"))
+    End Sub
+
     <Fact>
     Public Sub InsertReadUpdateDeleteThroughSysServer()
         Dim o = TestDB.Service()

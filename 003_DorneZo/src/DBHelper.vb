@@ -7,9 +7,9 @@ Imports System.Xml
 Public Class DBHelper
 
     ''' <summary>
-    ''' Every connection this class opens uses this string; getConfigString is not consulted for it.
+    ''' Every connection this class opens uses this string: DB.Config's ConnStringNet, read through getConfigString.
     ''' </summary>
-    Private Shared cnnStr As String = "Data Source=(local);Initial Catalog=PritaZa;User Id=sa;Password=<DB_PASSWORD>;"
+    Private Shared cnnStr As String = getConfigString("ConnStringNet")
 
 #Region " Static Public Function "
 
