@@ -177,6 +177,35 @@ Public Class WebSiteTests
         Next
     End Sub
 
+    ' The job export of a new job strTag of one cargo item, sales S<tag>, customer service C<tag>, with a fee of each fee type given.
+    Private Function JobExport(ByVal strTag As String, ByVal ParamArray strFeeTypes() As String) As NPOI.SS.UserModel.ISheet
+        m_oSite.Login("admin")
+        Dim o = TestDB.Service()
+        o.DB_ExecUpdateSQL("Insert Into MTObject (ObjectNo,ObjectNameC) Values ('" & strTag & "','" & strTag & "')", False)
+        For Each strEmp As String In {"S", "C"}
+            o.DB_ExecUpdateSQL("Insert Into MTEmployee (EmployeeNo,EmployeeNameC) Values ('" & strEmp & strTag & "','N" & strEmp & strTag & "')", False)
+        Next
+        Dim lOrder As Integer = o.DB_GetInsertID("Insert Into OMSLSOrder (FCLFlag,POSONo) Values (0,'P" & strTag & "')")
+        o.DB_ExecUpdateSQL("Insert Into OMSLSOrderItem (OMSLSOrderID,CargoNameE,OrderNetWT) Values (" & lOrder & ",'Cargo',10)", False)
+        Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,DeleteFlag,HBLSalesNo,CusPerNo,OMSLSOrderID,OrderCustomerID,OrderPortID,OrderSeaID,OrderBillID,OrderCustomID) Values ('" & strTag & "',0,'S" & strTag & "','C" & strTag & "'," & lOrder &
+            "," & o.DB_GetInsertID("Insert Into SvcOrderCustomer (CustomerNo) Values ('" & strTag & "')") & "," & o.DB_GetInsertID("Insert Into SvcOrderPort (LoadAreaNo) Values ('')") & "," & o.DB_GetInsertID("Insert Into SvcOrderSea (ContainerCount) Values (0)") &
+            "," & o.DB_GetInsertID("Insert Into SvcOrderBill (OrderBillCode) Values ('" & strTag & "')") & "," & o.DB_GetInsertID("Insert Into SvcOrderCustom (RDFlag) Values (0)") & ")")
+        For Each strFeeType As String In strFeeTypes
+            o.DB_ExecUpdateSQL("Insert Into SvcAccount (HBillID,FeeTypeNo,CreditDebitType,TotalFeeAmount) Values (" & lBill & ",'" & strFeeType & "',1,100)", False)
+        Next
+        Dim bFile() As Byte = m_oSite.SendBytes("SvcImportJOBEXl.aspx?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode='" & strTag & "'"))))
+        Return New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(bFile)).GetSheetAt(0)
+    End Function
+
+    ' The job export downloads also for a job of one row (one cargo item, one fee type).
+    <Fact>
+    Public Sub JobExportTakesAJobOfOneRow()
+        Dim strTag As String = "JE" & (Now.Ticks Mod 100000000).ToString
+        Dim oSheet = JobExport(strTag, "087")
+        Assert.Equal(strTag, oSheet.GetRow(2).GetCell(0).ToString())
+        Assert.Equal("100.0000", oSheet.GetRow(2).GetCell(14).ToString())
+    End Sub
+
     ' A new house bill gets its job number also when the user's employee row has no department.
     <Fact>
     Public Sub HouseBillSavesForEmployeeWithoutDepartment()

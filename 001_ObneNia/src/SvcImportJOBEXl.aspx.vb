@@ -263,7 +263,7 @@ Public Class SvcImportJOBEXl
                 If rowTable.Rows.Count > 0 Then
                     If TmpNum > 0 Then
                     Else
-                        Sheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(j + 2, j + rowTable.Rows.Count + 1, 0, 0))
+                        If rowTable.Rows.Count > 1 Then Sheet.AddMergedRegion(New NPOI.SS.Util.CellRangeAddress(j + 2, j + rowTable.Rows.Count + 1, 0, 0))
                         Cell = Nothing
                         Cell = Row.CreateCell(0)
                         Cell.SetCellValue(mTable.Rows(j)("MasterCode").ToString)
