@@ -206,6 +206,15 @@ Public Class WebSiteTests
         Assert.Equal("100.0000", oSheet.GetRow(2).GetCell(14).ToString())
     End Sub
 
+    ' The job export shows the job's customer service under 客服 (column 15) and its sales under 销售 (column 16).
+    <Fact>
+    Public Sub JobExportShowsServiceAndSalesUnderTheirHeads()
+        Dim strTag As String = "JS" & (Now.Ticks Mod 100000000).ToString
+        Dim oSheet = JobExport(strTag, "087", "057")
+        Assert.Equal("客服|销售", oSheet.GetRow(1).GetCell(15).ToString() & "|" & oSheet.GetRow(1).GetCell(16).ToString())
+        Assert.Equal("NC" & strTag & "|NS" & strTag, oSheet.GetRow(2).GetCell(15).ToString() & "|" & oSheet.GetRow(2).GetCell(16).ToString())
+    End Sub
+
     ' A new house bill gets its job number also when the user's employee row has no department.
     <Fact>
     Public Sub HouseBillSavesForEmployeeWithoutDepartment()

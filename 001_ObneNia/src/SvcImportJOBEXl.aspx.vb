@@ -330,11 +330,11 @@ Public Class SvcImportJOBEXl
                 Cell.CellStyle = cellStyle
                 Cell = Nothing
                 Cell = Row.CreateCell(15)
-                Cell.SetCellValue(mTable.Rows(j)("SaleNameC").ToString)
+                Cell.SetCellValue(mTable.Rows(j)("SopNameC").ToString)
                 Cell.CellStyle = cellStyle
                 Cell = Nothing
                 Cell = Row.CreateCell(16)
-                Cell.SetCellValue(mTable.Rows(j)("SopNameC").ToString)
+                Cell.SetCellValue(mTable.Rows(j)("SaleNameC").ToString)
                 Cell.CellStyle = cellStyle
 
             Next
