@@ -154,6 +154,19 @@ Public Class WebSiteTests
         Assert.Equal(&HD0, CInt(bFile(0)))
     End Sub
 
+    ' The unlocked-jobs export also downloads for a profit center whose name holds a character no sheet name may (Sea/Air).
+    <Fact>
+    Public Sub UnlockedJobExportTakesProfitCenterNameWithSlash()
+        m_oSite.Login("admin")
+        Dim o = TestDB.Service()
+        Dim strTag As String = "S" & (Now.Ticks Mod 100000000).ToString
+        Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,MBLCloseFlag,DeleteFlag,MakingDate) Values ('" & strTag & "',0,0,'2026-03-05')")
+        o.DB_ExecUpdateSQL("Insert Into MTProfitCenter (ProfitCenterNo,ProfitCenterNameC) Values ('" & strTag & "','Sea/Air')", False)
+        o.DB_ExecUpdateSQL("Insert Into SvcAccount (HBillID,Costcenter,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,InnerFeeType,AccountType,MakingDate) Values (" & lBill & ",'" & strTag & "',0,1,100,100,0,1,'2026-03-05')", False)
+        Dim oBook As New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(m_oSite.SendBytes("UnlockedJobExl.aspx?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode='" & strTag & "'"))))))
+        Assert.Equal(100.0, oBook.GetSheetAt(0).GetRow(2).GetCell(2).NumericCellValue)      ' the month's row, total column
+    End Sub
+
     ' The overseas agents' open receivables/payables export has a month column for each month it sums, also for fees not yet
     ' invoiced: an agent's row adds up to its total.
     <Fact>

@@ -68,8 +68,8 @@ Public Class UnlockedJobExl
         If dtCostcenter.Rows.Count > 0 Then
             For i As Integer = 0 To dtCostcenter.Rows.Count - 1
                 Dim strSheetName As String = dtCostcenter.Rows(i)(1).ToString
-                If strSheetName = "" OrElse oWork.GetSheetIndex(strSheetName) >= 0 Then strSheetName = strSheetName & "(" & dtCostcenter.Rows(i)(0).ToString & ")"
-                Dim oSheet As NPOI.SS.UserModel.ISheet = oWork.CreateSheet(strSheetName)
+                If strSheetName = "" OrElse oWork.GetSheetIndex(NPOI.SS.Util.WorkbookUtil.CreateSafeSheetName(strSheetName)) >= 0 Then strSheetName = strSheetName & "(" & dtCostcenter.Rows(i)(0).ToString & ")"
+                Dim oSheet As NPOI.SS.UserModel.ISheet = oWork.CreateSheet(NPOI.SS.Util.WorkbookUtil.CreateSafeSheetName(strSheetName))
                 Dim oRow As NPOI.SS.UserModel.IRow = oSheet.CreateRow(0)
                 Dim oCell As NPOI.SS.UserModel.ICell
                 oRow.Height = 16 * 60
