@@ -60,4 +60,14 @@ Public Class WebDataJobsTests
         Dim oJson = Newtonsoft.Json.Linq.JObject.Parse(m_oSite.Send("../SysBase/SysData/GetDataMTReq.aspx?ParaMTType=4&ResType=json&rows=10&page=1&q=" & strNo))
         Assert.Equal("A\B", CStr(oJson("rows")(0)("C2")))
     End Sub
+
+    ' The lookup's json is sent in the utf-8 its header names: a Chinese name reads as stored.
+    <Fact>
+    Public Sub LookupJsonKeepsAChineseName()
+        Dim strNo As String = "CN" & Now.Ticks.ToString
+        TestDB.Service().DB_ExecUpdateSQL("Insert Into MTEmployee (EmployeeNo,EmployeeNameC,ValidFlag) Values ('" & strNo & "',N'张三',1)", False)
+        m_oSite.Login("admin")
+        Dim oJson = Newtonsoft.Json.Linq.JObject.Parse(m_oSite.Send("../SysBase/SysData/GetDataMTReq.aspx?ParaMTType=4&ResType=json&rows=10&page=1&q=" & strNo))
+        Assert.Equal("张三", CStr(oJson("rows")(0)("C2")))
+    End Sub
 End Class

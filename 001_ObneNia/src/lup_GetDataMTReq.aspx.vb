@@ -75,6 +75,7 @@ Public Class SysBase_SysData_GetDataMTReq
         'change for easyui
         If Request("ResType") = "json" Then
             Response.Charset = "utf-8"
+            Response.ContentEncoding = System.Text.Encoding.UTF8
             Response.ContentType = "text/plain"
 
             Dim strTableName As String
