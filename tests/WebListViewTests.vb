@@ -102,4 +102,19 @@ Public Class WebListViewTests
         Assert.Matches("<C1>A" & strTag & "</C1><C2>1</C2><C3>0</C3><C4>[\d.]*</C4><C5>[\d.]*</C5><C6>[\d.]*</C6><C7>1</C7>", strHtml)
         Assert.Matches("<C1>B" & strTag & "</C1><C2>1</C2><C3>0</C3><C4>[\d.]*</C4><C5>[\d.]*</C5><C6>[\d.]*</C6><C7>0</C7>", strHtml)
     End Sub
+
+    ' SysAllSubFormListl's statement records (list 401024) take the statement's fees that no invoice holds yet.
+    <Fact>
+    Public Sub StatementRecordsTakeTheStatementsUninvoicedFee()
+        Dim o = TestDB.Service()
+        Dim strStatement As String = (Now.Ticks Mod 100000000).ToString
+        o.DB_ExecUpdateSQL("Insert Into FinStatement (StatementID) Values ('" & strStatement & "')", False)
+        Dim lNote As Integer = o.DB_GetInsertID("Insert Into SvcCheckNote (StatementID) Values (" & strStatement & ")")
+        Dim lAcc As Integer = o.DB_GetInsertID("Insert Into SvcAccount (InvoID,CreditDebitType) Values (-1,1)")
+        o.DB_GetInsertID("Insert Into SvcCheckNoteDetail (CheckNoteID,AccountID) Values (" & lNote & "," & lAcc & ")")
+        Dim lFee As Integer = o.DB_GetInsertID("Insert Into SvcOrderFee (AccountID,FeeAmount) Values (" & lAcc & ",10)")
+        Dim oSite As New SiteSession
+        oSite.Login("admin")
+        Assert.Contains("SvcOrderFee.OrderFeeID in ('" & lFee & "')", oSite.Send("SysAllSubFormListl.aspx?FormIndex=401024&IsRun=1&strStatementID=" & strStatement))
+    End Sub
 End Class

@@ -135,7 +135,7 @@ Public Class SysAllSubFormListl
                     strSQL = strSQL & " left join SvcInvoice on SvcAccount .InvoID =SvcInvoice .InvoiceID "
                     strSQL = strSQL & " left join SvcOrderFee on SvcAccount .AccountID =SvcOrderFee .AccountID "
                     strSQL = strSQL & " where FinStatement .StatementID ='" & StatementID.Replace("'", "''") & "' "
-                    strSQL = strSQL & " And SvcInvoice .InvoiceID ='' "
+                    strSQL = strSQL & " And SvcInvoice .InvoiceID Is Null "
                     Dim dt As DataTable
                     dt = G_objService.DB_ExecSelectSQLTable(strSQL, False)
                     For Each dr As DataRow In dt.Rows
