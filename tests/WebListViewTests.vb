@@ -117,4 +117,16 @@ Public Class WebListViewTests
         oSite.Login("admin")
         Assert.Contains("SvcOrderFee.OrderFeeID in ('" & lFee & "')", oSite.Send("SysAllSubFormListl.aspx?FormIndex=401024&IsRun=1&strStatementID=" & strStatement))
     End Sub
+
+    ' StandingBookReport's row of a job and fee type sums each fee once: two receivable lines and one payable give 100 and 30.
+    <Fact>
+    Public Sub StandingBookReportSumsEachFeeOnce()
+        Dim o = TestDB.Service()
+        Dim lOrder As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (OrderBillCode) Values ('SB" & (Now.Ticks Mod 100000000).ToString & "')")
+        For Each strFee As String In {"1,50", "1,50", "0,30"}
+            o.DB_ExecUpdateSQL("Insert Into SvcAccount (OrderBillID,FeeTypeNo,InnerType,CreditDebitType,TotalFeeAmount,TaxAmount,OverFeeAmount,MakingDate) Values (" & lOrder & ",'386',100," & strFee & ",0,0,'2026-03-05')", False)
+        Next
+        Dim strRow As String = Text.RegularExpressions.Regex.Match(ListOfFilter("StandingBookReport.aspx", " and SvcAccount.OrderBillID=" & lOrder), "<Row0>.*?</Row0>").Value
+        Assert.Matches("<C4>100[.0]*</C4><C5>30[.0]*</C5><C6>70[.0]*</C6>", strRow)
+    End Sub
 End Class

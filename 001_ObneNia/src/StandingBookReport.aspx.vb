@@ -35,10 +35,10 @@ Public Class StandingBookReport
                  " when isnull(SUM(a.OverFeeAmount),0)<>0 then '部分收' else '未收' end),"
             strSQL = strSQL & " (case when isnull(SUM(b.TotalFeeAmount),0)=isnull(SUM(b.OverFeeAmount),0)and isnull(SUM(b.TotalFeeAmount),0)>0 then '已付' when isnull(SUM(b.TotalFeeAmount),0)=0 then '' " & _
                  "when isnull(SUM(b.OverFeeAmount),0)<>0 then '部分付' else '未付' end) "
-            strSQL = strSQL & " from (select   left(convert(varchar,svcaccount.MakingDate,21),7) RQ,OrderBillID,FeeTypeNo,SvcAccount.FeeObjectNo,SvcAccount.TotalFeeAmount,"
-            strSQL = strSQL & " SvcAccount.TaxAmount,OverFeeAmount from  SvcAccount   where InnerType=100 and SvcAccount.CreditDebitType=1 " & strAttSQL & ")a"
-            strSQL = strSQL & " left join (select   left(convert(varchar,svcaccount.MakingDate,21),7) RQ,OrderBillID,FeeTypeNo,SvcAccount.FeeObjectNo,SvcAccount.TotalFeeAmount,"
-            strSQL = strSQL & "SvcAccount.TaxAmount,OverFeeAmount from  SvcAccount   where InnerType=100 and SvcAccount.CreditDebitType=0 " & strAttSQL & ")b"
+            strSQL = strSQL & " from (select   left(convert(varchar,svcaccount.MakingDate,21),7) RQ,OrderBillID,FeeTypeNo,SvcAccount.FeeObjectNo,SUM(SvcAccount.TotalFeeAmount) TotalFeeAmount,"
+            strSQL = strSQL & " SUM(SvcAccount.TaxAmount) TaxAmount,SUM(OverFeeAmount) OverFeeAmount from  SvcAccount   where InnerType=100 and SvcAccount.CreditDebitType=1 " & strAttSQL & " group by left(convert(varchar,svcaccount.MakingDate,21),7),OrderBillID,FeeTypeNo,SvcAccount.FeeObjectNo)a"
+            strSQL = strSQL & " left join (select   left(convert(varchar,svcaccount.MakingDate,21),7) RQ,OrderBillID,FeeTypeNo,SvcAccount.FeeObjectNo,SUM(SvcAccount.TotalFeeAmount) TotalFeeAmount,"
+            strSQL = strSQL & "SUM(SvcAccount.TaxAmount) TaxAmount,SUM(OverFeeAmount) OverFeeAmount from  SvcAccount   where InnerType=100 and SvcAccount.CreditDebitType=0 " & strAttSQL & " group by left(convert(varchar,svcaccount.MakingDate,21),7),OrderBillID,FeeTypeNo,SvcAccount.FeeObjectNo)b"
             strSQL = strSQL & " on a.OrderBillID=b.OrderBillID and a.FeeTypeNo =b.FeeTypeNo and a.RQ =b.RQ left join MTObject obj1 on obj1.ObjectNo=a.FeeObjectNo left join MTObject obj2 on obj2.ObjectNo=b.FeeObjectNo left join MTFeeType on MTFeeType.FeeTypeNo=a.FeeTypeNo"
 
             strSQL = strSQL & " group  by a.rq,obj1.ObjectNameC,obj2.ObjectNameC,MTFeeType.FeeTypeNameC"
