@@ -129,4 +129,21 @@ Public Class WebListViewTests
         Dim strRow As String = Text.RegularExpressions.Regex.Match(ListOfFilter("StandingBookReport.aspx", " and SvcAccount.OrderBillID=" & lOrder), "<Row0>.*?</Row0>").Value
         Assert.Matches("<C4>100[.0]*</C4><C5>30[.0]*</C5><C6>70[.0]*</C6>", strRow)
     End Sub
+
+    ' TMSStockSiteReport's arrivals (column 5) add a receipt's item lines in tonnes: two lines of 10 t and 15 t give 25, not twice the receipt.
+    <Fact>
+    Public Sub StockSiteReportAddsEachReceiptLineOnce()
+        Dim o = TestDB.Service()
+        Dim strTag As String = "SS" & (Now.Ticks Mod 100000000).ToString
+        o.DB_ExecUpdateSQL("Insert Into MTMaterial (MaterialNo,MaterialNameC) Values ('" & strTag & "','" & strTag & "')", False)
+        o.DB_ExecUpdateSQL("Insert Into MTObject (ObjectNo,ObjectNameC) Values ('" & strTag & "','" & strTag & "')", False)
+        Dim lOrder As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (OBLInnerType,OMSLSOrderID,OrderPortID,OrderStockID,OrderQuantityID) Values (200," &
+            o.DB_GetInsertID("Insert Into OMSLSOrder (FCLFlag) Values (0)") & "," & o.DB_GetInsertID("Insert Into SvcOrderPort (DeliveryPortNo) Values ('P1')") & "," &
+            o.DB_GetInsertID("Insert Into SvcOrderStock (StockCompanyNo) Values ('W1')") & "," & o.DB_GetInsertID("Insert Into SvcOrderQuantity (QuantityCount) Values (1)") & ")")
+        Dim lMain As Integer = o.DB_GetInsertID("Insert Into WMSInMain (OrderBillID,InCustomerNo,InMainDate,ConfirmFlag,InMainQty) Values (" & lOrder & ",'" & strTag & "','2026-03-05',1,25000)")
+        For Each strQty As String In {"10000", "15000"}
+            o.DB_ExecUpdateSQL("Insert Into WMSInItem (InMainID,InItemCargoNo,InItemQty) Values (" & lMain & ",'" & strTag & "'," & strQty & ")", False)
+        Next
+        Assert.Matches("<Row0><C0>" & strTag & "</C0>.*<C5>25[.0]*</C5>", ListOfFilter("TMSStockSiteReport.aspx", " and Stock.CustomerNo='" & strTag & "'"))
+    End Sub
 End Class

@@ -71,7 +71,7 @@ Public Class TMSStockSiteReport
         strSQL = strSQL & vbCrLf & "    ,SvcOrderStock.StockCompanyNo"
         strSQL = strSQL & vbCrLf & "    ,WMSInMain.InMainDate"
         strSQL = strSQL & vbCrLf & "    ,0"
-        strSQL = strSQL & vbCrLf & "    ,ISNULL(Convert(decimal(18,4),SUM(WMSInMain.InMainQty/1000)),0) As 'InItemQty' "
+        strSQL = strSQL & vbCrLf & "    ,ISNULL(Convert(decimal(18,4),SUM(WMSInItem.InItemQty/1000)),0) As 'InItemQty' "
         strSQL = strSQL & vbCrLf & "    ,0"
         strSQL = strSQL & vbCrLf & "    ,0"
         strSQL = strSQL & vbCrLf & "From "
