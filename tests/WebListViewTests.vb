@@ -44,8 +44,8 @@ Public Class WebListViewTests
         Dim o = TestDB.Service()
         Dim strTag As String = "TS" & (Now.Ticks Mod 100000000).ToString
         Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,AirSeaType,ImExType,DeleteFlag) Values ('" & strTag & "',0,0,0)")
-        For i As Integer = 1 To 2
-            o.DB_GetInsertID("Insert Into SvcAccount (HBillID,CreditDebitType,ConfirmFlag,InvoID,TotalFeeAmount,ExchangeRate) Values (" & lBill & ",1,1,1,100,1)")
+        For i As Integer = 1 To 2                       ' invoiced, on an invoice id that no invoice made by another test reaches
+            o.DB_GetInsertID("Insert Into SvcAccount (HBillID,CreditDebitType,ConfirmFlag,InvoID,TotalFeeAmount,ExchangeRate) Values (" & lBill & ",1,1,999999,100,1)")
         Next
         Dim strRow As String = Text.RegularExpressions.Regex.Match(ListOfFilter("FMSTicketSelling.aspx", " and SvcHBill.MasterCode='" & strTag & "'"), "<Row0>.*?</Row0>").Value
         Assert.Contains("<C2>1</C2>", strRow)

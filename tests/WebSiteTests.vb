@@ -178,8 +178,8 @@ Public Class WebSiteTests
         Dim lCust As Integer = o.DB_GetInsertID("Insert Into SvcOrderCustomer (CustomerNo) Values ('" & strTag & "')")
         For Each strDate As String In {"2026-03-05", "2026-04-06"}
             Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,OrderCustomerID,DeleteFlag,MakingDate,ImExType,AirSeaType) Values ('" & strTag & "'," & lCust & ",0,'" & strDate & "',0,0)")
-            For Each lDir As Integer In {1, 0}          ' March's fees are invoiced, April's not yet
-                o.DB_ExecUpdateSQL("Insert Into SvcAccount (HBillID,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,InvoID,CurrencyType,AccountType,FeeObjectNo) Values (" & lBill & "," & lDir & ",1," & If(strDate.StartsWith("2026-03"), 100, 9) & ",0," & If(strDate.StartsWith("2026-03"), 1, 0) & ",1,4,'" & strTag & "')", False)
+            For Each lDir As Integer In {1, 0}          ' March's fees are invoiced (on an id no other test's invoice reaches), April's not yet
+                o.DB_ExecUpdateSQL("Insert Into SvcAccount (HBillID,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,InvoID,CurrencyType,AccountType,FeeObjectNo) Values (" & lBill & "," & lDir & ",1," & If(strDate.StartsWith("2026-03"), 100, 9) & ",0," & If(strDate.StartsWith("2026-03"), 999999, 0) & ",1,4,'" & strTag & "')", False)
             Next
         Next
         Dim oBook As New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(m_oSite.SendBytes("ReceivablesExl.aspx?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode='" & strTag & "'"))))))
