@@ -139,31 +139,31 @@ Public Class WebSiteTests
         Assert.Equal({strTag & "-1"}, lstJobs)
     End Sub
 
+    ' The unlocked-jobs export of a new job strTag with a settled fee of 100 on each profit center named (numbered A, B ... & strTag).
+    Private Function UnlockedJobExport(ByVal strTag As String, ByVal ParamArray strNames() As String) As Byte()
+        m_oSite.Login("admin")
+        Dim o = TestDB.Service()
+        Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,MBLCloseFlag,DeleteFlag,MakingDate) Values ('" & strTag & "',0,0,'2026-03-05')")
+        For i As Integer = 0 To strNames.Length - 1
+            Dim strCC As String = Chr(65 + i) & strTag
+            o.DB_ExecUpdateSQL("Insert Into MTProfitCenter (ProfitCenterNo,ProfitCenterNameC) Values ('" & strCC & "','" & strNames(i) & "')", False)
+            o.DB_ExecUpdateSQL("Insert Into SvcAccount (HBillID,Costcenter,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,InnerFeeType,AccountType,MakingDate) Values (" & lBill & ",'" & strCC & "',0,1,100,100,0,1,'2026-03-05')", False)
+        Next
+        Return m_oSite.SendBytes("UnlockedJobExl.aspx?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode='" & strTag & "'"))))
+    End Function
+
     ' The unlocked-jobs export still downloads when two profit centers share a name.
     <Fact>
     Public Sub UnlockedJobExportTakesProfitCentersOfOneName()
-        m_oSite.Login("admin")
-        Dim o = TestDB.Service()
         Dim strTag As String = "U" & (Now.Ticks Mod 100000000).ToString
-        Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,MBLCloseFlag,DeleteFlag,MakingDate) Values ('" & strTag & "',0,0,'2026-03-05')")
-        For Each strCC As String In {"A", "B"}
-            o.DB_ExecUpdateSQL("Insert Into MTProfitCenter (ProfitCenterNo,ProfitCenterNameC) Values ('" & strCC & strTag & "','PC" & strTag & "')", False)
-            o.DB_ExecUpdateSQL("Insert Into SvcAccount (HBillID,Costcenter,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,InnerFeeType,AccountType,MakingDate) Values (" & lBill & ",'" & strCC & strTag & "',0,1,100,100,0,1,'2026-03-05')", False)
-        Next
-        Dim bFile() As Byte = m_oSite.SendBytes("UnlockedJobExl.aspx?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode='" & strTag & "'"))))
+        Dim bFile() As Byte = UnlockedJobExport(strTag, "PC" & strTag, "PC" & strTag)
         Assert.Equal(&HD0, CInt(bFile(0)))
     End Sub
 
     ' The unlocked-jobs export also downloads for a profit center whose name holds a character no sheet name may (Sea/Air).
     <Fact>
     Public Sub UnlockedJobExportTakesProfitCenterNameWithSlash()
-        m_oSite.Login("admin")
-        Dim o = TestDB.Service()
-        Dim strTag As String = "S" & (Now.Ticks Mod 100000000).ToString
-        Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,MBLCloseFlag,DeleteFlag,MakingDate) Values ('" & strTag & "',0,0,'2026-03-05')")
-        o.DB_ExecUpdateSQL("Insert Into MTProfitCenter (ProfitCenterNo,ProfitCenterNameC) Values ('" & strTag & "','Sea/Air')", False)
-        o.DB_ExecUpdateSQL("Insert Into SvcAccount (HBillID,Costcenter,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,InnerFeeType,AccountType,MakingDate) Values (" & lBill & ",'" & strTag & "',0,1,100,100,0,1,'2026-03-05')", False)
-        Dim oBook As New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(m_oSite.SendBytes("UnlockedJobExl.aspx?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode='" & strTag & "'"))))))
+        Dim oBook As New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(UnlockedJobExport("S" & (Now.Ticks Mod 100000000).ToString, "Sea/Air")))
         Assert.Equal(100.0, oBook.GetSheetAt(0).GetRow(2).GetCell(2).NumericCellValue)      ' the month's row, total column
     End Sub
 
