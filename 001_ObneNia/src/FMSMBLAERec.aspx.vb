@@ -250,6 +250,12 @@ Public Class FMSMBLAERec
                 If oOBL.SaveToDB = False Then
                     m_strErrorMsg = "Save Data Error!" & oOBL.ErrorMessage
                 Else
+                    If ViewState("VessleNo") <> oOBL.Obj_OrderBill.VessleNo Then
+                        oOBL.Obj_OrderBill.OrderbillLog(G_objService, lMainKey, "航名从" & ViewState("VessleNo") & "改为" & oOBL.Obj_OrderBill.VessleNo)
+                    End If
+                    If ViewState("VessleName") <> oOBL.Obj_OrderBill.VessleName Then
+                        oOBL.Obj_OrderBill.OrderbillLog(G_objService, lMainKey, "航次从" & ViewState("VessleName") & "改为" & oOBL.Obj_OrderBill.VessleName)
+                    End If
                     '保存成功后的其他页面操作调用
                     Call PageAfterSaveInit(oOBL.Obj_OrderBill.OrderBillID, "", 0)
                 End If
@@ -279,13 +285,13 @@ Public Class FMSMBLAERec
                 m_strErrorMsg = "Save Data Error!" & oOBL.ErrorMessage
                 '在信息显示处显示错误
             Else
-                ' Voyage changes are logged only on this create path, compared with the ViewState
-                ' values last set by Page_Load or ShowFrObj.
+                ' Voyage changes are logged against the new bill's ID, as the edit path logs them
+                ' against its own, compared with the ViewState values last set by Page_Load or ShowFrObj.
                 If ViewState("VessleNo") <> oOBL.Obj_OrderBill.VessleNo Then
-                    oOBL.Obj_OrderBill.OrderbillLog(G_objService, lMainKey, "航名从" & ViewState("VessleNo") & "改为" & oOBL.Obj_OrderBill.VessleNo)
+                    oOBL.Obj_OrderBill.OrderbillLog(G_objService, oOBL.Obj_OrderBill.OrderBillID, "航名从" & ViewState("VessleNo") & "改为" & oOBL.Obj_OrderBill.VessleNo)
                 End If
                 If ViewState("VessleName") <> oOBL.Obj_OrderBill.VessleName Then
-                    oOBL.Obj_OrderBill.OrderbillLog(G_objService, lMainKey, "航次从" & ViewState("VessleName") & "改为" & oOBL.Obj_OrderBill.VessleName)
+                    oOBL.Obj_OrderBill.OrderbillLog(G_objService, oOBL.Obj_OrderBill.OrderBillID, "航次从" & ViewState("VessleName") & "改为" & oOBL.Obj_OrderBill.VessleName)
                 End If
                 Call PageAfterSaveInit(oOBL.Obj_OrderBill.OrderBillID, "", 0)
             End If
