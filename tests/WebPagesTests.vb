@@ -118,4 +118,18 @@ Public Class WebPagesTests
         m_oSite.PostBack(strPage, m_oSite.Send(strPage), "BtnSave", "dtATDDate%24ctlMain=2026-12-01")
         Assert.Equal(1, CInt(o.DB_ExecSelectSQLTable("Select IOType From SvcHBill Where HBillID=" & lHBL).Rows(0)(0)))
     End Sub
+
+    ' WMSInMainRec opened from a booking and its house bill saves the new receipt under both: the booking's id as
+    ' OrderBillID, the house bill's as HBillID.
+    <Fact>
+    Public Sub InMainRecStoresBookingAndHouseBill()
+        Dim o = TestDB.Service()
+        Dim strCode As String = "IB" & Now.Ticks.ToString
+        Dim lOBL As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (DRCode) Values ('" & strCode & "')")
+        Dim lHBL As Integer = o.DB_GetInsertID("Insert Into SvcHBill (BLCode,OrderBillID) Values ('" & strCode & "'," & lOBL & ")")
+        LoginAdmin()
+        Dim strPage As String = "WMSInMainRec.aspx?OBLID=" & lOBL & "&HBLID=" & lHBL
+        m_oSite.PostBack(strPage, m_oSite.Send(strPage), "BtnSave", "txtInMainCode%24ctlMain=" & strCode)
+        Assert.Equal(lOBL & " " & lHBL, String.Join(" ", o.DB_ExecSelectSQLTable("Select OrderBillID,HBillID From WMSInMain Where InMainCode='" & strCode & "'", False).Rows(0).ItemArray))
+    End Sub
 End Class

@@ -373,7 +373,7 @@ Public Class WMSInMainRec
         oInMain.CustomerCode = txtCustomerCode.Value
         oInMain.TransportCode = txtTransportCode.Value
         oInMain.OrderBillID = lOBLID
-        oInMain.OrderBillID = lHBLID
+        oInMain.HBillID = lHBLID
         oInMain.InMainOrder = txtInMainOrder.Value
         oInMain.InBarCode = txtInBarCode.Value
         oInMain.InvoiceCode = txtInvoiceCode.Value
