@@ -70,4 +70,24 @@ Public Class WebListViewWMSTests
         Assert.Equal(lNewPallet, CInt(o.DB_ExecSelectSQLTable("Select PalletID From MTLocation Where LocationNo='T" & strTag & "'").Rows(0)(0)))
         Assert.Equal(10D, CDec(o.DB_ExecSelectSQLTable("Select InItemTolWt From WMSInItem Where FromInItemID=" & lInItem).Rows(0)(0)))
     End Sub
+
+    ' WMSOutPoList for an outbound forecast already made into an outbound bill shows its list's buttons disabled; for a
+    ' forecast not yet shipped they stay enabled.
+    <Fact>
+    Public Sub OutPoListLockedForShippedForecast()
+        Dim o = TestDB.Service()
+        Dim strTag As String = "P" & Now.Ticks.ToString
+        Dim lOutMain As Integer = o.DB_GetInsertID("Insert Into WMSOutMain (OutMainCode) Values ('" & strTag & "')")
+        Dim lBtn As Integer = o.DB_GetInsertID("Insert Into SysFormListBtn (FormListIndex,ValidFlag,ListBtnType,OrderIdx,BtnName,FunctionName,BtnCaption,DisableType,PrvLockType) Values (3109,1,0,0,'B" & strTag & "','',N'Pick',0,0)")
+        Try
+            Dim oSite As New SiteSession
+            oSite.Login("admin")
+            For Each lMain As Integer In {-1, lOutMain}
+                Dim lPre As Integer = o.DB_GetInsertID("Insert Into WMSOutPreMain (WareHouseNo,PreOutCustomerNo,OutMainID) Values ('W" & strTag & "','C" & strTag & "'," & lMain & ")")
+                Assert.Contains("data-options=""" & If(lMain > 0, "disabled:true", "") & """ id='B" & strTag & "'", oSite.Send("WMSOutPoList.aspx?OutPreMainID=" & lPre))
+            Next
+        Finally
+            o.DB_ExecUpdateSQL("Delete From SysFormListBtn Where FormListBtnID=" & lBtn, False)
+        End Try
+    End Sub
 End Class

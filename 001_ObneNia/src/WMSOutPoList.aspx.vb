@@ -43,6 +43,7 @@ Public Class WMSOutPoList
         End If
 
         oWMSOutPreMain.SetService(G_objService)
+        oWMSOutPreMain.LoadFromDB(lOutPreMainID)
         If oWMSOutPreMain.OutMainID > 0 Then
             PageLockForm()
         End If
