@@ -21,6 +21,7 @@ Public Class JXCOutPreMainAddStkList
             lOutPreMainID = -1
         End If
         oWMSOutPreMain.SetService(G_objService)
+        Call oWMSOutPreMain.LoadFromDB(lOutPreMainID)
         If oWMSOutPreMain.OutMainID > 0 Then
             Call PageLockForm()
         End If
