@@ -81,11 +81,11 @@ Partial Class WMSInPreItemRecTextExt
                     Continue For
                 End If
 
-                oItem.SaveToDB()
+                Dim bSaved As Boolean = oItem.SaveToDB()
 
-                ' The value written to the debug log comes from a further SaveToDB call, so each
-                ' kept line passes through SaveToDB twice.
-                G_objService.Sys_WriteDebug("DoSave", oItem.SaveToDB().ToString())
+                ' The value written to the debug log is the result of that one SaveToDB call, so
+                ' each kept line is saved once.
+                G_objService.Sys_WriteDebug("DoSave", bSaved.ToString())
             Next
 
         End If
