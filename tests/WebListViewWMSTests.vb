@@ -90,4 +90,21 @@ Public Class WebListViewWMSTests
             o.DB_ExecUpdateSQL("Delete From SysFormListBtn Where FormListBtnID=" & lBtn, False)
         End Try
     End Sub
+
+    ' JXCOutPreMainAddStkList lists the stock of its pre-order's customer in its warehouse, not another customer's.
+    <Fact>
+    Public Sub JXCAddStkListShowsPreOrderCustomersStock()
+        Dim o = TestDB.Service()
+        Dim strTag As String = "K" & Now.Ticks.ToString
+        Dim lPre As Integer = o.DB_GetInsertID("Insert Into MMSOutPreMain (WareHouseNo,PreOutCustomerNo) Values ('W" & strTag & "','C" & strTag & "')")
+        For Each strCust As String In {"C", "D"}
+            Dim lIn As Integer = o.DB_GetInsertID("Insert Into MMSInMain (InMainCode,WareHouseNo,InCustomerNo) Values ('" & strCust & "IN" & strTag & "','W" & strTag & "','" & strCust & strTag & "')")
+            o.DB_ExecUpdateSQL("Insert Into MMSInItem (InMainID,InItemCargoNo,InItemQty) Values (" & lIn & ",'G" & strTag & "',5)", False)
+        Next
+        Dim oSite As New SiteSession
+        oSite.Login("admin")
+        Dim strHtml As String = oSite.Send("JXCOutPreMainAddStkList.aspx?OutPreMainID=" & lPre)
+        Assert.Contains("CIN" & strTag, strHtml)
+        Assert.DoesNotContain("DIN" & strTag, strHtml)
+    End Sub
 End Class

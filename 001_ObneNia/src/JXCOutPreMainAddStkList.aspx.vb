@@ -26,7 +26,7 @@ Public Class JXCOutPreMainAddStkList
             Call PageLockForm()
         End If
 
-        Dim rs = G_objService.DB_ExecSelectSQL("select PreOutCustomerNo,WareHouseNo from WMSOutPreMain where OutPreMainID=" & lOutPreMainID, False)
+        Dim rs = G_objService.DB_ExecSelectSQL("select PreOutCustomerNo,WareHouseNo from MMSOutPreMain where OutPreMainID=" & lOutPreMainID, False)
         ' With no matching order row, vSQL stays empty and the list is filtered only by CtlQuery1.
         If rs.EOF = False Then
             ' Single quotes in the customer and warehouse values are doubled so that each value
