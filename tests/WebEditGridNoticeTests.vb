@@ -83,4 +83,20 @@ Public Class WebEditGridNoticeTests
         m_oSite.PostBack(strPage, m_oSite.Send(strPage), "BtnSave", "mtPickingPerson%24ctlNo=admin&CtlGridEdit1_ctlXml=" & Uri.EscapeDataString("<root><row><c_0>-1</c_0><c_1>EGP1/Cargo</c_1><c_4>5</c_4></row></root>"))
         Assert.Equal("admin", CStr(TestDB.Service().DB_ExecSelectSQLTable("Select PickingPerson From WMSOutPreMain Where OrderBillID=" & lOBL).Rows(0)(0)))
     End Sub
+
+    ' WMSInPreItemRecTextExt stores a new cargo line of its order with the unit price and the note typed in the grid,
+    ' each in its own column.
+    <Fact>
+    Public Sub CargoLineKeepsUnitPriceAndNote()
+        Dim o = TestDB.Service()
+        Dim lOBL As Integer = o.DB_GetInsertID("Insert Into SvcOrderBill (DRCode) Values ('EGT')")
+        m_oSite.Login("admin")
+        Dim strPage As String = "WMSInPreItemRecTextExt.aspx?OrderBillID=" & lOBL
+        Dim strXml As String = "<root><row><c_0>-1</c_0><c_1>EGT1/Cargo</c_1><c_4>5</c_4><c_9>3.5</c_9><c_18>Fragile</c_18></row></root>"
+        m_oSite.PostBack(strPage, m_oSite.Send(strPage), "BtnSave", "CtlGridEdit1_ctlXml=" & Uri.EscapeDataString(strXml))
+        Dim dt As DataTable = o.DB_ExecSelectSQLTable("Select CargoItemPri,CargoItemNote From TrkCargoItem Where OrderBillID=" & lOBL, False)
+        Assert.Equal(1, dt.Rows.Count)
+        Assert.Equal(3.5D, CDec(dt.Rows(0)("CargoItemPri")))
+        Assert.Equal("Fragile", dt.Rows(0)("CargoItemNote"))
+    End Sub
 End Class

@@ -173,7 +173,7 @@ Partial Class WMSInPreItemRecTextExt
 
             lCol = CtlGridEdit1.CvtColNameToIdx("CargoItemPri")
             If CtlGridEdit1.CvtColNameToIdx("CargoItemPri") >= 0 Then
-                oItem.CargoItemNote = G_objService.SB_MyVal(SubGetXMLValueByIdx(node, lCol))
+                oItem.CargoItemPri = G_objService.SB_MyVal(SubGetXMLValueByIdx(node, lCol))
             End If
 
             lCol = CtlGridEdit1.CvtColNameToIdx("CargoItemWT")
