@@ -6,9 +6,10 @@ Partial Class HandleAllSubList
     Inherits SelriLio.SysPageBase
     Public strURLBase As String = ""
     Private Sub HandleAllSubList_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
-        m_bCheckLogin = False
+        m_bCheckLogin = True
     End Sub
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        If m_bCheckLogin And G_objService.Web_CheckConnect(Me) = False Then Response.Redirect("../SysForm/" & G_objService.LG_GetParaStr(200))
         strURLBase = HandleGetURLBase(G_objService, Request.Url.AbsoluteUri)
         Dim lFormIdx As Integer
         Dim lMatchIdx As Integer
