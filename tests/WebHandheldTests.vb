@@ -27,4 +27,34 @@ Public Class WebHandheldTests
         m_oSite.Send("HandleAllSubList.aspx?FormIndex=3402", Nothing, strLocation)
         Assert.True(String.IsNullOrEmpty(strLocation))
     End Sub
+
+    ' A message to strTo from strFrom with subject strSubject; its recipient row's ToPersonID.
+    Private Shared Function NewMessage(ByVal strFrom As String, ByVal strTo As String, ByVal strSubject As String, ByRef lMessageID As Integer) As Integer
+        Dim o = TestDB.Service()
+        lMessageID = o.DB_GetInsertID("Insert Into MsgMessage (MakingPersonNo,MakingDate,Substract,Content) Values ('" & strFrom & "',GetDate(),'" & strSubject & "','C" & strSubject & "')")
+        Return o.DB_GetInsertID("Insert Into MsgToPerson (MessageID,ReadFlag,ToPersonNo) Values (" & lMessageID & ",0,'" & strTo & "')")
+    End Function
+
+    Private Shared Function ReadFlag(ByVal lToPersonID As Integer) As Integer
+        Return CInt(TestDB.Service().DB_ExecSelectSQLTable("Select ReadFlag From MsgToPerson Where ToPersonID=" & lToPersonID, False).Rows(0)("ReadFlag"))
+    End Function
+
+    ' A received message shows, and is marked read, only for its recipient's own session.
+    <Fact>
+    Public Sub ReceivedMessageShowsToItsRecipientOnly()
+        Dim strUser As String = NewEmployee("pw", ""), strOther As String = NewEmployee("pw", "")
+        Dim strSubject As String = "M" & Now.Ticks.ToString, lMessageID As Integer
+        Dim lToPersonID As Integer = NewMessage("admin", strUser, strSubject, lMessageID)
+        Dim strPage As String = "../WMSHandle/ScanMsgRecvRec.aspx?ToPersonID=" & lToPersonID & "&MessageID=" & lMessageID & "&UID=" & strUser
+        Assert.DoesNotContain(strSubject, New SiteSession().Send(strPage))
+        Assert.Equal(0, ReadFlag(lToPersonID))
+        Dim oOther As New SiteSession
+        Assert.Contains("<Result>1</Result>", ScanLogin(oOther, strOther, "pw"))
+        Assert.DoesNotContain(strSubject, oOther.Send(strPage))
+        Assert.Equal(0, ReadFlag(lToPersonID))
+        Assert.Contains("<Result>1</Result>", ScanLogin(m_oSite, strUser, "pw"))
+        Assert.Contains(strSubject, m_oSite.Send(strPage))
+        Assert.Equal(1, ReadFlag(lToPersonID))
+    End Sub
+
 End Class

@@ -21,7 +21,7 @@ Partial Public Class ScanMsgRecvRec
     Public oMsgTo As New AWSvcMain.OAMsgTo
 
     Private Sub Page_Init(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Init
-        m_bCheckLogin = False
+        m_bCheckLogin = True
     End Sub
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
@@ -37,7 +37,7 @@ Partial Public Class ScanMsgRecvRec
 
             oMsgMessage.SetService(G_objService)
             oMsgTo.SetService(G_objService)
-            If oMsgTo.LoadFromDB((lToPersonID)) = True Then
+            If oMsgTo.LoadFromDB((lToPersonID)) = True AndAlso oMsgTo.ToPersonNo = G_objService.LG_GetParaStr(101) AndAlso oMsgTo.MessageID = lMessageID Then
                 mtToPersonNo.Value = oMsgTo.ToPersonNo
                 ctReadFlag.Value = oMsgTo.ReadFlag
 
