@@ -57,4 +57,23 @@ Public Class WebHandheldTests
         Assert.Equal(1, ReadFlag(lToPersonID))
     End Sub
 
+    ' A reply is stored from the logged-in user to the message's sender; without a login nothing is stored.
+    <Fact>
+    Public Sub ReplyIsSentByTheLoggedInUser()
+        Dim strUser As String = NewEmployee("pw", "")
+        Dim strSubject As String = "M" & Now.Ticks.ToString, lMessageID As Integer
+        NewMessage("admin", strUser, strSubject, lMessageID)
+        Dim strPage As String = "ScanMessageReplyRec.aspx?MessageID=" & lMessageID & "&UID=" & strUser
+        Dim strFields As String = "txtSubstract%24ctlMain=Re%3A" & strSubject & "&txtContent%24ctlMain=Ok&txtMsgNote%24ctlMain=&ImageButton1.x=1&ImageButton1.y=1"
+        Dim oAnon As New SiteSession
+        oAnon.PostBack(strPage, oAnon.Send(strPage), "", strFields)
+        Dim strSQL As String = "Select MsgMessage.MakingPersonNo,MsgToPerson.ToPersonNo From MsgMessage Inner Join MsgToPerson On MsgToPerson.MessageID=MsgMessage.MessageID Where MsgMessage.Substract='Re:" & strSubject & "'"
+        Assert.Equal(0, TestDB.Service().DB_ExecSelectSQLTable(strSQL, False).Rows.Count)
+        Assert.Contains("<Result>1</Result>", ScanLogin(m_oSite, strUser, "pw"))
+        m_oSite.PostBack(strPage, m_oSite.Send(strPage), "", strFields)
+        Dim oRows As DataTable = TestDB.Service().DB_ExecSelectSQLTable(strSQL, False)
+        Assert.Equal(1, oRows.Rows.Count)
+        Assert.Equal(strUser, CStr(oRows.Rows(0)("MakingPersonNo")))
+        Assert.Equal("admin", CStr(oRows.Rows(0)("ToPersonNo")))
+    End Sub
 End Class

@@ -34,7 +34,7 @@ Partial Public Class ScanMessageReplyRec
     Public lOBLID As Integer  '相关单据ID
     Private strToPersonNos As String = ""
     Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
-        Me.m_bCheckLogin = False
+        Me.m_bCheckLogin = True
     End Sub
 
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -70,7 +70,7 @@ Partial Public Class ScanMessageReplyRec
         Me.oMsgMessage.SetService(Me.G_objService)
         Me.oMsgMessage.ClearData(False)
 
-        Me.oMsgMessage.MakingPersonNo = strUID
+        Me.oMsgMessage.MakingPersonNo = Me.G_objService.LG_GetParaStr(101)
         Me.oMsgMessage.MakingDate = Now
         Me.oMsgMessage.Substract = txtSubstract.Value
         Me.oMsgMessage.Content = txtContent.Value
