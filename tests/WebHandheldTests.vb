@@ -16,6 +16,14 @@ Public Class WebHandheldTests
         Return oSite.Send("HandleOperate.aspx", "<MethodPara><OPType>61500</OPType><UID Value=""" & strUser & """/><PWD Value=""" & strPwd & """/></MethodPara>", "", "", Nothing, "text/xml")
     End Function
 
+    ' An employee saved with an encrypted password logs in on the handheld with that password, not with an empty one.
+    <Fact>
+    Public Sub ScanLoginChecksTheEncryptedPassword()
+        Dim strUser As String = NewEmployee("", TestDB.Service().Sys_GetSysPara(8888, 0, "pw", ""))
+        Assert.Contains("<Result>0</Result>", ScanLogin(New SiteSession, strUser, ""))
+        Assert.Contains("<Result>1</Result>", ScanLogin(m_oSite, strUser, "pw"))
+    End Sub
+
     ' The list page answers a logged-in session only.
     <Fact>
     Public Sub SubListAsksForLogin()

@@ -151,7 +151,7 @@ UILoadErr:
             Dim strSafeID As String = Replace(strHelperID, "'", "''")
             Dim rsTmpHelper As Recordset = G_objService.DB_ExecSelectSQL("Select * from MTEmployee Where ValidFlag=1 And ((InetFlag & Power(2,10))!=0) And EmployeeNo='" & strSafeID & "'", False)
             If rsTmpHelper.EOF = False Then
-                If G_objService.SB_MyTrim(rsTmpHelper.Fields("Password").Value) = strPWD Then
+                If blnHelpLogin Then
                     bRet = True
                     G_objService.DB_ExecSelectSQL("Update MTEmployee set LoginType='" & lLoginType & "' where EmployeeNo='" & strSafeID & "'", False)
                     GetXmlRetBase(oXMLRet, oRootRet, True, "Login Successfully!")
