@@ -243,7 +243,7 @@ Namespace CustomControls
             m_strGDMoveScript = Me.ID & "_MV"
 
             If Me.Page.IsPostBack Then
-                Dim lrow As Integer = G_oSvc.SB_MyVal(Me.Page.Request("GD_RowCount_" & Me.ID))
+                Dim lrow As Integer = Math.Min(G_oSvc.SB_MyVal(Me.Page.Request("GD_RowCount_" & Me.ID)), Me.Page.Request.Form.Count)     'a posted row carries its cells: no more rows than posted fields
                 For i As Integer = 0 To lrow - 1
                     AddDataRowInit(0)
                 Next
