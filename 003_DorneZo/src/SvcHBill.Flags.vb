@@ -671,7 +671,7 @@ Partial Public Class SvcHBill
         If taxCode <> strTaxCode Or address <> strTaxAddress Or bankCode <> strBankCode Or bankName <> strBankname Then
             ' The result of SendMailNew is ignored, so the method returns True once the save
             ' succeeds.
-            SendMailNew(G_objService, "客户业务信息变更提醒", strChange_WHere, "system@mailer.example", "YOUR_MAIL_PASSWORD", "support@vendor.example", "manager@customer.example", toAddrList)
+            SendMailNew(G_objService, "客户业务信息变更提醒", strChange_WHere, "system@mailer.example", System.Configuration.ConfigurationManager.AppSettings("CustomerChangeMailPassword"), "support@vendor.example", "manager@customer.example", toAddrList)
         End If
         Return True
     End Function
