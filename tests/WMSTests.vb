@@ -521,4 +521,24 @@ Public Class WMSTests
         Assert.Equal(lA, oDtl.ImpStkDtlID)
         Assert.Equal("IMP-A", oDtl.CustomerCode)
     End Sub
+
+    ' 008 AWWMSMain: declaring 25 of a bonded item's 60 PCS in stock (100 in, 40 out) for customs
+    ' splits them off: the source keeps 75 PCS, the split row holds 25 with the new status.
+    <Fact>
+    Public Sub PartialBondedChangeCutsSourceOnce()
+        Dim o = TestDB.Service()
+        Dim lIn = o.DB_GetInsertID("INSERT INTO WMSInMain (WareHouseNo,InCustomerNo,ConfirmFlag) VALUES ('WH-BD','CUST-BD',1)", False)
+        Dim lItem = o.DB_GetInsertID("INSERT INTO WMSInItem (InMainID,InItemCargoNo,InItemQty,InItemOutQty,InItemAllocateQty,InItemBarCodeQty,InItemMatch1Type,InQtyPerPackage,InPackageQty,ConfirmFlag) VALUES (" & lIn & ",'MAT-BD',100,40,40,0,1,1,100,1)", False)
+        Dim lPlt = o.DB_GetInsertID("INSERT INTO WMSPallet (PalletBarCode,LocationNo) VALUES ('PLT-BD','LC-BD')", False)
+        o.DB_ExecUpdateSQL("INSERT INTO WMSPalletDtl (PalletID,InItemID,PalletInCount,AllocateQty,OutPcsQty) VALUES (" & lPlt & "," & lItem & ",25,0,0)", False)
+        o.DB_ExecUpdateSQL("INSERT INTO WMSPalletDtl (PalletID,InItemID,PalletInCount,AllocateQty,OutPcsQty) VALUES (" & lPlt & "," & lItem & ",35,0,0)", False)
+        Dim lCustom = o.DB_GetInsertID("INSERT INTO WMSInItemCustom (InItemID,CustomQty) VALUES (" & lItem & ",25)", False)
+        Dim oItem As New Fennoza.AWWMSMain.WMSInItem
+        oItem.SetService(o)
+        Assert.True(oItem.MakeInItemCustom(lCustom, lItem, 11, 25), oItem.ErrorMessage)
+        Assert.Equal(75D, CDec(o.DB_ExecSelectSQL("SELECT InItemQty FROM WMSInItem WHERE InItemID=" & lItem, False).Fields(0).Value))
+        Dim rs = o.DB_ExecSelectSQL("SELECT InItemQty,InItemMatch1Type FROM WMSInItem WHERE FromInItemID=" & lItem, False)
+        Assert.Equal(25D, CDec(rs.Fields(0).Value))
+        Assert.Equal(11, CInt(rs.Fields(1).Value))
+    End Sub
 End Class

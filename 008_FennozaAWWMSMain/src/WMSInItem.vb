@@ -2878,7 +2878,6 @@ L0:
                             Return False
                         End If
 
-                        G_objService.DB_ExecUpdateSQL("update WMSInItem set InItemQty=InItemQty-" & lCustomQty & " where InItemID=" & lMyInItemID, False)
                         G_objService.DB_ExecUpdateSQL("update WMSInItem set InPackageQty=ceiling(InItemQty/InQtyPerPackage) where InItemID=" & lMyInItemID, False)
 
                         '处理拆分后的信息
