@@ -541,4 +541,25 @@ Public Class WMSTests
         Assert.Equal(25D, CDec(rs.Fields(0).Value))
         Assert.Equal(11, CInt(rs.Fields(1).Value))
     End Sub
+
+    ' A handheld's check of a checked pallet barcode (scan type 8020) adds the allocated 5 PCS to
+    ' the outbound line's 10 already out and replies with success.
+    <Fact>
+    Public Sub CheckedPalletScanAddsToOutQtyAndReportsSuccess()
+        Dim o = TestDB.Service()
+        Dim lMain = o.DB_GetInsertID("INSERT INTO WMSOutPreMain (PreOutCustomerNo,WareHouseNo,OutMainID) VALUES ('CUST-8020','WH-8020',-1)", False)
+        Dim lItem = o.DB_GetInsertID("INSERT INTO WMSOutPreItem (OutPreMainID,OutPreItemCargoNo,OutPreItemQty,OutPreItemOutQty) VALUES (" & lMain & ",'MAT-8020',20,10)", False)
+        Dim lPltDtl = o.DB_GetInsertID("INSERT INTO WMSPalletDtl (PalletID,InItemID,PalletInCount,AllocateQty,OutPcsQty) VALUES (-1,-1,5,5,0)", False)
+        o.DB_ExecUpdateSQL("INSERT INTO WMSOutPreItemDtl (OutPreItemID,InItemID,PreItemDtlQty,PrePalletDtlID,PreItemType,PreChkFlag,PreContainerCode) VALUES (" & lItem & ",-1,5," & lPltDtl & ",0,1,'PLT8020')", False)
+        Dim oRecv As New SysPrtTemplet.SysHandle.SysHandleRecv
+        oRecv.SetService(o)
+        Assert.True(oRecv.MakeXMLLoad("<MethodPara><OPType>1</OPType><ScanType Value=""8020""/><BarCode1 Value=""PLT8020""/><OutPreMainID Value=""" & lMain & """/></MethodPara>"))
+        Dim oSend As New SysPrtTemplet.SysHandle.SysHandleSend
+        Dim oHandle As New Fennoza.AWWMSMain.WMSFunHandle
+        oHandle.SetService(o)
+        Assert.True(oHandle.HandlePrcMain(oRecv, oSend), oSend.ErrorMessage)
+        Assert.True(oSend.IsOK)
+        Assert.Contains("PLT8020", oSend.RetNote)
+        Assert.Equal(15D, CDec(o.DB_ExecSelectSQL("SELECT OutPreItemOutQty FROM WMSOutPreItem WHERE OutPreItemID=" & lItem, False).Fields(0).Value))
+    End Sub
 End Class

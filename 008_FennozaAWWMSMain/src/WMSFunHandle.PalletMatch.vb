@@ -227,6 +227,9 @@ Partial Public Class WMSFunHandle
                         oRs.MoveNext()
                     End While
 
+                    strArrPara2Msg(0) = "条码" & oDataRecv.BarCode1Array(0) & "验货成功！"
+                    SubMakeRetData(oDataRet, True, "", "", SubGetHTMLRet(strOutMsg, strArrPara2Msg, strArrPara1Msg), "", -1)
+                    Return True
                 Else
                     SubMakeRetData(oDataRet, False, "已配货物中，条码" & oDataRecv.BarCode1Array(0) & "未找到对应托盘信息!!", "", "", "", -1)
                     Return False
