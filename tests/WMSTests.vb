@@ -562,4 +562,18 @@ Public Class WMSTests
         Assert.Contains("PLT8020", oSend.RetNote)
         Assert.Equal(15D, CDec(o.DB_ExecSelectSQL("SELECT OutPreItemOutQty FROM WMSOutPreItem WHERE OutPreItemID=" & lItem, False).Fields(0).Value))
     End Sub
+
+    ' 008 AWWMSMain: opening the lock of an approved, open unlock request reports success, and
+    ' closing it afterwards does too.
+    <Fact>
+    Public Sub UnlockRequestOpensAndClosesWithSuccess()
+        Dim o = TestDB.Service()
+        Dim lReq = o.DB_GetInsertID("INSERT INTO SvcUnloking (WarehouseNo,ApprovalFlag,UnLokingFlag,ShutFlag) VALUES ('WH-UL',1,0,0)", False)
+        Dim oReq As New Fennoza.AWWMSMain.SvcUnloking
+        oReq.SetService(o)
+        Assert.True(oReq.OpenLock(lReq), oReq.ErrorMessage)
+        Assert.Equal(1, CInt(o.DB_ExecSelectSQL("SELECT UnLokingFlag FROM SvcUnloking WHERE UnlokingID=" & lReq, False).Fields(0).Value))
+        Assert.True(oReq.ClosLock(lReq), oReq.ErrorMessage)
+        Assert.Equal(1, CInt(o.DB_ExecSelectSQL("SELECT ShutFlag FROM SvcUnloking WHERE UnlokingID=" & lReq, False).Fields(0).Value))
+    End Sub
 End Class

@@ -719,6 +719,7 @@ strSql &= "'" & Format(dtLaststDate, "yyyy-MM-dd HH:mm:ss") & "'"
                         Me.G_objService.SB_FormatSQLString(Me.strApprovalPerSonName) & "' where UnlokingID=" & lUnlokingID & " And  ApprovalFlag=1"
                     If Me.G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                         Me.strErrorMsg = "开锁成功！"
+                        Return True
                     End If
                 Else
                     Me.strErrorMsg = "开锁失败！该申请未审批！"
@@ -761,6 +762,7 @@ strSql &= "'" & Format(dtLaststDate, "yyyy-MM-dd HH:mm:ss") & "'"
                     Me.G_objService.SB_FormatSQLString(Me.strApprovalPerSonName) & "' where UnlokingID=" & lUnlokingID & "And  ApprovalFlag=1"
                 If Me.G_objService.DB_ExecUpdateSQL(strSQL, False) Then
                     Me.strErrorMsg = "关锁成功！"
+                    Return True
                 End If
             Else
                 Me.strErrorMsg = "关锁失败！该申请未审批！"
