@@ -1,6 +1,6 @@
 Imports Xunit
 
-' The handheld's pages on the running site (WEB_URL): its login (HandleOperate's HandleScanLogin), the list page it opens
+' The handheld's pages on the running site (WEB_URL): its login (HandleOperate's HandleScanLogin), its main page (HandleMain), the list page it opens
 ' (HandleAllSubList), and its messages (ScanMsgRecvRec shows a received one, ScanMessageReplyRec answers it).
 Public Class WebHandheldTests
     Private ReadOnly m_oSite As New SiteSession
@@ -22,6 +22,19 @@ Public Class WebHandheldTests
         Dim strUser As String = NewEmployee("", TestDB.Service().Sys_GetSysPara(8888, 0, "pw", ""))
         Assert.Contains("<Result>0</Result>", ScanLogin(New SiteSession, strUser, ""))
         Assert.Contains("<Result>1</Result>", ScanLogin(m_oSite, strUser, "pw"))
+    End Sub
+
+    ' The handheld's main page logs in only the session that passed HandleScanLogin's password check, not any UID it is handed.
+    <Fact>
+    Public Sub HandheldMainPageLogsInOnlyAfterScanLogin()
+        Dim strUser As String = NewEmployee("pw", ""), strLocation As String = ""
+        m_oSite.Send("HandleMain.aspx?UID=" & strUser)
+        m_oSite.Send("SysMain.aspx", Nothing, strLocation)
+        Assert.Contains("SysLogin.aspx", strLocation)
+        Assert.Contains("<Result>1</Result>", ScanLogin(m_oSite, strUser, "pw"))
+        m_oSite.Send("HandleMain.aspx?UID=" & strUser)
+        m_oSite.Send("SysMain.aspx", Nothing, strLocation)
+        Assert.True(String.IsNullOrEmpty(strLocation))
     End Sub
 
     ' The list page answers a logged-in session only.

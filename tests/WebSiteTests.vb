@@ -62,20 +62,6 @@ Public Class WebSiteTests
         Next
     End Sub
 
-    ' The handheld's main page logs in only the session that passed HandleScanLogin's password check, not any UID it is handed.
-    <Fact>
-    Public Sub HandheldMainPageLogsInOnlyAfterScanLogin()
-        Dim strUser As String = "S" & Now.Ticks.ToString, strLocation As String = ""
-        TestDB.Service().DB_ExecUpdateSQL("Insert Into MTEmployee (EmployeeNo,Password,CryPassword,ValidFlag,DeleteFlag,UserLockType,PreviligeID,InetFlag,DepartmentNo) Values ('" & strUser & "','pw','',1,0,0,1,1024,'01')", False)
-        m_oSite.Send("HandleMain.aspx?UID=" & strUser)
-        m_oSite.Send("SysMain.aspx", Nothing, strLocation)
-        Assert.Contains("SysLogin.aspx", strLocation)
-        Assert.Contains("<Result>1</Result>", m_oSite.Send("HandleOperate.aspx", "<MethodPara><OPType>61500</OPType><UID Value=""" & strUser & """/><PWD Value=""pw""/></MethodPara>", "", "", Nothing, "text/xml"))
-        m_oSite.Send("HandleMain.aspx?UID=" & strUser)
-        m_oSite.Send("SysMain.aspx", Nothing, strLocation)
-        Assert.True(String.IsNullOrEmpty(strLocation))
-    End Sub
-
     ' An export's download is the workbook alone: no script or page markup after its bytes.
     <Fact>
     Public Sub ExportsHoldOnlyTheWorkbook()
