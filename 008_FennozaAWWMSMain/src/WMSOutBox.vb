@@ -699,7 +699,7 @@ l_Error:
         End If
 
         ' The new box gets only plan ID, barcode, making time and operator; other fields keep the
-        ' ClearData defaults. CurrentOutBoxID takes whatever ID the save produced.
+        ' ClearData defaults. A failed save returns False with the box's error.
         If CurrentOutBoxID < 1 Then
 
             Dim objOutBox As New WMSOutBox
@@ -710,7 +710,10 @@ l_Error:
             objOutBox.MakingDate = Now
             objOutBox.MakingPersonNo = G_objService.LG_GetParaStr(101) '自己
 
-            objOutBox.SaveToDB()
+            If Not objOutBox.SaveToDB() Then
+                strErrorMsg = objOutBox.ErrorMessage
+                Return False
+            End If
 
             CurrentOutBoxID = objOutBox.OutBoxID
 
