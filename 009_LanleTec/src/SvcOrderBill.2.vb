@@ -1508,9 +1508,9 @@ L1: strErrorMsg = strErrorMsg & ErrorToString()
         ' A negative key after the fallback fails at once with a message and no database call.
         If lKey < 0 Then Delete = False : strErrorMsg = "请输入编号!" : Exit Function
         ' The row is read before it is deleted, so a key with no row fails here with a message
-        ' instead of running a delete that removes nothing. The read overwrites this object's
-        ' column fields with that row's values, but it leaves lOrderBillID and the status alone.
-        If LoadDataFromDB(lKey) = False Then Delete = False : strErrorMsg = "LoadDataFromDB错误!" : Exit Function
+        ' instead of running a delete that removes nothing. The read goes into a copy of this
+        ' object, so its own fields, key and status are not changed by it.
+        If CType(Me.MemberwiseClone(), SvcOrderBill).LoadDataFromDB(lKey) = False Then Delete = False : strErrorMsg = "LoadDataFromDB错误!" : Exit Function
         If G_objService.DB_IsConnect Then
             ' lKey is an Integer, so it is concatenated without quotes.
             strSQL = "Delete From SvcOrderBill Where OrderBillID= " & lKey
@@ -1534,7 +1534,7 @@ L1: strErrorMsg = strErrorMsg & ErrorToString()
         ' object held.
         ClearData()
         Exit Function
-' On a failed delete the object keeps the values LoadDataFromDB read, and its status is unchanged.
+' On a failed delete the object keeps its own values, and its status is unchanged.
 L1: strErrorMsg = strErrorMsg & ErrorToString()
         Delete = False
     End Function
