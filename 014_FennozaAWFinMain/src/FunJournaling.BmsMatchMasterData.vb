@@ -70,7 +70,7 @@ Partial Public Class FunJournaling
 
         Try
             ' Group Join keeps every basic row even when no master row matches. FirstOrDefault
-            ' then yields 0 for FinItemType and Nothing for the name, level and CD type. If
+            ' then yields Nothing for the name, level and CD type; FinItemType is the basic row's. If
             ' several master rows match, only the first is used. The query runs lazily inside the
             ' For Each below, so its errors are caught there.
             Dim SearchQuery = From basic_row As DataRow In dataSource_Basic.Rows
@@ -102,7 +102,7 @@ Partial Public Class FunJournaling
                               On basic_row.Item("VouCostAttrType_C").ToString Equals AWConstdgi_row.Item("ConstMeaning").ToString
                               Into group_AWConstdgi_row = Group
                               Select FinItemNo = basic_row.Field(Of String)("FinItemNo"),
-                                     FinItemType = group_MTFinItem_row.Select(Function(c) CInt(c.Item("FinItemType"))).FirstOrDefault,
+                                     FinItemType = basic_row.Field(Of Object)("FinItemType"),
                                      FinItemName_C = group_MTFinItem_row.Select(Function(c) CStr(c.Item("FinItemName_C"))).FirstOrDefault,
                                      FinItemLevel = group_MTFinItem_row.Select(Function(c) CStr(c.Item("FinItemLevel"))).FirstOrDefault,
                                      CurrencyType_C = basic_row.Field(Of String)("CurrencyType_C"),
@@ -135,8 +135,8 @@ Partial Public Class FunJournaling
                 ' "RMB负债小计". Any other value is copied through unchanged.
                 Select Case row.FinItemNo
                     Case "FinItemTypeSubTotal"
-                        ' A subtotal row with no matching master row gets FinItemType 0, so it is
-                        ' labelled as an asset subtotal.
+                        ' No master row matches the marker, so the type is the one the subtotal
+                        ' row itself carries.
                         Select Case row.FinItemType
                             Case 0
                                 r.Item("FinItemNo") = row.CurrencyType_C & "资产小计"
