@@ -404,6 +404,7 @@ Friend Module modSvc
 
         objCmd = New ADODB.Command
         objCmd.ActiveConnection = G_Connection
+        objCmd.CommandTimeout = 600
         ' ODBC call syntax with one positional parameter bound by the appended input parameter.
         objCmd.CommandText = "{call App_CaculateProfit(?)}"
         objCmd.Parameters.Append(objCmd.CreateParameter("@lOrderBillID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput))

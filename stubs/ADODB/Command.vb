@@ -7,6 +7,8 @@ Public Class Command
     Public Property CommandText As String = ""
     Public Property CommandType As CommandTypeEnum = CommandTypeEnum.adCmdText
     Public ReadOnly Property Parameters As New Parameters
+    ' Set by a caller, it replaces the connection's timeout for this command.
+    Public Property CommandTimeout As Integer?
 
     Public Property ActiveConnection As Object
         Get
@@ -34,6 +36,7 @@ Public Class Command
         If m.Success Then strProc = m.Groups(2).Value
         If CommandType = CommandTypeEnum.adCmdStoredProc Then strProc = CommandText
         Dim cmd As SqlCommand = m_conn.NewCommand("")
+        If CommandTimeout.HasValue Then cmd.CommandTimeout = CommandTimeout.Value
         Dim lst As New List(Of String)
         Dim strRet As String = ""
         For i As Integer = 0 To Me.Parameters.Count - 1
