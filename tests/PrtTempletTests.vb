@@ -9,6 +9,8 @@ Public Class PrtTempletTests
         "<Grids StdCnt=""1""><Grid0 IsPrintHeader=""1"" IsSame=""0"" HeaderFont=""Arial,100,0,700,0,0,0,0"" DataFont=""Arial,90,0,400,0,0,0,0"" GD=""0,200,400,0,2,0,60,0,0,0,0,1,1,0"">" &
         "<Columns StdCnt=""2""><Column0 PrintCaption=""Item"" COL=""1,0,0,0,400,0,0,0,0""/><Column1 PrintCaption=""Qty"" COL=""1,2,0,1,200,0,0,0,0""/></Columns></Grid0></Grids>" &
         "</Templet></XMLPrint>"
+    Private Const conData As String = "<XMLPrint><RealDatas><DTApps StdCnt=""1""><DataApp0 StdVal=""Consignee|!|ACME Trading""/></DTApps>" &
+        "<DTGrds StdCnt=""1""><DataGrd0><DTCols StdCnt=""2""/><DTRows StdCnt=""2""><DataRow0 StdVal=""Pallet|!|12""/><DataRow1 StdVal=""Carton|!|30""/></DTRows></DataGrd0></DTGrds></RealDatas></XMLPrint>"
 
     ' A request as IIS hands it to a handler: query string, posted body, response collected.
     Private Class TestRequest
@@ -106,16 +108,26 @@ Public Class PrtTempletTests
         Dim oTemplet As New SysPrtTemplet.CBaseTemplet
         Assert.True(oTemplet.SetService(TestDB.Service()))
         Assert.True(oTemplet.MakeLoadTemplet(conTemplet))
-        Dim strData As String = "<XMLPrint><RealDatas><DTApps StdCnt=""1""><DataApp0 StdVal=""Consignee|!|ACME Trading""/></DTApps>" &
-            "<DTGrds StdCnt=""1""><DataGrd0><DTCols StdCnt=""2""/><DTRows StdCnt=""2""><DataRow0 StdVal=""Pallet|!|12""/><DataRow1 StdVal=""Carton|!|30""/></DTRows></DataGrd0></DTGrds></RealDatas></XMLPrint>"
         Dim oMemory As New IO.MemoryStream
-        oTemplet.MakeToWord(oMemory, strData)
+        oTemplet.MakeToWord(oMemory, conData)
 
         Dim oDoc As New NPOI.XWPF.UserModel.XWPFDocument(New IO.MemoryStream(oMemory.ToArray()))
         Assert.Contains(oDoc.Tables, Function(t) t.Text.Trim() = "ACME Trading")
         Dim oGrid = oDoc.Tables.First(Function(t) t.NumberOfRows = 3)
         Assert.Equal({"Item", "Qty"}, oGrid.GetRow(0).GetTableCells().Select(Function(c) c.GetText()))
         Assert.Equal({"Carton", "30"}, oGrid.GetRow(2).GetTableCells().Select(Function(c) c.GetText()))
+    End Sub
+
+    <Fact>
+    Public Sub PdfFromTempletReportsSuccess()
+        Dim oTemplet As New SysPrtTemplet.CBaseTemplet
+        Assert.True(oTemplet.SetService(TestDB.Service()))
+        Assert.True(oTemplet.MakeLoadTemplet(conTemplet))
+        Dim oPDF As New Fennoza.AWSysPDF.ExportPDF(Nothing, iTextSharp.text.PageSize.A4)
+        Assert.True(oTemplet.MakeToPDF(oPDF, conData))
+        Using oDoc = UglyToad.PdfPig.PdfDocument.Open(oPDF.ExportStream().ToArray())
+            Assert.Contains("ACME Trading", oDoc.GetPage(1).Text)
+        End Using
     End Sub
 
     <Fact>

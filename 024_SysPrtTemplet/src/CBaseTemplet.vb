@@ -147,6 +147,7 @@ Public Class CBaseTemplet
                 SubMakePage(lPage)
             End If
         Next
+        Return True
 
     End Function
 
