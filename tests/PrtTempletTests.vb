@@ -109,7 +109,7 @@ Public Class PrtTempletTests
         Assert.True(oTemplet.SetService(TestDB.Service()))
         Assert.True(oTemplet.MakeLoadTemplet(conTemplet))
         Dim oMemory As New IO.MemoryStream
-        oTemplet.MakeToWord(oMemory, conData)
+        Assert.True(oTemplet.MakeToWord(oMemory, conData))
 
         Dim oDoc As New NPOI.XWPF.UserModel.XWPFDocument(New IO.MemoryStream(oMemory.ToArray()))
         Assert.Contains(oDoc.Tables, Function(t) t.Text.Trim() = "ACME Trading")

@@ -180,6 +180,7 @@ Public Class CBaseTemplet
         oExpWord.AddGrid("", 0, 0, 0, 0)
 
         oExpWord.MakeEnd()
+        Return True
 
     End Function
 
