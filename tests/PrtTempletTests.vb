@@ -131,6 +131,23 @@ Public Class PrtTempletTests
     End Sub
 
     <Fact>
+    Public Sub ExcelFromTempletReportsSuccess()
+        Dim oTemplet As New SysPrtTemplet.CBaseTemplet
+        Assert.True(oTemplet.SetService(TestDB.Service()))
+        Assert.True(oTemplet.MakeLoadTemplet(conTemplet))
+        Dim strFile As String = IO.Path.GetTempFileName()
+        Dim oWB As New NPOI.HSSF.UserModel.HSSFWorkbook
+        oWB.CreateSheet().CreateRow(0).CreateCell(0).SetCellValue("<@appfield(1)@>")
+        Using oFile As New IO.FileStream(strFile, IO.FileMode.Create)
+            oWB.Write(oFile)
+        End Using
+        Dim oOut As New IO.MemoryStream
+        Assert.True(oTemplet.MakeToExcel(oOut, strFile, conData))
+        Assert.Equal("ACME Trading", New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(oOut.ToArray())).GetSheetAt(0).GetRow(0).GetCell(0).StringCellValue)
+        IO.File.Delete(strFile)
+    End Sub
+
+    <Fact>
     Public Sub CopyOfASavedTempletIsSavedWithItsData()
         Dim oFile As New SysPrtTemplet.SysPrtFile
         Assert.True(oFile.SetService(TestDB.Service()))

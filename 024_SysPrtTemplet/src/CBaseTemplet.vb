@@ -1811,6 +1811,7 @@ Public Class CBaseTemplet
 
             '保存Excel文件
             oWB.Write(oStream)
+            Return True
 
         Catch ex As Exception
             G_objService.Sys_WriteDebug("MakeToExcel", ex.Message)
