@@ -165,6 +165,8 @@ Public Class WMSExcelImp
 		Dim objCvt As New ExcelImp
 		Dim objInItemDtl As New WMSInItemDtl
 		Dim oRs As Recordset
+		objCvt.SetService(G_objService)
+		objInItemDtl.SetService(G_objService)
 		For i = 0 To oData.Rows.Count - 1
 			objInItemDtl.ClearData(False)
 			lInItemID = 0
