@@ -363,6 +363,19 @@ Public Class AWSvcMainTests
         Assert.Equal(0, o.DB_ExecSelectSQLTable("Select OrderHBLOpID From SvcOrderHBLOp Where OrderHBLOpID=" & lID, False).Rows.Count)
     End Sub
 
+    ' A house bill made from a quotation takes the quotation's class number as the bill's own, not as the customer's address.
+    <Fact>
+    Public Sub HouseBillFromQuotationTakesItsClassNo()
+        Dim o = TestDB.Service()
+        Dim oPri As New AWSvcMain.PriceCustomer
+        Assert.True(oPri.SetService(o))
+        oPri.Address = "浦东大道1号"
+        oPri.ClassNo = "K1"
+        Assert.True(oPri.SaveToDB(), oPri.ErrorMessage)
+        Assert.True(oPri.MakeToHBill())
+        Assert.Equal("K1", o.DB_ExecSelectSQLTable("Select ClassNo From SvcHBill Where HBillID=" & oPri.HBillID, False).Rows(0)(0).ToString)
+    End Sub
+
     ' Setting the rates of a stored profit record by ETD on a fresh object updates that record instead of inserting another.
     <Fact>
     Public Sub ProfitRatesByETDUpdateTheGivenRecord()

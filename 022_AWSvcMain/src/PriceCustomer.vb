@@ -1226,7 +1226,7 @@ L0:
         cHBill.Obj_Customer.InvoHead = strInvoHead
         cHBill.Obj_Customer.FixAgentNo = strFixAgentNo
         cHBill.Obj_Customer.FixFlag = lFixFlag
-        cHBill.Obj_Customer.Address = strClassNo
+        cHBill.Obj_HBill.ClassNo = strClassNo
         cHBill.Obj_Shipper.AsignType = lFixFlag
         cHBill.Obj_Port.LoadingPortNo = strLoadingPortNo
         cHBill.Obj_Port.DeliveryPortNo = strDeliveryPort
