@@ -1200,7 +1200,7 @@ L0:
         objHBill.Obj_Customer.InvoHead = strInvoHead
         objHBill.Obj_Customer.FixAgentNo = strFixAgentNo
         objHBill.Obj_Customer.FixFlag = lFixFlag
-        objHBill.Obj_Customer.Address = strClassNo
+        objHBill.Obj_HBill.ClassNo = strClassNo
         ' FixFlag is copied both to the customer part and to the shipper's AsignType.
         objHBill.Obj_Shipper.AsignType = lFixFlag
         objHBill.Obj_Port.LoadingPortNo = strLoadingPortNo
