@@ -66,4 +66,26 @@ Public Class AlraVioTests
         oDoc.LoadXml(oEDI.ExU8(0, CStr(lVou), "D" & strKey, 1))
         Assert.Equal("C" & strKey, oDoc.SelectSingleNode("//body/entry/cust_vendor_code").InnerText)
     End Sub
+    ' The shipping-instruction message gives each house bill the 48 lines of its own containers.
+    <Fact>
+    Public Sub SHMessageGivesEachHouseBillItsOwnContainers()
+        Dim o = TestDB.Service()
+        Dim k As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim strIDs As String = ""
+        For Each strTable In {"SvcOrderCargoName (CargoName) Values ('X'", "SvcOrderShipper (Shipper) Values ('X'", "SvcOrderQuantity (QuantityCount,WeightCount,VolumnCount) Values (1,1,1", "SvcOrderDisVslvoyage (DischargePortNo) Values ('X'", "SvcOrderCustomer (CustomerNo) Values ('X'", "SvcOrderPort (LoadingPortNo) Values ('X'"}
+            strIDs = strIDs & "," & o.DB_GetInsertID("Insert Into " & strTable & ")")
+        Next
+        Dim lOrder = o.DB_GetInsertID("Insert Into SvcOrderBill (OrderCargoNameID,OrderShipperID,OrderSubQtyID,OrderDisVslvoyageID,OrderCustomerID,OrderPortID,WholePartType,TransModeType,ShippingDate) Values (" & strIDs.Substring(1) & ",1,0,'2025-03-01')")
+        o.DB_GetInsertID("Insert Into SvcOrderContainer (OrderBillID,HBillID,ContainerTypeNo,ContainerCount) Values (" & lOrder & ",-1,'A" & k & "',2)")
+        For Each strType In {"B" & k, "C" & k}
+            Assert.True(o.DB_ExecUpdateSQL("Insert Into MTContainerType (ContainerTypeNo,StandarCode) Values ('" & strType & "','" & strType & "')"))
+            Dim lHBill = o.DB_GetInsertID("Insert Into SvcHBill (OrderBillID,MBLCode) Values (" & lOrder & ",'M" & strType & "')")
+            Dim lCon = o.DB_GetInsertID("Insert Into SvcConBill (OrderBillID,HBillID,ContainerTypeNo) Values (" & lOrder & "," & lHBill & ",'" & strType & "')")
+            o.DB_GetInsertID("Insert Into SvcConDetail (ConBillID,HBillID) Values (" & lCon & "," & lHBill & ")")
+        Next
+        Assert.True(New AlraVio.SysEDI().SetService(o))
+        Dim strMsg = CStr(GetType(AlraVio.SysEDI).Assembly.GetType("AlraVio.modOBLSH").GetMethod("GetOrderBillSH").Invoke(Nothing, {lOrder, False}))
+        Assert.Contains("48:B" & k & ":1:L", strMsg)
+        Assert.Contains("48:C" & k & ":1:L", strMsg)
+    End Sub
 End Class

@@ -526,7 +526,7 @@ Module modOBLSH
         strTemp1 = "google"
         i = 0
         j = 0
-        rsTemp = G_objService.DBConnection.Execute("Select MTContainerType.ContainerTypeNo,ContainerCount From SvcOrderContainer,MTContainerType Where  SvcOrderContainer.ContainerTypeNo *= MTContainerType.ContainerTypeNo And (OrderBillID=" & rs.Fields("OrderBillID").Value & ") order by StandarCode")
+        rsTemp = G_objService.DBConnection.Execute("Select MTContainerType.ContainerTypeNo From SvcConBill,SvcConDetail,MTContainerType Where  SvcConBill.ConBillID=SvcConDetail.ConBillID and SvcConBill.ContainerTypeNo *= MTContainerType.ContainerTypeNo And (SvcConDetail.HBillID=" & lHBillID & ") order by StandarCode")
         Do While rsTemp.EOF = False
             If strTemp1 = "google" Then
                 strTemp1 = G_objService.SB_MyTrim(rsTemp.Fields("ContainerTypeNo").Value)
