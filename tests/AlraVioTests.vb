@@ -88,4 +88,14 @@ Public Class AlraVioTests
         Assert.Contains("48:B" & k & ":1:L", strMsg)
         Assert.Contains("48:C" & k & ":1:L", strMsg)
     End Sub
+
+    ' A house bill that does not load leaves the booking XML with its root and declaration only.
+    <Fact>
+    Public Sub XiaMenLCLBookingWithoutHouseBillGivesTheRootOnly()
+        Dim o = TestDB.Service()
+        Dim lOrder = o.DB_GetInsertID("Insert Into SvcOrderBill (DRCode,AirSeaType,ImExType) Values ('MB" & Guid.NewGuid.ToString("N").Substring(0, 8) & "',0,0)")
+        Assert.True(New AlraVio.SysEDI().SetService(o))
+        Dim strXML = CStr(GetType(AlraVio.SysEDI).Assembly.GetType("AlraVio.modXiaMenLCL").GetMethod("GetXMLCLBooking").Invoke(Nothing, {300L, CStr(lOrder), "0", ""}))
+        Assert.EndsWith("<XIAPENBookingInstructionSet xmlns=""x-schema:XIAPENBookingInstruction.xml"" />", strXML)
+    End Sub
 End Class

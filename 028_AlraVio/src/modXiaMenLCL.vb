@@ -75,7 +75,7 @@ Module modXiaMenLCL
                 SvcRemark(oXML, oOBLElement, oOBL)
 
             End If
-            oRoot.AppendChild(oOBLElement)
+            If Not oOBLElement Is Nothing Then oRoot.AppendChild(oOBLElement)
             ' The output file is named after the house bill, for example "ABC123" gives
             ' "ABC123.xml".
             If Len(oHBL.Obj_HBill.BLCode) > 0 Then
