@@ -83,6 +83,26 @@ Public Class TestScriptTests
     End Sub
 
     <Fact>
+    Public Sub OldEDIImportSaveKeepsTheFieldScripts()
+        Dim o = TestDB.Service()
+        Dim lA = o.DB_GetInsertID("Insert Into SysEDIObject (EDIRuleIdx,EDIDesc,RowStart,ValidFlag) Values (9703,'C',1,1)")
+        o.DB_ExecUpdateSQL("Insert Into SysEDIObjField (ValidFlag,EDIObjectID,MatchColIdx,FieldName,FieldCvtScript,DuplicateChkSQL) Values (1," & lA & ",1,'FC','strRet = 1','Select 1')")
+        Using frmMain As New TestScript.frmMainForm
+            frmMain.Show()
+            Using frm As New TestScript.frmEDIImportMainOld
+                frm.Show()
+                Dim lv = Find(Of ListView)(frm, "lvListview")
+                lv.SelectedItems.Clear()
+                lv.Items.Cast(Of ListViewItem).First(Function(i) i.SubItems(1).Text = CStr(lA)).Selected = True
+                GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lv, {EventArgs.Empty})
+                Assert.Contains("保存成功!", Click(frm, "BtnSave"))
+            End Using
+        End Using
+        Dim dt = o.DB_ExecSelectSQLTable("Select FieldName,FieldCvtScript,DuplicateChkSQL From SysEDIObjField Where EDIObjectID=" & lA)
+        Assert.Equal("FC|strRet = 1|Select 1", String.Join("|", dt.Rows.Cast(Of Data.DataRow).Select(Function(r) String.Join("|", r.ItemArray))))
+    End Sub
+
+    <Fact>
     Public Sub FrameListFormListsTheFrames()
         Using frmMain As New TestScript.frmMainForm
             frmMain.Show()

@@ -111,10 +111,14 @@ Public Class frmEDIImportMainOld
             Dim Onefield As Fennoza.AWSysPrevlige.SysEDIObjField
             Dim lFieldID As Int32
             Dim i As Int32
-            ' Every field row of the template is deleted first, then each grid row is saved back.
-            ' The grid therefore becomes the complete field list, and rows removed from it are
-            ' gone after saving.
-            strSQL = "Delete SysEDIObjField where EDIObjectID=" & lEDIObjectID
+            ' The template's field rows that are no longer in the grid are deleted first, then each
+            ' grid row is saved back. The grid therefore becomes the complete field list, and rows
+            ' removed from it are gone after saving.
+            Dim strIDs As String = "0"
+            For i = 0 To DataGridView1.Rows.Count() - 2
+                strIDs = strIDs & "," & CStr(CInt(g_objService.SB_MyVal(DataGridView1.Rows(i).Cells(0).Value)))
+            Next
+            strSQL = "Delete SysEDIObjField where EDIObjectID=" & lEDIObjectID & " And EDIObjFieldID Not In (" & strIDs & ")"
             g_objService.DB_ExecUpdateSQL(strSQL, False)
 
             Onefield = New Fennoza.AWSysPrevlige.SysEDIObjField
