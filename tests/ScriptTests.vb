@@ -20,6 +20,13 @@ Public Class ScriptTests
     End Sub
 
     <Fact>
+    Public Sub AScriptThatThrowsIsNotReportedAsRun()
+        Dim oScript As New Fennoza.SysScript.SysScript(False)
+        oScript.SourceCode = "Throw New Exception(""no such order"")"
+        Assert.Contains("no such order", Assert.ThrowsAny(Of Exception)(Function() oScript.Running(TestDB.Service(), New Object() {}, New Object() {})).Message)
+    End Sub
+
+    <Fact>
     Public Sub ReturnsElevenParameters()
         Dim oRet As New Fennoza.SysScript.SysBaseAjax
         For i = 1 To 11

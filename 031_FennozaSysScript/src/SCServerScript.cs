@@ -314,7 +314,7 @@ namespace Fennoza.SysScript {
                 throw new Exception(string.Format("指定的方法 ({0}:{1}) 参数错误。", __strModule, __strMethod));
             } catch(Exception ex) {
                 Trace.WriteLine(string.Format("执行({0}:{1})错误: {2}", __strModule, __strMethod, ex.ToString()));
-                return null;
+                throw;
             }
         }
         /// <summary>
