@@ -111,15 +111,10 @@ Public Class frmEDIImportMainOld
             Dim Onefield As Fennoza.AWSysPrevlige.SysEDIObjField
             Dim lFieldID As Int32
             Dim i As Int32
-            ' The template's field rows that are no longer in the grid are deleted first, then each
-            ' grid row is saved back. The grid therefore becomes the complete field list, and rows
-            ' removed from it are gone after saving.
+            ' Each grid row is saved back, then the template's field rows that are not among the saved
+            ' ones are deleted. The grid therefore becomes the complete field list, and rows removed
+            ' from it are gone after saving.
             Dim strIDs As String = "0"
-            For i = 0 To DataGridView1.Rows.Count() - 2
-                strIDs = strIDs & "," & CStr(CInt(g_objService.SB_MyVal(DataGridView1.Rows(i).Cells(0).Value)))
-            Next
-            strSQL = "Delete SysEDIObjField where EDIObjectID=" & lEDIObjectID & " And EDIObjFieldID Not In (" & strIDs & ")"
-            g_objService.DB_ExecUpdateSQL(strSQL, False)
 
             Onefield = New Fennoza.AWSysPrevlige.SysEDIObjField
             Onefield.SetService(g_objService)
@@ -150,7 +145,10 @@ Public Class frmEDIImportMainOld
                 Onefield.FieldName = g_objService.SB_MyTrim(DataGridView1.Rows(i).Cells("FieldName").Value)
                 Onefield.OverWriteFlag = g_objService.SB_MyVal(DataGridView1.Rows(i).Cells("OverWriteFlag").Value)
                 Onefield.SaveToDB()
+                strIDs = strIDs & "," & Onefield.EDIObjFieldID
             Next
+            strSQL = "Delete SysEDIObjField where EDIObjectID=" & lEDIObjectID & " And EDIObjFieldID Not In (" & strIDs & ")"
+            g_objService.DB_ExecUpdateSQL(strSQL, False)
             MsgBox("保存成功!")
         Catch ex As Exception
             MsgBox("保存失败!" & ex.Message)
