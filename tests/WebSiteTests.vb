@@ -85,6 +85,11 @@ Public Class WebSiteTests
         Assert.DoesNotContain("</form>", Text.Encoding.ASCII.GetString(bFile))
     End Sub
 
+    ' The export a report page sends for the filter its MatchSQL hands it (Base64, as the report menus hand it).
+    Private Function ExportOfFilter(ByVal strPage As String, ByVal strFilter As String) As Byte()
+        Return m_oSite.SendBytes(strPage & "?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(strFilter))))
+    End Function
+
     ' The advanced-tax export, and the business analysis made of the same sheets, list only the bills their filter names.
     <Fact>
     Public Sub PayTaxesExportKeepsItsFilter()
@@ -97,7 +102,7 @@ Public Class WebSiteTests
                 Dim lAcc As Integer = o.DB_GetInsertID("Insert Into SvcAccount (HBillID,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,AccountType,CurrencyType) Values (" & lBill & ",1,1,100,0,4,1)")
                 o.DB_ExecUpdateSQL("Insert Into SysAccOverLog (AccountID,OverFee) Values (" & lAcc & ",30)", False)
             Next
-            Dim oSheet = New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(m_oSite.SendBytes(strPage & "?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode='" & strTag & "'")))))).GetSheet("USD")
+            Dim oSheet = New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(ExportOfFilter(strPage, " and SvcHBill.MasterCode='" & strTag & "'"))).GetSheet("USD")
             ' title, header with the one month, the bill's row, the totals row: 70 still open
             Assert.Equal(3, oSheet.LastRowNum)
             Assert.Equal("202603", oSheet.GetRow(1).GetCell(2).ToString())
@@ -116,7 +121,7 @@ Public Class WebSiteTests
             Dim lBill As Integer = o.DB_GetInsertID("Insert Into SvcHBill (MasterCode,OrderCustomerID,MBLCloseFlag,DeleteFlag,MakingDate) Values ('" & strTag & "-" & lLocked & "'," & lCust & "," & lLocked & ",0,'2026-03-05')")
             o.DB_ExecUpdateSQL("Insert Into SvcAccount (HBillID,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,InnerFeeType,AccountType,CurrencyType) Values (" & lBill & ",1,1,100,0,0,1,0)", False)
         Next
-        Dim oBook As New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(m_oSite.SendBytes("JobUncollectedExl.aspx?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode like '" & strTag & "-%'"))))))
+        Dim oBook As New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(ExportOfFilter("JobUncollectedExl.aspx", " and SvcHBill.MasterCode like '" & strTag & "-%'")))
         Dim oSheet = oBook.GetSheetAt(oBook.NumberOfSheets - 1)     ' the fee detail sheet, made last
         Dim lstJobs As New List(Of String)
         For r As Integer = 2 To oSheet.LastRowNum
@@ -135,7 +140,7 @@ Public Class WebSiteTests
             o.DB_ExecUpdateSQL("Insert Into MTProfitCenter (ProfitCenterNo,ProfitCenterNameC) Values ('" & strCC & "','" & strNames(i) & "')", False)
             o.DB_ExecUpdateSQL("Insert Into SvcAccount (HBillID,Costcenter,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,InnerFeeType,AccountType,MakingDate) Values (" & lBill & ",'" & strCC & "',0,1,100,100,0,1,'2026-03-05')", False)
         Next
-        Return m_oSite.SendBytes("UnlockedJobExl.aspx?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode='" & strTag & "'"))))
+        Return ExportOfFilter("UnlockedJobExl.aspx", " and SvcHBill.MasterCode='" & strTag & "'")
     End Function
 
     ' The unlocked-jobs export still downloads when two profit centers share a name.
@@ -168,7 +173,7 @@ Public Class WebSiteTests
                 o.DB_ExecUpdateSQL("Insert Into SvcAccount (HBillID,CreditDebitType,ConfirmFlag,TotalFeeAmount,OverFeeAmount,InvoID,CurrencyType,AccountType,FeeObjectNo) Values (" & lBill & "," & lDir & ",1," & If(strDate.StartsWith("2026-03"), 100, 9) & ",0," & If(strDate.StartsWith("2026-03"), 999999, 0) & ",1,4,'" & strTag & "')", False)
             Next
         Next
-        Dim oBook As New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(m_oSite.SendBytes("ReceivablesExl.aspx?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode='" & strTag & "'"))))))
+        Dim oBook As New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(ExportOfFilter("ReceivablesExl.aspx", " and SvcHBill.MasterCode='" & strTag & "'")))
         For s As Integer = 0 To 1                       ' receivables, payables
             Dim oSheet = oBook.GetSheetAt(s)
             Assert.Equal("202603|202604|合计", String.Join("|", Enumerable.Range(2, 3).Select(Function(c) If(oSheet.GetRow(1).GetCell(c), "").ToString())))
@@ -192,7 +197,7 @@ Public Class WebSiteTests
         For Each strFeeType As String In strFeeTypes
             o.DB_ExecUpdateSQL("Insert Into SvcAccount (HBillID,FeeTypeNo,CreditDebitType,TotalFeeAmount) Values (" & lBill & ",'" & strFeeType & "',1,100)", False)
         Next
-        Dim bFile() As Byte = m_oSite.SendBytes("SvcImportJOBEXl.aspx?MatchSQL=" & Uri.EscapeDataString(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(" and SvcHBill.MasterCode='" & strTag & "'"))))
+        Dim bFile() As Byte = ExportOfFilter("SvcImportJOBEXl.aspx", " and SvcHBill.MasterCode='" & strTag & "'")
         Return New NPOI.HSSF.UserModel.HSSFWorkbook(New IO.MemoryStream(bFile)).GetSheetAt(0)
     End Function
 
